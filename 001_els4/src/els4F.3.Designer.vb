@@ -1,0 +1,67 @@
+Partial Class els4F
+    Inherits System.Windows.Forms.Form
+#Region "Windows Form Designer generated code "
+    Public WithEvents mFile_Print As System.Windows.Forms.ToolStripMenuItem
+    Public WithEvents mFile_Properties As System.Windows.Forms.ToolStripMenuItem
+    Public WithEvents mFile_Language As System.Windows.Forms.ToolStripMenuItem
+    Public WithEvents mFile_Login As System.Windows.Forms.ToolStripMenuItem
+    Public WithEvents mFile_x2 As System.Windows.Forms.ToolStripSeparator
+    Public WithEvents mFile_SelectMandant As System.Windows.Forms.ToolStripMenuItem
+    Public WithEvents mFile_InsertMandant As System.Windows.Forms.ToolStripMenuItem
+    Public WithEvents mFile_x3 As System.Windows.Forms.ToolStripSeparator
+    Public WithEvents mFile_ELS_Client1 As System.Windows.Forms.ToolStripMenuItem
+    Public WithEvents mFile_ELS_Client2 As System.Windows.Forms.ToolStripMenuItem
+    Public WithEvents mFile_ELS_Client3 As System.Windows.Forms.ToolStripMenuItem
+    Public WithEvents mFile_ELS_Client4 As System.Windows.Forms.ToolStripMenuItem
+    Public WithEvents mFile_x4 As System.Windows.Forms.ToolStripSeparator
+    Public WithEvents mFile_DbBackup As System.Windows.Forms.ToolStripMenuItem
+    Public WithEvents mFile_x5 As System.Windows.Forms.ToolStripSeparator
+    Public WithEvents mFile_Exit As System.Windows.Forms.ToolStripMenuItem
+    Public WithEvents mFile As System.Windows.Forms.ToolStripMenuItem
+    Public WithEvents mFile_x6 As System.Windows.Forms.ToolStripSeparator
+    Public WithEvents mEdit_x0 As System.Windows.Forms.ToolStripSeparator
+    Public WithEvents mEdit_EditMode_New As System.Windows.Forms.ToolStripMenuItem
+    Public WithEvents mEdit_EditMode_Edit As System.Windows.Forms.ToolStripMenuItem
+    Public WithEvents mEdit_EditMode_Cut As System.Windows.Forms.ToolStripMenuItem
+    Public WithEvents mEdit_EditMode_Copy As System.Windows.Forms.ToolStripMenuItem
+    Public WithEvents mEdit_EditMode_Paste As System.Windows.Forms.ToolStripMenuItem
+    Public WithEvents mEdit_EditMode_Delete As System.Windows.Forms.ToolStripMenuItem
+    Public WithEvents mEdit_x1 As System.Windows.Forms.ToolStripSeparator
+    Public WithEvents mEdit_Connect As System.Windows.Forms.ToolStripMenuItem
+    Public WithEvents mEdit_x2 As System.Windows.Forms.ToolStripSeparator
+    Public WithEvents mEdit_PrintForm As System.Windows.Forms.ToolStripMenuItem
+    Public WithEvents mEdit_x3 As System.Windows.Forms.ToolStripSeparator
+    Public WithEvents mEdit_ShowCards As System.Windows.Forms.ToolStripMenuItem
+    Public WithEvents mEdit_x4 As System.Windows.Forms.ToolStripSeparator
+    Public WithEvents mEdit_WriteData As System.Windows.Forms.ToolStripMenuItem
+    Public WithEvents mEdit_ReadEvents As System.Windows.Forms.ToolStripMenuItem
+    Public WithEvents mEdit_x5 As System.Windows.Forms.ToolStripSeparator
+    Public WithEvents mEdit_GroupMembers As System.Windows.Forms.ToolStripMenuItem
+    Public WithEvents mEdit_x6 As System.Windows.Forms.ToolStripSeparator
+    Public WithEvents mEdit_HheldMode As System.Windows.Forms.ToolStripMenuItem
+    Public WithEvents mEdit As System.Windows.Forms.ToolStripMenuItem
+    Public WithEvents mEdit_x8 As System.Windows.Forms.ToolStripSeparator
+    Public WithEvents mView_x0 As System.Windows.Forms.ToolStripSeparator
+    Public WithEvents _mView_ListMode_0 As System.Windows.Forms.ToolStripMenuItem
+    Public WithEvents _mView_ListMode_1 As System.Windows.Forms.ToolStripMenuItem
+    Public WithEvents _mView_ListMode_2 As System.Windows.Forms.ToolStripMenuItem
+    Public WithEvents _mView_ListMode_3 As System.Windows.Forms.ToolStripMenuItem
+    Public WithEvents mView_x1 As System.Windows.Forms.ToolStripSeparator
+    Public WithEvents mView_lv2Visible As System.Windows.Forms.ToolStripMenuItem
+    Public WithEvents mView_lv2Maximized As System.Windows.Forms.ToolStripMenuItem
+    Public WithEvents mView_x2 As System.Windows.Forms.ToolStripSeparator
+    Public WithEvents mView_Refresh As System.Windows.Forms.ToolStripMenuItem
+    Public WithEvents mView As System.Windows.Forms.ToolStripMenuItem
+    Public WithEvents mView_x3 As System.Windows.Forms.ToolStripSeparator
+    Public WithEvents mConfig_x0 As System.Windows.Forms.ToolStripSeparator
+    Public WithEvents mConfig_Timezone As System.Windows.Forms.ToolStripMenuItem
+    Public WithEvents mConfig_Line As System.Windows.Forms.ToolStripMenuItem
+    Public WithEvents mConfig_Hheld As System.Windows.Forms.ToolStripMenuItem
+    Public WithEvents mConfig_Area As System.Windows.Forms.ToolStripMenuItem
+    Public WithEvents mConfig_Device As System.Windows.Forms.ToolStripMenuItem
+    Public WithEvents mConfig_Device_AS As System.Windows.Forms.ToolStripMenuItem
+    Public WithEvents mConfig_Device_X1 As System.Windows.Forms.ToolStripMenuItem
+    Public WithEvents mConfig_Device_X0 As System.Windows.Forms.ToolStripMenuItem
+    Public WithEvents mConfig_Group As System.Windows.Forms.ToolStripMenuItem
+#End Region 
+End Class

@@ -1,0 +1,418 @@
+<Global.Microsoft.VisualBasic.CompilerServices.DesignerGenerated()> _
+Partial Class ftagkalenderF
+    Inherits System.Windows.Forms.Form
+
+    'Das Formular überschreibt den Löschvorgang, um die Komponentenliste zu bereinigen.
+    <System.Diagnostics.DebuggerNonUserCode()> _
+    Protected Overrides Sub Dispose(ByVal disposing As Boolean)
+        If disposing AndAlso components IsNot Nothing Then
+            components.Dispose()
+        End If
+        MyBase.Dispose(disposing)
+    End Sub
+
+    'Wird vom Windows Form-Designer benötigt.
+    Private components As System.ComponentModel.IContainer
+    Public WithEvents ToolTip1 As System.Windows.Forms.ToolTip
+
+    'Hinweis: Die folgende Prozedur ist für den Windows Form-Designer erforderlich.
+    'Das Bearbeiten ist mit dem Windows Form-Designer möglich.  
+    'Das Bearbeiten mit dem Code-Editor ist nicht möglich.
+    <System.Diagnostics.DebuggerStepThrough()> _
+    Private Sub InitializeComponent()
+        Me.components = New System.ComponentModel.Container
+        Dim resources As System.ComponentModel.ComponentResourceManager = New System.ComponentModel.ComponentResourceManager(GetType(ftagkalenderF))
+        Me.ToolTip1 = New System.Windows.Forms.ToolTip(Me.components)
+        Me.cbSelect = New skctrl4.ctrl_cb
+        Me.lvFerien = New skctrl4.ctrl_lv
+        Me.TimerNew = New System.Windows.Forms.Timer(Me.components)
+        Me.cmdDelete = New System.Windows.Forms.Button
+        Me.cmdNew = New System.Windows.Forms.Button
+        Me.lvFTag = New skctrl4.ctrl_lv
+        Me.Frame2 = New System.Windows.Forms.GroupBox
+        Me.cmdWrite = New System.Windows.Forms.Button
+        Me.cmdOk = New System.Windows.Forms.Button
+        Me.cmdEsc = New System.Windows.Forms.Button
+        Me.Frame1 = New System.Windows.Forms.GroupBox
+        Me.lblAction = New System.Windows.Forms.Label
+        Me._txtEdit_1 = New skctrl4.ctrl_txt
+        Me._txtEdit_0 = New skctrl4.ctrl_txt
+        Me.picUser = New System.Windows.Forms.PictureBox
+        Me.lblChanged = New System.Windows.Forms.Label
+        Me.lblLastChanged = New System.Windows.Forms.Label
+        Me._lblEdit_1 = New System.Windows.Forms.Label
+        Me._lblEdit_0 = New System.Windows.Forms.Label
+        Me.lblEdit = New Microsoft.VisualBasic.Compatibility.VB6.LabelArray(Me.components)
+        Me.txtEdit = New Microsoft.VisualBasic.Compatibility.VB6.TextBoxArray(Me.components)
+        Me.Frame2.SuspendLayout()
+        Me.Frame1.SuspendLayout()
+        CType(Me.picUser, System.ComponentModel.ISupportInitialize).BeginInit()
+        CType(Me.lblEdit, System.ComponentModel.ISupportInitialize).BeginInit()
+        CType(Me.txtEdit, System.ComponentModel.ISupportInitialize).BeginInit()
+        Me.SuspendLayout()
+        '
+        'cbSelect
+        '
+        Me.cbSelect.AutoFocus = False
+        Me.cbSelect.BackColor = System.Drawing.Color.Ivory
+        Me.cbSelect.BackColorDefault = System.Drawing.Color.Ivory
+        Me.cbSelect.Cursor = System.Windows.Forms.Cursors.Default
+        Me.cbSelect.DropDownStyle = System.Windows.Forms.ComboBoxStyle.DropDownList
+        Me.cbSelect.EditBackColor = System.Drawing.SystemColors.Window
+        Me.cbSelect.ForeColor = System.Drawing.SystemColors.WindowText
+        Me.cbSelect.ListIndex = -1
+        Me.cbSelect.Location = New System.Drawing.Point(292, 396)
+        Me.cbSelect.Name = "cbSelect"
+        Me.cbSelect.RightToLeft = System.Windows.Forms.RightToLeft.No
+        Me.cbSelect.Size = New System.Drawing.Size(114, 21)
+        Me.cbSelect.TabIndex = 5
+        Me.cbSelect.ToolTipText = ""
+        '
+        'lvFerien
+        '
+        Me.lvFerien.AllowDrag = False
+        Me.lvFerien.AutoFocus = False
+        Me.lvFerien.BackColor = System.Drawing.Color.FromArgb(CType(CType(255, Byte), Integer), CType(CType(255, Byte), Integer), CType(CType(240, Byte), Integer))
+        Me.lvFerien.BackColorDefault = System.Drawing.Color.Ivory
+        Me.lvFerien.DisableBackColorAutoSet = False
+        Me.lvFerien.DisplayFind = True
+        Me.lvFerien.EditBackColor = System.Drawing.SystemColors.Window
+        Me.lvFerien.ForeColor = System.Drawing.SystemColors.WindowText
+        Me.lvFerien.FullRowSelect = True
+        Me.lvFerien.HideSelection = False
+        Me.lvFerien.Icons = Nothing
+        Me.lvFerien.lKey = Nothing
+        Me.lvFerien.Location = New System.Drawing.Point(78, 82)
+        Me.lvFerien.MultiSelect = False
+        Me.lvFerien.Name = "lvFerien"
+        Me.lvFerien.Size = New System.Drawing.Size(89, 47)
+        Me.lvFerien.SmallIcons = Nothing
+        Me.lvFerien.SortKey = -1
+        Me.lvFerien.TabIndex = 2
+        Me.lvFerien.ToolTipText = ""
+        Me.lvFerien.UseCompatibleStateImageBehavior = False
+        Me.lvFerien.View = System.Windows.Forms.View.Details
+        Me.lvFerien.Visible = False
+        '
+        'TimerNew
+        '
+        Me.TimerNew.Interval = 1
+        '
+        'cmdDelete
+        '
+        Me.cmdDelete.BackColor = System.Drawing.SystemColors.Control
+        Me.cmdDelete.Cursor = System.Windows.Forms.Cursors.Default
+        Me.cmdDelete.Enabled = False
+        Me.cmdDelete.ForeColor = System.Drawing.SystemColors.ControlText
+        Me.cmdDelete.Location = New System.Drawing.Point(176, 396)
+        Me.cmdDelete.Name = "cmdDelete"
+        Me.cmdDelete.RightToLeft = System.Windows.Forms.RightToLeft.No
+        Me.cmdDelete.Size = New System.Drawing.Size(114, 21)
+        Me.cmdDelete.TabIndex = 4
+        Me.cmdDelete.Text = "cmdDelete"
+        Me.cmdDelete.UseVisualStyleBackColor = True
+        '
+        'cmdNew
+        '
+        Me.cmdNew.BackColor = System.Drawing.SystemColors.Control
+        Me.cmdNew.Cursor = System.Windows.Forms.Cursors.Default
+        Me.cmdNew.Enabled = False
+        Me.cmdNew.ForeColor = System.Drawing.SystemColors.ControlText
+        Me.cmdNew.Location = New System.Drawing.Point(58, 396)
+        Me.cmdNew.Name = "cmdNew"
+        Me.cmdNew.RightToLeft = System.Windows.Forms.RightToLeft.No
+        Me.cmdNew.Size = New System.Drawing.Size(114, 21)
+        Me.cmdNew.TabIndex = 3
+        Me.cmdNew.Text = "cmdNew"
+        Me.cmdNew.UseVisualStyleBackColor = True
+        '
+        'lvFTag
+        '
+        Me.lvFTag.AllowDrag = False
+        Me.lvFTag.AutoFocus = False
+        Me.lvFTag.BackColor = System.Drawing.Color.Ivory
+        Me.lvFTag.BackColorDefault = System.Drawing.Color.Ivory
+        Me.lvFTag.CheckBoxes = True
+        Me.lvFTag.DisableBackColorAutoSet = False
+        Me.lvFTag.DisplayFind = True
+        Me.lvFTag.EditBackColor = System.Drawing.SystemColors.Window
+        Me.lvFTag.ForeColor = System.Drawing.SystemColors.WindowText
+        Me.lvFTag.FullRowSelect = True
+        Me.lvFTag.HideSelection = False
+        Me.lvFTag.Icons = Nothing
+        Me.lvFTag.LabelEdit = True
+        Me.lvFTag.lKey = Nothing
+        Me.lvFTag.Location = New System.Drawing.Point(6, 100)
+        Me.lvFTag.MultiSelect = False
+        Me.lvFTag.Name = "lvFTag"
+        Me.lvFTag.Size = New System.Drawing.Size(451, 295)
+        Me.lvFTag.SmallIcons = Nothing
+        Me.lvFTag.SortKey = -1
+        Me.lvFTag.TabIndex = 1
+        Me.lvFTag.ToolTipText = ""
+        Me.lvFTag.UseCompatibleStateImageBehavior = False
+        Me.lvFTag.View = System.Windows.Forms.View.Details
+        '
+        'Frame2
+        '
+        Me.Frame2.BackColor = System.Drawing.SystemColors.Control
+        Me.Frame2.Controls.Add(Me.cmdWrite)
+        Me.Frame2.Controls.Add(Me.cmdOk)
+        Me.Frame2.Controls.Add(Me.cmdEsc)
+        Me.Frame2.ForeColor = System.Drawing.SystemColors.ControlText
+        Me.Frame2.Location = New System.Drawing.Point(6, 422)
+        Me.Frame2.Name = "Frame2"
+        Me.Frame2.RightToLeft = System.Windows.Forms.RightToLeft.No
+        Me.Frame2.Size = New System.Drawing.Size(451, 55)
+        Me.Frame2.TabIndex = 6
+        Me.Frame2.TabStop = False
+        Me.Frame2.Text = "Frame2"
+        '
+        'cmdWrite
+        '
+        Me.cmdWrite.BackColor = System.Drawing.SystemColors.Control
+        Me.cmdWrite.Cursor = System.Windows.Forms.Cursors.Default
+        Me.cmdWrite.ForeColor = System.Drawing.SystemColors.ControlText
+        Me.cmdWrite.Location = New System.Drawing.Point(8, 16)
+        Me.cmdWrite.Name = "cmdWrite"
+        Me.cmdWrite.RightToLeft = System.Windows.Forms.RightToLeft.No
+        Me.cmdWrite.Size = New System.Drawing.Size(62, 25)
+        Me.cmdWrite.TabIndex = 0
+        Me.cmdWrite.Text = "cmdWrite"
+        Me.cmdWrite.UseVisualStyleBackColor = True
+        '
+        'cmdOk
+        '
+        Me.cmdOk.BackColor = System.Drawing.SystemColors.Control
+        Me.cmdOk.Cursor = System.Windows.Forms.Cursors.Default
+        Me.cmdOk.ForeColor = System.Drawing.SystemColors.ControlText
+        Me.cmdOk.Location = New System.Drawing.Point(104, 16)
+        Me.cmdOk.Name = "cmdOk"
+        Me.cmdOk.RightToLeft = System.Windows.Forms.RightToLeft.No
+        Me.cmdOk.Size = New System.Drawing.Size(114, 25)
+        Me.cmdOk.TabIndex = 1
+        Me.cmdOk.Text = "cmdOk"
+        Me.cmdOk.UseVisualStyleBackColor = True
+        '
+        'cmdEsc
+        '
+        Me.cmdEsc.BackColor = System.Drawing.SystemColors.Control
+        Me.cmdEsc.Cursor = System.Windows.Forms.Cursors.Default
+        Me.cmdEsc.DialogResult = System.Windows.Forms.DialogResult.Cancel
+        Me.cmdEsc.ForeColor = System.Drawing.SystemColors.ControlText
+        Me.cmdEsc.Location = New System.Drawing.Point(232, 16)
+        Me.cmdEsc.Name = "cmdEsc"
+        Me.cmdEsc.RightToLeft = System.Windows.Forms.RightToLeft.No
+        Me.cmdEsc.Size = New System.Drawing.Size(114, 25)
+        Me.cmdEsc.TabIndex = 2
+        Me.cmdEsc.Text = "cmdEsc"
+        Me.cmdEsc.UseVisualStyleBackColor = True
+        '
+        'Frame1
+        '
+        Me.Frame1.BackColor = System.Drawing.SystemColors.Control
+        Me.Frame1.Controls.Add(Me.lblAction)
+        Me.Frame1.ForeColor = System.Drawing.SystemColors.ControlText
+        Me.Frame1.Location = New System.Drawing.Point(6, 4)
+        Me.Frame1.Name = "Frame1"
+        Me.Frame1.RightToLeft = System.Windows.Forms.RightToLeft.No
+        Me.Frame1.Size = New System.Drawing.Size(451, 31)
+        Me.Frame1.TabIndex = 7
+        Me.Frame1.TabStop = False
+        Me.Frame1.Text = "Frame1"
+        '
+        'lblAction
+        '
+        Me.lblAction.BackColor = System.Drawing.SystemColors.Control
+        Me.lblAction.Cursor = System.Windows.Forms.Cursors.Default
+        Me.lblAction.ForeColor = System.Drawing.Color.FromArgb(CType(CType(128, Byte), Integer), CType(CType(0, Byte), Integer), CType(CType(0, Byte), Integer))
+        Me.lblAction.Location = New System.Drawing.Point(8, 12)
+        Me.lblAction.Name = "lblAction"
+        Me.lblAction.RightToLeft = System.Windows.Forms.RightToLeft.No
+        Me.lblAction.Size = New System.Drawing.Size(405, 15)
+        Me.lblAction.TabIndex = 0
+        Me.lblAction.Text = "lblAction"
+        Me.lblAction.TextAlign = System.Drawing.ContentAlignment.TopCenter
+        Me.lblAction.UseMnemonic = False
+        '
+        '_txtEdit_1
+        '
+        Me._txtEdit_1.AutoFocus = False
+        Me._txtEdit_1.BackColor = System.Drawing.Color.Ivory
+        Me._txtEdit_1.BackColorDefault = System.Drawing.Color.Ivory
+        Me._txtEdit_1.DefaultForeColor = System.Drawing.SystemColors.WindowText
+        Me._txtEdit_1.EditBackColor = System.Drawing.SystemColors.Window
+        Me._txtEdit_1.ErrorForeColor = System.Drawing.Color.Red
+        Me._txtEdit_1.HexLength = 0
+        Me.txtEdit.SetIndex(Me._txtEdit_1, CType(1, Short))
+        Me._txtEdit_1.KeyCheck = CType(0, skctrl4.ctrl_txt.KeyCheckEnum)
+        Me._txtEdit_1.Location = New System.Drawing.Point(168, 70)
+        Me._txtEdit_1.MaxLength = 60
+        Me._txtEdit_1.MaxValue = CType(0, Long)
+        Me._txtEdit_1.MinValue = CType(0, Long)
+        Me._txtEdit_1.Name = "_txtEdit_1"
+        Me._txtEdit_1.SelLength = 0
+        Me._txtEdit_1.SelStart = 0
+        Me._txtEdit_1.Size = New System.Drawing.Size(267, 20)
+        Me._txtEdit_1.TabIndex = 0
+        Me._txtEdit_1.ToolTipText = ""
+        Me._txtEdit_1.TrimText = False
+        '
+        '_txtEdit_0
+        '
+        Me._txtEdit_0.AutoFocus = False
+        Me._txtEdit_0.BackColor = System.Drawing.Color.FromArgb(CType(CType(255, Byte), Integer), CType(CType(255, Byte), Integer), CType(CType(192, Byte), Integer))
+        Me._txtEdit_0.BackColorDefault = System.Drawing.Color.FromArgb(CType(CType(255, Byte), Integer), CType(CType(255, Byte), Integer), CType(CType(192, Byte), Integer))
+        Me._txtEdit_0.DefaultForeColor = System.Drawing.SystemColors.WindowText
+        Me._txtEdit_0.EditBackColor = System.Drawing.SystemColors.Window
+        Me._txtEdit_0.ErrorForeColor = System.Drawing.Color.Red
+        Me._txtEdit_0.HexLength = 0
+        Me.txtEdit.SetIndex(Me._txtEdit_0, CType(0, Short))
+        Me._txtEdit_0.KeyCheck = CType(0, skctrl4.ctrl_txt.KeyCheckEnum)
+        Me._txtEdit_0.Location = New System.Drawing.Point(168, 48)
+        Me._txtEdit_0.MaxValue = CType(0, Long)
+        Me._txtEdit_0.MinValue = CType(0, Long)
+        Me._txtEdit_0.Name = "_txtEdit_0"
+        Me._txtEdit_0.SelLength = 0
+        Me._txtEdit_0.SelStart = 0
+        Me._txtEdit_0.Size = New System.Drawing.Size(35, 20)
+        Me._txtEdit_0.TabIndex = 9
+        Me._txtEdit_0.TabStop = False
+        Me._txtEdit_0.ToolTipText = ""
+        Me._txtEdit_0.TrimText = False
+        '
+        'picUser
+        '
+        Me.picUser.BackColor = System.Drawing.SystemColors.Control
+        Me.picUser.Cursor = System.Windows.Forms.Cursors.Default
+        Me.picUser.ForeColor = System.Drawing.SystemColors.ControlText
+        Me.picUser.Image = CType(resources.GetObject("picUser.Image"), System.Drawing.Image)
+        Me.picUser.Location = New System.Drawing.Point(10, 50)
+        Me.picUser.Name = "picUser"
+        Me.picUser.RightToLeft = System.Windows.Forms.RightToLeft.No
+        Me.picUser.Size = New System.Drawing.Size(37, 37)
+        Me.picUser.TabIndex = 12
+        Me.picUser.TabStop = False
+        '
+        'lblChanged
+        '
+        Me.lblChanged.BackColor = System.Drawing.SystemColors.Control
+        Me.lblChanged.Cursor = System.Windows.Forms.Cursors.Default
+        Me.lblChanged.ForeColor = System.Drawing.Color.Black
+        Me.lblChanged.Location = New System.Drawing.Point(210, 42)
+        Me.lblChanged.Name = "lblChanged"
+        Me.lblChanged.RightToLeft = System.Windows.Forms.RightToLeft.No
+        Me.lblChanged.Size = New System.Drawing.Size(115, 27)
+        Me.lblChanged.TabIndex = 10
+        Me.lblChanged.Text = "changed"
+        Me.lblChanged.TextAlign = System.Drawing.ContentAlignment.TopRight
+        Me.lblChanged.UseMnemonic = False
+        '
+        'lblLastChanged
+        '
+        Me.lblLastChanged.BackColor = System.Drawing.SystemColors.Control
+        Me.lblLastChanged.Cursor = System.Windows.Forms.Cursors.Default
+        Me.lblLastChanged.ForeColor = System.Drawing.Color.FromArgb(CType(CType(128, Byte), Integer), CType(CType(0, Byte), Integer), CType(CType(0, Byte), Integer))
+        Me.lblLastChanged.Location = New System.Drawing.Point(328, 42)
+        Me.lblLastChanged.Name = "lblLastChanged"
+        Me.lblLastChanged.RightToLeft = System.Windows.Forms.RightToLeft.No
+        Me.lblLastChanged.Size = New System.Drawing.Size(105, 27)
+        Me.lblLastChanged.TabIndex = 11
+        Me.lblLastChanged.Text = "lastchanged"
+        Me.lblLastChanged.UseMnemonic = False
+        '
+        '_lblEdit_1
+        '
+        Me._lblEdit_1.BackColor = System.Drawing.SystemColors.Control
+        Me._lblEdit_1.Cursor = System.Windows.Forms.Cursors.Default
+        Me._lblEdit_1.ForeColor = System.Drawing.SystemColors.ControlText
+        Me.lblEdit.SetIndex(Me._lblEdit_1, CType(1, Short))
+        Me._lblEdit_1.Location = New System.Drawing.Point(50, 73)
+        Me._lblEdit_1.Name = "_lblEdit_1"
+        Me._lblEdit_1.RightToLeft = System.Windows.Forms.RightToLeft.No
+        Me._lblEdit_1.Size = New System.Drawing.Size(113, 17)
+        Me._lblEdit_1.TabIndex = 12
+        Me._lblEdit_1.Text = "lblEdit(1)"
+        Me._lblEdit_1.TextAlign = System.Drawing.ContentAlignment.TopRight
+        Me._lblEdit_1.UseMnemonic = False
+        '
+        '_lblEdit_0
+        '
+        Me._lblEdit_0.BackColor = System.Drawing.SystemColors.Control
+        Me._lblEdit_0.Cursor = System.Windows.Forms.Cursors.Default
+        Me._lblEdit_0.ForeColor = System.Drawing.SystemColors.ControlText
+        Me.lblEdit.SetIndex(Me._lblEdit_0, CType(0, Short))
+        Me._lblEdit_0.Location = New System.Drawing.Point(50, 49)
+        Me._lblEdit_0.Name = "_lblEdit_0"
+        Me._lblEdit_0.RightToLeft = System.Windows.Forms.RightToLeft.No
+        Me._lblEdit_0.Size = New System.Drawing.Size(113, 17)
+        Me._lblEdit_0.TabIndex = 8
+        Me._lblEdit_0.Text = "lblEdit(0)"
+        Me._lblEdit_0.TextAlign = System.Drawing.ContentAlignment.TopRight
+        Me._lblEdit_0.UseMnemonic = False
+        '
+        'ftagkalenderF
+        '
+        Me.AutoScaleDimensions = New System.Drawing.SizeF(6.0!, 13.0!)
+        Me.AutoScaleMode = System.Windows.Forms.AutoScaleMode.Font
+        Me.BackColor = System.Drawing.SystemColors.Control
+        Me.CancelButton = Me.cmdEsc
+        Me.ClientSize = New System.Drawing.Size(463, 484)
+        Me.Controls.Add(Me.cbSelect)
+        Me.Controls.Add(Me.lvFerien)
+        Me.Controls.Add(Me.cmdDelete)
+        Me.Controls.Add(Me.cmdNew)
+        Me.Controls.Add(Me.lvFTag)
+        Me.Controls.Add(Me.Frame2)
+        Me.Controls.Add(Me.Frame1)
+        Me.Controls.Add(Me._txtEdit_1)
+        Me.Controls.Add(Me._txtEdit_0)
+        Me.Controls.Add(Me.picUser)
+        Me.Controls.Add(Me.lblChanged)
+        Me.Controls.Add(Me.lblLastChanged)
+        Me.Controls.Add(Me._lblEdit_1)
+        Me.Controls.Add(Me._lblEdit_0)
+        Me.Cursor = System.Windows.Forms.Cursors.Default
+        Me.DoubleBuffered = True
+        Me.FormBorderStyle = System.Windows.Forms.FormBorderStyle.FixedSingle
+        Me.Icon = CType(resources.GetObject("$this.Icon"), System.Drawing.Icon)
+        Me.KeyPreview = True
+        Me.Location = New System.Drawing.Point(3, 24)
+        Me.MaximizeBox = False
+        Me.MinimizeBox = False
+        Me.Name = "ftagkalenderF"
+        Me.RightToLeft = System.Windows.Forms.RightToLeft.No
+        Me.ShowInTaskbar = False
+        Me.StartPosition = System.Windows.Forms.FormStartPosition.Manual
+        Me.Text = "feiertagF"
+        Me.Frame2.ResumeLayout(False)
+        Me.Frame1.ResumeLayout(False)
+        CType(Me.picUser, System.ComponentModel.ISupportInitialize).EndInit()
+        CType(Me.lblEdit, System.ComponentModel.ISupportInitialize).EndInit()
+        CType(Me.txtEdit, System.ComponentModel.ISupportInitialize).EndInit()
+        Me.ResumeLayout(False)
+        Me.PerformLayout()
+
+    End Sub
+    Public WithEvents cbSelect As skctrl4.ctrl_cb
+    Public WithEvents lvFerien As skctrl4.ctrl_lv
+    Public WithEvents TimerNew As System.Windows.Forms.Timer
+    Public WithEvents cmdDelete As System.Windows.Forms.Button
+    Public WithEvents cmdNew As System.Windows.Forms.Button
+    Public WithEvents lvFTag As skctrl4.ctrl_lv
+    Public WithEvents cmdWrite As System.Windows.Forms.Button
+    Public WithEvents cmdOk As System.Windows.Forms.Button
+    Public WithEvents cmdEsc As System.Windows.Forms.Button
+    Public WithEvents Frame2 As System.Windows.Forms.GroupBox
+    Public WithEvents lblAction As System.Windows.Forms.Label
+    Public WithEvents Frame1 As System.Windows.Forms.GroupBox
+    Public WithEvents _txtEdit_1 As skctrl4.ctrl_txt
+    Public WithEvents _txtEdit_0 As skctrl4.ctrl_txt
+    Public WithEvents picUser As System.Windows.Forms.PictureBox
+    Public WithEvents lblChanged As System.Windows.Forms.Label
+    Public WithEvents lblLastChanged As System.Windows.Forms.Label
+    Public WithEvents _lblEdit_1 As System.Windows.Forms.Label
+    Public WithEvents _lblEdit_0 As System.Windows.Forms.Label
+    Public WithEvents lblEdit As Microsoft.VisualBasic.Compatibility.VB6.LabelArray
+    Public WithEvents txtEdit As Microsoft.VisualBasic.Compatibility.VB6.TextBoxArray
+End Class
