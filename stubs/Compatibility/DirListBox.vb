@@ -1,0 +1,74 @@
+' Stand-in for DirListBox and DriveListBox of Microsoft.VisualBasic.Compatibility.VB6:
+' a list of the sub-directories of Path, and a list of the drives.
+Imports System.IO
+
+Namespace Microsoft.VisualBasic.Compatibility.VB6
+
+    Public Class DirListBox
+        Inherits ListBox
+
+        Private m_Path As String = Directory.GetCurrentDirectory()
+        Private m_Dirs As String() = {}
+
+        ' Setting Path ("..": its parent) lists its sub-directories.
+        Public Property Path() As String
+            Get
+                Return m_Path
+            End Get
+            Set(ByVal value As String)
+                If value = ".." Then
+                    value = IO.Path.GetDirectoryName(m_Path)
+                    If value Is Nothing Then value = m_Path
+                End If
+                m_Dirs = Directory.GetDirectories(value)
+                Array.Sort(m_Dirs, StringComparer.OrdinalIgnoreCase)
+                m_Path = value
+                Items.Clear()
+                For Each d As String In m_Dirs
+                    Items.Add(IO.Path.GetFileName(d))
+                Next
+            End Set
+        End Property
+
+        Public ReadOnly Property DirListCount() As Integer
+            Get
+                Return m_Dirs.Length
+            End Get
+        End Property
+
+        ' full path of sub-directory Index (-1: Path itself)
+        Public ReadOnly Property DirList(ByVal Index As Integer) As String
+            Get
+                If Index = -1 Then Return m_Path
+                Return m_Dirs(Index)
+            End Get
+        End Property
+
+    End Class
+
+    Public Class DriveListBox
+        Inherits ComboBox
+
+        ' VB6 entries: "c: [label]"; the root of a drive-less system counts as c:.
+        Public Sub New()
+            For Each d As DriveInfo In DriveInfo.GetDrives()
+                Dim Letter As String
+                If d.Name Like "[A-Za-z]:*" Then
+                    Letter = LCase(Strings.Left(d.Name, 2))
+                ElseIf d.Name = "/" Then
+                    Letter = "c:"
+                Else
+                    Continue For
+                End If
+                Dim Label As String = ""
+                Try
+                    If d.IsReady Then Label = d.VolumeLabel
+                Catch
+                End Try
+                Items.Add(Letter & If(Label <> "", " [" & Label & "]", ""))
+            Next
+        End Sub
+
+    End Class
+
+End Namespace
