@@ -1,0 +1,23 @@
+' Stand-in for M16C_crc16 of vbntsvc.dll, which 002, 005, 007 and 010 call: one byte into a CRC-16
+' register as the CRC circuit of the Renesas M16C computes it, CRC-CCITT (x^16 + x^12 + x^5 + 1)
+' with the bits taken LSB first (reflected polynomial &H8408). The callers start at 0 and send the
+' result low byte first; a frame with its two CRC bytes run through again leaves 0.
+Option Strict Off
+Option Explicit On
+
+Public Module VBNTSVC
+
+    Public Function M16C_crc16(ByVal bInput As Byte, ByVal iCrc_buff As Short) As Short
+        Dim crc As Integer = (iCrc_buff And &HFFFF) Xor bInput
+        For i As Integer = 1 To 8
+            If (crc And 1) <> 0 Then
+                crc = (crc >> 1) Xor &H8408
+            Else
+                crc >>= 1
+            End If
+        Next
+        If crc >= &H8000 Then crc -= &H10000
+        Return CShort(crc)
+    End Function
+
+End Module
