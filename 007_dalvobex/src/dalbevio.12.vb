@@ -3,8 +3,6 @@ Option Compare Text
 Partial Public Class dalbevio
 
 #Region " Constants "
-    Const BI_CMD_TESTMODE_STG_OFF = &H41
-    Const BI_CMD_READ_STG_VERSION = &H46        'Read Main software version number
 
 #End Region
 

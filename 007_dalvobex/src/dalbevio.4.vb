@@ -3,15 +3,6 @@ Option Explicit On
 
 Partial Public Class dalbevio
 
-    Const BI_CMD_SET_DOORSTATE_AC As Integer = &H1A
-    Const BI_CMD_TESTMODE_STG_OFF As Integer = &H41
-    Const BI_CMD_TESTMODE_RDR_ON As Integer = &H42
-    Const BI_CMD_TESTMODE_RDR_OFF As Integer = &H43
-    Const BI_CMD_WRITE_IDG_PRODDATA As Integer = &H50
-    Const BI_CMD_READ_IDG_PRODDATA As Integer = &H51
-    Const BI_CMD_WRITE_IDG_TYP As Integer = &H55
-    Const BI_CMD_READ_IDG_TYP As Integer = &H56
-    Const BI_CMD_WRITE_OBJECT_ID As Integer = &H5C
 
     ''' <summary>
     ''' Fills sendbufX from index 1 and sets sendbufXLen and BI_Cmd for the command letter in cmd.

@@ -6,7 +6,6 @@ Imports skwcomm4
 
 Partial Public Class dalbevio
 
-    Const TYP_ISDN_TA As Integer = &HB
 
     Private Function Send_KDS_Command(ByVal cmd1 As String, ByVal xwait As Integer, ByRef retcode As Integer, ByRef xdata As String, ByRef retinfo As String) As Boolean
         Dim cnt, i As Integer

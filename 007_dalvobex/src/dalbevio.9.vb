@@ -6,9 +6,6 @@ Imports skwcomm4
 Partial Public Class dalbevio
 
 #Region "Constants"
-    Const TYP_THEKLA_0 As Integer = &HC0
-    Const BI_CMD_WRITE_IDG_PRODDATA As Integer = &H50
-    Const BI_CMD_READ_IDG_SW_VERSION As Integer = &H52
 #End Region
 
 #Region "Variables"

@@ -8,8 +8,9 @@ Imports Microsoft.VisualBasic.Compatibility
     ''' <summary>
     ''' Blocks the calling thread for the given number of milliseconds.
     ''' </summary>
-    Private Declare Sub DoWait Lib "kernel32" Alias "Sleep" (ByVal dwMilliseconds As Integer)
-    Private Declare Function M16C_crc16 Lib "vbntsvc.dll" (ByVal bInput As Byte, ByVal iCrc_buff As Short) As Short
+    Private Sub DoWait(ByVal dwMilliseconds As Integer)
+        System.Threading.Thread.Sleep(dwMilliseconds)
+    End Sub
 
     Public Event BI_BeforeSendData As BI_BeforeSendDataEventHandler
     Public Event BI_ReceivedData As BI_ReceivedDataEventHandler
