@@ -70,8 +70,10 @@ Imports Microsoft.VisualBasic.ControlChars
     Private ReDimDeviceDone As Boolean
     Private RedimRechteDone As Boolean
 
-    Private Declare Function FindWindow Lib "user32" Alias "FindWindowA" (ByVal lpClassName As String, ByVal lpWindowName As Integer) As Integer
-    Private Declare Function MessageBox Lib "user32" Alias "MessageBoxA" (ByVal hwnd As Integer, ByVal lpText As String, ByVal lpCaption As String, ByVal wType As Integer) As Integer
+    ' FindWindow is the stand-in's (stubs/Excel, Running.vb); MessageBox is WinForms'.
+    Private Function MessageBox(ByVal hwnd As Integer, ByVal lpText As String, ByVal lpCaption As String, ByVal wType As Integer) As Integer
+        Return System.Windows.Forms.MessageBox.Show(lpText.TrimEnd(vbNullChar), lpCaption.TrimEnd(vbNullChar), MessageBoxButtons.OK, CType(wType, MessageBoxIcon))
+    End Function
 
 #Region "Klasse"
 

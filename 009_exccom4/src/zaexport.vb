@@ -39,8 +39,10 @@
     Private xlColumnCount As Integer
     Private ReDimDone As Boolean
 
-    Private Declare Function FindWindow Lib "user32" Alias "FindWindowA" (ByVal lpClassName As String, ByVal lpWindowName As Integer) As Integer
-    Private Declare Function MessageBox Lib "user32" Alias "MessageBoxA" (ByVal hwnd As Integer, ByVal lpText As String, ByVal lpCaption As String, ByVal wType As Integer) As Integer
+    ' FindWindow is the stand-in's (stubs/Excel, Running.vb); MessageBox is WinForms'.
+    Private Function MessageBox(ByVal hwnd As Integer, ByVal lpText As String, ByVal lpCaption As String, ByVal wType As Integer) As Integer
+        Return System.Windows.Forms.MessageBox.Show(lpText.TrimEnd(vbNullChar), lpCaption.TrimEnd(vbNullChar), MessageBoxButtons.OK, CType(wType, MessageBoxIcon))
+    End Function
 
     Public Sub ReDimRowColArray(ByVal r As Integer, ByVal c As Integer)
         ' A size below 1 frees the arrays, but only if they were allocated.
