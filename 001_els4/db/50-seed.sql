@@ -1,0 +1,25 @@
+-- Rows the start of 001 and the jobs of 002 read. The licence row is the demo serial the code knows.
+insert into quadalin.ELS_Config values ('0-0-0', 'Demo', 0, 0, 0, 0, 0, 1, now(), 'SYS');
+insert into quadalin.EVT_Config values ('0-0-0', 1);
+insert into quadalin.ELS_VarConfig (S1, S2, S3) values (100, 12, 0);
+insert into quadalin.Mandanten values (0, 'Mandant 0', now(), 'SYS');
+insert into quadalin.Users values (1, 'DBA', 'Administrator', repeat('O', 60), now(), 'SYS', 0);
+insert into quadalin.Stamm_Typen values ('01', 'Person', null, null, null, now(), 'SYS');
+insert into quadalin.Transponder_Typen values ('01', 'Transponder');
+insert into quadalin.ZE_Buchungen values (0, '-');
+insert into quadalin.StammNrX values (0);
+insert into quadalin.StammIndexNrX values (0);
+insert into quadalin.DeviceNrX values (0);
+insert into quadalin.GruppenNrX values (0);
+insert into quadalin.Ereignis_LockNr values (0);
+-- the event texts 002's areaconfigF itself inserts
+insert into quadalin.Ereignis_Nummern values
+ (227,'Doppelter Zutritt','Double access','Dubbel ingaan','Double accès','Double access','Double access','Double access','Double access',3,2,now(),'SYS'),
+ (228,'Doppelter Austritt','Double exit','Dubbel uitgaan','Double départ','Double exit','Double exit','Double exit','Double exit',3,2,now(),'SYS'),
+ (229,'Aufenthaltsdauer überschritten','Duration of stay exceeded','Tijdsduur verblijf overschreden','Durée du séjour est excéder','Duration of stay exceeded','Duration of stay exceeded','Duration of stay exceeded','Duration of stay exceeded',3,2,now(),'SYS'),
+ (230,'Trigger(+): Personenanzahl','Trigger(+): Number of persons','Trigger(+): Personen','Trigger(+): Personnes','Trigger(+): Number of persons','Trigger(+): Number of persons','Trigger(+): Number of persons','Trigger(+): Number of persons',3,2,now(),'SYS');
+-- the device types Get_Device_Typen (DEVICE1.5.vb) looks up; the names are placeholders to rename
+insert into quadalin.Device_Typen
+  select upper(lpad(to_hex(n), 2, '0')), 'Typ ' || upper(lpad(to_hex(n), 2, '0'))
+  from (select generate_series(4, 24) union all select generate_series(32, 34)
+        union all select generate_series(49, 79)) t(n);
