@@ -26,7 +26,7 @@ Friend Module DEVICE2
 			Case Else
 				sQualityText = "<?>"
 		End Select
-		RFQualityString = ELS_4.LG.Item(1463) & ": " & hex0(q, 2) & " " & sQualityText
+		RFQualityString = ELS_4.LG(1463) & ": " & hex0(q, 2) & " " & sQualityText
 	End Function
 
 	''' <summary>
@@ -311,14 +311,14 @@ Friend Module DEVICE2
 		' to the ini.
 		If DC.IRDongle2 = 0 Then
 			If (ELSLINE_ONLINE2 Or directconnectF_active) Then
-				Err.Raise(5, , "<!> " & ELS_4.LG.Item(1177) & " <!>")
+				Err.Raise(5, , "<!> " & ELS_4.LG(1177) & " <!>")
 			Else
 				DC.IRDongle2 = 1
 				WriteIniString(ELS4_Inifile, "Settings", "DeviceXX_IRDongle", CStr(DC.IRDongle2))
 			End If
 		End If
 		Dim xCommPort As Integer
-		xCommPort = DC.xxCOM.Item(2)
+		xCommPort = DC.xxCOM(2)
 		' The port is closed before its number changes.
 		If DC.xComm1.CommPort <> xCommPort Then
 			DC.CloseComm(DC.xComm1)
@@ -526,7 +526,7 @@ errh:
 		sF.dtBis.Value = dt2
 		sF.dtBis.MaxDate = dt2
 		sF.dtBis.Tag = dt2
-		sF.cmdMaxGU.Tag = ELS_4.LG.Item(1170) & ": " & DateTimeDbToGr((GUbis19))
+		sF.cmdMaxGU.Tag = ELS_4.LG(1170) & ": " & DateTimeDbToGr((GUbis19))
 
 		' The earliest end is one hour after the later of start and now, unless that would pass
 		' the current end. When the earliest day is not today, the quick day options are disabled.
@@ -687,13 +687,13 @@ err_:
 			xStammT2 = Mid(XSTab(1, 17), 1, 19)
 		End If
 		'Bemerkung
-		sh = DateTimeDbToGr(DateTimeToDB()) & " : " & Format2(ELS_4.LG.Item(1380), ELS_4.bediener) & vbLf
+		sh = DateTimeDbToGr(DateTimeToDB()) & " : " & Format2(ELS_4.LG(1380), ELS_4.bediener) & vbLf
 		' Each remark gets a timestamped line naming the operator in front and is cut to 400
 		' characters. Text 1380 goes to the record that keeps the person, and 1378 to the locked
 		' copy.
 		Bemerkung = StringMaxChars((sh & XSTab(1, 18)), 400)
 		'Bemerkung2
-		sh = DateTimeDbToGr(DateTimeToDB()) & " : " & Format2(ELS_4.LG.Item(1378), ELS_4.bediener) & vbLf
+		sh = DateTimeDbToGr(DateTimeToDB()) & " : " & Format2(ELS_4.LG(1378), ELS_4.bediener) & vbLf
 		Bemerkung2 = StringMaxChars((sh & XSTab(1, 18)), 400)
 		'Mandant
 		xMandantNr = valI(XSTab(1, 19))
@@ -717,7 +717,7 @@ err_:
 
 			xName = KartenName20(StammNr, Kartennummer, xStammNameVorname) & " : "
 			sh = using2S(" # -> #", xTransponderTyp & "." & xTransponderSNr, tTyp2 & "." & tSNr8)
-			xName = AddByComma(xName, Format2(ELS_4.LG.Item(1378), sh))
+			xName = AddByComma(xName, Format2(ELS_4.LG(1378), sh))
 			If Not SQL_ExecUpdateStatement(TBL_STAMMSATZ, "", xName, xSql, 0, LastSqlError, bediener, xMandantNr, False) Then GoTo err_
 
 			' The copy receives the old transponder, is locked, and takes over validity and ST
@@ -738,7 +738,7 @@ err_:
 			xSql = using2S("update # set # ", "domtronic.Stamms", sh) & XBed
 
 			xName = KartenName20(xStammNrNew, Kartennummer, xStammNameVorname) & " : "
-			xName = AddByComma(xName, using1I(ELS_4.LG.Item(589), 1))
+			xName = AddByComma(xName, using1I(ELS_4.LG(589), 1))
 			If Not SQL_ExecUpdateStatement(TBL_STAMMSATZ, "", xName, xSql, 0, LastSqlError, bediener, xMandantNr, False) Then GoTo err_
 
 			sh = StringMaxChars("[" & CheckSql(LG.Item(1379), True) & "] " & yName, 40)
@@ -760,7 +760,7 @@ err_:
 
 			xName = KartenName20(StammNr, Kartennummer, xStammNameVorname) & " : "
 			sh = using2S("# -> #", xTransponderTyp & "." & xTransponderSNr, tTyp2 & "." & tSNr8)
-			xName = AddByComma(xName, Format2(ELS_4.LG.Item(1378), sh))
+			xName = AddByComma(xName, Format2(ELS_4.LG(1378), sh))
 			If Not SQL_ExecUpdateStatement(TBL_STAMMSATZ, "", xName, xSql, 0, LastSqlError, bediener, xMandantNr, False) Then GoTo err_
 		End If
 
@@ -771,14 +771,14 @@ err_:
 		If WriteToBlacklist Then
 			If Not Write_StammBlacklisted(xTransponderLfdNr, xStammInd, 0, xStammNameVorname, xStammT1, xStammT2, True, BlacklistIsFull, bediener, xMandantNr, False) Then GoTo err_
 			Journal = Not BlacklistIsFull
-			sh = using1S(ELS_4.LG.Item(1419), ELS_4.LG.Item(70))
+			sh = using1S(ELS_4.LG(1419), ELS_4.LG(70))
 		Else
-			sh = using1S(ELS_4.LG.Item(1419), ELS_4.LG.Item(1420))
+			sh = using1S(ELS_4.LG(1419), ELS_4.LG(1420))
 			BlacklistIsFull = Get_StammBlacklisted(xTransponderLfdNr, InBlacklist)
 			If InBlacklist Then GoTo err_
 		End If
 		If BlacklistIsFull Then
-			sh = Format2(sh, ELS_4.LG.Item(1421) & "!")
+			sh = Format2(sh, ELS_4.LG(1421) & "!")
 		End If
 
 		'Journal
@@ -975,7 +975,7 @@ err_:
 					Call MsgBox1(errM, MsgBoxStyle.Exclamation, "")
 					Exit Sub
 			End Select
-			errM = Format2(LG.Item(1262), using1S(ELS_4.LG.Item(188), AddHk(errT)))
+			errM = Format2(LG.Item(1262), using1S(ELS_4.LG(188), AddHk(errT)))
 			Call MsgBox1(errM, MsgBoxStyle.Exclamation, "")
 			Exit Sub
 		End If
@@ -2404,7 +2404,7 @@ trs_error:
 		End Select
 
 		xDeviceName = DEVICE1.LeserName(DEVICE1.xdevice(ReaderIdx).DeviceNr, DEVICE1.xdevice(ReaderIdx).LeserNr, DEVICE1.xdevice(ReaderIdx).DeviceDesc, DEVICE1.xdevice(ReaderIdx).DeviceTyp.Value) & vbCrLf
-		y16 = Format2(LG.Item(613), ELS_4.LG.Item(1372)) & " .........." & vbCrLf & LG.Item(611)
+		y16 = Format2(LG.Item(613), ELS_4.LG(1372)) & " .........." & vbCrLf & LG.Item(611)
 		lblProgdevInfo.Text = xDeviceName & y16
 		pbProgdev.Value = 0
 		pbProgdev.Maximum = 1
@@ -2426,7 +2426,7 @@ trs_error:
 			Call DoEvents(True)
 		Loop
 		xDeviceName = DEVICE1.LeserName(DEVICE1.xdevice(ReaderIdx).DeviceNr, DEVICE1.xdevice(ReaderIdx).LeserNr, DEVICE1.xdevice(ReaderIdx).DeviceDesc, DEVICE1.xdevice(ReaderIdx).DeviceTyp.Value) & vbCrLf
-		y16 = Format2(LG.Item(615), ELS_4.LG.Item(1372)) & " .........." & vbCrLf & LG.Item(611)
+		y16 = Format2(LG.Item(615), ELS_4.LG(1372)) & " .........." & vbCrLf & LG.Item(611)
 		lblProgdevInfo.Text = xDeviceName & y16
 		pbProgdev.Value = 0
 		Call DoEvents(False)

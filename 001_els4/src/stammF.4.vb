@@ -3,7 +3,6 @@ Partial Friend Class stammF
 
     Private Valid_Picture As Boolean : Private Deactivating As Boolean
 
-    Private Property MousePointer As Integer
 
     ''' <summary>
     ''' Stores the picture as hex text, split into chunks, inside one transaction. filename "-" only

@@ -4,7 +4,6 @@ Partial Friend Class userF
     Inherits System.Windows.Forms.Form
 
     'UPGRADE_NOTE: MousePointer wurde aktualisiert. Klicken Sie hier, um weitere Informationen zu erhalten: 'ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="A9E4979A-37FA-4718-9994-97DD76ED70A7"'
-    Private Property MousePointer As Integer
 
     Private Sub userF_Load(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles MyBase.Load
         ' The flag is set below and cleared only when the form is disposed. While it is set, Load
