@@ -1,0 +1,125 @@
+' Stand-in for skctrl4.ctrl_cb, the ComboBox of the maker's control library skctrl4 (not to be
+' had): a WinForms ComboBox with the VB6 ComboBox names (ListIndex, AddItem, ItemData, List,
+' ListCount, Clear) and ClickX, raised when the user picks an entry.
+
+Public Class ctrl_cb
+    Inherits ComboBox
+
+    Public Event ClickX()
+
+    Private mBackColorDefault As Color = Color.Empty
+    Private mEditBackColor As Color = Color.Empty
+    Private mAutoFocus As Boolean
+    Private mToolTipText As String = ""
+    Private mToolTip As ToolTip
+
+    Public Property ListIndex() As Integer
+        Get
+            Return SelectedIndex
+        End Get
+        Set(ByVal value As Integer)
+            SelectedIndex = value
+        End Set
+    End Property
+
+    Public ReadOnly Property ListCount() As Integer
+        Get
+            Return Items.Count
+        End Get
+    End Property
+
+    ''' <summary>Adds Text with the number ItemData; returns the new entry's index.</summary>
+    Public Function AddItem(ByVal Text As String, Optional ByVal ItemData As Integer = 0) As Integer
+        Return Items.Add(New ItemEntry(Text, ItemData))
+    End Function
+
+    Public Property ItemData(ByVal Index As Integer) As Integer
+        Get
+            Return ItemEntry.DataOf(Items(Index))
+        End Get
+        Set(ByVal value As Integer)
+            Items(Index) = New ItemEntry(GetItemText(Items(Index)), value)
+        End Set
+    End Property
+
+    Public Function List(ByVal Index As Integer) As String
+        Return GetItemText(Items(Index))
+    End Function
+
+    Public Sub Clear()
+        Items.Clear()
+    End Sub
+
+    Public Property BackColorDefault() As Color
+        Get
+            Return mBackColorDefault
+        End Get
+        Set(ByVal value As Color)
+            mBackColorDefault = value
+        End Set
+    End Property
+
+    Public Property EditBackColor() As Color
+        Get
+            Return mEditBackColor
+        End Get
+        Set(ByVal value As Color)
+            mEditBackColor = value
+        End Set
+    End Property
+
+    Public Property AutoFocus() As Boolean
+        Get
+            Return mAutoFocus
+        End Get
+        Set(ByVal value As Boolean)
+            mAutoFocus = value
+        End Set
+    End Property
+
+    Public Property ToolTipText() As String
+        Get
+            Return mToolTipText
+        End Get
+        Set(ByVal value As String)
+            mToolTipText = value
+            If mToolTip Is Nothing AndAlso value <> "" Then mToolTip = New ToolTip
+            If mToolTip IsNot Nothing Then mToolTip.SetToolTip(Me, value)
+        End Set
+    End Property
+
+    Protected Overrides Sub OnSelectionChangeCommitted(ByVal e As EventArgs)
+        MyBase.OnSelectionChangeCommitted(e)
+        RaiseEvent ClickX()
+    End Sub
+
+    Protected Overrides Sub OnEnter(ByVal e As EventArgs)
+        MyBase.OnEnter(e)
+        If mEditBackColor <> Color.Empty Then BackColor = mEditBackColor
+    End Sub
+
+    Protected Overrides Sub OnLeave(ByVal e As EventArgs)
+        MyBase.OnLeave(e)
+        If mBackColorDefault <> Color.Empty Then BackColor = mBackColorDefault
+    End Sub
+End Class
+
+''' <summary>An entry of ctrl_cb / ctrl_lst: its text and its VB6 ItemData number.</summary>
+Public Class ItemEntry
+    Public ItemString As String
+    Public ItemData As Integer
+
+    Public Sub New(ByVal Text As String, ByVal Data As Integer)
+        ItemString = Text
+        ItemData = Data
+    End Sub
+
+    Public Overrides Function ToString() As String
+        Return ItemString
+    End Function
+
+    Friend Shared Function DataOf(ByVal o As Object) As Integer
+        If TypeOf o Is ItemEntry Then Return CType(o, ItemEntry).ItemData
+        Return 0
+    End Function
+End Class

@@ -1,0 +1,134 @@
+' Stand-in for skctrl4.ctrl_lst, the ListBox of the maker's control library skctrl4 (not to be
+' had): a WinForms ListBox with the VB6 ListBox names (ListIndex, AddItem, ItemData, List,
+' ListCount, Selected, SelCount, Clear) and the events ClickX, DblClick and MouseDownX.
+
+Public Class ctrl_lst
+    Inherits ListBox
+
+    Public Event ClickX()
+    Public Event DblClick()
+    Public Event MouseDownX(ByVal Button As Integer, ByVal Shift As Integer, ByVal X As Integer, ByVal Y As Integer)
+
+    Private mBackColorDefault As Color = Color.Empty
+    Private mEditBackColor As Color = Color.Empty
+    Private mAutoFocus As Boolean
+    Private mToolTipText As String = ""
+    Private mToolTip As ToolTip
+
+    Public Property ListIndex() As Integer
+        Get
+            Return SelectedIndex
+        End Get
+        Set(ByVal value As Integer)
+            SelectedIndex = value
+        End Set
+    End Property
+
+    Public ReadOnly Property ListCount() As Integer
+        Get
+            Return Items.Count
+        End Get
+    End Property
+
+    Public ReadOnly Property SelCount() As Integer
+        Get
+            Return SelectedIndices.Count
+        End Get
+    End Property
+
+    ''' <summary>Adds Text with the number ItemData; returns the new entry's index.</summary>
+    Public Function AddItem(ByVal Text As String, Optional ByVal ItemData As Integer = 0) As Integer
+        Return Items.Add(New ItemEntry(Text, ItemData))
+    End Function
+
+    Public Property ItemData(ByVal Index As Integer) As Integer
+        Get
+            Return ItemEntry.DataOf(Items(Index))
+        End Get
+        Set(ByVal value As Integer)
+            Dim sel As Boolean = GetSelected(Index)
+            Items(Index) = New ItemEntry(GetItemText(Items(Index)), value)
+            If sel Then SetSelected(Index, True)
+        End Set
+    End Property
+
+    Public Function List(ByVal Index As Integer) As String
+        Return GetItemText(Items(Index))
+    End Function
+
+    Public Property Selected(ByVal Index As Integer) As Boolean
+        Get
+            Return GetSelected(Index)
+        End Get
+        Set(ByVal value As Boolean)
+            SetSelected(Index, value)
+        End Set
+    End Property
+
+    Public Sub Clear()
+        Items.Clear()
+    End Sub
+
+    Public Property BackColorDefault() As Color
+        Get
+            Return mBackColorDefault
+        End Get
+        Set(ByVal value As Color)
+            mBackColorDefault = value
+        End Set
+    End Property
+
+    Public Property EditBackColor() As Color
+        Get
+            Return mEditBackColor
+        End Get
+        Set(ByVal value As Color)
+            mEditBackColor = value
+        End Set
+    End Property
+
+    Public Property AutoFocus() As Boolean
+        Get
+            Return mAutoFocus
+        End Get
+        Set(ByVal value As Boolean)
+            mAutoFocus = value
+        End Set
+    End Property
+
+    Public Property ToolTipText() As String
+        Get
+            Return mToolTipText
+        End Get
+        Set(ByVal value As String)
+            mToolTipText = value
+            If mToolTip Is Nothing AndAlso value <> "" Then mToolTip = New ToolTip
+            If mToolTip IsNot Nothing Then mToolTip.SetToolTip(Me, value)
+        End Set
+    End Property
+
+    Protected Overrides Sub OnClick(ByVal e As EventArgs)
+        MyBase.OnClick(e)
+        RaiseEvent ClickX()
+    End Sub
+
+    Protected Overrides Sub OnDoubleClick(ByVal e As EventArgs)
+        MyBase.OnDoubleClick(e)
+        RaiseEvent DblClick()
+    End Sub
+
+    Protected Overrides Sub OnMouseDown(ByVal e As MouseEventArgs)
+        MyBase.OnMouseDown(e)
+        RaiseEvent MouseDownX(ctrl_lv.VB6Button(e.Button), ctrl_lv.VB6Shift(ModifierKeys), e.X, e.Y)
+    End Sub
+
+    Protected Overrides Sub OnEnter(ByVal e As EventArgs)
+        MyBase.OnEnter(e)
+        If mEditBackColor <> Color.Empty Then BackColor = mEditBackColor
+    End Sub
+
+    Protected Overrides Sub OnLeave(ByVal e As EventArgs)
+        MyBase.OnLeave(e)
+        If mBackColorDefault <> Color.Empty Then BackColor = mBackColorDefault
+    End Sub
+End Class
