@@ -60,31 +60,6 @@ Module CONSTS
     End Structure
 
     ''' <summary>
-    ''' These are the ANSI variants. The string buffers must be preallocated to at least nSize
-    ''' characters, because the API writes into them. For GetComputerName, nSize is ByRef and
-    ''' returns the copied length.
-    ''' </summary>
-    Public Declare Function GetComputerName Lib "kernel32" _
-             Alias "GetComputerNameA" ( _
-                 ByVal lpBuffer As String, ByRef nSize As Integer) As Integer
-    Public Declare Function GetPrivateProfileString Lib "kernel32" _
-             Alias "GetPrivateProfileStringA" ( _
-                  ByVal lpApplicationName As String, _
-                  ByVal lpKeyName As String, _
-                  ByVal lpDefault As String, _
-                  ByVal lpReturnedString As String, _
-                  ByVal nSize As Integer, _
-                  ByVal lpFileNameAs As String) As Integer
-    Public Declare Sub WritePrivateProfileString Lib "kernel32" _
-             Alias "WritePrivateProfileStringA" ( _
-                  ByVal lpApplicationName As String, _
-                  ByVal lpKeyName As String, _
-                  ByVal lpString As String, _
-                  ByVal lpFileName As String)
-    Public Declare Function M16C_crc16 Lib "vbntsvc.dll" _
-             (ByVal bInput As Byte, ByVal iCrc_buff As Short) As Short
-
-    ''' <summary>
     ''' Passed as the IP to Send_DalbeVio, this selects the serial link instead of TCP.
     ''' </summary>
     Public Const sp_0 = ""
