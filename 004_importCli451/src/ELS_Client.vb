@@ -2,11 +2,7 @@ Imports els4
 Imports System.Runtime.InteropServices
 Imports System.Windows.Forms
 
-''' <summary>
-''' This Guid must stay equal to ClassId.
-''' </summary>
-<Guid("D8CB934E-B2C8-4576-8F7A-90D75E03321F"), _
- ComClass(ELS_Client.ClassId, ELS_Client.InterfaceId, ELS_Client.EventsId)> _
+<ComClass(ELS_Client.ClassId, ELS_Client.InterfaceId, ELS_Client.EventsId)> _
 Public Class ELS_Client
     ' These GUIDs provide the COM identity for this class 
     ' and its COM interfaces. If you change them, existing 
