@@ -7,25 +7,38 @@ Namespace Microsoft.VisualBasic.Compatibility.VB6
     Public Class DirListBox
         Inherits ListBox
 
-        Private m_Path As String = Directory.GetCurrentDirectory()
+        Private m_Path As String
         Private m_Dirs As String() = {}
 
-        ' Setting Path ("..": its parent) lists its sub-directories.
+        Public Sub New()
+            Path = Directory.GetCurrentDirectory()
+        End Sub
+
+        ' Setting Path ("..": its parent) lists its sub-directories; as in VB6 their full paths
+        ' are Path & "\" & name.
         Public Property Path() As String
             Get
                 Return m_Path
             End Get
             Set(ByVal value As String)
                 If value = ".." Then
-                    value = IO.Path.GetDirectoryName(m_Path)
-                    If value Is Nothing Then value = m_Path
+                    Dim i As Integer = m_Path.TrimEnd("\"c, "/"c).LastIndexOfAny({"\"c, "/"c})
+                    If i < 0 Then Exit Property
+                    ' the root keeps its separator: "C:\", "/"
+                    If i = 0 OrElse m_Path(i - 1) = ":"c Then i += 1
+                    value = m_Path.Substring(0, i)
                 End If
-                m_Dirs = Directory.GetDirectories(value)
-                Array.Sort(m_Dirs, StringComparer.OrdinalIgnoreCase)
+                Dim Names As String() = Directory.GetDirectories(value)
+                For i As Integer = 0 To Names.Length - 1
+                    Names(i) = IO.Path.GetFileName(Names(i))
+                Next
+                Array.Sort(Names, StringComparer.OrdinalIgnoreCase)
                 m_Path = value
                 Items.Clear()
-                For Each d As String In m_Dirs
-                    Items.Add(IO.Path.GetFileName(d))
+                Items.AddRange(Names)
+                m_Dirs = New String(Names.Length - 1) {}
+                For i As Integer = 0 To Names.Length - 1
+                    m_Dirs(i) = value.TrimEnd("\"c, "/"c) & "\" & Names(i)
                 Next
             End Set
         End Property

@@ -42,12 +42,12 @@ Namespace Microsoft.VisualBasic.Compatibility.VB6
             If TypeOf o Is ListBoxItem Then
                 DirectCast(o, ListBoxItem).ItemData = ItemData
             Else
-                Items(Index) = New ListBoxItem(CStr(o), ItemData)
+                Items(Index) = New ListBoxItem(o.ToString(), ItemData)
             End If
         End Sub
 
         Public Function GetItemString(ByVal List As Control, ByVal Index As Integer) As String
-            Return CStr(ItemsOf(List)(Index).ToString())
+            Return ItemsOf(List)(Index).ToString()
         End Function
 
         Public Sub SetItemString(ByVal List As Control, ByVal Index As Integer, ByVal ItemString As String)
