@@ -78,6 +78,7 @@ Public Class ctrl_txt
     Private mErrorForeColor As Color = Color.Red
     Private mToolTipText As String = ""
     Private mToolTip As ToolTip
+    Private mShowsError As Boolean
 
     Public Property KeyCheck() As KeyCheckEnum
         Get
@@ -256,9 +257,10 @@ Public Class ctrl_txt
         End If
         If bad Then
             ForeColor = mErrorForeColor
-        ElseIf ForeColor = mErrorForeColor Then
+        ElseIf mShowsError Then
             ForeColor = mDefaultForeColor
         End If
+        mShowsError = bad
     End Sub
 
     Protected Overrides Sub OnEnter(ByVal e As EventArgs)
