@@ -2,7 +2,8 @@
 ' PortOpen, InBufferCount, Input, Output), over System.IO.Ports.SerialPort.
 ' COM port n is the device named by the key COMn in section [Settings] of the els4.ini beside the
 ' program (e.g. COM1=/dev/pts/3 for a pseudo-terminal), else /dev/ttyS<n-1>.
-' Strings carry one byte per character (code 0-255), as in the MSComm control.
+' Strings carry one byte per character, as in the MSComm control: a byte is read as Chr(b) (the
+' code page of VB's Chr and Asc), a character is sent as its code when below 256, else as Asc(c).
 Option Strict Off
 Option Explicit On
 
@@ -125,7 +126,7 @@ Namespace skwcomm4
                 n = Port.Read(b, 0, n)
                 Dim sb As New System.Text.StringBuilder(n)
                 For i As Integer = 0 To n - 1
-                    sb.Append(ChrW(b(i)))
+                    sb.Append(Chr(b(i)))
                 Next
                 Return sb.ToString()
             End Get
@@ -136,7 +137,7 @@ Namespace skwcomm4
                 If Not PortOpen Then Throw New InvalidOperationException("Port not open")
                 Dim b(Value.Length - 1) As Byte
                 For i As Integer = 0 To Value.Length - 1
-                    b(i) = CByte(AscW(Value(i)) And &HFF)
+                    b(i) = ByteOf(Value(i))
                 Next
                 Port.Write(b, 0, b.Length)
             End Set
@@ -189,6 +190,11 @@ Namespace skwcomm4
             End If
             If Path.DirectorySeparatorChar = "\"c Then Return "COM" & n
             Return "/dev/ttyS" & (n - 1)
+        End Function
+
+        Private Shared Function ByteOf(ByVal c As Char) As Byte
+            If AscW(c) < 256 Then Return CByte(AscW(c))
+            Return CByte(Asc(c) And &HFF)
         End Function
 
     End Class

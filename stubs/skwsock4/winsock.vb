@@ -1,9 +1,11 @@
 ' Stand-in for skwsock4.winsock, the maker's MSWinsock-style UDP socket (Bind, SendData, GetData,
 ' xClose; events DataArrival(bytesTotal) and xError(Number, Description, Source)), over
 ' System.Net.Sockets. A receive thread takes the datagrams; the events are raised on the thread
-' that created the object (its SynchronizationContext, the form's UI thread), else on that thread.
+' that created the object (its SynchronizationContext, the form's UI thread), else on the receive
+' thread.
 ' A datagram arriving sets RemoteHostIP and RemotePort to its sender, as MSWinsock does.
-' Strings carry one byte per character (code 0-255).
+' Strings carry one byte per character: a byte is read as Chr(b) (the code page of VB's Chr and
+' Asc), a character is sent as its code when below 256, else as Asc(c).
 Option Strict Off
 Option Explicit On
 
@@ -85,7 +87,7 @@ Namespace skwsock4
                 End Try
                 Dim sb As New System.Text.StringBuilder(n)
                 For i As Integer = 0 To n - 1
-                    sb.Append(ChrW(buf(i)))
+                    sb.Append(Chr(buf(i)))
                 Next
                 Dim data As String = sb.ToString()
                 Dim ep As IPEndPoint = CType(from, IPEndPoint)
@@ -118,7 +120,7 @@ Namespace skwsock4
             If Sock Is Nothing Then Bind(LocalPort, "")
             Dim b(data.Length - 1) As Byte
             For i As Integer = 0 To data.Length - 1
-                b(i) = CByte(AscW(data(i)) And &HFF)
+                b(i) = ByteOf(data(i))
             Next
             Dim a As IPAddress = Nothing
             If Not IPAddress.TryParse(RemoteHost, a) Then
@@ -132,6 +134,11 @@ Namespace skwsock4
             Sock = Nothing
             If s IsNot Nothing Then s.Close()
         End Sub
+
+        Private Shared Function ByteOf(ByVal c As Char) As Byte
+            If AscW(c) < 256 Then Return CByte(AscW(c))
+            Return CByte(Asc(c) And &HFF)
+        End Function
 
     End Class
 

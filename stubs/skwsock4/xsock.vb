@@ -1,7 +1,8 @@
 ' Stand-in for skwsock4.xsock, the maker's TCP/UDP client driven the MSComm way (Settings = host,
 ' CommPort = port, PortOpen = connect/close, InBufferCount, xInput, Output: polled, no events),
 ' over System.Net.Sockets. The *_V40 protocols are the same IPv4 sockets.
-' Strings carry one byte per character (code 0-255).
+' Strings carry one byte per character: a byte is read as Chr(b) (the code page of VB's Chr and
+' Asc), a character is sent as its code when below 256, else as Asc(c).
 Option Strict Off
 Option Explicit On
 
@@ -139,7 +140,7 @@ Namespace skwsock4
                     Dim b(Sock.Available - 1) As Byte
                     Dim n As Integer = Sock.Receive(b)
                     For i As Integer = 0 To n - 1
-                        sb.Append(ChrW(b(i)))
+                        sb.Append(Chr(b(i)))
                     Next
                 Loop
                 Return sb.ToString()
@@ -151,11 +152,16 @@ Namespace skwsock4
                 If Sock Is Nothing Then Throw New InvalidOperationException("Port not open")
                 Dim b(Value.Length - 1) As Byte
                 For i As Integer = 0 To Value.Length - 1
-                    b(i) = CByte(AscW(Value(i)) And &HFF)
+                    b(i) = ByteOf(Value(i))
                 Next
                 Sock.Send(b)
             End Set
         End Property
+
+        Private Shared Function ByteOf(ByVal c As Char) As Byte
+            If AscW(c) < 256 Then Return CByte(AscW(c))
+            Return CByte(Asc(c) And &HFF)
+        End Function
 
     End Class
 
