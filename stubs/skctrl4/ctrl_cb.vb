@@ -1,6 +1,9 @@
 ' Stand-in for skctrl4.ctrl_cb, the ComboBox of the maker's control library skctrl4 (not to be
 ' had): a WinForms ComboBox with the VB6 ComboBox names (ListIndex, AddItem, ItemData, List,
-' ListCount, Clear) and ClickX, raised when the user picks an entry.
+' ListCount, Clear) and ClickX, raised when the user picks an entry. An entry with ItemData is a
+' VB6.ListBoxItem, as VB6.GetItemData/SetItemData of the compatibility library read and write it.
+
+Imports Microsoft.VisualBasic.Compatibility
 
 Public Class ctrl_cb
     Inherits ComboBox
@@ -30,15 +33,15 @@ Public Class ctrl_cb
 
     ''' <summary>Adds Text with the number ItemData; returns the new entry's index.</summary>
     Public Function AddItem(ByVal Text As String, Optional ByVal ItemData As Integer = 0) As Integer
-        Return Items.Add(New ItemEntry(Text, ItemData))
+        Return Items.Add(New VB6.ListBoxItem(Text, ItemData))
     End Function
 
     Public Property ItemData(ByVal Index As Integer) As Integer
         Get
-            Return ItemEntry.DataOf(Items(Index))
+            Return VB6.GetItemData(Me, Index)
         End Get
         Set(ByVal value As Integer)
-            Items(Index) = New ItemEntry(GetItemText(Items(Index)), value)
+            VB6.SetItemData(Me, Index, value)
         End Set
     End Property
 
@@ -102,24 +105,4 @@ Public Class ctrl_cb
         MyBase.OnLeave(e)
         If mBackColorDefault <> Color.Empty Then BackColor = mBackColorDefault
     End Sub
-End Class
-
-''' <summary>An entry of ctrl_cb / ctrl_lst: its text and its VB6 ItemData number.</summary>
-Public Class ItemEntry
-    Public ItemString As String
-    Public ItemData As Integer
-
-    Public Sub New(ByVal Text As String, ByVal Data As Integer)
-        ItemString = Text
-        ItemData = Data
-    End Sub
-
-    Public Overrides Function ToString() As String
-        Return ItemString
-    End Function
-
-    Friend Shared Function DataOf(ByVal o As Object) As Integer
-        If TypeOf o Is ItemEntry Then Return CType(o, ItemEntry).ItemData
-        Return 0
-    End Function
 End Class

@@ -1,6 +1,9 @@
 ' Stand-in for skctrl4.ctrl_lst, the ListBox of the maker's control library skctrl4 (not to be
 ' had): a WinForms ListBox with the VB6 ListBox names (ListIndex, AddItem, ItemData, List,
-' ListCount, Selected, SelCount, Clear) and the events ClickX, DblClick and MouseDownX.
+' ListCount, Selected, SelCount, Clear) and the events ClickX, DblClick and MouseDownX. An entry
+' with ItemData is a VB6.ListBoxItem, as for ctrl_cb.
+
+Imports Microsoft.VisualBasic.Compatibility
 
 Public Class ctrl_lst
     Inherits ListBox
@@ -38,16 +41,16 @@ Public Class ctrl_lst
 
     ''' <summary>Adds Text with the number ItemData; returns the new entry's index.</summary>
     Public Function AddItem(ByVal Text As String, Optional ByVal ItemData As Integer = 0) As Integer
-        Return Items.Add(New ItemEntry(Text, ItemData))
+        Return Items.Add(New VB6.ListBoxItem(Text, ItemData))
     End Function
 
     Public Property ItemData(ByVal Index As Integer) As Integer
         Get
-            Return ItemEntry.DataOf(Items(Index))
+            Return VB6.GetItemData(Me, Index)
         End Get
         Set(ByVal value As Integer)
             Dim sel As Boolean = GetSelected(Index)
-            Items(Index) = New ItemEntry(GetItemText(Items(Index)), value)
+            VB6.SetItemData(Me, Index, value)
             If sel Then SetSelected(Index, True)
         End Set
     End Property

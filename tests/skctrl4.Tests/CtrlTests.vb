@@ -3,7 +3,8 @@ Imports skctrl4
 ''' <summary>
 ''' The rules the forms rest on: the key check of ctrl_txt per KeyCheckEnum value group (the
 ''' designers set the groups by name and by number), sub-item texts, lookup by key and tag,
-''' click-to-sort, tree node lookup and the VB6 ItemData of the combo box.
+''' click-to-sort, tree node lookup and the VB6 ItemData of the combo box (the same the
+''' compatibility library's VB6.GetItemData reads).
 ''' </summary>
 Public Class CtrlTests
 
@@ -192,6 +193,7 @@ Public Class CtrlTests
             cb.Items.Add("plain")
             Assert.Equal(2, cb.AddItem("COM3", 3))
             Assert.Equal(3, cb.ItemData(2))
+            Assert.Equal(3, Microsoft.VisualBasic.Compatibility.VB6.GetItemData(cb, 2))
             Assert.Equal(0, cb.ItemData(1))
             cb.ItemData(1) = 7
             Assert.Equal(7, cb.ItemData(1))
