@@ -353,16 +353,16 @@ Public Class ctrl_lv
     End Sub
 
     Public Sub UnSelectAll()
-        Do While SelectedItems.Count > 0
-            SelectedItems(0).Selected = False
-        Loop
+        For Each itm As ListViewItem In SelectedItems.Cast(Of ListViewItem).ToArray()
+            itm.Selected = False
+        Next
     End Sub
 
     Public Sub RemoveSelectedItems()
         BeginUpdate()
-        Do While SelectedItems.Count > 0
-            Items.Remove(SelectedItems(0))
-        Loop
+        For Each itm As ListViewItem In SelectedItems.Cast(Of ListViewItem).ToArray()
+            Items.Remove(itm)
+        Next
         EndUpdate()
     End Sub
 
