@@ -1,5 +1,6 @@
 ' Stand-in for skwcomm4.xcomm, the maker's MSComm-style serial port (polled: CommPort, Settings,
-' PortOpen, InBufferCount, Input, Output), over System.IO.Ports.SerialPort.
+' PortOpen, InBufferCount, Input, Output), over System.IO.Ports.SerialPort; a device that
+' SerialPort cannot open as a serial port (a pseudo-terminal) is driven as a raw terminal (PtyPort).
 ' COM port n is the device named by the key COMn in section [Settings] of the els4.ini beside the
 ' program (e.g. COM1=/dev/pts/3 for a pseudo-terminal), else /dev/ttyS<n-1>.
 ' Strings carry one byte per character, as in the MSComm control: a byte is read as Chr(b) (the
@@ -22,6 +23,7 @@ Namespace skwcomm4
         End Enum
 
         Private Port As SerialPort
+        Private Tty As PtyPort
         Private _CommPort As Integer = 1
         Private _Settings As String = "9600,n,8,1"
         Private _Handshaking As HandshakeEnum = HandshakeEnum.comNone
@@ -81,15 +83,25 @@ Namespace skwcomm4
 
         Public Property PortOpen() As Boolean
             Get
-                Return Port IsNot Nothing AndAlso Port.IsOpen
+                Return (Port IsNot Nothing AndAlso Port.IsOpen) OrElse Tty IsNot Nothing
             End Get
             Set(ByVal Value As Boolean)
                 If Value Then
                     If PortOpen Then Throw New InvalidOperationException("Port already open")
-                    Port = New SerialPort(DeviceName(_CommPort))
+                    Dim dev As String = DeviceName(_CommPort)
+                    Port = New SerialPort(dev)
                     Apply()
                     Try
                         Port.Open()
+                    Catch ex As IO.IOException
+                        Port.Dispose()
+                        Port = Nothing
+                        Try
+                            Tty = New PtyPort(dev)
+                        Catch
+                            Throw ex
+                        End Try
+                        Exit Property
                     Catch
                         Port.Dispose()
                         Port = Nothing
@@ -97,6 +109,9 @@ Namespace skwcomm4
                     End Try
                     Port.DtrEnable = _DTREnable
                     If _Handshaking = HandshakeEnum.comNone OrElse _Handshaking = HandshakeEnum.comXOnXoff Then Port.RtsEnable = _RTSEnable
+                ElseIf Tty IsNot Nothing Then
+                    Tty.Close()
+                    Tty = Nothing
                 ElseIf Port IsNot Nothing Then
                     Port.Close()
                     Port.Dispose()
@@ -109,10 +124,12 @@ Namespace skwcomm4
         Public Property InBufferCount() As Integer
             Get
                 If Not PortOpen Then Return 0
+                If Tty IsNot Nothing Then Return Tty.Count()
                 Return Port.BytesToRead
             End Get
             Set(ByVal Value As Integer)
-                If PortOpen AndAlso Value = 0 Then Port.DiscardInBuffer()
+                If Value <> 0 OrElse Not PortOpen Then Exit Property
+                If Tty IsNot Nothing Then Tty.Discard() Else Port.DiscardInBuffer()
             End Set
         End Property
 
@@ -120,10 +137,17 @@ Namespace skwcomm4
         Public ReadOnly Property Input() As String
             Get
                 If Not PortOpen Then Throw New InvalidOperationException("Port not open")
-                Dim n As Integer = Port.BytesToRead
-                If n = 0 Then Return ""
-                Dim b(n - 1) As Byte
-                n = Port.Read(b, 0, n)
+                Dim b() As Byte
+                Dim n As Integer
+                If Tty IsNot Nothing Then
+                    b = Tty.Read()
+                    n = b.Length
+                Else
+                    n = Port.BytesToRead
+                    If n = 0 Then Return ""
+                    ReDim b(n - 1)
+                    n = Port.Read(b, 0, n)
+                End If
                 Dim sb As New System.Text.StringBuilder(n)
                 For i As Integer = 0 To n - 1
                     sb.Append(Chr(b(i)))
@@ -139,7 +163,7 @@ Namespace skwcomm4
                 For i As Integer = 0 To Value.Length - 1
                     b(i) = ByteOf(Value(i))
                 Next
-                Port.Write(b, 0, b.Length)
+                If Tty IsNot Nothing Then Tty.Write(b) Else Port.Write(b, 0, b.Length)
             End Set
         End Property
 
