@@ -510,7 +510,7 @@ CheckPSrvFileDatEx:
             AppDir = My.Application.Info.DirectoryPath
         End If
         ' The drive is changed first so that ChDir acts on the drive holding AppDir.
-        ChDrive(AppDir)
+        If Mid(AppDir, 2, 1) = ":" Then ChDrive(AppDir) ' a drive only where paths have one (not on Mono/Linux)
         ChDir(AppDir)
 
         AppDir = Add_BS(AppDir)
@@ -538,7 +538,7 @@ CheckPSrvFileDatEx:
                 xLG_PG = 1
         End Select
 
-        FName = LCase(AppDir & "ralvavel.lg")
+        FName = AppDir & "ralvavel.lg"
         If FileExists(FName, False) = False Then
             If StrEqual(LG1, "GR") Then
                 Feld2 = USING1S("Textfile: # nicht gefunden !", FName)

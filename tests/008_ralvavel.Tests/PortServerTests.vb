@@ -1,0 +1,150 @@
+Imports System.IO
+Imports System.Net
+Imports System.Net.Sockets
+Imports dalvobex.FUNCTIONS.clsAESub
+
+' Starts ralvavel.exe as its start command does (mono ralvavel.exe /MIN, in a folder of its own
+' beside elbemex.ini and a device list psrv-dx1.dat), then sends device telegrams over TCP.
+Public Class PortServerTests
+
+    Const PORT As Integer = 9601            ' PortNr of the shipped elbemex.ini
+    Const DEV_KEY As String = "K3y-of-dev-0032!"
+
+    ' The address the listener takes: IPAddress of elbemex.ini when the machine has it, else its
+    ' first IPv4 address (pservtcpF.StartListener).
+    Private Shared Function ListenerIP() As String
+        Dim first As String = ""
+        For Each a As IPAddress In Dns.GetHostEntry("").AddressList
+            If a.AddressFamily = AddressFamily.InterNetwork Then
+                If a.ToString = "127.0.0.1" Then Return "127.0.0.1"
+                If first = "" Then first = a.ToString
+            End If
+        Next
+        Return first
+    End Function
+
+    Private Shared Function Field(ByVal tag As Byte, ByVal text As String) As Byte()
+        Dim b(15) As Byte
+        b(0) = tag
+        For i As Integer = 1 To Math.Min(Len(text), 15)
+            b(i) = CByte(Asc(Mid(text, i, 1)))
+        Next
+        Return b
+    End Function
+
+    ' One record of psrv-dx<n>.dat as elbemex writes it: seven 16-byte fields, each encrypted
+    ' with ELS2Key; Nothing gives the all-zero record that ends the list.
+    Private Shared Function DxRecord(ByVal typ As Byte, ByVal snr As Integer, ByVal ip As String) As Byte()
+        Dim aes As New AES128
+        Dim f(6)() As Byte
+        For i As Integer = 0 To 6
+            f(i) = New Byte(15) {}
+        Next
+        If ip <> "" Then
+            f(0) = New Byte() {1, typ, CByte((snr >> 24) And 255), CByte((snr >> 16) And 255), CByte((snr >> 8) And 255), CByte(snr And 255), 1, 1, 0, 0, 0, 0, 0, 0, 0, 0}
+            f(1) = Field(2, ip)
+            f(2) = Field(3, "Tuer Test")
+            f(3) = Field(4, "")
+            f(4) = Field(5, "")
+            f(5) = Field(6, "")
+            f(6) = Field(0, "")
+            For i As Integer = 0 To 15
+                f(6)(i) = CByte(Asc(Mid(DEV_KEY, i + 1, 1)))
+            Next
+        End If
+        Dim rec As New List(Of Byte)
+        For i As Integer = 0 To 6
+            aes.Encrypt4(f(i), AES128.ELS2Key, 10)
+            rec.AddRange(f(i))
+        Next
+        Return rec.ToArray()
+    End Function
+
+    ' A single-alarm telegram (identifier 2): one block, header 0x17, type, serial, alarm number.
+    Private Shared Function Telegram(ByVal typ As Byte, ByVal snr As Integer, ByVal a1 As Byte, ByVal a2 As Byte) As Byte()
+        Dim blk() As Byte = {&H17, typ, CByte((snr >> 24) And 255), CByte((snr >> 16) And 255), CByte((snr >> 8) And 255), CByte(snr And 255), a1, a2, 0, 0, 0, 0, 0, 0, 0, 0}
+        Call New AES128().Encrypt4(blk, DEV_KEY, 10)
+        Dim t As New List(Of Byte) From {2}
+        t.AddRange(blk)
+        Return t.ToArray()
+    End Function
+
+    Private Shared Function SendTelegram(ByVal ip As String, ByVal data() As Byte) As Integer
+        Using c As New TcpClient()
+            c.Connect(ip, PORT)
+            Dim s As NetworkStream = c.GetStream()
+            s.ReadTimeout = 10000
+            s.Write(data, 0, data.Length)
+            Return s.ReadByte()
+        End Using
+    End Function
+
+    <Fact>
+    Public Sub ListedDeviceIsQueuedAndAnsweredUnlistedDeviceRefused()
+        Dim src As String = AppDomain.CurrentDomain.BaseDirectory
+        Dim dir As String = Path.Combine(Path.GetTempPath(), "ralvavel-test-" & Guid.NewGuid().ToString("N"))
+        Directory.CreateDirectory(dir)
+        For Each f As String In Directory.GetFiles(src)
+            Dim n As String = Path.GetFileName(f)
+            If n.EndsWith(".dll") OrElse n.StartsWith("ralvavel.") OrElse n = "elbemex.ini" Then File.Copy(f, Path.Combine(dir, n))
+        Next
+        Dim ip As String = ListenerIP()
+        Dim dx As New List(Of Byte)
+        dx.AddRange(DxRecord(&H32, &H1234, ip))
+        dx.AddRange(DxRecord(0, 0, ""))
+        File.WriteAllBytes(Path.Combine(dir, "psrv-dx1.dat"), dx.ToArray())
+
+        Dim psi As New ProcessStartInfo("mono", "ralvavel.exe /MIN")
+        psi.WorkingDirectory = dir
+        psi.UseShellExecute = False
+        psi.EnvironmentVariables("MONO_IOMAP") = "all"
+        Dim p As Process = Process.Start(psi)
+        Try
+            ' wait for the listener
+            Dim up As Boolean
+            For i As Integer = 1 To 120
+                Try
+                    Using c As New TcpClient()
+                        c.Connect(ip, PORT)
+                    End Using
+                    up = True
+                    Exit For
+                Catch ex As SocketException
+                    Threading.Thread.Sleep(250)
+                End Try
+            Next
+            Assert.True(up, "ralvavel does not listen on " & ip & ":" & PORT)
+            Threading.Thread.Sleep(500)
+
+            Assert.Equal(0, SendTelegram(ip, Telegram(&H32, &H1234, &H12, &H34)))
+
+            ' the event: the record at ptrIN (record 64001) of psrv-ev1.dat: type, serial, record,
+            ' alarm number, identifier
+            Dim ev(15) As Byte
+            Using fs As New FileStream(Path.Combine(dir, "psrv-ev1.dat"), FileMode.Open, FileAccess.Read, FileShare.ReadWrite)
+                Assert.Equal(64002L * 16, fs.Length)
+                Dim ptr(15) As Byte
+                fs.Seek(64000L * 16, SeekOrigin.Begin)
+                fs.Read(ptr, 0, 16)
+                Assert.Equal(1.0, BitConverter.ToDouble(ptr, 4))     ' count
+                fs.Seek((BitConverter.ToInt32(ptr, 0) - 1) * 16L, SeekOrigin.Begin)
+                fs.Read(ev, 0, 16)
+            End Using
+            Assert.Equal(New Byte() {&H32, 0, 0, &H12, &H34}, ev.Take(5).ToArray())
+            Assert.Equal(2, ev(5))
+            Assert.Equal(New Byte() {&H12, &H34, 2}, ev.Skip(13).ToArray())
+
+            ' a device that is not in the list (other serial) is refused: 104 Invalid Device SNr
+            Threading.Thread.Sleep(1000)
+            Assert.Equal(104, SendTelegram(ip, Telegram(&H32, &H9999, &H12, &H35)))
+        Finally
+            If Not p.HasExited Then p.Kill()
+            p.WaitForExit(5000)
+            Try
+                Directory.Delete(dir, True)
+            Catch ex As IOException
+            End Try
+        End Try
+    End Sub
+
+End Class
