@@ -1,6 +1,7 @@
 ' Stand-in for skwsock4.xsock, the maker's TCP/UDP client driven the MSComm way (Settings = host,
 ' CommPort = port, PortOpen = connect/close, InBufferCount, xInput, Output: polled, no events),
-' over System.Net.Sockets. The *_V40 protocols are the same IPv4 sockets.
+' over System.Net.Sockets. The *_V40 protocols are the same IPv4 sockets. With UDP, Output sends a
+' datagram to Settings:CommPort and xInput takes every datagram that came to the local port.
 ' Strings carry one byte per character: a byte is read as Chr(b) (the code page of VB's Chr and
 ' Asc), a character is sent as its code when below 256, else as Asc(c).
 Option Strict Off
@@ -21,6 +22,7 @@ Namespace skwsock4
         End Enum
 
         Private Sock As Socket
+        Private Remote As IPEndPoint
         Private _Settings As String = ""
         Private _CommPort As Integer
         Private _ReceiveTimeout As Integer
@@ -85,7 +87,7 @@ Namespace skwsock4
                     Exit Property
                 End If
                 If Sock IsNot Nothing Then Throw New InvalidOperationException("Port already open")
-                Dim remote As New IPEndPoint(HostAddress(_Settings), _CommPort)
+                Dim ep As New IPEndPoint(HostAddress(_Settings), _CommPort)
                 Dim s As Socket
                 If IsUdp Then
                     s = New Socket(AddressFamily.InterNetwork, SocketType.Dgram, ProtocolType.Udp)
@@ -94,11 +96,13 @@ Namespace skwsock4
                     s = New Socket(AddressFamily.InterNetwork, SocketType.Stream, ProtocolType.Tcp)
                 End If
                 Try
-                    If LocalHostIP2 <> "" Then s.Bind(New IPEndPoint(IPAddress.Parse(LocalHostIP2), 0))
-                    If IsUdp Then
-                        s.Connect(remote)
-                    Else
-                        Dim ar As IAsyncResult = s.BeginConnect(remote, Nothing, Nothing)
+                    If LocalHostIP2 <> "" Then
+                        s.Bind(New IPEndPoint(IPAddress.Parse(LocalHostIP2), 0))
+                    ElseIf IsUdp Then
+                        s.Bind(New IPEndPoint(IPAddress.Any, 0))
+                    End If
+                    If Not IsUdp Then
+                        Dim ar As IAsyncResult = s.BeginConnect(ep, Nothing, Nothing)
                         If Not ar.AsyncWaitHandle.WaitOne(Math.Max(1, ConnectTimeout) * 1000) Then
                             Throw New SocketException(10060)
                         End If
@@ -111,6 +115,7 @@ Namespace skwsock4
                     Throw
                 End Try
                 Sock = s
+                Remote = ep
             End Set
         End Property
 
@@ -154,7 +159,7 @@ Namespace skwsock4
                 For i As Integer = 0 To Value.Length - 1
                     b(i) = ByteOf(Value(i))
                 Next
-                Sock.Send(b)
+                If IsUdp Then Sock.SendTo(b, Remote) Else Sock.Send(b)
             End Set
         End Property
 
