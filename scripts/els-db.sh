@@ -41,6 +41,7 @@ psql_pg() { as_pg psql -p $PORT -v ON_ERROR_STOP=1 -q -X "$@"; }
 # 3. roles: owners, service users, the groups behind SQL Anywhere's CONNECT and DBA authority,
 #    and the seeded operator DBA (password SQL), whose row in quadalin.Users comes with the seed.
 psql_pg -d postgres <<'SQL'
+set client_min_messages = warning;
 do $$
 declare r text;
 begin

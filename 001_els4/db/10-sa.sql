@@ -117,7 +117,7 @@ begin
   if exists (select 1 from pg_roles where rolname = lower(u)) then
     execute format('alter role %I login password %L', lower(u), p);
   else
-    execute format('create role %I login password %L in role connect', lower(u), p);
+    execute format('create role %I login password %L in role sa_connect', lower(u), p);
   end if;
 end $$;
 create function sa.sa_revoke_connect(u text) returns void language plpgsql security definer as $$

@@ -33,15 +33,15 @@ Friend Class ODBCFCT4
     ''' PutErrMsg.
     ''' </summary>
     Private LastSqlErrMsg As String = ""
-    Private SqlEnv As Integer = 0
-    Private SqlDbc As Integer = 0
+    Private SqlEnv As IntPtr
+    Private SqlDbc As IntPtr
     Private LastSqlNErr As Integer = 0
     ''' <summary>
     ''' This field and SQL_NULL_STMT stay 0 and serve as null handles for calls with no connection
     ''' or statement.
     ''' </summary>
-    Private SQL_NULL_DBC As Integer = 0
-    Private SQL_NULL_STMT As Integer = 0
+    Private SQL_NULL_DBC As IntPtr
+    Private SQL_NULL_STMT As IntPtr
     Private ErrMsgCnt As Integer = 0
     Private DbConnected As Boolean = False
     Private USE_MSSQL As Boolean = False
@@ -188,8 +188,8 @@ Friend Class ODBCFCT4
     '**********************************************************************
     Private Function Set_ErrInfo _
         (ByVal rcode As Short _
-        , ByVal dbc As Integer _
-        , ByVal Stmt As Integer _
+        , ByVal dbc As IntPtr _
+        , ByVal Stmt As IntPtr _
         , ByVal SqlFct As String _
         , Optional ByVal IgnoreState As String = "" _
         ) As Integer
@@ -579,7 +579,7 @@ Friend Class ODBCFCT4
     End Property
 
     Private Function Sql_CloseStmt _
-        (ByVal Stmt As Integer _
+        (ByVal Stmt As IntPtr _
         ) As Integer
 
         Dim IsOK As Short
@@ -600,7 +600,7 @@ Friend Class ODBCFCT4
     End Function
 
     Private Function Sql_DropStmt _
-        (ByRef Stmt As Integer _
+        (ByRef Stmt As IntPtr _
         , Optional ByVal IgnoreState As String = "" _
         ) As Integer
 
@@ -614,7 +614,7 @@ Friend Class ODBCFCT4
         End If
         ' The handle variable is cleared even when the drop fails, so the slot counts as not open
         ' afterwards.
-        Stmt = 0
+        Stmt = IntPtr.Zero
 
     End Function
 
@@ -624,7 +624,7 @@ Friend Class ODBCFCT4
     ''' </summary>
     Public Function ExecuteStatement(ByVal xsql As String) As Integer
 
-        Dim Stmt As Integer
+        Dim Stmt As IntPtr
         Dim IsOK As Short
         Dim RtnCode As Integer
 
@@ -860,7 +860,7 @@ Friend Class ODBCFCT4
                 i = 1
                 SQL_CTYPE = SQL_C_CHAR
                 rc = SQLBindCol(SqlStmt(Stmt).SqlStmt, i _
-                   , SQL_CTYPE, buf_8k.b(0), SQLBuflen, buf_8k.rLen)
+                   , SQL_CTYPE, PinBuffer(SqlStmt(Stmt), buf_8k.b), SQLBuflen, PinIndicator(SqlStmt(Stmt), i))
                 If rc <> SQL_SUCCESS Then
                     ErrFct = "SQLBindCol(" & CStr(i) & ")"
                     BindColumns = Set_ErrInfo(rc, SqlDbc _
@@ -883,8 +883,8 @@ Friend Class ODBCFCT4
                         SQL_CTYPE = SQL_C_CHAR
                 End Select
                 rc = SQLBindCol(SqlStmt(Stmt).SqlStmt, i _
-                   , SQL_CTYPE, SqlStmt(Stmt).buf(i).b(0), SQLBuflen _
-                   , SqlStmt(Stmt).buf(i).rLen)
+                   , SQL_CTYPE, PinBuffer(SqlStmt(Stmt), SqlStmt(Stmt).buf(i).b), SQLBuflen _
+                   , PinIndicator(SqlStmt(Stmt), i))
                 If rc <> SQL_SUCCESS Then
                     'ev. Messages expandieren und Funktion verlassen
                     ErrFct = "SQLBindCol(" & CStr(i) & ")"
@@ -1042,6 +1042,7 @@ Friend Class ODBCFCT4
         ' -------------------- 
         rc = SQLExtendedFetch(SqlStmt(i).SqlStmt, SQL_FETCH_ABSOLUTE, _
         xRow, RowsFetched, -1)
+        UnpinColumns(SqlStmt(i), buf_8k)
     ' Any result other than SQL_SUCCESS goes through Set_ErrInfo. A truncation warning comes back
     ' as 101, and end of data as 100.
     If rc <> SQL_SUCCESS Then
@@ -1100,6 +1101,7 @@ Friend Class ODBCFCT4
         'Den Datensatz fetchen
     ' -------------------- 
     rc = SQLFetch(SqlStmt(i).SqlStmt)
+        UnpinColumns(SqlStmt(i), buf_8k)
 
         ' Same handling as the absolute fetch: with-info results come back as mapped codes such as
         ' 101.
@@ -1289,7 +1291,7 @@ Friend Class ODBCFCT4
         For i = 1 To MAX_STMT
             If SqlStmt(i).Curs = Curs Then
                 ' A nonzero handle means the cursor is already open.
-                If SqlStmt(i).SqlStmt Then
+                If SqlStmt(i).SqlStmt <> IntPtr.Zero Then
                     OpenCursor = -172 ' Cursor  schon open
                     Exit Function
                 Else
@@ -1689,7 +1691,7 @@ Friend Class ODBCFCT4
 
         ' Only handles are dropped. Statement names, SQL text and buffers stay in the slots.
         For i = 1 To MAX_STMT
-            If SqlStmt(i).SqlStmt Then Sql_DropStmt(SqlStmt(i).SqlStmt, "S1000")
+            If SqlStmt(i).SqlStmt <> IntPtr.Zero Then Sql_DropStmt(SqlStmt(i).SqlStmt, "S1000")
         Next i
 
         If DbConnected Then
@@ -1705,23 +1707,23 @@ Friend Class ODBCFCT4
             DbConnected = False
         End If
 
-        If SqlDbc Then
+        If SqlDbc <> IntPtr.Zero Then
             IsOK = SQLFreeConnect(SqlDbc)
             If IsOK <> SQL_SUCCESS Then
                 RtnCode = Set_ErrInfo(IsOK, SqlDbc, SQL_NULL_STMT, "SQLFreeConnect()", "S1010")
                 If MyRtn = False Then MyRtn = Not RtnCode = 0
             End If
             ' Handles are zeroed so a repeated call skips them.
-            SqlDbc = 0
+            SqlDbc = IntPtr.Zero
         End If
 
-        If SqlEnv Then
+        If SqlEnv <> IntPtr.Zero Then
             IsOK = SQLFreeEnv(SqlEnv)
             If IsOK <> SQL_SUCCESS Then
                 RtnCode = Set_ErrInfo(IsOK, SQL_NULL_DBC, SQL_NULL_STMT, "SQLFreeEnv()", "S1010")
                 If MyRtn = False Then MyRtn = Not RtnCode = 0
             End If
-            SqlEnv = 0
+            SqlEnv = IntPtr.Zero
         End If
 
         If MyRtn = False Then
