@@ -180,9 +180,8 @@ Public Module DECLARES
     '================================================================================ ini files
     ' The Windows rules: section and key without case, the value trimmed and one pair of
     ' surrounding quotes dropped, the default used when the key is missing, the result cut to
-    ' nSize - 1 characters; a write creates the file, the section and the key as needed, a key of
-    ' Nothing drops the section and a value of Nothing drops the key. A file that is not valid
-    ' UTF-8 is read and written as Windows-1252.
+    ' nSize - 1 characters; a write creates the file, the section and the key as needed, and keeps
+    ' the other lines. A file that is not valid UTF-8 is read and written as Windows-1252.
 
     Private Function CutNull(ByVal s As String) As String
         If s Is Nothing Then Return Nothing
@@ -267,11 +266,7 @@ Public Module DECLARES
                 If p > 0 AndAlso String.Equals(lines(i).Substring(0, p).Trim(), key, StringComparison.OrdinalIgnoreCase) Then keyLine = i
             End If
         Next
-        If key Is Nothing Then
-            If secStart >= 0 Then lines.RemoveRange(secStart, secEnd - secStart)
-        ElseIf value Is Nothing Then
-            If keyLine >= 0 Then lines.RemoveAt(keyLine)
-        ElseIf keyLine >= 0 Then
+        If keyLine >= 0 Then
             lines(keyLine) = key & "=" & value
         ElseIf secStart >= 0 Then
             Dim at As Integer = secEnd
