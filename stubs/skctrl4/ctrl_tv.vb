@@ -13,6 +13,7 @@ Public Class ctrl_tv
     Public Event xDragDrop(ByVal xNode As TreeNode, ByVal xData As DataObject, ByRef Effect As DragDropEffects)
 
     Private mNoSelectClick As Boolean
+    Private mDropNode As TreeNode
     Private mBackColorDefault As Color = Color.Empty
     Private mEditBackColor As Color = Color.Empty
     Private mDisableBackColorAutoSet As Boolean
@@ -178,7 +179,7 @@ Public Class ctrl_tv
     End Function
 
     ''' <summary>The form decides by xDragOver whether the node under the mouse takes the drop, and
-    ''' whether that node is highlighted.</summary>
+    ''' whether that node is marked as the drop target.</summary>
     Protected Overrides Sub OnDragOver(ByVal e As DragEventArgs)
         MyBase.OnDragOver(e)
         Dim xNode As TreeNode = DropNode(e)
@@ -186,14 +187,30 @@ Public Class ctrl_tv
         Dim DoHighLight As Boolean = False
         If xNode IsNot Nothing Then RaiseEvent xDragOver(xNode, DropData(e), Effect, DoHighLight)
         e.Effect = Effect And e.AllowedEffect
-        If DoHighLight AndAlso xNode IsNot Nothing Then
-            mNoSelectClick = SelectedNode IsNot xNode
-            SelectedNode = xNode
-            mNoSelectClick = False
+        If DoHighLight Then DropHighlight(xNode) Else DropHighlight(Nothing)
+    End Sub
+
+    ''' <summary>Marks the drop target in the selection colours (VB6 DropHighlight), leaving the selection as it is.</summary>
+    Private Sub DropHighlight(ByVal Node As TreeNode)
+        If mDropNode Is Node Then Return
+        If mDropNode IsNot Nothing Then
+            mDropNode.BackColor = Color.Empty
+            mDropNode.ForeColor = Color.Empty
+        End If
+        mDropNode = Node
+        If Node IsNot Nothing Then
+            Node.BackColor = SystemColors.Highlight
+            Node.ForeColor = SystemColors.HighlightText
         End If
     End Sub
 
+    Protected Overrides Sub OnDragLeave(ByVal e As EventArgs)
+        DropHighlight(Nothing)
+        MyBase.OnDragLeave(e)
+    End Sub
+
     Protected Overrides Sub OnDragDrop(ByVal e As DragEventArgs)
+        DropHighlight(Nothing)
         MyBase.OnDragDrop(e)
         Dim xNode As TreeNode = DropNode(e)
         If xNode Is Nothing Then Return
