@@ -64,12 +64,11 @@ Module CONSTS
     Public Const xSETTINGS As String = "Settings"
 
     ''' <summary>
-    ''' Resolved from the DLL search path on first call, so a missing DLL fails at that call, not at
-    ''' startup.
+    ''' vbntsvc.dll's M16C_crc16, managed in stubs/Win32 (VBNTSVC.vb).
     ''' </summary>
-    Public Declare Function M16C_crc16 Lib "vbntsvc.dll" _
-        (ByVal bInput As Byte, _
-         ByVal iCrc_buff As Short) As Short
+    Public Function M16C_crc16(ByVal bInput As Byte, ByVal iCrc_buff As Short) As Short
+        Return VBNTSVC.M16C_crc16(bInput, iCrc_buff)
+    End Function
 
     ''' <summary>
     ''' Each suffix is the numeric MsgBoxStyle value; combine with Or, e.g. mbs_4 Or mbs_32 Or

@@ -1030,6 +1030,9 @@ L2:     If DALBEVIO1.IsRS232IPConfig = False Then DALBEVIO1.CloseSock(DALBEVIO1.
     Private Sub Fill_cbCOM()
         cbCOM.Clear()
         Dim Coms() As String = SerialPort.GetPortNames()
+        ' Mono lists devices: /dev/ttyS<n-1> is COM port n, as skwcomm4.xcomm opens it; other
+        ' devices have no COM number.
+        Coms = Array.ConvertAll(Array.FindAll(Coms, Function(c) c.StartsWith("COM") OrElse c.StartsWith("/dev/ttyS")), Function(c) If(c.StartsWith("COM"), c, "COM" & (valI(Mid(c, 10)) + 1)))
         ' With no ports the form is disabled, and chkLAN_CheckedChanged re-enables it.
         If Coms.Length = 0 Then 'NO COM-Ports
             frmIP.Enabled = False : frmThekla.Enabled = False : cmdOk.Enabled = False
@@ -1105,7 +1108,7 @@ L2:     If DALBEVIO1.IsRS232IPConfig = False Then DALBEVIO1.CloseSock(DALBEVIO1.
     End Sub
     Private Sub OpenLogFile()
         Dim path As String = My.Application.Info.DirectoryPath
-        If Strings.Right(path, 1) <> "\" Then path = path & "\" 'Install DIR from Program
+        If Microsoft.VisualBasic.Strings.Right(path, 1) <> "\" Then path = path & "\" 'Install DIR from Program
         Dim s1 As String = path & "SolnoRio-IPLogData" 'Log File directory
         Dim d As New DirectoryInfo(s1)
         If d.Exists = False Then d.Create()
@@ -1138,7 +1141,7 @@ L2:     If DALBEVIO1.IsRS232IPConfig = False Then DALBEVIO1.CloseSock(DALBEVIO1.
     End Sub
     Private Sub WriteLogFile()
         Dim path As String = My.Application.Info.DirectoryPath
-        If Strings.Right(path, 1) <> "\" Then path = path & "\" 'Install DIR from Program
+        If Microsoft.VisualBasic.Strings.Right(path, 1) <> "\" Then path = path & "\" 'Install DIR from Program
         Dim s1 As String = path & "SolnoRio-IPLogData" 'Log File directory
         Dim d As New DirectoryInfo(s1)
         If d.Exists = False Then d.Create()
