@@ -13,11 +13,14 @@
     Private s4x As String
     Private s1x2x3x As String
     Private LastSqlState As String
-    Private SQL_NULL_DBC As Integer
-    Private SQL_NULL_STMT As Integer
-    Private sqlenv As Integer
-    Private sqldbc As Integer
-    Private xstmt As Integer
+    Private SQL_NULL_DBC As IntPtr
+    Private SQL_NULL_STMT As IntPtr
+    Private sqlenv As IntPtr
+    Private sqldbc As IntPtr
+    Private xstmt As IntPtr
+    ' Bound buffers stay pinned (and the lengths the driver writes, SQLLEN, in BindLen) until the fetch.
+    Private BindLen(255) As Long
+    Private BindPins As New List(Of System.Runtime.InteropServices.GCHandle)
     Private SQL_AllocEnv As Boolean
     Private SQL_PassAllocConnect As Boolean
     Private SQL_PassConnect As Boolean
@@ -149,7 +152,7 @@
     ' ##################################################
 
     Private Declare Function SQLTables Lib "odbc32.dll" ( _
-                                       ByVal hstmt As Int32, _
+                                       ByVal hstmt As IntPtr, _
                                        ByVal szTableQualifier As String, _
                                        ByVal cbTableQualifier As Short, _
                                        ByVal szTableOwner As String, _
@@ -159,12 +162,12 @@
                                        ByVal szTableType As String, _
                                        ByVal cbTableType As Short) As Short
 
-    Private Declare Function SQLAllocEnv Lib "odbc32.dll" (ByRef phenv As Integer) As Short
-    Private Declare Function SQLFreeEnv Lib "odbc32.dll" (ByVal henv As Integer) As Short
-    Private Declare Function SQLAllocConnect Lib "odbc32.dll" (ByVal henv As Integer, ByRef phdbc As Int32) As Short
-    Private Declare Function SQLFreeConnect Lib "odbc32.dll" (ByVal hdbc As Integer) As Short
+    Private Declare Function SQLAllocEnv Lib "odbc32.dll" (ByRef phenv As IntPtr) As Short
+    Private Declare Function SQLFreeEnv Lib "odbc32.dll" (ByVal henv As IntPtr) As Short
+    Private Declare Function SQLAllocConnect Lib "odbc32.dll" (ByVal henv As IntPtr, ByRef phdbc As IntPtr) As Short
+    Private Declare Function SQLFreeConnect Lib "odbc32.dll" (ByVal hdbc As IntPtr) As Short
     Private Declare Function SQLConnect Lib "odbc32.dll" ( _
-                                        ByVal hdbc As Integer, _
+                                        ByVal hdbc As IntPtr, _
                                         ByVal DbaseName As String, _
                                         ByVal para1 As Short, _
                                         ByVal UserId As String, _
@@ -173,63 +176,63 @@
                                         ByVal para3 As Short) As Short
 
     Private Declare Function SQLSetConnectOption Lib "odbc32.dll" _
-                     (ByVal hdbc As Integer, _
+                     (ByVal hdbc As IntPtr, _
                       ByVal fOption As Short, _
-                      ByVal vParam As Integer) As Short
+                      ByVal vParam As Long) As Short
 
-    Private Declare Function SQLDisconnect Lib "odbc32.dll" (ByVal hdbc As Integer) As Short
-    Private Declare Function SQLAllocStmt Lib "odbc32.dll" (ByVal hdbc As Integer, ByRef phstmt As Integer) As Short
-    Private Declare Function SQLFreeStmt Lib "odbc32.dll" (ByVal hstmt As Integer, ByVal para1 As Short) As Short
+    Private Declare Function SQLDisconnect Lib "odbc32.dll" (ByVal hdbc As IntPtr) As Short
+    Private Declare Function SQLAllocStmt Lib "odbc32.dll" (ByVal hdbc As IntPtr, ByRef phstmt As IntPtr) As Short
+    Private Declare Function SQLFreeStmt Lib "odbc32.dll" (ByVal hstmt As IntPtr, ByVal para1 As Short) As Short
 
     ' ################################################################################
     '  Function SQLExec
     ' ################################################################################
     Private Declare Function SQLExecDirect Lib "odbc32.dll" ( _
-                                            ByVal hstmt As Integer, _
+                                            ByVal hstmt As IntPtr, _
                                             ByVal SqlCmd As String, _
                                             ByVal CmdLen As Integer) As Short
 
     Public Declare Function SQLBindCol Lib "odbc32.dll" _
-                          (ByVal hstmt As Integer, _
+                          (ByVal hstmt As IntPtr, _
                            ByVal icol As Short, _
                            ByVal iCType As Short, _
-                           ByRef ValuePtr As Byte, _
-                           ByVal ValueMax As Integer, _
-                           ByRef RetValue As Integer) As Short
+                           ByVal ValuePtr As IntPtr, _
+                           ByVal ValueMax As Long, _
+                           ByVal RetValue As IntPtr) As Short
 
     Private Declare Function SQLBindParameter Lib "odbc32.dll" _
-                                  (ByVal hstmt As Integer, _
+                                  (ByVal hstmt As IntPtr, _
                                    ByVal ipar As Short, _
                                    ByVal ioType As Short, _
                                    ByVal vType As Short, _
                                    ByVal pType As Short, _
-                                   ByVal cSize As Integer, _
+                                   ByVal cSize As Long, _
                                    ByVal dDigits As Short, _
-                                   ByRef ValuePtr As Byte, _
-                                   ByVal ValueMax As Integer, _
-                                   ByRef RetValue As Integer) As Short
+                                   ByVal ValuePtr As IntPtr, _
+                                   ByVal ValueMax As Long, _
+                                   ByVal RetValue As IntPtr) As Short
 
-    Private Declare Function SQLFetch Lib "odbc32.dll" (ByVal hstmt As Integer) As Short
-    Private Declare Function SQLNumResultCols Lib "odbc32.dll" (ByVal hstmt As Integer, ByRef ccol As Short) As Short
-    Private Declare Function SQLPrepare Lib "odbc32.dll" (ByVal hstmt As Integer, ByVal szSqlStr As String, ByVal cbSqlStr As Integer) As Short
+    Private Declare Function SQLFetch Lib "odbc32.dll" (ByVal hstmt As IntPtr) As Short
+    Private Declare Function SQLNumResultCols Lib "odbc32.dll" (ByVal hstmt As IntPtr, ByRef ccol As Short) As Short
+    Private Declare Function SQLPrepare Lib "odbc32.dll" (ByVal hstmt As IntPtr, ByVal szSqlStr As String, ByVal cbSqlStr As Integer) As Short
 
     Private Declare Function SQLSetParam Lib "odbc32.dll" _
-                    (ByVal hstmt As Integer, _
+                    (ByVal hstmt As IntPtr, _
                      ByVal ipar As Short, _
                      ByVal fCType As Short, _
                      ByVal fSqlType As Short, _
-                     ByVal cbColDef As Integer, _
+                     ByVal cbColDef As Long, _
                      ByVal ibScale As Short, _
-                     ByRef rgbValue As Byte, _
-                     ByRef pcbValue As Integer) As Short
+                     ByVal rgbValue As IntPtr, _
+                     ByVal pcbValue As IntPtr) As Short
 
-    Private Declare Function SQLExecute Lib "odbc32.dll" (ByVal hstmt As Integer) As Short
-    Private Declare Function SQLTransact Lib "odbc32.dll" (ByVal henv As Integer, ByVal hdbc As Integer, ByVal fType As Short) As Short
+    Private Declare Function SQLExecute Lib "odbc32.dll" (ByVal hstmt As IntPtr) As Short
+    Private Declare Function SQLTransact Lib "odbc32.dll" (ByVal henv As IntPtr, ByVal hdbc As IntPtr, ByVal fType As Short) As Short
 
     Private Declare Function SqlError Lib "odbc32.dll" Alias "SQLError" _
-                   (ByVal henv As Integer, _
-                    ByVal hdbc As Integer, _
-                    ByVal hstmt As Integer, _
+                   (ByVal henv As IntPtr, _
+                    ByVal hdbc As IntPtr, _
+                    ByVal hstmt As IntPtr, _
                     ByVal SqlState As String, _
                     ByRef NativeError As Integer, _
                     ByVal ErrMsg As String, _
@@ -238,17 +241,17 @@
 
 
     Private Declare Function SQLDescribeCol Lib "odbc32.dll" _
-                            (ByVal hstmt As Integer, _
+                            (ByVal hstmt As IntPtr, _
                             ByVal icol As Short, _
                             ByVal szColName As String, _
                             ByVal cbColNameMax As Short, _
                             ByRef cbColName As Short, _
                             ByRef fSqlType As Short, _
-                            ByRef cbColDef As Integer, _
+                            ByRef cbColDef As Long, _
                             ByRef ibScale As Short, _
                             ByRef fNullable As Short) As Short
 
-    Public Declare Function SQLGetInfo Lib "odbc32.dll" (ByVal hdbc As Int32, ByVal fInfoType As Int16, ByVal rgbInfoValue As String, ByVal cbInfoValueMax As Int16, ByRef pcbInfoValue As Int16) As Int16
+    Public Declare Function SQLGetInfo Lib "odbc32.dll" (ByVal hdbc As IntPtr, ByVal fInfoType As Int16, ByVal rgbInfoValue As String, ByVal cbInfoValueMax As Int16, ByRef pcbInfoValue As Int16) As Int16
 
 
     Sub DisplayNullInfo(ByVal xbool As Boolean)
@@ -422,6 +425,7 @@ loop1:
 somedata:
         '  übertrage in rRecord() Array
         For cc2 = 1 To maxcolumn
+            cRecord(cc2).rlen = CInt(BindLen(cc2))
             rRecord(c, cc2) = ByteArray(cRecord(cc2))
         Next cc2
         If c = maxrec Then
@@ -447,7 +451,7 @@ quit:
 
         Dim Busy As Boolean
         Dim RetValue As Integer
-        Dim crec As Integer
+        Dim crec As IntPtr
         Dim fct As String
         Dim result As Boolean
         Dim rc As Short
@@ -474,8 +478,8 @@ quit:
             ODBC_ErrInfo(rc, sqldbc, crec, fct, "")
             GoTo quit
         End If
-        rc = SQLBindCol(crec, 1, SQL_C_BINARY, bindata(1), _
-                            binlen, RetValue)
+        rc = SQLBindCol(crec, 1, SQL_C_BINARY, PinBuffer(bindata, 1), _
+                            binlen, PinLength(0))
         If (rc) Then
             fct = "SQLBindCol(" & fct & ")"
             ODBC_ErrInfo(rc, sqldbc, crec, fct, "")
@@ -516,7 +520,7 @@ quit:
                                     ByVal DoCommit As Boolean) As Boolean
 
         Static Busy As Boolean
-        Dim crec As Integer
+        Dim crec As IntPtr
         Dim param1 As Integer
         Dim param2 As Integer
         Dim param3 As Integer
@@ -562,7 +566,7 @@ quit:
         End If
         param1 = 0
         rc = SQLBindParameter(crec, 1, SQL_PARAM_INPUT, _
-        SQL_C_ULONG, 4, 0, 0, keyNr, 0, param1)
+        SQL_C_ULONG, 4, 0, 0, PinBuffer(BitConverter.GetBytes(CInt(keyNr)), 0), 0, PinLength(1, param1))
         If (rc) Then
             sql_insert = "SQLBindParameter(heinnr)"
             ODBC_ErrInfo(rc, sqldbc, crec, sql_insert, "")
@@ -571,7 +575,7 @@ quit:
 
         param2 = Len(FileName)
         rc = SQLBindParameter(crec, 2, SQL_PARAM_INPUT, _
-        SQL_C_CHAR, SQL_CHAR, 256, 0, filename256.x(0), 0, param2)
+        SQL_C_CHAR, SQL_CHAR, 256, 0, PinBuffer(filename256.x, 0), 0, PinLength(2, param2))
         If (rc) Then
             sql_insert = "SQLBindParameter(BinFile_Name)"
             ODBC_ErrInfo(rc, sqldbc, crec, sql_insert, "")
@@ -580,7 +584,7 @@ quit:
 
         param3 = 0
         rc = SQLBindParameter(crec, 3, SQL_PARAM_INPUT, _
-        SQL_C_ULONG, 4, 0, 0, binLen, 0, param3)
+        SQL_C_ULONG, 4, 0, 0, PinBuffer(BitConverter.GetBytes(CInt(binLen)), 0), 0, PinLength(3, param3))
         If (rc) Then
             sql_insert = "SQLBindParameter(BinFile_Len)"
             ODBC_ErrInfo(rc, sqldbc, crec, sql_insert, "")
@@ -589,7 +593,7 @@ quit:
 
         param4 = 1
         rc = SQLBindParameter(crec, 4, SQL_PARAM_INPUT, _
-        SQL_C_CHAR, SQL_CHAR, 1, 0, mandant1.x(0), 0, param4)
+        SQL_C_CHAR, SQL_CHAR, 1, 0, PinBuffer(mandant1.x, 0), 0, PinLength(4, param4))
         If (rc) Then
             sql_insert = "SQLBindParameter(mandant)"
             ODBC_ErrInfo(rc, sqldbc, crec, sql_insert, "")
@@ -598,7 +602,7 @@ quit:
 
         param5 = binLen
         rc = SQLBindParameter(crec, 5, SQL_PARAM_INPUT, _
-        SQL_C_BINARY, SQL_LONGVARBINARY, binLen, 0, bindata(1), 0, param5)
+        SQL_C_BINARY, SQL_LONGVARBINARY, binLen, 0, PinBuffer(bindata, 1), 0, PinLength(5, param5))
         If (rc) Then
             sql_insert = "SQLBindParameter(bindata)"
             ODBC_ErrInfo(rc, sqldbc, crec, sql_insert, "")
@@ -679,7 +683,7 @@ quit:
         Dim xxx As String
         ' Beginn
         Dim xret As Int32
-        Dim xstmt1 As Int32
+        Dim xstmt1 As IntPtr
 
         fct = using2S("ReadUserTable(#.#)", xuser, xtable)
         rc = SQLAllocStmt(sqldbc, xstmt1)
@@ -745,6 +749,7 @@ loop1:
 
         ' übertragen in rRecord() Array
         For cc = 1 To maxcolumn
+            cRecord(cc).rlen = CInt(BindLen(cc))
             rRecord(xtcidx, cc) = ByteArray(cRecord(cc))
 
         Next cc
@@ -875,11 +880,11 @@ quit:
         GetFromUserTable = recfound
     End Function
 
-    Private Function ODBC_ErrInfo(ByVal rcode As Short, ByVal dbc As Integer, _
-             ByVal stmt As Integer, ByVal xsql As String, ByVal IgnoreState As String) As Boolean
-        Dim hstmt As Integer
-        Dim hdbc As Integer
-        Dim henv As Integer
+    Private Function ODBC_ErrInfo(ByVal rcode As Short, ByVal dbc As IntPtr, _
+             ByVal stmt As IntPtr, ByVal xsql As String, ByVal IgnoreState As String) As Boolean
+        Dim hstmt As IntPtr
+        Dim hdbc As IntPtr
+        Dim henv As IntPtr
         Dim Ident As New Microsoft.VisualBasic.Compatibility.VB6.FixedLengthString(6)
         Dim ErrMsg As New Microsoft.VisualBasic.Compatibility.VB6.FixedLengthString(1024)
         Dim ErrMsglen As Short
@@ -946,7 +951,7 @@ quit:
         Return True
     End Function
 
-    Private Function ODBC_AllocStmt(ByRef fct As String, ByRef stmt As Integer) As Boolean
+    Private Function ODBC_AllocStmt(ByRef fct As String, ByRef stmt As IntPtr) As Boolean
         Dim lrc As Short
 
         lrc = SQLAllocStmt(sqldbc, stmt)
@@ -966,7 +971,7 @@ quit:
     '         = Spalten-Nr in Tabelle, nach ReadUserTable()
     '  Achtung: Assoziierung muß neu erfolgen bei erneutem Satz SQLFetch( )
     ' ##################################################################################
-    Private Function ODBC_BindCol(ByVal fct As String, ByVal stmt As Integer, _
+    Private Function ODBC_BindCol(ByVal fct As String, ByVal stmt As IntPtr, _
                                   ByVal ccol As Short, _
                                   ByVal fSqlType As Short, _
                                   ByRef xfield As cString) As Boolean
@@ -980,7 +985,7 @@ quit:
                 iCType = SQL_C_CHAR
         End Select
 
-        lrc = SQLBindCol(stmt, ccol, iCType, xfield.x(0), cStrLen1, xfield.rlen)
+        lrc = SQLBindCol(stmt, ccol, iCType, PinBuffer(xfield.x, 0), cStrLen1, PinLength(ccol))
         If (lrc) Then
             Dim msgo As String
             msgo = using1I16("SQLBindCol(#)", ccol)
@@ -993,7 +998,7 @@ quit:
     ' ##################################################################################
     '  Function ODBC_DescribeCol()
     ' ##################################################################################
-    Private Function ODBC_DescribeCol(ByVal fct As String, ByVal stmt As Integer, _
+    Private Function ODBC_DescribeCol(ByVal fct As String, ByVal stmt As IntPtr, _
                                       ByVal ccol As Short, _
                                       ByRef ColName As String, _
                                       ByRef cbColDef As Integer, _
@@ -1017,7 +1022,7 @@ quit:
         Return result
     End Function
 
-    Private Function ODBC_NumResultCols(ByVal fct As String, ByVal stmt As Integer, _
+    Private Function ODBC_NumResultCols(ByVal fct As String, ByVal stmt As IntPtr, _
                                         ByRef ccol As Short) As Boolean
 
         Dim lrc As Short
@@ -1033,7 +1038,7 @@ quit:
         Return True
     End Function
 
-    Private Function ODBC_CloseStmt(ByRef fct As String, ByVal stmt As Integer) As Boolean
+    Private Function ODBC_CloseStmt(ByRef fct As String, ByVal stmt As IntPtr) As Boolean
         Dim lrc As Short
 
         lrc = SQLFreeStmt(stmt, SQL_CLOSE)
@@ -1047,10 +1052,11 @@ quit:
         Return True
     End Function
 
-    Private Function ODBC_DropStmt(ByVal fct As String, ByRef stmt As Integer) As Boolean
+    Private Function ODBC_DropStmt(ByVal fct As String, ByRef stmt As IntPtr) As Boolean
         Dim lrc As Short
 
         lrc = SQLFreeStmt(stmt, SQL_DROP)
+        UnpinBuffers()
         If (lrc) Then
             Dim msgo As String
 
@@ -1061,6 +1067,26 @@ quit:
         stmt = 0
         Return True
     End Function
+
+    Private Function PinBuffer(ByVal b() As Byte, ByVal index As Integer) As IntPtr
+        BindPins.Add(System.Runtime.InteropServices.GCHandle.Alloc(b, System.Runtime.InteropServices.GCHandleType.Pinned))
+        Return System.Runtime.InteropServices.Marshal.UnsafeAddrOfPinnedArrayElement(b, index)
+    End Function
+
+    Private Function PinLength(ByVal index As Integer, Optional ByVal value As Long = 0) As IntPtr
+        If BindPins.Count = 0 OrElse BindPins(0).Target IsNot BindLen Then
+            BindPins.Insert(0, System.Runtime.InteropServices.GCHandle.Alloc(BindLen, System.Runtime.InteropServices.GCHandleType.Pinned))
+        End If
+        BindLen(index) = value
+        Return System.Runtime.InteropServices.Marshal.UnsafeAddrOfPinnedArrayElement(BindLen, index)
+    End Function
+
+    Private Sub UnpinBuffers()
+        For Each h As System.Runtime.InteropServices.GCHandle In BindPins
+            h.Free()
+        Next
+        BindPins.Clear()
+    End Sub
 
     Public Function SwitchAutoCommit(ByVal SwitchOn As Boolean, _
                                      ByRef SqlState As String) As Short

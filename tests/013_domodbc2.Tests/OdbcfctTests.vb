@@ -1,0 +1,20 @@
+' odbcfct against the database of scripts/els-db.sh (DSN els4db-els4, operator dba / SQL).
+Public Class OdbcfctTests
+
+    <Fact>
+    Public Sub ConnectAndRead_ReturnsRowsAndColumnDescriptions()
+        Dim odbc As New domodbc2.odbcfct
+        Dim rows(10, 2) As String
+        Dim cols As Short
+        Dim truncated As Boolean
+        Assert.True(odbc.ODBC_Connect("els4db-els4", "dba", "SQL"))
+        Dim found As Integer = odbc.HandleSQLExec(0, "select DeviceTyp, Beschreibung from quadalin.Device_Typen where DeviceTyp in ('04','05','06') order by DeviceTyp", 10, 2, rows, cols, truncated)
+        odbc.ODBC_Disconnect()
+        Assert.Equal(3, found)
+        Assert.Equal(2, cols)
+        Assert.Equal({"04", "Typ 04", "06", "Typ 06"}, {rows(1, 1), rows(1, 2), rows(3, 1), rows(3, 2)})
+        Assert.EndsWith("devicetyp", rows(0, 1))
+        Assert.False(truncated)
+    End Sub
+
+End Class
