@@ -487,6 +487,26 @@ Public Module DECLARES
         Throw New NotSupportedException("VarPtr: the address of a managed variable is not available")
     End Function
 
+    ''' <summary>kernel32 GetDriveType of a root ("C:\"): 2 removable, 3 fixed, 4 remote, 5 CD-ROM, 6 RAM disk, 1 no such root, 0 unknown.
+    ''' A drive letter that names no drive here is the root "/" when it is C: (the drive lists of the VB6 stand-in show "/" as c:).</summary>
+    Public Function GetDriveType(ByVal nDrive As String) As Integer
+        Dim root As String = CutNull(nDrive)
+        If Path.DirectorySeparatorChar = "/"c AndAlso root Like "[Cc]:*" Then root = "/"
+        Try
+            Select Case New DriveInfo(root).DriveType
+                Case DriveType.Removable : Return 2
+                Case DriveType.Fixed : Return 3
+                Case DriveType.Network : Return 4
+                Case DriveType.CDRom : Return 5
+                Case DriveType.Ram : Return 6
+                Case DriveType.NoRootDirectory : Return 1
+                Case Else : Return 0
+            End Select
+        Catch ex As ArgumentException
+            Return 1
+        End Try
+    End Function
+
     '================================================================================ registry
 
     ''' <summary>Reads a value (as text) from the registry of Mono; "" and False when the key or value is missing.</summary>
