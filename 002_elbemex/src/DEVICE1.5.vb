@@ -357,7 +357,7 @@ Partial Module DEVICE1
         End If
     End Sub
 
-    Public Function SetNoConnection(ByRef xdev As CONFIG.DeviceType, ByVal DoCommit As Boolean) As Boolean
+    Public Function SetNoConnection(ByRef xdev As CONFIG.DeviceType, Optional ByVal DoCommit As Boolean = True) As Boolean
         ' The ONLINE_ERROR status, OfflineStatus 4 and the cleared door status together mark the
         ' device as disconnected. The result of history entry 257 is returned.
         xdev.OnlineStatus = ONLINE_ERROR

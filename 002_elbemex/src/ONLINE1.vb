@@ -1124,7 +1124,7 @@ ExitFunction:
         l = Len(dd)
         If (l = 0) Then Return ""
         For i = l To 1 Step -1
-            If (Mid(dd, i, 1) = "\") Then Return Mid(dd, i + 1)
+            If (Mid(dd, i, 1) = "\") Or (Mid(dd, i, 1) = IO.Path.DirectorySeparatorChar) Then Return Mid(dd, i + 1)
         Next
         Return dd
     End Function
@@ -1177,7 +1177,7 @@ ExitFunction:
             AppDir0 = My.Application.Info.DirectoryPath
 
         End If
-        ChDrive(AppDir0)
+        If Mid(AppDir0, 2, 1) = ":" Then ChDrive(AppDir0) ' a drive only where paths have one (not on Mono/Linux)
         ChDir(AppDir0)
         AppDir = AppDir0 : AddBS(AppDir)
         ELS4_Inifile = AppDir & "els4.ini"
@@ -1236,7 +1236,7 @@ ExitFunction:
         End Select
 
         ' lg() is empty until the text file is loaded, so these messages use fixed text.
-        file1 = LCase(AppDir & "elbemex.lg")
+        file1 = AppDir & "elbemex.lg"
         If Not FileExists(file1, False) Then
             If StrEqual(xline, "GR") Then
                 RetMsg = using1S("Textfile: # nicht gefunden !", file1)

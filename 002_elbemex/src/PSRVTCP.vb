@@ -93,7 +93,7 @@ Module PSRVTCP
             ' 16 zeros, packed below into the 16 bytes of tf1. Math.Abs makes a value of -1 come
             ' out as "01".
             hexstr32.Value = "01" & xDevice(dIdx).DeviceTyp.Value & xDevice(dIdx).DeviceSNr.Value & _
-                        hex0(Math.Abs(xDevice(dIdx).AkStatus), 2) & hex0(Math.Abs(xDevice(dIdx).IsUdp2Device), 2) & _
+                        hex0(Math.Abs(CInt(xDevice(dIdx).AkStatus)), 2) & hex0(Math.Abs(CInt(xDevice(dIdx).IsUdp2Device)), 2) & _
                         StringS("0", 16)
             x2 = 0
             x1 = 1

@@ -155,7 +155,7 @@ Friend Class onlineF
             End If
         End With
     End Function
-    Public Function AddToText(ByVal msg As String, ByVal SelCol As Integer, ByVal IsDebugMsg As Boolean, Optional ByVal WriteAnyWay As Boolean = False) As Boolean
+    Public Function AddToText(ByVal msg As String, ByVal SelCol As Integer, Optional ByVal IsDebugMsg As Boolean = False, Optional ByVal WriteAnyWay As Boolean = False) As Boolean
         Static AddToTextBusy As Boolean
         Dim IsQueueMsg As Boolean
         ' A colour above 15 marks a replay from lstAddToText, sent by DoTextList with bit 16 set.
