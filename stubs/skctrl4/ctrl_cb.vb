@@ -1,6 +1,6 @@
 ' Stand-in for skctrl4.ctrl_cb, the ComboBox of the maker's control library skctrl4 (not to be
 ' had): a WinForms ComboBox with the VB6 ComboBox names (ListIndex, AddItem, ItemData, List,
-' ListCount, Clear) and ClickX, raised when the user picks an entry. An entry with ItemData is a
+' ListCount, Clear) and ClickX, raised when an entry is chosen. An entry with ItemData is a
 ' VB6.ListBoxItem, as VB6.GetItemData/SetItemData of the compatibility library read and write it.
 
 Imports Microsoft.VisualBasic.Compatibility
@@ -91,9 +91,10 @@ Public Class ctrl_cb
         End Set
     End Property
 
-    Protected Overrides Sub OnSelectionChangeCommitted(ByVal e As EventArgs)
-        MyBase.OnSelectionChangeCommitted(e)
-        RaiseEvent ClickX()
+    ''' <summary>As VB6 Click, ClickX follows every choice of an entry, by the user or by code.</summary>
+    Protected Overrides Sub OnSelectedIndexChanged(ByVal e As EventArgs)
+        MyBase.OnSelectedIndexChanged(e)
+        If SelectedIndex >= 0 Then RaiseEvent ClickX()
     End Sub
 
     Protected Overrides Sub OnEnter(ByVal e As EventArgs)

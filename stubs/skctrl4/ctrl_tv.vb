@@ -14,6 +14,7 @@ Public Class ctrl_tv
 
     Private mNoSelectClick As Boolean
     Private mDropNode As TreeNode
+    Private mInKey As Boolean
     Private mBackColorDefault As Color = Color.Empty
     Private mEditBackColor As Color = Color.Empty
     Private mDisableBackColorAutoSet As Boolean
@@ -43,7 +44,7 @@ Public Class ctrl_tv
         Node.EnsureVisible()
     End Sub
 
-    ''' <summary>The next change of the selection raises no ClickX.</summary>
+    ''' <summary>The next change of the selection raises no ClickX, even one by the user.</summary>
     Public Sub DisableNextSelectClick()
         mNoSelectClick = True
     End Sub
@@ -145,13 +146,14 @@ Public Class ctrl_tv
         End Set
     End Property
 
+    ''' <summary>A selection by mouse or key raises ClickX (VB6 NodeClick); one made by code does not.</summary>
     Protected Overrides Sub OnAfterSelect(ByVal e As TreeViewEventArgs)
         MyBase.OnAfterSelect(e)
         If mNoSelectClick Then
             mNoSelectClick = False
             Return
         End If
-        RaiseEvent ClickX()
+        If mInKey OrElse e.Action = TreeViewAction.ByMouse OrElse e.Action = TreeViewAction.ByKeyboard Then RaiseEvent ClickX()
     End Sub
 
     Protected Overrides Sub OnDoubleClick(ByVal e As EventArgs)
@@ -166,7 +168,12 @@ Public Class ctrl_tv
             RaiseEvent xStartFind(e.KeyCode = Keys.F3, loaded)
             Return
         End If
-        MyBase.OnKeyDown(e)
+        mInKey = True
+        Try
+            MyBase.OnKeyDown(e)
+        Finally
+            mInKey = False
+        End Try
     End Sub
 
     Private Function DropNode(ByVal e As DragEventArgs) As TreeNode

@@ -19,6 +19,13 @@ Public Class CtrlTests
         End Function
     End Class
 
+    Private Class KeyTv
+        Inherits ctrl_tv
+        Public Sub Key(ByVal k As Keys)
+            OnKeyDown(New KeyEventArgs(k))
+        End Sub
+    End Class
+
     Private Class ClickLv
         Inherits ctrl_lv
         Public Sub HeaderClick(ByVal Column As Integer)
@@ -165,29 +172,32 @@ Public Class CtrlTests
     End Sub
 
     <Fact>
-    Public Sub TreeNodesAreFoundByKeyAndSelectedWithoutClick()
-        Using tv As New ctrl_tv
+    Public Sub TreeNodesAreFoundByKeyAndOnlyTheUsersSelectionClicks()
+        Using tv As New KeyTv
             Assert.NotEqual(IntPtr.Zero, tv.Handle)
+            tv.DisableNextSelectClick()
             Dim root As TreeNode = tv.Nodes.Add("tvlv-root", "root")
             Dim area As TreeNode = root.Nodes.Add("tvlv-area", "Areas")
             area.Nodes.Add("tvlv-area_7", "Area 7")
+            root.ExpandAll()
             Assert.Same(area.Nodes(0), tv.FindNode("tvlv-area_7"))
             Assert.True(tv.NodeExists("tvlv-area"))
             Assert.False(tv.NodeExists("tvlv-line"))
             Assert.Null(tv.FindNode("tvlv-line"))
 
-            Dim clicks As Integer = 0
-            AddHandler tv.ClickX, Sub() clicks += 1
+            Dim clicks As New List(Of String)
+            AddHandler tv.ClickX, Sub() clicks.Add(tv.SelectedNode.Name)
             tv.NodeSelect(area)
-            Assert.Same(area, tv.SelectedNode)
-            Assert.Equal(0, clicks)
             tv.SelectedNode = root
-            Assert.Equal(1, clicks)
+            Assert.Same(root, tv.SelectedNode)
+            Assert.Empty(clicks)
+            tv.Key(Keys.Down)
+            Assert.Equal({"tvlv-area"}, clicks.ToArray())
         End Using
     End Sub
 
     <Fact>
-    Public Sub ComboKeepsItemDataPerEntry()
+    Public Sub ComboKeepsItemDataPerEntryAndClicksOnChoice()
         Using cb As New ctrl_cb
             cb.AddItem("COM1", 1)
             cb.Items.Add("plain")
@@ -198,8 +208,11 @@ Public Class CtrlTests
             cb.ItemData(1) = 7
             Assert.Equal(7, cb.ItemData(1))
             Assert.Equal("plain", cb.List(1))
+            Dim clicks As Integer = 0
+            AddHandler cb.ClickX, Sub() clicks += 1
             cb.ListIndex = 2
             Assert.Equal("COM3", cb.Text)
+            Assert.Equal(1, clicks)
             Assert.Equal(3, cb.ListCount)
         End Using
     End Sub
