@@ -300,6 +300,11 @@ Public Module DECLARES
         Return Nothing
     End Function
 
+    ' Runs a form operation on the form's own thread (the API may be called from any thread).
+    Private Sub OnUi(ByVal f As Form, ByVal a As Action)
+        If f.InvokeRequired Then f.Invoke(a) Else a()
+    End Sub
+
     Public Function EnumWindows(ByVal lpEnumFunc As EnumWindowsCallback, ByVal lParam As Integer) As Integer
         For Each w As Integer In X11.TopWindows()
             If lpEnumFunc(w, lParam) = 0 Then Return 0
@@ -376,14 +381,16 @@ Public Module DECLARES
         Dim f As Form = OwnForm(hwnd)
         If f IsNot Nothing Then
             Dim was As Boolean = f.Visible
-            Select Case nCmdShow
-                Case 0 : f.Hide()
-                Case 6, 2, 7 : f.WindowState = FormWindowState.Minimized
-                Case 3 : f.WindowState = FormWindowState.Maximized
-                Case Else
-                    If nCmdShow = 9 Then f.WindowState = FormWindowState.Normal
-                    f.Show()
-            End Select
+            OnUi(f, Sub()
+                        Select Case nCmdShow
+                            Case 0 : f.Hide()
+                            Case 6, 2, 7 : f.WindowState = FormWindowState.Minimized
+                            Case 3 : f.WindowState = FormWindowState.Maximized
+                            Case Else
+                                If nCmdShow = 9 Then f.WindowState = FormWindowState.Normal
+                                f.Show()
+                        End Select
+                    End Sub)
             Return If(was, 1, 0)
         End If
         Dim st As Integer = X11.MapState(hwnd)
@@ -395,7 +402,7 @@ Public Module DECLARES
     Public Function SetForegroundWindow(ByVal hwnd As Integer) As Integer
         Dim f As Form = OwnForm(hwnd)
         If f IsNot Nothing Then
-            f.Activate()
+            OnUi(f, AddressOf f.Activate)
             Return 1
         End If
         If X11.MapState(hwnd) < 0 Then Return 0
