@@ -1,0 +1,420 @@
+' Device stand-in (devsim): plays the door devices and NetManager network modules that 007's
+' dalbevio talks to, on 127.0.0.1 and on a pseudo-terminal, written from dalbevio's own send and
+' receive code. Each command frame is answered with the reply frame dalbevio's receive side checks:
+' - door devices (the standard frame: "A", type, serial, command, length, data, checksum, CR, with
+'   the type/serial scramble): OEM (21) and ACM (49-63) answer each command with a data reply;
+'   the other types first with the 12-byte acknowledge and then with the data reply to the data
+'   request ("Z"). Each device keeps what it is written (clock "D", time zones "L", holidays "K",
+'   cards "F", "H" clears them) and gives back the clock ("E") and the events ("V", "W", "I", "J");
+' - NetManagers (STX, length, AES blocks, CRC-16, ETX; TCP and UDP broadcast): every command is
+'   echoed with its data, Alive ("A") reports status 0, a key set with "K" holds after the saving
+'   logout, broadcasts "D"/"V" name the module and "P" confirms the new address.
+' Console: "card TTSSSSSSSS [code]" presents a card (transponder type and serial) at every door
+' device and records an access event (code 128 unless given); "show" prints what the devices keep;
+' "quit" ends. Settings (arguments): /dev=TTSSSSSSSS per door device (type and serial in hex),
+' /nm=TTSSSSSSSS the NetManager, /tcp=port (door devices and NetManager, default 10001),
+' /thk=port (NetManager, default 19000), /udp=port (broadcasts, default 19001), /pty (serial
+' families on a pseudo-terminal, its path is printed: COMn=<path> in els4.ini).
+Option Strict Off
+Option Explicit On
+
+Imports System.Net
+Imports System.Net.Sockets
+Imports System.Threading
+Imports dalvobex.FUNCTIONS
+
+Module DEVSIM
+
+    Private Const EVT_CARD As Byte = 128
+
+    Private Class Door
+        Public Typ As Byte
+        Public SNr(3) As Byte
+        Public ClockOffset As TimeSpan
+        Public Holidays2() As Byte = New Byte(7) {}
+        Public Zones As New SortedDictionary(Of Integer, Byte())
+        Public Holidays() As Byte = New Byte() {}
+        Public Cards As New List(Of Byte())
+        Public Events As New List(Of Byte())
+        Public PendingCmd As Byte
+        Public PendingData() As Byte
+    End Class
+
+    Private Class NetManager
+        Public Typ As Byte
+        Public SNr(3) As Byte
+        Public Key As String
+        Public NewKey As String
+    End Class
+
+    Private ReadOnly Doors As New List(Of Door)
+    Private NM As NetManager
+    Private ReadOnly Aes As New AES128
+    Private ReadOnly Lock As New Object
+
+    Private Function ParseDevice(ByVal s As String, ByRef typ As Byte, ByRef snr() As Byte) As Boolean
+        If Len(s) <> 10 Then Return False
+        typ = CByte(Val("&H" & Mid(s, 1, 2)))
+        For i As Integer = 0 To 3
+            snr(i) = CByte(Val("&H" & Mid(s, 3 + i * 2, 2)))
+        Next
+        Return True
+    End Function
+
+    Private Function Hex2(ByVal b() As Byte) As String
+        Return BitConverter.ToString(b).Replace("-", "")
+    End Function
+
+    Sub Main(ByVal args() As String)
+        Dim tcpPort As Integer = 10001, thkPort As Integer = 19000, udpPort As Integer = 19001
+        Dim usePty As Boolean
+        NM = New NetManager With {.Typ = &HC0, .SNr = {0, 0, 0, 1}, .Key = Aes(False)}
+        For Each a As String In args
+            Dim k As String = LCase(a.Split("="c)(0)), v As String = If(a.Contains("="), a.Substring(a.IndexOf("="c) + 1), "")
+            Select Case k
+                Case "/dev"
+                    Dim d As New Door
+                    If ParseDevice(v, d.Typ, d.SNr) Then Doors.Add(d)
+                Case "/nm" : ParseDevice(v, NM.Typ, NM.SNr)
+                Case "/tcp" : tcpPort = CInt(v)
+                Case "/thk" : thkPort = CInt(v)
+                Case "/udp" : udpPort = CInt(v)
+                Case "/pty" : usePty = True
+            End Select
+        Next
+        For Each p As Integer In {tcpPort, thkPort}
+            If p <= 0 Then Continue For
+            Dim l As New TcpListener(IPAddress.Loopback, p)
+            l.Start()
+            StartThread(Sub() AcceptLoop(l))
+        Next
+        If udpPort > 0 Then
+            Dim u As New UdpClient(New IPEndPoint(IPAddress.Any, udpPort))
+            StartThread(Sub() UdpLoop(u))
+        End If
+        If usePty Then Console.WriteLine("pty " & Pty.Open())
+        Console.WriteLine("ready")
+        Do
+            Dim line As String = Console.ReadLine()
+            If line Is Nothing OrElse line.Trim() = "quit" Then Exit Do
+            Dim w() As String = line.Trim().Split(" "c)
+            SyncLock Lock
+                Select Case w(0)
+                    Case "card"
+                        Dim t As Byte, s(3) As Byte
+                        If w.Length > 1 AndAlso ParseDevice(w(1), t, s) Then
+                            For Each d As Door In Doors
+                                d.Events.Add(CardEvent(d, If(w.Length > 2, CByte(w(2)), EVT_CARD), t, s))
+                            Next
+                            Console.WriteLine("ok")
+                        Else
+                            Console.WriteLine("card TTSSSSSSSS [code]")
+                        End If
+                    Case "show"
+                        For Each d As Door In Doors
+                            Console.WriteLine("device " & Hex2({d.Typ}) & Hex2(d.SNr) & " clock " & Format(Now + d.ClockOffset, "dd.MM.yyyy HH:mm:ss"))
+                            For Each z As KeyValuePair(Of Integer, Byte()) In d.Zones
+                                Console.WriteLine("zone " & z.Key & " " & Hex2(z.Value))
+                            Next
+                            Console.WriteLine("holidays " & Hex2(d.Holidays))
+                            For Each c As Byte() In d.Cards
+                                Console.WriteLine("cards " & Hex2(c))
+                            Next
+                            Console.WriteLine("events " & d.Events.Count)
+                        Next
+                        Console.WriteLine("netmanager " & Hex2({NM.Typ}) & Hex2(NM.SNr))
+                        Console.WriteLine("ok")
+                End Select
+            End SyncLock
+        Loop
+    End Sub
+
+    Private Sub StartThread(ByVal a As ThreadStart)
+        Dim t As New Thread(a)
+        t.IsBackground = True
+        t.Start()
+    End Sub
+
+    Private Sub AcceptLoop(ByVal l As TcpListener)
+        Do
+            Dim c As TcpClient = l.AcceptTcpClient()
+            StartThread(Sub()
+                            Dim s As NetworkStream = c.GetStream()
+                            Serve(Function(b) s.Read(b, 0, b.Length), Sub(b) s.Write(b, 0, b.Length))
+                            c.Close()
+                        End Sub)
+        Loop
+    End Sub
+
+    ''' <summary>Takes frames out of a byte stream (socket or terminal) and writes each reply.</summary>
+    Public Sub Serve(ByVal read As Func(Of Byte(), Integer), ByVal write As Action(Of Byte()))
+        Dim buf As New List(Of Byte)
+        Dim chunk(4095) As Byte
+        Try
+            Do
+                Dim n As Integer = read(chunk)
+                If n <= 0 Then Exit Do
+                buf.AddRange(chunk.Take(n))
+                Do While buf.Count >= 2
+                    Dim flen As Integer
+                    If buf(0) = 2 Then
+                        flen = buf(1) + 3
+                    ElseIf buf(0) = &H41 Then
+                        If buf.Count < 8 Then Exit Do
+                        flen = buf(7) + 10
+                    Else
+                        buf.RemoveAt(0)
+                        Continue Do
+                    End If
+                    If buf.Count < flen Then Exit Do
+                    Dim f() As Byte = buf.Take(flen).ToArray()
+                    buf.RemoveRange(0, flen)
+                    Dim reply() As Byte
+                    SyncLock Lock
+                        If f(0) = 2 Then reply = NetManagerFrame(f) Else reply = DoorFrame(f)
+                    End SyncLock
+                    If reply IsNot Nothing Then write(reply)
+                Loop
+            Loop
+        Catch ex As Exception
+        End Try
+    End Sub
+
+    '---------------------------------------------------------------- door devices
+
+    ''' <summary>dalbevio's Crypto: XOR with a key stream from type and serial, bytes 2-6 and 9-N.</summary>
+    Private Sub Scramble(ByVal typ As Byte, ByVal snr() As Byte, ByVal b() As Byte)
+        Dim k(5) As Byte
+        k(0) = typ Xor &H48 : k(1) = snr(0) Xor &H61 : k(2) = snr(1) Xor &H72 : k(3) = snr(2) Xor &H72 : k(4) = snr(3) Xor &H79
+        Dim idx As Integer = 2, ki As Integer = 4
+        For cnt As Integer = 1 To b(0) - 3
+            b(idx) = b(idx) Xor k(ki)
+            If idx = 6 Then idx += 3 Else idx += 1
+            If ki = 0 Then
+                k(5) = k(0)
+                For j As Integer = 0 To 4
+                    k(j) = CByte(((k(j) And &H1F) * 8 + (k(j + 1) And &HE0) \ 32) And &HFF)
+                Next
+                ki = 4
+            Else
+                ki -= 1
+            End If
+        Next
+    End Sub
+
+    Private Function Sum(ByVal b() As Byte, ByVal first As Integer, ByVal last As Integer) As Byte
+        Dim s As Integer
+        For i As Integer = first To last
+            s += b(i)
+        Next
+        Return CByte(s And &HFF)
+    End Function
+
+    ''' <summary>A reply in dalbevio's layout: "a", type, serial, code, length, echo, status, data.</summary>
+    Private Function DoorReply(ByVal d As Door, ByVal code As Byte, ByVal echo As Byte, ByVal data() As Byte) As Byte()
+        Dim n As Integer = 12 + data.Length
+        Dim r(n) As Byte
+        r(0) = CByte(n) : r(1) = Asc("a") : r(2) = d.Typ
+        Array.Copy(d.SNr, 0, r, 3, 4)
+        r(7) = code : r(8) = CByte(n - 10) : r(9) = echo : r(10) = 0
+        Array.Copy(data, 0, r, 11, data.Length)
+        r(n - 1) = Sum(r, 2, n - 2) : r(n) = 13
+        Scramble(d.Typ, d.SNr, r)
+        Return r.Skip(1).ToArray()
+    End Function
+
+    Private Function IsDirect(ByVal typ As Byte) As Boolean
+        Return typ = 8 OrElse typ = 9 OrElse typ = 21 OrElse (typ >= 49 AndAlso typ <= 63)
+    End Function
+
+    Private Function DoorFrame(ByVal w() As Byte) As Byte()
+        For Each d As Door In Doors
+            Dim b(w.Length) As Byte
+            b(0) = CByte(w.Length)
+            Array.Copy(w, 0, b, 1, w.Length)
+            Scramble(d.Typ, d.SNr, b)
+            If b(2) <> d.Typ OrElse Not b.Skip(3).Take(4).SequenceEqual(d.SNr) Then Continue For
+            Dim n As Integer = b(0)
+            If b(n) <> 13 OrElse b(n - 1) <> Sum(b, 2, n - 2) Then Return Nothing
+            Dim cmd As Byte = b(7)
+            Dim payload() As Byte = b.Skip(9).Take(b(8)).ToArray()
+            If IsDirect(d.Typ) Then Return DoorReply(d, CByte((cmd + 32) And &HFF), b(n - 1), DoorCommand(d, cmd, payload))
+            If cmd = &H5A Then
+                ' the data request: the reply to the command acknowledged before
+                Dim data() As Byte = If(d.PendingData, New Byte() {})
+                Dim code As Byte = If(d.PendingData Is Nothing, cmd, d.PendingCmd)
+                d.PendingData = Nothing
+                Return DoorReply(d, CByte((code + 32) And &HFF), b(n - 1), data)
+            End If
+            d.PendingCmd = cmd
+            d.PendingData = DoorCommand(d, cmd, payload)
+            Dim a(12) As Byte
+            a(0) = 12 : a(1) = Asc("a") : a(2) = d.Typ
+            Array.Copy(d.SNr, 0, a, 3, 4)
+            a(7) = &H7A : a(8) = 2 : a(9) = b(n - 1) : a(10) = 0 : a(11) = Sum(a, 2, 10) : a(12) = 13
+            Scramble(d.Typ, d.SNr, a)
+            Return a.Skip(1).ToArray()
+        Next
+        Return Nothing
+    End Function
+
+    ''' <summary>Does what the command asks and returns the data of its reply.</summary>
+    Private Function DoorCommand(ByVal d As Door, ByVal cmd As Byte, ByVal p() As Byte) As Byte()
+        Select Case Chr(cmd)
+            Case "D"
+                If p.Length >= 8 Then
+                    Dim t As New DateTime(p(2) * 100 + p(3), p(1), p(0), p(5), p(6), p(7))
+                    d.ClockOffset = t - Now
+                    If p.Length >= 16 Then Array.Copy(p, 8, d.Holidays2, 0, 8)
+                End If
+            Case "E"
+                Dim t As DateTime = Now + d.ClockOffset
+                Dim r As New List(Of Byte)({CByte(t.Day), CByte(t.Month), CByte(t.Year \ 100), CByte(t.Year Mod 100), CByte((t.DayOfWeek + 6) Mod 7), CByte(t.Hour), CByte(t.Minute), CByte(t.Second)})
+                If Not IsDirect(d.Typ) Then r.AddRange(d.Holidays2)
+                Return r.ToArray()
+            Case "L"
+                If p.Length > 0 Then d.Zones(p(0)) = p
+            Case "K"
+                d.Holidays = p
+            Case "F"
+                d.Cards.Add(p)
+            Case "H"
+                d.Cards.Clear()
+            Case "V", "W", "I", "J"
+                Dim r As New List(Of Byte)
+                Do While d.Events.Count > 0 AndAlso r.Count + d.Events(0).Length <= 240
+                    r.AddRange(d.Events(0))
+                    d.Events.RemoveAt(0)
+                Loop
+                Return r.ToArray()
+        End Select
+        Return New Byte() {}
+    End Function
+
+    ''' <summary>
+    ''' An access event at the device's clock: 10 bytes (code, packed date and time, transponder
+    ''' type, serial) for the types whose events 002 reads as 10 bytes, else 8 bytes (code, day and
+    ''' hour, minute, month and type, serial).
+    ''' </summary>
+    Private Function CardEvent(ByVal d As Door, ByVal code As Byte, ByVal ttyp As Byte, ByVal tsnr() As Byte) As Byte()
+        Dim t As DateTime = Now + d.ClockOffset
+        Select Case d.Typ
+            Case &H14, &H15, &H16, &H18, &H22, &H32, &H34, &H36, &H3C, &H3E, &H3F, &H4B, &H4F
+                Dim e(9) As Byte
+                e(0) = code
+                e(1) = CByte(t.Day * 8 + t.Month \ 2)
+                e(2) = CByte((t.Month And 1) * 128 + (t.Year - 2000) * 2 + t.Hour \ 16)
+                e(3) = CByte((t.Hour And 15) * 16 + t.Minute \ 4)
+                e(4) = CByte((t.Minute And 3) * 64 + t.Second)
+                e(5) = CByte(ttyp And 63)
+                Array.Copy(tsnr, 0, e, 6, 4)
+                Return e
+            Case Else
+                Dim e(7) As Byte
+                e(0) = code
+                e(1) = CByte(t.Day * 8 + t.Hour \ 4)
+                e(2) = CByte((t.Hour And 3) * 64 + t.Minute)
+                e(3) = CByte(t.Month * 16 + (ttyp And 15))
+                Array.Copy(tsnr, 0, e, 4, 4)
+                Return e
+        End Select
+    End Function
+
+    '---------------------------------------------------------------- NetManager
+
+    Private Function Crc(ByVal b() As Byte, ByVal first As Integer, ByVal last As Integer) As Short
+        Dim r As Short
+        For i As Integer = first To last
+            r = M16C_crc16(b(i), r)
+        Next
+        Return r
+    End Function
+
+    ''' <summary>STX, length, the AES blocks (15 or 16 + count in front of each), CRC low first, ETX.</summary>
+    Private Function Frame(ByVal plain() As Byte, ByVal key As String) As Byte()
+        Dim n As Integer = Math.Max(1, (plain.Length + 14) \ 15)
+        Dim f(n * 16 + 4) As Byte
+        f(0) = 2 : f(1) = CByte(n * 16 + 2)
+        For i As Integer = 0 To n - 1
+            Dim blk(15) As Byte
+            Dim cnt As Integer = Math.Min(15, plain.Length - i * 15)
+            blk(0) = CByte(If(i = n - 1, 16 + cnt, 15))
+            Array.Copy(plain, i * 15, blk, 1, cnt)
+            Aes.Encrypt4(blk, key, 10)
+            Array.Copy(blk, 0, f, 2 + i * 16, 16)
+        Next
+        Dim c As Integer = Crc(f, 2, n * 16 + 1) And &HFFFF
+        f(n * 16 + 2) = CByte(c And &HFF) : f(n * 16 + 3) = CByte(c >> 8) : f(n * 16 + 4) = 3
+        Return f
+    End Function
+
+    Private Function Unframe(ByVal f() As Byte, ByVal key As String) As Byte()
+        If f.Length < 21 OrElse f(f.Length - 1) <> 3 OrElse (f.Length - 5) Mod 16 <> 0 OrElse Crc(f, 2, f.Length - 2) <> 0 Then Return Nothing
+        Dim plain As New List(Of Byte)
+        For i As Integer = 2 To f.Length - 4 Step 16
+            Dim blk(15) As Byte
+            Array.Copy(f, i, blk, 0, 16)
+            Aes.Decrypt4(blk, key, 10)
+            If blk(0) <> 15 AndAlso (blk(0) And &HF0) <> 16 Then Return Nothing
+            plain.AddRange(blk.Skip(1).Take(If(blk(0) = 15, 15, blk(0) And 15)))
+        Next
+        Return plain.ToArray()
+    End Function
+
+    Private Function Identity() As List(Of Byte)
+        Dim r As New List(Of Byte)({NM.Typ})
+        r.AddRange(NM.SNr)
+        Return r
+    End Function
+
+    Private Function NetManagerFrame(ByVal f() As Byte) As Byte()
+        Dim p() As Byte = Unframe(f, NM.Key)
+        If p Is Nothing OrElse p.Length = 0 Then
+            ' Not readable with the module's key: the "AES" error reply, under the module's key.
+            Dim e As List(Of Byte) = Identity()
+            e.Insert(0, Asc("E") + 32)
+            e.AddRange({Asc("A"), Asc("E"), Asc("S")})
+            Return Frame(e.ToArray(), NM.Key)
+        End If
+        Dim r As New List(Of Byte)(p)
+        r(0) = CByte((p(0) + 32) And &HFF)
+        Dim key As String = NM.Key
+        Select Case Chr(p(0))
+            Case "A" : r.Add(0)
+            Case "K" : If p.Length >= 22 Then NM.NewKey = New String(p.Skip(6).Take(16).Select(Function(x) Chr(x)).ToArray())
+            Case "O" : If p.Length >= 7 AndAlso p(6) = 1 AndAlso NM.NewKey IsNot Nothing Then NM.Key = NM.NewKey : NM.NewKey = Nothing
+            Case "V"
+                r = Identity() : r.Insert(0, Asc("v")) : r.AddRange(VersionLabel())
+        End Select
+        Return Frame(r.ToArray(), key)
+    End Function
+
+    Private Function VersionLabel() As Byte()
+        Dim r As New List(Of Byte)({1, 6})
+        r.AddRange(System.Text.Encoding.ASCII.GetBytes("devsim     "))
+        Return r.ToArray()
+    End Function
+
+    Private Sub UdpLoop(ByVal u As UdpClient)
+        Do
+            Dim from As New IPEndPoint(IPAddress.Any, 0)
+            Dim p() As Byte
+            Try
+                p = Unframe(u.Receive(from), Aes(False))
+            Catch ex As SocketException
+                Continue Do
+            End Try
+            If p Is Nothing OrElse p.Length = 0 Then Continue Do
+            Dim r As List(Of Byte) = Identity()
+            r.Insert(0, CByte(p(0) Xor &H20))
+            Select Case Chr(p(0))
+                Case "D", "V" : r.AddRange(VersionLabel())
+                Case "P" : If p.Length >= 18 AndAlso p.Skip(1).Take(5).SequenceEqual(Identity()) Then r.AddRange(p.Skip(6).Take(12)) Else Continue Do
+                Case Else : Continue Do
+            End Select
+            Dim f() As Byte = Frame(r.ToArray(), Aes(False))
+            u.Send(f, f.Length, from)
+        Loop
+    End Sub
+
+End Module
