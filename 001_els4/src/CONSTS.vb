@@ -7,7 +7,7 @@ Imports Microsoft.VisualBasic.Compatibility
 ''' Module members are shared and visible across the namespace without qualification. A renamed or
 ''' removed constant breaks every file that uses it.
 ''' </summary>
-Module CONSTS
+Partial Module CONSTS
 
     '!!! eigene WinStyle - Konstanten !!!
     Public Const vbNormal As Integer = 0

@@ -25,6 +25,9 @@ Module DATABASE
     Public NoTruncatedMsg As Boolean
     Public RowNotFound As Boolean
 
+    ' set around a probe whose failure is expected (USER1.Check_UserOtherData): no message
+    Public PermissionSelectCheck As Boolean
+
     Public QuadalinConnected As Boolean
     Public DomtronicConnected As Boolean
     Public EvtConnected As Boolean
@@ -440,6 +443,7 @@ LCH:
         End If
 
         i = HLI.wsqllasterror(SqlErrorMsg, Len(SqlErrorMsg) - 2, 0)
+        If PermissionSelectCheck Then Return False
         errBuf = using2S("SQL Error # : #", CStr(ret), Remove0(SqlErrorMsg))
         If xsql = "" Then xsql = cmd
 
@@ -616,7 +620,7 @@ LCH:
         NoRowsFound = (Get_Count(cfrom, cwhere, 0, DbError) = 0)
     End Function
 
-    Public Function SQL_ExecDeleteStatement(ByVal tbl As String, ByVal id As String, ByVal journal As String, ByVal xsql As String, ByVal IgnoreRet As Integer, ByRef IgnoreRetDone As Boolean, ByVal uid As String, ByVal MandantNr As Integer, ByVal DoCommit As Boolean) As Boolean
+    Public Function SQL_ExecDeleteStatement(ByVal tbl As String, Optional ByVal id As String = "", Optional ByVal journal As String = "", Optional ByVal xsql As String = "", Optional ByVal IgnoreRet As Integer = 0, Optional ByRef IgnoreRetDone As Boolean = False, Optional ByVal uid As String = "", Optional ByVal MandantNr As Integer = -1, Optional ByVal DoCommit As Boolean = True) As Boolean
         Dim DbError As Boolean
         IgnoreRetDone = False
         If IgnoreRet = CHECK_ROWNOTFOUND Then
@@ -634,11 +638,11 @@ LCH:
         SQL_ExecDeleteStatement2 = SQL_ExecDeleteStatement(tbl, "", "", xsql, IGNORE_ROWNOTFOUND, dummy, "", -1, True)
     End Function
 
-    Public Function SQL_ExecInsertStatement(ByVal tbl As String, ByVal id As String, ByVal journal As String, ByVal xsql As String, ByVal IgnoreRet As Integer, ByRef IgnoreRetDone As Boolean, ByVal uid As String, ByVal MandantNr As Integer, ByVal DoCommit As Boolean) As Boolean
+    Public Function SQL_ExecInsertStatement(ByVal tbl As String, Optional ByVal id As String = "", Optional ByVal journal As String = "", Optional ByVal xsql As String = "", Optional ByVal IgnoreRet As Integer = 0, Optional ByRef IgnoreRetDone As Boolean = False, Optional ByVal uid As String = "", Optional ByVal MandantNr As Integer = -1, Optional ByVal DoCommit As Boolean = True) As Boolean
         SQL_ExecInsertStatement = ExecStatement("I", tbl, id, journal, xsql, IgnoreRet, IgnoreRetDone, uid, MandantNr, DoCommit)
     End Function
 
-    Public Function SQL_ExecUpdateStatement(ByVal tbl As String, ByVal id As String, ByVal journal As String, ByVal xsql As String, ByVal IgnoreRet As Integer, ByRef IgnoreRetDone As Boolean, ByVal uid As String, ByVal MandantNr As Integer, ByVal DoCommit As Boolean) As Boolean
+    Public Function SQL_ExecUpdateStatement(ByVal tbl As String, Optional ByVal id As String = "", Optional ByVal journal As String = "", Optional ByVal xsql As String = "", Optional ByVal IgnoreRet As Integer = 0, Optional ByRef IgnoreRetDone As Boolean = False, Optional ByVal uid As String = "", Optional ByVal MandantNr As Integer = -1, Optional ByVal DoCommit As Boolean = True) As Boolean
         Dim DbError As Boolean
         IgnoreRetDone = False
         If IgnoreRet = CHECK_ROWNOTFOUND Then

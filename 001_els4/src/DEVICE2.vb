@@ -741,11 +741,11 @@ err_:
 			xName = AddByComma(xName, using1I(ELS_4.LG(589), 1))
 			If Not SQL_ExecUpdateStatement(TBL_STAMMSATZ, "", xName, xSql, 0, LastSqlError, bediener, xMandantNr, False) Then GoTo err_
 
-			sh = StringMaxChars("[" & CheckSql(LG.Item(1379), True) & "] " & yName, 40)
+			sh = StringMaxChars("[" & CheckSql(LG(1379), True) & "] " & yName, 40)
 			If Not Write_StammHistory(xTransponderLfdNr, "", sh, yVorname, xStammNrNew, xStammZA, 0, bediener, xMandantNr, False) Then GoTo err_
 		Else
 			' Without a copy, only a history entry records the old transponder.
-			yName = xTransponderTyp & "." & xTransponderSNr & " " & AddHdLR(CheckSql(LG.Item(1379), True))
+			yName = xTransponderTyp & "." & xTransponderSNr & " " & AddHdLR(CheckSql(LG(1379), True))
 			yVorname = "(" & StringMaxChars(xStammNameVorname, 38) & ")"
 			If Not Write_StammHistory(xTransponderLfdNr, "", yName, yVorname, 0, xStammZA, 0, bediener, xMandantNr, False) Then GoTo err_
 
@@ -942,11 +942,11 @@ err_:
 			' The first miss asks the user to present the transponder and retries once. A second
 			' miss ends the sub.
 			If Schlussphase Then
-				errM = LG.Item(1387)
+				errM = LG(1387)
 				Call MsgBox1(errM, MsgBoxStyle.Information, "")
 				Exit Sub
 			End If
-			errM = Format2(LG.Item(1386), STAMM1.xTransponderDesc(6))
+			errM = Format2(LG(1386), STAMM1.xTransponderDesc(6))
 			xIndex = MsgBox1(errM, MsgBoxStyle.OkCancel Or MsgBoxStyle.Information, "")
 			If xIndex = MsgBoxResult.Cancel Then Exit Sub
 			Schlussphase = True
@@ -975,14 +975,14 @@ err_:
 					Call MsgBox1(errM, MsgBoxStyle.Exclamation, "")
 					Exit Sub
 			End Select
-			errM = Format2(LG.Item(1262), using1S(ELS_4.LG(188), AddHk(errT)))
+			errM = Format2(LG(1262), using1S(ELS_4.LG(188), AddHk(errT)))
 			Call MsgBox1(errM, MsgBoxStyle.Exclamation, "")
 			Exit Sub
 		End If
 		' Hitag-S Transponder erkannt
 		If AuthMode2 <> hex0(1, 2) Then
 			errT = "Transponder not in authentication mode"
-			errM = Format2(LG.Item(1262), errT)
+			errM = Format2(LG(1262), errT)
 			Call MsgBox1(errM, MsgBoxStyle.Exclamation, "")
 			Exit Sub
 		End If
@@ -1002,18 +1002,18 @@ err_:
 						MandantOK = MANDANT1.Check_MandantenStamm(StammNr, yMandantNr, mandant.MandantNr, DbError)
 						If DbError Then Exit Sub
 						If MandantOK Then
-							errM = using2S(LG.Item(1106), errorstring, yName)
+							errM = using2S(LG(1106), errorstring, yName)
 							Call MsgBox1(errM, MsgBoxStyle.Information, "")
 						Else
-							errM = "(" & using2S(LG.Item(1106), errorstring, yName) & ")" & vbCrLf
-							errM = errM & vbCrLf & using1I(LG.Item(874), mandant.MandantNr) & " " & LG.Item(321)
-							errM = errM & vbCrLf & LG.Item(1262)
+							errM = "(" & using2S(LG(1106), errorstring, yName) & ")" & vbCrLf
+							errM = errM & vbCrLf & using1I(LG(874), mandant.MandantNr) & " " & LG(321)
+							errM = errM & vbCrLf & LG(1262)
 							Call MsgBox1(errM, MsgBoxStyle.Exclamation, "")
 							Exit Sub
 						End If
 					Else
-						errM = using2S(LG.Item(304), errorstring, yName)
-						errM = errM & vbCrLf & LG.Item(1262)
+						errM = using2S(LG(304), errorstring, yName)
+						errM = errM & vbCrLf & LG(1262)
 						Call MsgBox1(errM, MsgBoxStyle.Exclamation, "")
 						Exit Sub
 					End If
@@ -1023,7 +1023,7 @@ err_:
 			' A lookup that failed on an SQL error ends silently. An unknown transponder is
 			' accepted only in intelligent mode, as a replacement for an existing record.
 			If DATABASE.LastSqlError <> 0 Then Exit Sub
-			errM = using1S(LG.Item(1293), TrsTyp2 & "." & TrsSNr8)
+			errM = using1S(LG(1293), TrsTyp2 & "." & TrsSNr8)
 			If PRO_TRSMODE_INTELLIGENT = False Then
 				Call MsgBox1(errM, MsgBoxStyle.Exclamation, "")
 				Exit Sub
@@ -1035,14 +1035,14 @@ err_:
 			If DbError Then Exit Sub
 			If xValue <> "" Then
 				If xValue = "0" Then
-					errM = Format2(errM & vbCrLf, LG.Item(1393))
+					errM = Format2(errM & vbCrLf, LG(1393))
 				ElseIf xValue = "1" Then
-					errM = Format2(errM & vbCrLf, LG.Item(1394))
+					errM = Format2(errM & vbCrLf, LG(1394))
 				End If
 			End If
 			errM = errM & vbCrLf & StringS("_", 92) & Space(10) & vbCrLf & vbCrLf
-			errM = errM & LG.Item(1395) & vbCrLf
-			errM = Format2(errM, LG.Item(1396))
+			errM = errM & LG(1395) & vbCrLf
+			errM = Format2(errM, LG(1396))
 			If MsgBox1(errM, MsgBoxStyle.OkCancel Or MsgBoxStyle.Question Or MsgBoxStyle.DefaultButton2, "") <> MsgBoxResult.Ok Then Exit Sub
 			If Not SelectStammForReplace(StammNr) Then Exit Sub
 
@@ -1062,12 +1062,12 @@ err_:
 			If DbError Then Exit Sub
 			If Not STAMM1.Get_StammInfo("", AddHk(ReplacedID14), AddHk(ReplacedID10), xStammNrNew, xKartenTyp, StammKartenNr, KartenNr2, SperrCode, yMandantNr) Then
 				If DATABASE.LastSqlError <> 0 Then Exit Sub
-				errM = using1I(LG.Item(518), StammNr)
+				errM = using1I(LG(518), StammNr)
 				Call MsgBoxDbg(errM, MsgBoxStyle.Exclamation, "")
 				Exit Sub
 			End If
-			errM = LG.Item(1397) & vbCrLf
-			errM = Format2(errM, LG.Item(1398))
+			errM = LG(1397) & vbCrLf
+			errM = Format2(errM, LG(1398))
 			' OkCancel Or AbortRetryIgnore is style 1 Or 2 = 3, which is the Yes/No/Cancel box.
 			' Yes keeps the old transponder as a locked copy. No moves the record without a copy.
 			' Cancel stops before anything is written.
@@ -1091,15 +1091,15 @@ err_:
 		' A locked record is never programmed. In intelligent mode, outside a replacement, its
 		' block 1 is overwritten with zeros before the message.
 		If idx <> 0 Then
-			errT = using1S(LG.Item(1388), yName)
-			errM = Format2(LG.Item(1262), errT)
+			errT = using1S(LG(1388), yName)
+			errM = Format2(LG(1262), errT)
 			If PRO_TRSMODE_INTELLIGENT And (SysScan_Ja_Nein = False) Then
 				cmd = "Z8"
 				Call DC.dalbevio.Set_EpromAddr(16, -1)
 				Call DC.dalbevio.Set_EpromHexBuf(StringS("0", 32))
 				Init_Lesernr = 1
 				If Not DC.Send_DalbeVio(DEVICE1.xdevice(1).IP_Adresse, DEVICE1.xdevice(1).IP_Port, DEVICE1.xdevice(1).DeviceTyp.Value, DEVICE1.xdevice(1).DeviceSNr.Value, DEVICE1.xdevice(1).DeviceDesc, cmd, Init_Lesernr, 2, burst, sResp) Then Exit Sub
-				errM = Format2(errM & vbCrLf, LG.Item(1389))
+				errM = Format2(errM & vbCrLf, LG(1389))
 			End If
 			Call MsgBox1(errM, MsgBoxStyle.Exclamation, "")
 			Exit Sub
@@ -1239,8 +1239,8 @@ err_:
 					yStammNrObsolete = STAMM1.Get_NextFreeStammIndexNr(False, DbError)
 					If DbError Then Exit Sub
 					If yStammNrObsolete = -1 Then
-						xValue = using1I(LG.Item(1390), 32000)
-						errM = Format2(LG.Item(1262), xValue)
+						xValue = using1I(LG(1390), 32000)
+						errM = Format2(LG(1262), xValue)
 						Call MsgBox1(errM, MsgBoxStyle.Exclamation, "")
 						Exit Sub
 					End If
@@ -1297,9 +1297,9 @@ err_:
 
 		' ST_S2 is saved and committed only after the device accepted block 1.
 		If BlockOK Then
-			xValue = STAMM1.Get_KartenName20(StammNr) & " : " & LG.Item(1376)
+			xValue = STAMM1.Get_KartenName20(StammNr) & " : " & LG(1376)
 			If PRO_TRSMODE_INDIZIERT Then
-				xValue = Format2(xValue, using1I(LG.Item(1374), yStammNrObsolete + 1))
+				xValue = Format2(xValue, using1I(LG(1374), yStammNrObsolete + 1))
 			End If
 			If Not STAMM1.Update_StammFeldX(StammNr, "ST_S2", CStr(yStammNrObsolete), xValue, bediener, False) Then
 				DATABASE.Rollback()
@@ -1531,7 +1531,7 @@ err_:
 				If Not DC.Send_DalbeVio(DEVICE1.xdevice(1).IP_Adresse, DEVICE1.xdevice(1).IP_Port, DEVICE1.xdevice(1).DeviceTyp.Value, DEVICE1.xdevice(1).DeviceSNr.Value, DEVICE1.xdevice(1).DeviceDesc, cmd, Init_Lesernr, 2, burst, sResp) Then Exit Sub
 			Next
 			If Len(sResp) <> 16 Then
-				errM = LG.Item(267)
+				errM = LG(267)
 				Call MsgBox1(errM, MsgBoxStyle.Exclamation, "")
 				Exit Sub
 			End If
@@ -1547,7 +1547,7 @@ err_:
 				xSql = using1S("delete from # ", XTbl) & XBed
 				If Not DATABASE.SQL_ExecDeleteStatement(XTbl, "", "", xSql, 0, LastSqlError, "", -1, True) Then Exit Sub
 				xName = STAMM1.KartenName20(StammNr, StammKartenNr, KartenNr2) & " : "
-				xName = AddByComma(xName, using1S(LG.Item(1419), LG.Item(1422)))
+				xName = AddByComma(xName, using1S(LG(1419), LG(1422)))
 				If Not DATABASE.Write_Journal("O", TBL_STAMMSATZ, "", xName, bediener, yMandantNr, True) Then Exit Sub
 				xKartenBez = TrsTyp2 & TrsSNr8 & StringMaxChars(KartenNr2, 20)
 				yCount = 1
@@ -1575,19 +1575,19 @@ err_:
 				idx = UBound(nonauthd_array, 1)
 				idx = idx - xSingleIDFailedArrayCount
 				If idx = 1 Then
-					errM = LG.Item(1399)
+					errM = LG(1399)
 				Else
-					errM = using1I(LG.Item(1400), idx)
+					errM = using1I(LG(1400), idx)
 				End If
 				errM = errM & vbCrLf & StringS("_", 40) & vbCrLf & vbCrLf
 				If xSingleIDFailedArrayCount = 1 Then
 					xValue = DEVICE1.Get_DeviceDesc(CStr(nonauthd_array(1, 0)), DbError)
 					If DbError Then Exit Sub
 					GruppenNr2 = nonauthd_array(1, 1)
-					errM = errM & LG.Item(1401) & vbCrLf
-					errM = Format2(errM, using1S(LG.Item(758), AddHk(xValue) & " - " & using1I(LG.Item(142), GruppenNr2)))
+					errM = errM & LG(1401) & vbCrLf
+					errM = Format2(errM, using1S(LG(758), AddHk(xValue) & " - " & using1I(LG(142), GruppenNr2)))
 				Else
-					errM = errM & using1I(LG.Item(1402), xSingleIDFailedArrayCount) & vbCrLf & "("
+					errM = errM & using1I(LG(1402), xSingleIDFailedArrayCount) & vbCrLf & "("
 					For idx = 1 To xSingleIDFailedArrayCount
 						' At most 10 failed devices are listed.
 						If idx > 10 Then
@@ -1600,7 +1600,7 @@ err_:
 						If idx > 1 Then
 							errM = errM & "," & vbCrLf
 						End If
-						errM = errM & using1S(LG.Item(758), AddHk(xValue) & " - " & using1I(LG.Item(142), GruppenNr2))
+						errM = errM & using1S(LG(758), AddHk(xValue) & " - " & using1I(LG(142), GruppenNr2))
 					Next
 					errM = errM & ")"
 				End If
@@ -1616,23 +1616,23 @@ err_:
 		Init_Lesernr = 1
 		If Not DC.Send_DalbeVio(DEVICE1.xdevice(1).IP_Adresse, DEVICE1.xdevice(1).IP_Port, DEVICE1.xdevice(1).DeviceTyp.Value, DEVICE1.xdevice(1).DeviceSNr.Value, DEVICE1.xdevice(1).DeviceDesc, cmd, Init_Lesernr, 2, burst, sResp) Then Exit Sub
 		If Not STAMM1.Update_Stamm_T1T2(StammNr, "now(*)", GueltigBis, True) Then Exit Sub
-		errM = using1S(LG.Item(1405), yName)
+		errM = using1S(LG(1405), yName)
 		If PRO_TRSMODE_INDIZIERT Then
 			' The index is stored 0-based and shown 1-based.
-			errM = Format2(errM, using1I(LG.Item(1374), yStammNrObsolete + 1)) & vbCrLf
+			errM = Format2(errM, using1I(LG(1374), yStammNrObsolete + 1)) & vbCrLf
 		Else
 			sh = using2I(" [#/#]", GruppenIDsCount, SingleIDsCount)
 			errM = errM & vbCrLf
 			' This is the number of rights rows read, and 0 when PRO_GetDeviceRechte found none.
 			idx = UBound(nonauthd_array, 1)
 			If idx = 1 Then
-				errM = Format2(errM, LG.Item(1406) & sh)
+				errM = Format2(errM, LG(1406) & sh)
 			Else
-				errM = Format2(errM, using1I(LG.Item(1407), idx) & sh)
+				errM = Format2(errM, using1I(LG(1407), idx) & sh)
 			End If
 			errM = errM & vbCrLf & vbCrLf
 		End If
-		errM = errM & using1S(LG.Item(1427), DATABASE.DateTimeDbToGr(GueltigBis))
+		errM = errM & using1S(LG(1427), DATABASE.DateTimeDbToGr(GueltigBis))
 		Call MsgBox1(errM, MsgBoxStyle.Information, "")
 ShowInfo:
 		If WasBlacklisted Then
@@ -1641,21 +1641,21 @@ ShowInfo:
 				blacklistF.Unload()
 				pause(200)
 			End If
-			errM = using1S(LG.Item(1408), BlacklistDate) & vbCrLf
-			errM = errM & LG.Item(1409) & vbCrLf
+			errM = using1S(LG(1408), BlacklistDate) & vbCrLf
+			errM = errM & LG(1409) & vbCrLf
 			If ELSLINE_ONLINE2 Then
-				errM = errM & "(" & LG.Item(1467) & ")" & vbCrLf
+				errM = errM & "(" & LG(1467) & ")" & vbCrLf
 			End If
-			errM = errM & vbCrLf & LG.Item(1410)
+			errM = errM & vbCrLf & LG(1410)
 			Call MsgBox1(errM, MsgBoxStyle.Exclamation, "")
 		End If
 		If yStammNrOther <> 0 Then
 			pause(200)
 			xValue = STAMM1.Get_KartenName(yStammNrOther)
-			errM = LG.Item(1411) & vbCrLf
+			errM = LG(1411) & vbCrLf
 			errM = Format2(errM, xValue) & vbCrLf
-			errM = errM & LG.Item(1412) & vbCrLf & vbCrLf
-			errM = errM & LG.Item(1413)
+			errM = errM & LG(1412) & vbCrLf & vbCrLf
+			errM = errM & LG(1413)
 			Call MsgBox1(errM, MsgBoxStyle.Exclamation, "")
 		End If
 		ONLINE.Send_ITTSync(DbError)
@@ -1804,16 +1804,16 @@ trs_error:
 											DeviceDesc = DEVICE1.Get_DeviceDesc(CStr(ZuoDeviceNr), DbError)
 											If DbError Then Exit Function
 											If sb Is Nothing Then
-												msg = using1S(LG.Item(1443), AddHk(DeviceDesc)) & vbCrLf
+												msg = using1S(LG(1443), AddHk(DeviceDesc)) & vbCrLf
 												msg = Format2(msg, GruppenNamen) & vbCrLf & vbCrLf
-												msg = msg & LG.Item(1262)
+												msg = msg & LG(1262)
 												Call MsgBox1(msg, MsgBoxStyle.Exclamation, "")
 												DbError = True
 												Exit Function
 											End If
-											msg = LG.Item(1262)
+											msg = LG(1262)
 											sb.AppendLine(msg)
-											msg = using1S(LG.Item(1443), AddHk(DeviceDesc))
+											msg = using1S(LG(1443), AddHk(DeviceDesc))
 											sb.AppendLine(msg)
 											msg = "(" & GruppenNamen & ")"
 											sb.AppendLine(msg)
@@ -2140,8 +2140,8 @@ trs_error:
 					If DbError Then Exit Function
 					sDeviceDesc = DEVICE1.Get_DeviceDesc(CStr(ZuoDeviceNr), DbError)
 					If DbError Then Exit Function
-					errM = using1I(LG.Item(1391), MaxGroupIDs) & vbCrLf
-					errM = errM & using2S(LG.Item(1392), sDeviceTypDesc, sDeviceDesc)
+					errM = using1I(LG(1391), MaxGroupIDs) & vbCrLf
+					errM = errM & using2S(LG(1392), sDeviceTypDesc, sDeviceDesc)
 					Call MsgBox1(errM, MsgBoxStyle.Information, "")
 				End If
 				Return 0
@@ -2333,7 +2333,7 @@ trs_error:
 					End If
 				Next
 				If GroupFailed AndAlso Not GroupErrorMsgDisabled Then
-					msg = LG.Item(898)
+					msg = LG(898)
 					GroupErrorMsgDisabled = Not (MsgBox1(msg, MsgBoxStyle.YesNo Or MsgBoxStyle.Question, "") = MsgBoxResult.Yes)
 				End If
 			Case Else
@@ -2404,7 +2404,7 @@ trs_error:
 		End Select
 
 		xDeviceName = DEVICE1.LeserName(DEVICE1.xdevice(ReaderIdx).DeviceNr, DEVICE1.xdevice(ReaderIdx).LeserNr, DEVICE1.xdevice(ReaderIdx).DeviceDesc, DEVICE1.xdevice(ReaderIdx).DeviceTyp.Value) & vbCrLf
-		y16 = Format2(LG.Item(613), ELS_4.LG(1372)) & " .........." & vbCrLf & LG.Item(611)
+		y16 = Format2(LG(613), ELS_4.LG(1372)) & " .........." & vbCrLf & LG(611)
 		lblProgdevInfo.Text = xDeviceName & y16
 		pbProgdev.Value = 0
 		pbProgdev.Maximum = 1
@@ -2426,7 +2426,7 @@ trs_error:
 			Call DoEvents(True)
 		Loop
 		xDeviceName = DEVICE1.LeserName(DEVICE1.xdevice(ReaderIdx).DeviceNr, DEVICE1.xdevice(ReaderIdx).LeserNr, DEVICE1.xdevice(ReaderIdx).DeviceDesc, DEVICE1.xdevice(ReaderIdx).DeviceTyp.Value) & vbCrLf
-		y16 = Format2(LG.Item(615), ELS_4.LG(1372)) & " .........." & vbCrLf & LG.Item(611)
+		y16 = Format2(LG(615), ELS_4.LG(1372)) & " .........." & vbCrLf & LG(611)
 		lblProgdevInfo.Text = xDeviceName & y16
 		pbProgdev.Value = 0
 		Call DoEvents(False)
@@ -2541,7 +2541,7 @@ trs_error:
 			Case "08", "09" 'ITT-PDA!!!
 				If hdev.ProgFlag < 30 Then Exit Sub
 				Y11 = "<" & hdev.DeviceDesc & ">" & vbCrLf
-				Y10 = LG.Item(1425) & " .........." & vbCrLf & LG.Item(611)
+				Y10 = LG(1425) & " .........." & vbCrLf & LG(611)
 				lblProgdevInfo.Text = Y11 & Y10
 				pbProgdev.Value = 0
 				pbProgdev.Maximum = 1
@@ -2568,7 +2568,7 @@ trs_error:
 					xReservierteListeSize = MinI(600, xReservierteListeSize)
 				End If
 				yReservierteListeSize = 2600 - xReservierteListeSize
-				Y10 = LG.Item(1426) & " .........." & vbCrLf & LG.Item(611)
+				Y10 = LG(1426) & " .........." & vbCrLf & LG(611)
 				lblProgdevInfo.Text = Y11 & Y10
 				pbProgdev.Value = 0
 				Call DoEvents(False)
@@ -2601,9 +2601,9 @@ trs_error:
 							Erase XSTab
 							Exit Sub
 						End If
-						yName = using1I(LG.Item(1428), yReservierteListeSize + xSTaError) & vbCrLf & vbCrLf
-						yName = yName & using2I(LG.Item(1429), xReservierteListeSize, yReservierteListeSize) & vbCrLf
-						yName = yName & using1S(LG.Item(1430), DateTimeDbToGr(GueltigBis))
+						yName = using1I(LG(1428), yReservierteListeSize + xSTaError) & vbCrLf & vbCrLf
+						yName = yName & using2I(LG(1429), xReservierteListeSize, yReservierteListeSize) & vbCrLf
+						yName = yName & using1S(LG(1430), DateTimeDbToGr(GueltigBis))
 						Call MsgBoxDbg(yName, MsgBoxStyle.Exclamation, "")
 						' The default is written only when the key is missing from the ini.
 						If sh = "" Then Call WriteIniString(ELS_4.ELS4_Inifile, "Settings", "Blacklist_Reserved", CStr(xReservierteListeSize))
@@ -2717,7 +2717,7 @@ trs_error:
 		End Select
 
 		xDeviceName = DEVICE1.LeserName(DEVICE1.xdevice(ReaderIdx).DeviceNr, DEVICE1.xdevice(ReaderIdx).LeserNr, DEVICE1.xdevice(ReaderIdx).DeviceDesc, DEVICE1.xdevice(ReaderIdx).DeviceTyp.Value) & vbCrLf
-		y16 = LG.Item(1425) & " .........." & vbCrLf & LG.Item(611)
+		y16 = LG(1425) & " .........." & vbCrLf & LG(611)
 		lblProgdevInfo.Text = xDeviceName & y16
 		pbProgdev.Value = 0
 		pbProgdev.Maximum = 1
@@ -2746,7 +2746,7 @@ trs_error:
 		End If
 		yReservierteListeSize = 2600 - xReservierteListeSize
 		xDeviceName = DEVICE1.LeserName(DEVICE1.xdevice(ReaderIdx).DeviceNr, DEVICE1.xdevice(ReaderIdx).LeserNr, DEVICE1.xdevice(ReaderIdx).DeviceDesc, DEVICE1.xdevice(ReaderIdx).DeviceTyp.Value) & vbCrLf
-		y16 = LG.Item(1426) & " .........." & vbCrLf & LG.Item(611)
+		y16 = LG(1426) & " .........." & vbCrLf & LG(611)
 		lblProgdevInfo.Text = xDeviceName & y16
 		pbProgdev.Value = 0
 		Call DoEvents(False)
@@ -2777,9 +2777,9 @@ trs_error:
 					Erase XSTab
 					Exit Sub
 				End If
-				yName = using1I(LG.Item(1428), yReservierteListeSize + xSTaError) & vbCrLf & vbCrLf
-				yName = yName & using2I(LG.Item(1429), xReservierteListeSize, yReservierteListeSize) & vbCrLf
-				yName = yName & using1S(LG.Item(1430), DateTimeDbToGr(GueltigBis))
+				yName = using1I(LG(1428), yReservierteListeSize + xSTaError) & vbCrLf & vbCrLf
+				yName = yName & using2I(LG(1429), xReservierteListeSize, yReservierteListeSize) & vbCrLf
+				yName = yName & using1S(LG(1430), DateTimeDbToGr(GueltigBis))
 				Call MsgBoxDbg(yName, MsgBoxStyle.Exclamation, "")
 				If sh = "" Then Call WriteIniString(ELS4_Inifile, "Settings", "Blacklist_Reserved", CStr(xReservierteListeSize))
 			End If

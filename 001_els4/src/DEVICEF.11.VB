@@ -373,8 +373,8 @@ Partial Friend Class deviceF
             txtEdit(2).ReadOnly = True
             txtEdit(2).TabStop = False
             txtEdit(2).MaxLength = 0
-            txtEdit(2).HexLength = 0
-            txtEdit(2).KeyCheck = 0
+            CType(txtEdit(2), skctrl4.ctrl_txt).HexLength = 0
+            CType(txtEdit(2), skctrl4.ctrl_txt).KeyCheck = 0
         End If
         Erase ar
         OemReadTrsMsgDone = False

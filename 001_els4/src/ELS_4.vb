@@ -1304,7 +1304,7 @@ Rek1:
     ''' A file counts as existing when it can be opened for shared reading. Any open error gives
     ''' False, with a message only when DisplayErrMsg is set.
     ''' </summary>
-    Public Function FileExists(ByVal filename As String, ByVal DisplayErrMsg As Boolean) As Boolean
+    Public Function FileExists(ByVal filename As String, Optional ByVal DisplayErrMsg As Boolean = False) As Boolean
         Dim xFileNr As Integer
         Dim xMsg As String
         xFileNr = FreeFile()

@@ -117,7 +117,7 @@ Module ONLINE
             ' Rows 1 to xCount are used; index 0 is unused. The loop runs to xRecCount, the number
             ' of rows actually read.
             ReDim FieldValues(xCount, cVals)
-            If Not ReadXRowsXFields(TableName, FieldNames, stmt, , cVals, xCount, FieldValues, 0, xRecCount, DbValue) Then Exit Sub
+            If Not ReadXRowsXFields(TableName, FieldNames, stmt, "", cVals, xCount, FieldValues, 0, xRecCount, DbValue) Then Exit Sub
 
             For lCount = 1 To xRecCount
                 LoraNr = valI(FieldValues(lCount, 1))
@@ -276,7 +276,7 @@ MsgBoxOK:
             Dim kst As String
             If stat = "1" Then kst = "X1" Else kst = "X0"
             ' Assignments change before the status. A failure here leaves the status untouched.
-            If Not HANDHELD1.Device_Zuordnung_Aendern(cbData, kst) Then Exit Function
+            If Not HANDHELD1.Device_Zuordnung_Aendern(cbData, kst, "") Then Exit Function
         End If
 
         ' Index 0 is unused. Entries 1 to xCount follow the drop list order.
@@ -293,7 +293,7 @@ MsgBoxOK:
                     DevDwnNr(i) = Get_LineNr(valI(xDeviceNr), DbError)
                     If DbError Then Exit Function
                     If DevDwnNr(i) = 0 Then
-                        DevDwnNr(i) = LINE1.Select_LineNr(valI(xDeviceNr), , , DbError, LineNrError)
+                        DevDwnNr(i) = LINE1.Select_LineNr(valI(xDeviceNr), "", "", DbError, LineNrError)
                         If (DbError Or LineNrError) Then Exit Function
                     End If
                 Else
@@ -440,7 +440,7 @@ MsgBoxOK:
         End If
         ' The result is not checked, so a failure here does not fail the status change.
         Delete_OnlineStat_Device(DeviceNr, DoCommit)
-        If ItmLv2 IsNot Nothing Then Refresh_Device_lv12(Nothing, ItmLv2)
+        If ItmLv2 IsNot Nothing Then Refresh_Device_lv12(Nothing, ItmLv2, False)
         StatusChanged = True
         SetDeviceStatus = True
     End Function
@@ -611,7 +611,7 @@ MsgBoxOK:
                         'WrkStmt ist identisch mit LESER.GET_NOT_ALLOWED_TO_LOCKSYSTEM
                         WrkStmt = using2S("select DeviceNr from # where StammNr=#", TableName, StammNr)
                         WrkStmt &= using1S(" and DeviceTyp in (#)", "'11','12','13'")
-                        If Not Write_ProgFlag(0, WrkStmt) Then
+                        If Not Write_ProgFlag(0, WrkStmt, False) Then
                             DbError = True
                             GoTo CmdEnd
                         End If
@@ -624,7 +624,7 @@ MsgBoxOK:
                             WrkStmt = using2S("select DeviceNr from # where StammNr=#", TableName, StammNr)
                             WrkStmt &= using1S(" and not DeviceTyp in (#)", "'11','12','13'")
                         End If
-                        If Not Write_ProgFlag(0, WrkStmt) Then
+                        If Not Write_ProgFlag(0, WrkStmt, False) Then
                             DbError = True
                             GoTo CmdEnd
                         End If
@@ -638,7 +638,7 @@ MsgBoxOK:
                 Else
                     WrkStmt = using2S("select DeviceNr from # where StammNr=#", "quadalin.Device_Rechte", StammNr)
                 End If
-                If Not Write_ProgFlag(0, WrkStmt) Then
+                If Not Write_ProgFlag(0, WrkStmt, False) Then
                     DbError = True
                     GoTo CmdEnd
                 End If
@@ -650,13 +650,13 @@ NextStmt:
             ' failure on any one aborts the rest.
             If HandheldNr = 0 Then
                 For DevCount = 1 To HandheldCount_04
-                    If Not Write_HandheldCmd(kommando, hDevice_04(DevCount), DeviceNr, StammNr, parameter) Then
+                    If Not Write_HandheldCmd(kommando, hDevice_04(DevCount), DeviceNr, StammNr, parameter, False) Then
                         DbError = True
                         GoTo CmdEnd
                     End If
                 Next
             Else
-                If Not Write_HandheldCmd(kommando, HandheldNr, DeviceNr, StammNr, parameter) Then
+                If Not Write_HandheldCmd(kommando, HandheldNr, DeviceNr, StammNr, parameter, False) Then
                     DbError = True
                     GoTo CmdEnd
                 End If

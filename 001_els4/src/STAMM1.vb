@@ -282,7 +282,7 @@ Partial Module STAMM1
             With els4F
                 'entspricht! jeweilige laenderkennung im subitem keine Pruefung erforderlich
 
-                If .mStamm_Typen(i) Then
+                If .mStamm_Typen(i) IsNot Nothing Then
                     If .mStamm_Typen(i).Enabled Then
                         TtypKey = using1I("styp-#", i)
                         xItem = selectF.lvSelect.ListItems.Add(TtypKey, RemoveShortCut(els4F.mStamm_Typen(i).Text), nImage)

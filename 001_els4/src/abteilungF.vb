@@ -173,10 +173,10 @@ Friend Class abteilungF
             i = lstFound.ListIndex
             ' The current selection is kept if it equals the current record's value. Otherwise
             ' that value is searched for.
-            If i >= 0 AndAlso CStr(lstFound.List(i)) = CStr(cmd_Rec_Tag(UserDBS.stamm)) Then sel = True
+            If i >= 0 AndAlso CStr(lstFound.List(i)) = CStr(Me.Tag) Then sel = True
             If (Not sel) Then
                 For i = 0 To lstFound.ListCount - 1
-                    If CStr(lstFound.List(i)) = CStr(cmd_Rec_Tag(UserDBS.stamm)) Then
+                    If CStr(lstFound.List(i)) = CStr(Me.Tag) Then
                         lstFound.ListIndex = i
                         sel = True
                         Exit For

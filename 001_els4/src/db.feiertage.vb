@@ -203,7 +203,7 @@ Module FEIERTAG1
 		' WJahr, Monat and TagimJahr are reused here for the year, month and day of the Bettag.
 		WJahr = Year(datum2)
 		Monat = Month(datum2)
-		TagimJahr = Day(datum2)
+		TagimJahr = DateAndTime.Day(datum2)
 		Bettag = str0(TagimJahr, 2) & "." & str0(Monat, 2) & "." & str0(WJahr, 4)
 
 		' This is a plausibility check only, with expected weekdays 5=Friday, 1=Monday, 4=Thursday

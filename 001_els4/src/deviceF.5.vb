@@ -140,7 +140,7 @@ Partial Friend Class deviceF
 
                 ' A reply starting with "V1" blocks the write outright. Otherwise the S8X reply is
                 ' checked, and ok = True here means "refuse".
-                ok = Strings.Left(gx2, 2) = "V1"
+                ok = Microsoft.VisualBasic.Left(gx2, 2) = "V1"
                 ss = LG(207) & ": " & gx2
 
                 If Not ok Then
@@ -418,8 +418,8 @@ Partial Friend Class deviceF
                                 ' For a four-character JL such as "012C", the low byte goes first,
                                 ' giving "2C01".
                                 JL = hex0(sps_val(n), 4)
-                                Mid(ohsp, n * 4 + 1, 2) = Strings.Right(JL, 2)
-                                Mid(ohsp, n * 4 + 3, 2) = Strings.Left(JL, 2)
+                                Mid(ohsp, n * 4 + 1, 2) = Microsoft.VisualBasic.Right(JL, 2)
+                                Mid(ohsp, n * 4 + 3, 2) = Microsoft.VisualBasic.Left(JL, 2)
                             End If
                         Next n
                         n = 4

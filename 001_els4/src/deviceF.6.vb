@@ -31,7 +31,7 @@ Partial Friend Class deviceF
 		vdev = ""
 		If TabX.TabPages.Item(TabX.SelectedIndex).Name <> _TabX_Other.Name Then
 			TabX.SelectedTab = _TabX_Other
-			ELS4_FCT.DoEvents(UseSeconds:=False)
+			ELS4_FCT.DoEvents(False)
 		End If
 		ELS4_FCT.xSetFocus(TabX, False)
 		E_LEN = 1
@@ -41,14 +41,14 @@ Partial Friend Class deviceF
 				MousePointer = DXS1_IDX
 				cmdConfigTTyp2.Enabled = False
 				cmd = "S8"
-				dalbevio.Set_HandheldDevice(ELS4_FCT.valHexStrB(device.DeviceTyp.Value))
-				ret = Send_DalbeVio(ar(6), ar(7), ar(2), ar(4), ar(8), cmd, -1, DC_WorkMode:=2, DC_IsProg:=True, DC_OutParam:=vdev)
+				dalbevio.Set_HandheldDevice(ELS4_FCT.valHexStrB(device.DeviceTyp.Value), ELS4_FCT.valHexStrI(device.DeviceSNr.Value))
+				ret = Send_DalbeVio(ar(6), ar(7), ar(2), ar(4), ar(8), cmd, -1, 2, True, vdev)
 				If ret Then
 					MsgBox1(LG(1187), MsgBoxStyle.Information)
 				Else
 					dalbevio.Set_HandheldDevice(ELS4_FCT.valHexStrB(device.DeviceTyp.Value), ELS4_FCT.valHexStrI(device.DeviceSNr.Value))
 					cmd = "Q"
-					ret = Send_DalbeVio(ar(6), ar(7), ar(2), ar(4), ar(8), cmd, -1, DC_WorkMode:=2, DC_IsProg:=True, DC_OutParam:=vdev)
+					ret = Send_DalbeVio(ar(6), ar(7), ar(2), ar(4), ar(8), cmd, -1, 2, True, vdev)
 					If ret Then
 						MsgBox1(LG(1188), MsgBoxStyle.Information)
 					Else
@@ -105,10 +105,10 @@ Partial Friend Class deviceF
 
 					cmd = ">"
 
-					dalbevio.Set_EpromAddr(CByte(Len(IDX) \ 2))
+					dalbevio.Set_EpromAddr(CByte(Len(IDX) \ 2), -1)
 					dalbevio.Set_EpromHexBuf(IDX)
 
-					ret = Send_DalbeVio(ar(6), ar(7), ar(2), ar(4), ar(8), cmd, -1, DC_WorkMode:=3, DC_IsProg:=deviceX.IsProgramer, DC_OutParam:=vdev)
+					ret = Send_DalbeVio(ar(6), ar(7), ar(2), ar(4), ar(8), cmd, -1, 3, deviceX.IsProgramer, vdev)
 					ELS4_FCT.pause(200)
 					If ret Then
 						' Extra wait before asking the user to confirm the device result.
@@ -193,10 +193,10 @@ Partial Friend Class deviceF
 				MousePointer = DXS1_IDX
 				cmdConfigTTyp2.Enabled = False
 				cmd = "R°"
-				dalbevio.Set_EpromAddr(CByte(5)) '5 fuer 20, 21, 22
+				dalbevio.Set_EpromAddr(CByte(5), -1) '5 fuer 20, 21, 22
 				dalbevio.Set_EpromHexBuf(ar(2) & ar(4))
 
-				ret = Send_DalbeVio(ar(6), ar(7), ar(2), ar(4), ar(8), cmd, -1, DC_WorkMode:=2, DC_IsProg:=deviceX.IsProgramer, DC_OutParam:=vdev)
+				ret = Send_DalbeVio(ar(6), ar(7), ar(2), ar(4), ar(8), cmd, -1, 2, deviceX.IsProgramer, vdev)
 				ELS4_FCT.pause(200)
 				If ret Then
 					MsgBox1(LG(1187), MsgBoxStyle.Information)
@@ -262,7 +262,7 @@ Partial Friend Class deviceF
 			cmd = "B"
 			dalbevio.Set_EpromAddr(E_LEN, E_ADDR)
 			dalbevio.Set_EpromHexBuf(IDX)
-			If Not Send_DalbeVio(ar(6), ar(7), ar(2), ar(4), ar(8), cmd, -1, DC_WorkMode:=0, DC_IsProg:=deviceX.IsProgramer, DC_OutParam:=vdev) Then GoTo err_end
+			If Not Send_DalbeVio(ar(6), ar(7), ar(2), ar(4), ar(8), cmd, -1, 0, deviceX.IsProgramer, vdev) Then GoTo err_end
 			ret = True
 			If device.DeviceTyp.Value = "16" Then
 				E_ADDR = 73
@@ -275,19 +275,19 @@ Partial Friend Class deviceF
 				dalbevio.Set_EpromAddr(CByte(1), E_ADDR)
 				dalbevio.Set_EpromHexBuf(IDX)
 
-				If Not Send_DalbeVio(ar(6), ar(7), ar(2), ar(4), ar(8), cmd, -1, DC_WorkMode:=2, DC_IsProg:=False, DC_OutParam:=vdev) Then GoTo err_end
+				If Not Send_DalbeVio(ar(6), ar(7), ar(2), ar(4), ar(8), cmd, -1, 2, False, vdev) Then GoTo err_end
 
 				'Leserreichweite KURZ
 				If ButShortDistance Then
-					If Not Send_DalbeVio(ar(6), ar(7), ar(2), ar(4), ar(8), "2", -1, DC_WorkMode:=2, DC_IsProg:=False, DC_OutParam:=vdev) Then GoTo err_end
+					If Not Send_DalbeVio(ar(6), ar(7), ar(2), ar(4), ar(8), "2", -1, 2, False, vdev) Then GoTo err_end
 					ELS4_FCT.pause(400)
-					dalbevio.Set_EpromAddr(CByte(1))
+					dalbevio.Set_EpromAddr(CByte(1), -1)
 
 					' CInt(True) is -1 in Visual Basic, so Abs gives 1 and the buffer is "10" when
 					' LO_TRA is set, otherwise "00".
 					IDX = ELS4_FCT.str0(Math.Abs(CInt(LO_TRA)) * MTRA_IDX, 2)
 					dalbevio.Set_EpromHexBuf(IDX)
-					ret = Send_DalbeVio(ar(6), ar(7), ar(2), ar(4), ar(8), "9", DXC4_IDX, DC_WorkMode:=2, DC_IsProg:=False, DC_OutParam:=vdev)
+					ret = Send_DalbeVio(ar(6), ar(7), ar(2), ar(4), ar(8), "9", DXC4_IDX, 2, False, vdev)
 
 					If Not ret Then
 						If xLG_DB = 1 Then
@@ -306,7 +306,7 @@ Partial Friend Class deviceF
 					ELS4_FCT.pause(400)
 					' The closing "1" is still sent when setting the range failed, so the device
 					' is not left in the state entered by "2".
-					If Not Send_DalbeVio(ar(6), ar(7), ar(2), ar(4), ar(8), "1", -1, DC_WorkMode:=2, DC_IsProg:=False, DC_OutParam:=vdev) Then GoTo err_end
+					If Not Send_DalbeVio(ar(6), ar(7), ar(2), ar(4), ar(8), "1", -1, 2, False, vdev) Then GoTo err_end
 
 				End If
 			End If
@@ -343,7 +343,7 @@ err_end:
 			conf_zmF.cmdZM.Enabled = (cbAK.ListIndex = 1) And (Not DEMO_VERSION)
 
 			conf_zmF.ShowDialog()
-			ELS4_FCT.DoEvents(UseSeconds:=False)
+			ELS4_FCT.DoEvents(False)
 			conf_zmF.Unload()
 		ElseIf IsAcmDevice Then
 			conf_leF.Tag = ""
@@ -351,12 +351,12 @@ err_end:
 			conf_leF.cmdProg.Enabled = (cbAK.SelectedIndex = 1) And (Not DEMO_VERSION)
 
 			conf_leF.ShowDialog()
-			ELS4_FCT.DoEvents(UseSeconds:=False)
+			ELS4_FCT.DoEvents(False)
 			conf_leF.Unload()
 		ElseIf IsProBSDevice Then
 			conf_le2F.Tag = ""
 			conf_le2F.ShowDialog()
-			ELS4_FCT.DoEvents(UseSeconds:=False)
+			ELS4_FCT.DoEvents(False)
 			conf_le2F.Unload()
 		End If
 		MousePointer = 0
@@ -400,7 +400,7 @@ err_end:
 		' Sent only when the last dialog is pending; type "0E" needs it only when not initialized.
 		' Clearing the flag on success prevents a repeat, and ok stays True when nothing is sent.
 		If BUT_LastDialog AndAlso (BUT_NotInitialized Or xdev.DeviceTyp.Value <> "0E") Then
-			ok = DC.Send_DalbeVio(xdev.IP_Adresse, xdev.IP_Port, xdev.DeviceTyp.Value, xdev.DeviceSNr.Value, xdev.DeviceDesc, "1", -1, DC_WorkMode:=2, DC_IsProg:=isProg, DC_OutParam:=vdev)
+			ok = DC.Send_DalbeVio(xdev.IP_Adresse, xdev.IP_Port, xdev.DeviceTyp.Value, xdev.DeviceSNr.Value, xdev.DeviceDesc, "1", -1, 2, isProg, vdev)
 			BUT_LastDialog = Not ok
 		End If
 	End Sub

@@ -172,7 +172,7 @@ Partial Class deviceF
 
                 ' A "V1" reply limits later evaluation to the first five characters (see n = 5
                 ' below).
-                reset_tagutype = (Strings.Left(ss, 2) = "V1")
+                reset_tagutype = (Microsoft.VisualBasic.Left(ss, 2) = "V1")
                 'OEM5v4-AREA (deviceF)
                 If reset_tagutype Then
                     ' The warning is shown once while OemReadTrsMsgDone stays set.
@@ -1047,7 +1047,7 @@ cont_butler_reader_done:
                                 Else
                                     txt_msg = hex0(valI(tagtype), 8)
                                 End If
-                                Select Case Strings.Left(txt_msg, 1)
+                                Select Case Microsoft.VisualBasic.Left(txt_msg, 1)
                                     Case "1" : Chk_msg = "<Reserved-IS> " & LG(523)
                                     Case "2" : Chk_msg = "<Reserved-4A> " & LG(523)
                                     Case "4" : Chk_msg = LG(1173) & " " & LG(523)  '1-Stck

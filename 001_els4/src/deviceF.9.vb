@@ -81,11 +81,11 @@ Partial Friend Class deviceF
 				' Only option 1 also clears the handheld's master data, its command rows and sends
 				' "YY"; the others just wait 1 s.
 				If i = 1 Then
-					ok = HANDHELD1.Delete_HandheldStamm(device.DeviceNr)
+					ok = HANDHELD1.Delete_HandheldStamm(device.DeviceNr, 0, True, False)
 					If ok Then
 						ok = SQL_ExecDeleteStatement2(TBL_HANDHELD_CMD, using2S("DELETE FROM # #", TBL_HANDHELD_CMD, "where HandheldNr=" & CStr(device.DeviceNr)))
 						If ok Then
-							ok = Send_OnlineCmd("YY", 0, 0, CStr(device.DeviceNr))
+							ok = Send_OnlineCmd("YY", 0, 0, CStr(device.DeviceNr), True)
 						End If
 					End If
 				Else
@@ -97,7 +97,7 @@ Partial Friend Class deviceF
 		If ok Then
 			' The deleted flag is set only for options 1 or 2.
 			If DeleteData(1) Or DeleteData(2) Then
-				ok = HANDHELD1.SetHhDeletedFlag(device.DeviceNr, True)
+				ok = HANDHELD1.SetHhDeletedFlag(device.DeviceNr, True, True)
 			End If
 			If ok Then
 				MsgBox1(LG(194), MsgBoxStyle.Information)

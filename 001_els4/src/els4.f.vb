@@ -627,7 +627,7 @@ fine:
 			
 			' The key to load comes from the combo's Tag, not from the selected entry.
 			tmpKey = ELS4_FCT.valI((cbVonBis.Tag))
-			Call Get_Stamms_lv12(lv1, lv2, tmpKey)
+			Call Get_Stamms_lv12(lv1, lv2, tmpKey, False)
 			DoEditModeNew()
 		End If
 		

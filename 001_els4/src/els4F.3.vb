@@ -429,12 +429,12 @@ Partial Friend Class els4F
 						Dim i As Integer
 						i = 1
 						Do 
-							If ELS4_FCT.StrEqual(Strings.Left(CliFileName, 10), "importCli" & CStr(i)) Then addit = False : Exit Do
+							If ELS4_FCT.StrEqual(Microsoft.VisualBasic.Left(CliFileName, 10), "importCli" & CStr(i)) Then addit = False : Exit Do
 							i = i + 1
 						Loop While i <= 4
 					End If
 					If addit Then
-						CliShowName = Strings.Left(CliFileName, Pos - 1)
+						CliShowName = Microsoft.VisualBasic.Left(CliFileName, Pos - 1)
 						' The caption defaults to the part before the dot, so "Foo.ELS_Client"
 						' shows "Foo" unless a _Title entry exists.
 						CliShowName = ELS_4.SearchIniString(ELS_4.ELS4_Inifile, "Settings", "ELS_Client" & CStr(CliIndex) & "_Title", CliShowName)

@@ -465,7 +465,7 @@ Partial Friend Class els4F
                                 ' so "123401" gives StammNr "1234" here and type "01" for
                                 ' Edit_Stamm below. Item data shorter than two characters makes
                                 ' the Left call fail.
-                                StammNr = Strings.Left(StammstammItem, Len(StammstammItem) - 2)
+                                StammNr = Microsoft.VisualBasic.Left(StammstammItem, Len(StammstammItem) - 2)
 
                                 If Found_Special Then
 
@@ -513,7 +513,7 @@ Partial Friend Class els4F
                         End If
 
                         StammstammItem = CStr(VB6.Support.GetItemData(.lstFound, TotalSel_Index))
-                        StammNr = Strings.Left(StammstammItem, Len(StammstammItem) - 2)
+                        StammNr = Microsoft.VisualBasic.Left(StammstammItem, Len(StammstammItem) - 2)
 
                         ' The selection in lv2 is only clicked when the lookup succeeded and left
                         ' a selected item.
@@ -522,7 +522,7 @@ Partial Friend Class els4F
                             lv2.DoClick(True)
                         End If
 
-                        Call Edit_Stamm(valI(StammNr), Strings.Right(StammstammItem, 2), False)
+                        Call Edit_Stamm(valI(StammNr), Microsoft.VisualBasic.Right(StammstammItem, 2), False)
 
                         'give form a chance to react
                         pause(100)

@@ -30,7 +30,7 @@ Partial Friend Class els4F
         On Error GoTo TV1_Expand_Error
         ' A node still to be loaded holds exactly one child whose name ends in "_x"; any other
         ' node has been filled already and keeps the children it has.
-        If Not (xNode.GetNodeCount(False) = 1 And Strings.Right(xNode.FirstNode.Name, Len("_x")) = "_x") Then
+        If Not (xNode.GetNodeCount(False) = 1 And Microsoft.VisualBasic.Right(xNode.FirstNode.Name, Len("_x")) = "_x") Then
             Exit Sub
         End If
 

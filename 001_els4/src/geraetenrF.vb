@@ -62,7 +62,7 @@ Friend Class geraetenrF
         If cbDeviceTyp.SelectedIndex < 0 Then BeepZ() : Exit Sub
 
         ' Items look like "33.", so the first two characters give the type code, e.g. "33".
-        DeviceTyp = Strings.Left(VB6.GetItemString(cbDeviceTyp, cbDeviceTyp.SelectedIndex), 2)
+        DeviceTyp = Microsoft.VisualBasic.Left(VB6.GetItemString(cbDeviceTyp, cbDeviceTyp.SelectedIndex), 2)
         DeviceNrStr = Trim(txtDeviceNr.Text)
         ' Type "18" takes a decimal address from 1 to 254. Odd addresses get "1A" and even ones
         ' "1B", followed by hex0 of the address with 2 digits. For example, 201 gets "1A" and 200

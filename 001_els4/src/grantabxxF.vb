@@ -339,7 +339,7 @@ abort:
         ' While the left button is held, the focus is not moved, so a double-click or drag is not
         ' interrupted.
         If fg1MouseDown Then Exit Sub 'DoubleClick-Problem
-        If Not xTimer1(, 2) Then Exit Sub
+        If Not xTimer1(0, 2) Then Exit Sub
         Timer1.Enabled = False
         On Error Resume Next
         fg1.CurrentCell = fg1(4, fg1.CurrentCell.RowIndex)
@@ -347,7 +347,7 @@ abort:
     End Sub
 
     Private Sub Timer2_Tick(ByVal sender As Object, ByVal e As System.EventArgs) Handles Timer2.Tick
-        If Not xTimer2(, 2) Then Exit Sub
+        If Not xTimer2(0, 2) Then Exit Sub
         Timer2.Enabled = False
         Set_KnaufDesc()
     End Sub

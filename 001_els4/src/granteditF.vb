@@ -165,7 +165,7 @@ Friend Class granteditF
 
                     If updateFlag Then
                         Update_StammAenderung(StammNr, bediener, False)
-                        If RefreshStamm Then Refresh_Stamm_lv12(vbNullString, lvi1, StammNr, False)
+                        If RefreshStamm Then Refresh_Stamm_lv12(Nothing, lvi1, StammNr, False)
                     End If
 
                     ' teileGes_Proz anzeigen

@@ -96,7 +96,7 @@ Friend Class historyF
 					Me.Cursor = System.Windows.Forms.Cursors.AppStarting
 				Case Else
 					' Only cursor codes 0, 11 and 13 are accepted; any other raises error 5.
-					System.Err.Raise(5)
+					Err.Raise(5)
 			End Select
 		End Set
 	End Property

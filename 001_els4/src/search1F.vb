@@ -274,9 +274,9 @@ Friend Class search1F
                 DateTimeVon.Value = Mid(TimeAktDatum, 1, 11) & "00:00:00"
                 DateTimeBis.Value = Mid(tempDatumBis, 1, 11) & "23:59:59"
 
-                txtDatumVon.Text = Strings.Left(DATABASE.DateTimeDbToGr(DateTimeVon.Value), 10)
+                txtDatumVon.Text = Microsoft.VisualBasic.Left(DATABASE.DateTimeDbToGr(DateTimeVon.Value), 10)
                 txtZeitVon.Text = "00:00"
-                txtDatumBis.Text = Strings.Left(DATABASE.DateTimeDbToGr(DateTimeBis.Value), 10)
+                txtDatumBis.Text = Microsoft.VisualBasic.Left(DATABASE.DateTimeDbToGr(DateTimeBis.Value), 10)
                 txtZeitBis.Text = "23:59"
             End If
         End If

@@ -434,10 +434,10 @@ quit_evtdb1:
         DateTimeBis.Value = Mid(maxgrdatum, 1, 11) & "23:59:59"
 
 
-        txtDatumVon.Text = Left(DATABASE.DateTimeDbToGr(DateTimeVon.Value), 10)
+        txtDatumVon.Text = Microsoft.VisualBasic.Left(DATABASE.DateTimeDbToGr(DateTimeVon.Value), 10)
         txtZeitVon.Text = "00:00"
 
-        txtDatumBis.Text = Left(DATABASE.DateTimeDbToGr(DateTimeBis.Value), 10)
+        txtDatumBis.Text = Microsoft.VisualBasic.Left(DATABASE.DateTimeDbToGr(DateTimeBis.Value), 10)
         txtZeitBis.Text = "23:59"
 
         ' MinLfdNr is read for DeviceNrInEreignisse, which treats a value of 1 as no rows in

@@ -95,7 +95,7 @@ L1:
         ' characters.
         If Len(s2) > 70 Then
             Dim w As String
-            w = Strings.Right(s2, 69)
+            w = Microsoft.VisualBasic.Right(s2, 69)
             For Pos = 1 To Len(w)
                 If Mid(w, Pos, 1) = "\" Then
                     w = Mid(w, Pos)
@@ -228,7 +228,7 @@ L1:
         If name = "" Then Exit Sub
         'InputBox erzeugt ev. Eintrag in WindowsMessage Queue
 
-        If Strings.Right(CStr(node.Tag), 1) = "\" Then
+        If Microsoft.VisualBasic.Right(CStr(node.Tag), 1) = "\" Then
             ' Drive roots carry a trailing "\", folders do not.
             path = CStr(node.Tag) & name
         Else
@@ -374,7 +374,7 @@ L1:
             '....
             'Key_Root_D_TEMP
             'Key_Root_D_TEMP_x
-            Key = CStr(key_root & "_" & LCase(Strings.Left(DirNames(0), 1)))
+            Key = CStr(key_root & "_" & LCase(Microsoft.VisualBasic.Left(DirNames(0), 1)))
             If tv1.NodeExists(Key) Then
                 'zum angegebnen Pfad scrollen
                 'and expand
@@ -458,13 +458,13 @@ L1:
             path = Drive1.Items(i)
             Mid(path, 1, 1) = UCase(Mid(path, 1, 1))
             ' For example "c: [label]" gives "C:\", the root form GetDriveType needs.
-            DirKey = Strings.Left(path, 2) & "\"
+            DirKey = Microsoft.VisualBasic.Left(path, 2) & "\"
             drvtype = GetDriveType(DirKey)
 
             ' Removable, CD-ROM, RAM disk and undetermined drives are left out.
             If drvtype = DRIVE_FIXED Or drvtype = DRIVE_REMOTE Then
                 ' Root-Node = LW_d'
-                Key = CStr(key_root & "_" & LCase(Strings.Left(path, 1)))
+                Key = CStr(key_root & "_" & LCase(Microsoft.VisualBasic.Left(path, 1)))
                 RootNode = tv1.FindNode(key_root)
                 node = RootNode.Nodes.Add(Key, path, 2)
                 node.SelectedImageIndex = 2

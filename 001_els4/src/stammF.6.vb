@@ -331,7 +331,7 @@ Partial Friend Class stammF
         ' Only the first hex digit counts: 8, 4, 2 and 1 map to entries 1-4, and anything else to
         ' entry 0. The combo is disabled and skipped by Tab, so it only displays the value.
         luptmp = IntStringToHex8(ar(28))
-		Select Case Strings.Left(luptmp, 1)
+		Select Case Microsoft.VisualBasic.Left(luptmp, 1)
 			Case "8"
 				cbDADZ.ListIndex = 1
             Case "4"

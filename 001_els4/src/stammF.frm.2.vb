@@ -232,7 +232,7 @@ Partial Friend Class stammF
         ' anything else for index 0. With hex_string "80000005" and index 2 chosen, only the first
         ' digit is replaced, giving "40000005". ChangedDADZ is worked out before indexes 3 and 4
         ' are reset to 0.
-        Select Case Strings.Left(hex_string, 1)
+        Select Case Microsoft.VisualBasic.Left(hex_string, 1)
             Case "8"
                 ChangedDADZ = (cbDADZ.ListIndex <> 1)
             Case "4"
@@ -285,8 +285,8 @@ Partial Friend Class stammF
                 Changes(6) = (chkGesperrt.CheckState <> valI(ar(21)))
                 ' Only the first 16 characters are compared, so differences past that point do not
                 ' count as a change.
-                Changes(7) = (Strings.Left(Gueltig_von, 16) <> Strings.Left(ar(22), 16))
-                Changes(8) = (Strings.Left(Gueltig_bis, 16) <> Strings.Left(ar(23), 16))
+                Changes(7) = (Microsoft.VisualBasic.Left(Gueltig_von, 16) <> Microsoft.VisualBasic.Left(ar(22), 16))
+                Changes(8) = (Microsoft.VisualBasic.Left(Gueltig_bis, 16) <> Microsoft.VisualBasic.Left(ar(23), 16))
                 txtBemerk.Text = DATABASE.CheckSql(txtBemerk.Text, True)
                 Changes(9) = (txtBemerk.Text <> ar(36))
                 Changes(10) = WithChangedRechte

@@ -505,15 +505,15 @@ Friend Class validconfig2F
         ' A tab can be edited only if its type is enabled in mStamm_Typen and bit value 4 is set
         ' in the user right at index 10 + tab.
         With els4F
-            frmX0.Enabled = .mStamm_Typen(0) _
+            frmX0.Enabled = .mStamm_Typen(0).Enabled _
             AndAlso (USER1.ZUGRIFFSRECHT(10) And 4) = 4
-            frmX1.Enabled = .mStamm_Typen(1) _
+            frmX1.Enabled = .mStamm_Typen(1).Enabled _
             AndAlso (USER1.ZUGRIFFSRECHT(11) And 4) = 4
-            frmX2.Enabled = .mStamm_Typen(2) _
+            frmX2.Enabled = .mStamm_Typen(2).Enabled _
             AndAlso (USER1.ZUGRIFFSRECHT(12) And 4) = 4
-            frmX3.Enabled = .mStamm_Typen(3) _
+            frmX3.Enabled = .mStamm_Typen(3).Enabled _
             AndAlso (USER1.ZUGRIFFSRECHT(13) And 4) = 4
-            frmX4.Enabled = .mStamm_Typen(4) _
+            frmX4.Enabled = .mStamm_Typen(4).Enabled _
             AndAlso (USER1.ZUGRIFFSRECHT(14) And 4) = 4
         End With
         frmX0.Text = TTText(LG(1511))

@@ -1447,7 +1447,7 @@ bailout:
                             s1 = CStr(.lstFound.ItemData(anz))
                             ' ItemData carries the record number followed by two more digits; for
                             ' example, 123405 gives 1234.
-                            lDsNr = valI(Strings.Left(s1, Len(s1) - 2))
+                            lDsNr = valI(Microsoft.VisualBasic.Left(s1, Len(s1) - 2))
                             l1 = cbName.AddItem(Get_KartenName20(lDsNr), -1)
                             cbName.ItemData(l1) = lDsNr
                             If anz Mod 20 = 0 Then Application.DoEvents()
@@ -1456,7 +1456,7 @@ bailout:
                 Else
                     idx = .lstFound.ListIndex
                     s1 = CStr(.lstFound.ItemData(idx))
-                    lDsNr = valI(Strings.Left(s1, Len(s1) - 2))
+                    lDsNr = valI(Microsoft.VisualBasic.Left(s1, Len(s1) - 2))
                     l1 = cbName.AddItem(Get_KartenName20(lDsNr), -1)
                     cbName.ItemData(l1) = lDsNr
                 End If

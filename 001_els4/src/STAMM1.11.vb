@@ -1,0 +1,103 @@
+Option Strict Off
+Option Explicit On
+
+' The STAMM1 members its callers use and no file held: writing one right (Device_Rechte) in the
+' form of Delete_Device_Rechte, the OEM rights update and the import totals.
+Partial Module STAMM1
+
+    ' totals of one card import over all its blocks (STAMM1.7)
+    Public AnzAddedSum As Integer
+    Public AnzPersUSum As Integer
+    Public AnzUpdatedSum As Integer
+    Public NrOfBlocksAdded As Integer
+    Public keyTrspAdded As Boolean
+
+    ''' <summary>
+    ''' Gives StammNr the right on DeviceNr with time zone ZeitzonenNr. A present right is
+    ''' updated only with UpdateExisting. UpdateStamm marks the record changed, SendZUCmd sends the
+    ''' right to the line (and writes the programming flag). InsertDone / UpdateDone tell what was
+    ''' written.
+    ''' </summary>
+    Public Function Insert_Device_Rechte(ByVal StammNr As Integer, ByVal DeviceNr As Integer, ByVal ZeitzonenNr As Integer, ByVal uid As String, ByVal DeviceMndt As Integer, ByVal UpdateStamm As Boolean, ByVal UpdateExisting As Boolean, ByVal SendZUCmd As Boolean, ByVal DoCommit As Boolean, ByRef InsertDone As Boolean, ByRef UpdateDone As Boolean) As Boolean
+        Dim sTable, sql, sErgStr, sWhere As String
+        Dim Exists, NotFound As Boolean
+
+        InsertDone = False : UpdateDone = False
+        sTable = "quadalin.Device_Rechte"
+        sErgStr = Get_KartenName20(StammNr) & " - " & DEVICE1.Get_LeserName20(DeviceNr) & " - " & ZeitzonenNr
+        sql = "insert into " & sTable & " (StammNr,DeviceNr,ZeitzonenNr,LetzteAenderung_am,LetzteAenderung_von) values("
+        sql = sql & StammNr & "," & DeviceNr & "," & ZeitzonenNr & ",now(*)," & AddHk(uid) & ")"
+        If Not SQL_ExecInsertStatement(TBL_ZUTRITTSRECHT, "", sErgStr, sql, -193, Exists, uid, DeviceMndt, False) Then GoTo Insert_Device_Rechte_Err
+        If Exists Then
+            If UpdateExisting Then
+                sWhere = "where StammNr=" & StammNr & " and DeviceNr=" & DeviceNr & " and ZeitzonenNr<>" & ZeitzonenNr
+                sql = "update " & sTable & " set ZeitzonenNr=" & ZeitzonenNr & ",LetzteAenderung_am=now(*),LetzteAenderung_von=" & AddHk(uid) & " " & sWhere
+                If Not SQL_ExecUpdateStatement(TBL_ZUTRITTSRECHT, "", sErgStr, sql, 100, NotFound, uid, DeviceMndt, False) Then GoTo Insert_Device_Rechte_Err
+                UpdateDone = Not NotFound
+            End If
+        Else
+            InsertDone = True
+        End If
+
+        If InsertDone Or UpdateDone Then
+            If UpdateStamm Then
+                If Not Update_StammAenderung(StammNr, uid, False) Then GoTo Insert_Device_Rechte_Err
+            End If
+            If SendZUCmd Or ELSLINE_ONLINE2 Then
+                Send_OnlineCmd("ZU", DeviceNr, StammNr, CStr(ZeitzonenNr), False, 0, False)
+                If SendZUCmd Then
+                    If Not Write_ProgFlag(StammNr, CStr(DeviceNr), False) Then GoTo Insert_Device_Rechte_Err
+                End If
+            End If
+        End If
+
+        If DoCommit Then
+            If Not DATABASE.Commit() Then GoTo Insert_Device_Rechte_Err
+        End If
+        Return True
+
+Insert_Device_Rechte_Err:
+        If DoCommit Then DATABASE.Rollback()
+        Return False
+    End Function
+
+    ''' <summary>
+    ''' The OEM rights of StammNr on DeviceNr, as Get_Device_Rechte_OEM reads them: with
+    ''' UpdateStamm the record's ST_S1, Gueltig_von, Gueltig_bis and ST_I1 (new values), with
+    ''' UpdateRights the device right's sBytes (hex). The Db values are the ones read before.
+    ''' </summary>
+    Public Function Update_Device_Rechte_OEM(ByVal StammNr As Integer, ByVal DeviceNr As Integer, ByVal tModeDb As Integer, ByVal guVonDb As Double, ByVal guBisDb As Double, ByVal sBytesStammDb As Integer, ByVal tMode As Integer, ByVal guVon As Double, ByVal guBis As Double, ByVal sBytesDevice As Integer, ByVal sBytesStamm As Integer, ByVal uid As String, ByVal DeviceMndt As Integer, ByVal UpdateStamm As Boolean, ByVal UpdateRights As Boolean, ByVal DoCommit As Boolean) As Boolean
+        Dim sql, sErgStr As String
+        Dim NotFound As Boolean
+
+        sErgStr = Get_KartenName20(StammNr) & " - " & DEVICE1.Get_LeserName20(DeviceNr)
+        If UpdateStamm Then
+            sql = "update quadalin.Stamms set ST_S1=" & tMode
+            sql = sql & ",Gueltig_von=" & DbDateOrNull(guVon)
+            sql = sql & ",Gueltig_bis=" & DbDateOrNull(guBis)
+            sql = sql & ",ST_I1=" & sBytesStamm
+            sql = sql & " where StammNr=" & StammNr
+            If Not SQL_ExecUpdateStatement(TBL_STAMMSATZ, "", sErgStr, sql, 100, NotFound, uid, DeviceMndt, False) Then GoTo Update_Device_Rechte_OEM_Err
+        End If
+        If UpdateRights Then
+            sql = "update quadalin.Device_Rechte set sBytes=" & AddHk(hex0(sBytesDevice, 2))
+            sql = sql & ",LetzteAenderung_am=now(*),LetzteAenderung_von=" & AddHk(uid)
+            sql = sql & " where StammNr=" & StammNr & " and DeviceNr=" & DeviceNr
+            If Not SQL_ExecUpdateStatement(TBL_ZUTRITTSRECHT, "", sErgStr, sql, 100, NotFound, uid, DeviceMndt, False) Then GoTo Update_Device_Rechte_OEM_Err
+        End If
+        If DoCommit Then
+            If Not DATABASE.Commit() Then GoTo Update_Device_Rechte_OEM_Err
+        End If
+        Return True
+
+Update_Device_Rechte_OEM_Err:
+        If DoCommit Then DATABASE.Rollback()
+        Return False
+    End Function
+
+    Private Function DbDateOrNull(ByVal d As Double) As String
+        If d <= 0 Then Return DB_NULL
+        Return Convert_DateTime(ShortDateTimeDblToDb(d))
+    End Function
+
+End Module

@@ -1,0 +1,137 @@
+Option Strict Off
+Option Explicit On
+
+' The deviceF members its other files call and none held: the device flags read by their short
+' names (kept in deviceX), the assignment lists, the SPS and I/O configuration pages, the
+' transponder-type byte DX_S1 and the version query.
+Partial Friend Class deviceF
+
+    ' set while chkX_CheckStateChanged clears the partner boxes itself
+    Private ai As Boolean
+
+    ' Buttons_Enable compares the number field with the stored number
+    Private Const DLG_TYP_IDX As Integer = 0
+    Private Const DX0_IDX As Integer = DXNR_IDX
+    Private Const XG0_NR_IDX As Integer = 0
+    Private Const DX1_IDX As Integer = DXNR_IDX
+
+    Private ReadOnly Property IsZuoDevice() As Boolean
+        Get
+            Return deviceX.IsZuoDevice
+        End Get
+    End Property
+
+    Private ReadOnly Property IsModemDevice() As Boolean
+        Get
+            Return deviceX.IsModemDevice
+        End Get
+    End Property
+
+    Private ReadOnly Property IsProgramer() As Boolean
+        Get
+            Return deviceX.IsProgramer
+        End Get
+    End Property
+
+    ''' <summary>
+    ''' The mandant chosen in cbMandant, or the device's own when FromDevice is set.
+    ''' </summary>
+    Private Function Selected_MandantNr(ByVal FromDevice As Boolean) As Integer
+        If FromDevice Or cbMandant.SelectedIndex < 0 Then Return DeviceMandant
+        Return Compatibility.VB6.GetItemData(cbMandant, cbMandant.SelectedIndex)
+    End Function
+
+    ''' <summary>
+    ''' Lists in lstDevice the devices assigned to this programmer, modem or area.
+    ''' </summary>
+    Private Sub Get_Zugeordnete_Geraete(ByVal FromDevice As Boolean)
+        HANDHELD1.Get_Zuo_Devices_lstM(Selected_MandantNr(FromDevice), ELS_4.device.DeviceNr, lstDevice)
+    End Sub
+
+    ''' <summary>
+    ''' Reads the programmer, modem or area this device is assigned to (ZuoDev) and offers them
+    ''' all in cbHandheld.
+    ''' </summary>
+    Private Sub Get_ZuoDevices()
+        Dim DbError As Boolean
+        Dim TypeSelect As String
+        HANDHELD1.Get_Device_Zuordnung(ELS_4.device.DeviceNr, ZuoDev, DbError)
+        If DbError Then Exit Sub
+        If ELS_4.USE_AREA_ZUO Then
+            TypeSelect = "'04','05','06','07','08','09','0A','0B','0E','31','FF'"
+        Else
+            TypeSelect = "'04','05','06','07','08','09','0A','0B','0E','31'"
+        End If
+        HANDHELD1.Get_ZuoDevs_cb(Selected_MandantNr(False), DeviceMandant, ZuoDev.DeviceNr, TypeSelect, cbHandheld)
+    End Sub
+
+    ''' <summary>
+    ''' The stored SPS configurations of this device type in cbSPSConfig, this device's selected.
+    ''' </summary>
+    Private Sub Get_SPS_Config()
+        Dim DbError As Boolean
+        SPS_ConfigNr = SPS1.Get_SPS_ConfigNr(ELS_4.device.DeviceTyp.Value, ELS_4.device.DeviceNr, DbError)
+        If DbError Then Exit Sub
+        SPS1.Get_SPS_Config_cb(ELS_4.device.DeviceTyp.Value, SPS_ConfigNr, cbSPSConfig)
+        If cbSPSConfig.SelectedIndex >= 0 Then
+            SPS1.Get_SPS_Config_deviceF(ELS_4.device.DeviceTyp.Value, Compatibility.VB6.GetItemData(cbSPSConfig, cbSPSConfig.SelectedIndex), SPS_ConfigNr, ELS_4.device.DeviceNr)
+        End If
+    End Sub
+
+    ''' <summary>
+    ''' Saves a changed SPS selection or parameter (MFS, OEM, ACM); PTG and PRO keep their I/O
+    ''' configuration in the device record. SPS_changed tells whether anything was written.
+    ''' </summary>
+    Private Function Check_SPS_Config(ByRef SPS_changed As Boolean) As Boolean
+        Dim zx(4) As Integer
+        SPS_changed = False
+        If Not (IsMfsDevice Or IsOemDevice Or IsAcmDevice) Then Return True
+        Check_SPS_Config = SPS1.Check_SPS_Config_deviceF(ELS_4.device.DeviceTyp.Value, SPS_ConfigNr, zx, SPS_changed)
+    End Function
+
+    Private Sub Get_PTG_IO_Config()
+        SPS1.Get_PTG_IO_Config_deviceF(ar(DXC1_IDX))
+    End Sub
+
+    Private Sub Get_PRO_IO_Config()
+        SPS1.Get_PRO_IO_Config_deviceF(IsProBSDevice, ar(DXS4_IDX), ar(DXI4_IDX))
+    End Sub
+
+    ''' <summary>
+    ''' DX_S1 from the card-read boxes (bits 1, 4, 16, 64, as deviceF.10 shows them) and, for
+    ''' type 16, the short reading range (&amp;H80).
+    ''' </summary>
+    Private Function Build_tTyp2() As Integer
+        Dim T, r As Integer
+        For T = 1 To 4
+            If chkOnlineCardread(T - 1).CheckState = CheckState.Checked Then r = r Or (xBit(T - 1) * xBit(T - 1))
+        Next T
+        If ELS_4.device.DeviceTyp.Value = "16" AndAlso chkShortDistance.CheckState = CheckState.Checked Then r = r Or &H80
+        Build_tTyp2 = r
+    End Function
+
+    ''' <summary>
+    ''' The settings of a DX_S1 value as text: the captions of its boxes.
+    ''' </summary>
+    Private Function Build_tTyp2Einst(ByVal tTyp2 As Integer) As String
+        Dim T As Integer
+        Dim s As String = ""
+        For T = 1 To 4
+            If (tTyp2 And (xBit(T - 1) * xBit(T - 1))) > 0 Then s = AddByComma(s, chkOnlineCardread(T - 1).Text)
+        Next T
+        If (tTyp2 And &H80) = &H80 Then s = AddByComma(s, chkShortDistance.Text)
+        If s = "" Then s = "-"
+        Build_tTyp2Einst = s
+    End Function
+
+    ''' <summary>
+    ''' Asks the device for its version ("Q") and shows the answer.
+    ''' </summary>
+    Private Sub Get_Version()
+        Dim gx2 As String = ""
+        If Send_DalbeVio(ar(6), ar(7), ar(2), ar(4), ar(8), "Q", -1, 0, deviceX.IsProgramer, gx2) Then
+            MsgBox1(LG(207) & ": " & gx2, MsgBoxStyle.Information, "")
+        End If
+    End Sub
+
+End Class
