@@ -102,7 +102,7 @@ Driver=PostgreSQL Unicode
 Servername=127.0.0.1
 Port=$PORT
 Database=$DB
-MaxVarcharSize=8190
+MaxVarcharSize=8192
 Protocol=7.4-2
 
 EOF

@@ -207,6 +207,7 @@ create table quadalin.Device_Rechte (
   ZeitzonenNr integer,
   LetzteAenderung_am timestamp(3),
   LetzteAenderung_von citext,
+  sBytes citext,
   primary key (StammNr, DeviceNr)
 );
 
@@ -216,10 +217,10 @@ create table quadalin.Device_TempRechte (
   StammNr integer,
   ZeitzonenNr integer,
   ZeitzonenNrZuvor citext,
-  TempGueltigVon timestamp(3),
-  TempGueltigBis timestamp(3),
-  TempGuVonAktivieren integer,
-  TempGuBisDeaktivieren integer,
+  Gueltig_von timestamp(3),
+  Gueltig_bis timestamp(3),
+  gu_von_aktivieren integer,
+  gu_bis_deaktivieren integer,
   LetzteAenderung_am timestamp(3),
   LetzteAenderung_von citext,
   MandantNr integer,
@@ -317,14 +318,14 @@ create table quadalin.Zeitzonen (
 create table quadalin.FTagKalender (
   FTagKalenderNr integer,
   Beschreibung citext,
-  FTK_C1 citext,
-  FTK_C2 citext,
-  FTK_C3 citext,
-  FTK_C4 citext,
-  FTK_C5 citext,
-  FTK_C6 citext,
-  FTK_C7 citext,
-  FTK_C8 citext,
+  FeiertageDesc1 citext,
+  FeiertageDesc2 citext,
+  FeiertageDesc3 citext,
+  FeiertageDesc4 citext,
+  FeiertageOk citext,
+  TagMonat citext,
+  FTagBewegNr integer,
+  FTagNextYearOk citext,
   LetzteAenderung_am timestamp(3),
   LetzteAenderung_von citext,
   MandantNr integer,
@@ -558,7 +559,7 @@ create table quadalin.Stamms (
   gesperrt integer,
   Gueltig_von timestamp(3),
   Gueltig_bis timestamp(3),
-  GueltigX integer,
+  gu_von_aktivieren integer,
   ZE_Buchung_Ok integer,
   ST_S2 integer,
   ST_T2 citext,
@@ -617,6 +618,14 @@ create table quadalin.Stamm_PicData (
   PicFile_Len integer,
   LetzteAenderung_am timestamp(3),
   LetzteAenderung_von citext,
+  PicData_01 text,
+  PicData_02 text,
+  PicData_03 text,
+  PicData_04 text,
+  PicData_05 text,
+  PicData_06 text,
+  PicData_07 text,
+  PicData_08 text,
   primary key (StammNr)
 );
 
@@ -629,9 +638,9 @@ create table quadalin.Stamm_PicDataX (
 
 create table quadalin.Stamm_GueltigX (
   StammNr integer,
-  GueltigXVon timestamp(3),
-  GueltigXBis timestamp(3),
-  primary key (StammNr)
+  Gueltig_von timestamp(3),
+  Gueltig_bis timestamp(3),
+  primary key (StammNr, Gueltig_von)
 );
 
 create table quadalin.Stamm_Blacklist (
@@ -705,7 +714,7 @@ create table quadalin.Ereignisse (
   EreignisInfoNr integer,
   ZE_Buchung integer,
   MandantNr integer,
-  EreignisText citext,
+  UniqueCheck citext,
   primary key (LfdNr)
 );
 

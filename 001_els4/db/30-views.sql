@@ -36,7 +36,7 @@ create view quadalin.VDevice_Zuordnung2 as
   left join quadalin.Device_Typen dt on dt.DeviceTyp = d.DeviceTyp;
 
 create view quadalin.VDevice_Rechte as
-  select r.StammNr, r.DeviceNr, r.ZeitzonenNr, r.LetzteAenderung_am, r.LetzteAenderung_von,
+  select r.StammNr, r.DeviceNr, r.ZeitzonenNr, r.LetzteAenderung_am, r.LetzteAenderung_von, r.sBytes,
          s.KartenNr, s.Name, s.Vorname, s.StammTyp, s.TransponderTyp, s.TransponderSNr, s.gesperrt,
          s.Gueltig_von, s.Gueltig_bis, s.ST_S1, s.ST_S2, s.ST_T1, s.ST_T2, s.ST_I1, s.ST_I2,
          s.Feld1, s.Feld2, s.Feld3, s.Bemerkung, s.MandantNr as StammMandantNr,
@@ -52,8 +52,10 @@ create view quadalin.VDevice_Rechte as
   left join quadalin.Zeitzonen zz on zz.ZeitzonenNr = r.ZeitzonenNr;
 
 create view quadalin.VDevice_TempRechte as
-  select t.*, d.MandantNr as DeviceMandantNr, d.LineNr, s.gesperrt, s.Gueltig_von, s.Gueltig_bis,
-         s.Gueltig_von as StammGueltigVon, s.Gueltig_bis as StammGueltigBis, s.GueltigX as gu_von_aktivieren
+  select t.*, t.Gueltig_von as TempGueltigVon, t.Gueltig_bis as TempGueltigBis,
+         t.gu_von_aktivieren as TempGuVonAktivieren, t.gu_bis_deaktivieren as TempGuBisDeaktivieren,
+         d.MandantNr as DeviceMandantNr, d.LineNr, s.gesperrt,
+         s.Gueltig_von as StammGueltigVon, s.Gueltig_bis as StammGueltigBis
   from quadalin.Device_TempRechte t
   join quadalin.Devices d on d.DeviceNr = t.DeviceNr
   join quadalin.Stamms s on s.StammNr = t.StammNr;
@@ -101,8 +103,8 @@ create view quadalin.VStamms_BE_GpZuordnung as
 
 create view quadalin.VStamms_GueltigX as
   select s.StammNr, s.TransponderTyp, s.gesperrt, s.Gueltig_von, s.Gueltig_bis, s.Gueltig_bis as StammGueltigBis,
-         s.GueltigX as gu_von_aktivieren, s.MandantNr, s.LetzteAenderung_am, s.LetzteAenderung_von,
-         gx.GueltigXVon, gx.GueltigXBis
+         s.gu_von_aktivieren, s.MandantNr, s.LetzteAenderung_am, s.LetzteAenderung_von,
+         gx.Gueltig_von as GueltigXVon, gx.Gueltig_bis as GueltigXBis
   from quadalin.Stamms s join quadalin.Stamm_GueltigX gx on gx.StammNr = s.StammNr;
 
 create view quadalin.VEreignisse as

@@ -23,3 +23,5 @@ insert into quadalin.Device_Typen
   select upper(lpad(to_hex(n), 2, '0')), 'Typ ' || upper(lpad(to_hex(n), 2, '0'))
   from (select generate_series(4, 24) union all select generate_series(32, 34)
         union all select generate_series(49, 79)) t(n);
+-- line 1, which the line server (002, elbemex.ini LineNr=1) and Read_Lines of 001 look up
+insert into quadalin.Lines values (1, null, 'Linie 1', null, null, 0, 0, 0, 0, now(), 'SYS', 0);
