@@ -79,6 +79,8 @@ Public Class HliTests
         Assert.Equal(value, GetField(other, "C1", 0))
         ' an update that finds no row is SQLCODE 100
         Assert.Equal(100, HLI.wsqlexec("EXECUTE IMMEDIATE update quadalin.ELS_VarConfig set C6=null where 1=0"))
+        Assert.Equal(0, HLI.wsqlexec("EXECUTE IMMEDIATE update quadalin.ELS_VarConfig set C6=null"))
+        Assert.Equal(0, HLI.wsqlexec("COMMIT"))
         HLI.QueryUnload()
         other.QueryUnload()
     End Sub
@@ -145,12 +147,12 @@ Public Class HliTests
         Dim ret As Integer
         Dim HLI = Connect("T_NOW", "DBA", "SQL", ret)
         Assert.Equal(0, ret)
-        Assert.Equal(0, HLI.wsqlexec("EXECUTE IMMEDIATE insert into quadalin.Journal values(null, now(*),'I','now(*) test','DBA',0)"))
+        Assert.Equal(0, HLI.wsqlexec("EXECUTE IMMEDIATE insert into quadalin.Journal values(null, now(*),'I','now(*) Müller €','DBA',0)"))
         Assert.Equal(0, HLI.wsqlexec("PREPARE S1 FROM select Journal, date(Datum) - date(now(*)) from quadalin.Journal where Journal like 'now(*)%'"))
         Assert.Equal(0, HLI.wsqlexec("DECLARE C1 CURSOR FOR S1"))
         Assert.Equal(0, HLI.wsqlexec("OPEN C1"))
         Assert.Equal(0, HLI.wsqlexec("FETCH C1"))
-        Assert.Equal("now(*) test", GetField(HLI, "C1", 0))
+        Assert.Equal("now(*) Müller €", GetField(HLI, "C1", 0))
         Assert.Equal("0", GetField(HLI, "C1", 1))
         Assert.Equal(0, HLI.wsqlexec("ROLLBACK"))
         HLI.QueryUnload()
