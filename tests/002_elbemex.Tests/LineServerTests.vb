@@ -1,0 +1,70 @@
+Imports System.IO
+Imports elbemex
+
+' The line server's jobs behind its licence check (the demo licence makes the program stop in
+' InitProgram). The test prepares what MainInit and InitProgram set before and after the check,
+' with the program's own routines, on the database of scripts/els-db.sh, then lets the main loop
+' (ONLINE1.DoMainLoop) poll and work the OnlineCmd queue.
+Public Class LineServerTests
+
+    Private Shared Function Rows(ByVal xtable As String, ByVal xwhere As String) As Integer
+        Dim DbError As Boolean
+        Rows = ONLINE1.Get_Count(xtable, xwhere, 0, DbError)
+        Assert.False(DbError, "Get_Count " & WSQLLINE.LastSqlError & vbLf & elbemex.My.MyProject.Forms.onlineF.txt1.Text)
+    End Function
+
+    <Fact>
+    Public Sub TimeZoneCommandIsTakenFromTheQueueAndWorked()
+        Dim dir As String = Path.Combine(Path.GetTempPath(), "elbemex-test-" & Guid.NewGuid().ToString("N"))
+        Directory.CreateDirectory(dir)
+        For Each n As String In New String() {"elbemex.ini", "elbemex.lg", "OEMANSI.DAT"}
+            File.Copy(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, n), Path.Combine(dir, n))
+        Next
+        ' els4.ini: the database is reached through ODBC as a client (nothing to start)
+        File.WriteAllText(Path.Combine(dir, "els4.ini"), "[Settings]" & vbCrLf & "SQLservername=els4db" & vbCrLf & "[els4db]" & vbCrLf & "SQLstart=$(ODBC) $(CLIENT)" & vbCrLf)
+
+        ' MainInit, before the licence check
+        ONLINE1.AppDir = dir & "\"
+        ONLINE1.ELS4_Inifile = ONLINE1.AppDir & "els4.ini"
+        ONLINE1.LINE_Inifile = ONLINE1.AppDir & "elbemex.ini"
+        ONLINE1.xLineNr = 1
+        ONLINE1.AppTitle = "ELS4 LINE1"
+        ONLINE1.DebugOn = True                  ' DoMainLoop hands errors to its caller instead of End
+        Assert.True(LoadTextFile(ONLINE1.AppDir & "elbemex.lg", "GR", ONLINE1.MAX_SZ), "LoadTextFile")
+        ONLINE1.DB_SERV = "els4db"
+        ONLINE1.DB_START = "els4db:els4"
+        ONLINE1.TBL_KOMMANDO = ONLINE1.lg(21)
+        ONLINE1.TBL_ONLINE_CMD = ONLINE1.lg(21)
+        Dim d As String = "", r As Integer
+        Assert.True(ONLINE1.InitOemAndAnsi(d, r), "ONLINE1.InitOemAndAnsi")
+        Assert.True(ONLINE1.Start_els4db(), "ONLINE1.Start_els4db")
+        ' InitProgram: login as the line server's user, then what follows the licence check
+        Assert.True(WSQLLINE.ConnectAsELSline("LineCon1"), "WSQLLINE.ConnectAsELSline")
+        Try
+            ONLINE1.xLG_DB = 1                  ' InitProgram: VarConfig S4 empty
+            Assert.True(HISTORY.Read_EventDesc(), "HISTORY.Read_EventDesc")
+            Assert.True(ONLINE1.Create_DalbeVio(), "ONLINE1.Create_DalbeVio")
+            Assert.True(KDS_MIO.Fill_ZZoneMinuten(-1), "KDS_MIO.Fill_ZZoneMinuten")
+
+            ' the row 001 writes when a time zone is saved (Send_OnlineCmd "ZE", zeitzoneF)
+            WSQLLINE.SQL_ExecSqlStatement("delete from quadalin.OnlineCmd where LineNr=1", 100, False, True)
+            Assert.True(WSQLLINE.SQL_ExecSqlStatement("insert into quadalin.OnlineCmd values(null,3,1,now(*),'ZE',0,0,'5')", 0, False, True), "insert " & WSQLLINE.LastSqlError)
+            Assert.Equal(1, Rows("quadalin.OnlineCmd", "where LineNr=1 and Kommando='ZE'"))
+
+            ' the main loop: the first pass finds no devices, the next polls the queue
+            ONLINE1.Counter5 = True
+            For i As Integer = 1 To 5
+                ONLINE1.DoMainLoop()
+            Next
+            Assert.Equal(0, Rows("quadalin.OnlineCmd", "where LineNr=1"))
+            Assert.Equal(0, Rows("quadalin.OnlineCmd_Failed", "where Kommando='ZE' and Parameter='5'"))
+        Finally
+            WSQLLINE.DisconnectELSline("LineCon1")
+            Try
+                Directory.Delete(dir, True)
+            Catch ex As IOException
+            End Try
+        End Try
+    End Sub
+
+End Class
