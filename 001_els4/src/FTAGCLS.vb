@@ -118,8 +118,8 @@ Friend Class FTagCls
         If USER1.DisplayUserOnly Then Exit Sub
         If Not ELS_4.XXX_FEIERTAGE Then Exit Sub
 
-        Knode = RootNode.Nodes.Add("tvlv-ftagkl", NodeDesc, MDI1.ImageTList_i4_F.biFIRMEN)
-        Knode.SelectedImageIndex = MDI1.ImageTList_i4_F.biFIRMEN
+        Knode = RootNode.Nodes.Add("tvlv-ftagkl", NodeDesc, 42)
+        Knode.SelectedImageIndex = 42
         ' A child node gives the root node an expand marker.
         Knode.Nodes.Add("tvlv-ftagkl_x", "-")
     End Sub

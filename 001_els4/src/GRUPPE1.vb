@@ -1887,7 +1887,7 @@ lbl_GetGroup_StammValue:
 
     ''' <summary>
     ''' Returns the device types usable with a transponder type as a comma list of AddHk items,
-    ''' ready for a SQL "in (...)" clause. XXX_PRO_SELTAVAN extends the list for types 02 and 03.
+    ''' ready for a SQL "in (...)" clause. XXX_PRO_DEISTER extends the list for types 02 and 03.
     ''' </summary>
     Private Function Get_TransponderOkDevices(ByVal TrspndrTyp As String) As String
         Dim zr_Devices As String
@@ -1922,7 +1922,7 @@ lbl_GetGroup_StammValue:
                 zr_Devices += "," + AddHk("18")
                 zr_Devices += "," + AddHk("34")
                 zr_Devices += "," + AddHk("3C")
-                If XXX_PRO_SELTAVAN Then
+                If XXX_PRO_DEISTER Then
                     zr_Devices += "," + AddHk("40")
                     zr_Devices += "," + AddHk("41")
                     zr_Devices += "," + AddHk("42")

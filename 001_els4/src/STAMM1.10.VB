@@ -125,7 +125,7 @@ Partial Module STAMM1
             Case "40", "41", "42", "49", "4B", "4D", "4F"
                 Ss2 = AddHk("00")
                 Ss2 = AddByComma1(Ss2, AddHk("01"))
-                If XXX_PRO_SELTAVAN Then
+                If XXX_PRO_DEISTER Then
                     Ss2 = AddByComma1(Ss2, AddHk("02"))
                     Ss2 = AddByComma1(Ss2, AddHk("03"))
                 End If

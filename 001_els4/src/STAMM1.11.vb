@@ -100,4 +100,35 @@ Update_Device_Rechte_OEM_Err:
         Return Convert_DateTime(ShortDateTimeDblToDb(d))
     End Function
 
+    ''' <summary>
+    ''' Loads the master-data types 0..4 from Stamm_Typen: xFeld(typ, 1..3) the captions of Feld1..3,
+    ''' xFeld(typ, 4) the type name, also shown by els4F.mStamm_Typen. TypesFound tells whether any
+    ''' type is defined.
+    ''' </summary>
+    Public Function Get_Stamm_Typen(ByRef TypesFound As Boolean) As Boolean
+        Dim rec(,) As String
+        Dim i, n, typ As Integer
+        Dim more As Boolean
+
+        TypesFound = False
+        ReDim rec(MAX_STAMMTYP + 1, 5)
+        If Not ReadXRowsXFields("quadalin.Stamm_Typen", "StammTyp,Beschreibung,Feld1,Feld2,Feld3", "", "order by StammTyp", 5, MAX_STAMMTYP + 1, rec, 0, n, more, 0, 0) Then Exit Function
+        For typ = 0 To MAX_STAMMTYP
+            For i = 1 To 4
+                xFeld(typ, i) = ""
+            Next
+        Next
+        For i = 1 To n
+            typ = valI(rec(i, 1))
+            If typ < 0 Or typ > MAX_STAMMTYP Then Continue For
+            xFeld(typ, 4) = rec(i, 2)
+            xFeld(typ, 1) = rec(i, 3)
+            xFeld(typ, 2) = rec(i, 4)
+            xFeld(typ, 3) = rec(i, 5)
+            If els4F.mStamm_Typen(typ) IsNot Nothing Then els4F.mStamm_Typen(typ).Text = rec(i, 2)
+            TypesFound = True
+        Next
+        Get_Stamm_Typen = True
+    End Function
+
 End Module

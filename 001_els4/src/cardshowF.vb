@@ -275,7 +275,7 @@ Friend Class cardshowF
                         Case 128
                             ForceSelectD = AddHk("00") + "," + AddHk("01") + "," + AddHk("0C") + "," + AddHk("2A") + "," + AddHk("2B")
 
-                            If XXX_PRO_SELTAVAN Then
+                            If XXX_PRO_DEISTER Then
                                 ForceSelectD = ForceSelectD + "," + AddHk("02") + "," + AddHk("03")
                             End If
                     End Select

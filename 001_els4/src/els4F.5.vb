@@ -441,14 +441,14 @@ Partial Friend Class els4F
                         If DoEditMode Then
 
                             DoEditModeAll()
-                            If mEdit_PrintForm.Enabled Then set_mEditXx_Visible(mEdit_x2, True) : set_mEditX_Visible(mEdit_PrintForm, True)
+                            If mEdit_PrintForm.Enabled Then mEditXx_Visible(mEdit_x2) = True : mEditX_Visible(mEdit_PrintForm) = True
 
                             If mEdit_PrintCSV.Enabled Then
                                 Dim cVisible As Boolean
                                 ' The CSV entry is shown only when more than one item is selected
                                 ' in lv1 or lv2.
                                 cVisible = Not (lv1.SelectCount <= 1 AndAlso lv2.SelectCount <= 1)
-                                set_mEditXx_Visible(mEdit_x7, cVisible) : set_mEditX_Visible(mEdit_PrintCSV, cVisible)
+                                mEditXx_Visible(mEdit_x7) = cVisible : mEditX_Visible(mEdit_PrintCSV) = cVisible
                             End If
 
                         End If

@@ -262,9 +262,9 @@ Partial Friend Class els4F
                             Select Case xStr(2)
                                 Case "0E", "31", "33", "35", "3D"
                                 Case Else
-                                    set_mEditXx_Visible(mEdit_x4, True)
-                                    set_mEditX_Visible(mEdit_WriteData, True)
-                                    set_mEditX_Visible(mEdit_ReadEvents, True)
+                                    mEditXx_Visible(mEdit_x4) = True
+                                    mEditX_Visible(mEdit_WriteData) = True
+                                    mEditX_Visible(mEdit_ReadEvents) = True
                                     If DEFAULT_ELS_VERSION Then
                                         lv1.UnSelectAll()
                                     Else
@@ -272,8 +272,8 @@ Partial Friend Class els4F
                                     End If
                             End Select
                         ElseIf InStr(1, Tmp.Name, "tvlv-geraet_MX", CompareMethod.Text) = 1 Then 
-                            set_mEditXx_Visible(mEdit_x1, True)
-                            set_mEditX_Visible(mEdit_Connect, True)
+                            mEditXx_Visible(mEdit_x1) = True
+                            mEditX_Visible(mEdit_Connect) = True
                             If DEFAULT_ELS_VERSION Then
                                 lv1.UnSelectAll()
                             Else
@@ -303,8 +303,8 @@ Partial Friend Class els4F
             Else
                 If Not CallerIsLv2 Then DoEditModeAll()
                 If InStr(1, Tmp.Name, "tvlv-gruppe", CompareMethod.Text) = 1 Then
-                    set_mEditXx_Visible(mEdit_x5, True)
-                    set_mEditX_Visible(mEdit_GroupMembers, True)
+                    mEditXx_Visible(mEdit_x5) = True
+                    mEditX_Visible(mEdit_GroupMembers) = True
                     lv12_Unselect(False)
                 End If
             End If

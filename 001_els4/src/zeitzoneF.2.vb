@@ -1,0 +1,42 @@
+Option Strict Off
+Option Explicit On
+
+' The Shown handler that zeitzoneF's constructor attaches: it loads the time zone ZZoneNr
+' (Tag "update") into ar, the description and the 42 interval fields, or starts a new one.
+Partial Friend Class zeitzoneF
+
+    Private Sub zeitzoneF_Shown(ByVal sender As Object, ByVal e As System.EventArgs)
+        Dim rec(,) As String
+        Dim n, i As Integer
+        Dim more As Boolean
+        Dim s As String
+
+        ReDim ar(3)
+        ar(1) = CStr(ZeitzonenNr) : ar(2) = "" : ar(3) = ""
+        If CStr(Me.Tag) = "update" Then
+            ReDim rec(1, 3)
+            If Not ReadXRowsXFields(xtable, "ZeitzonenNr,Beschreibung,ZeitenString", "where ZeitzonenNr=" & ZeitzonenNr, "", 3, 1, rec, 100, n, more, 0, 0) Then Me.Unload() : Exit Sub
+            If n = 1 Then
+                ar(1) = rec(1, 1) : ar(2) = rec(1, 2) : ar(3) = rec(1, 3)
+            End If
+        End If
+        txtEdit(0).Text = ar(1)
+        txtEdit(1).Text = ar(2)
+        ' An interval pair left at 0000-0000 shows empty (CheckIntervals reads empty as 0000).
+        For i = 1 To 6 * 7
+            s = Mid(ar(3), i * 4 - 3, 4)
+            If s = "" Then s = N4
+            xIntv(i) = s
+        Next
+        For i = 1 To 6 * 7 Step 2
+            If xIntv(i) = N4 And xIntv(i + 1) = N4 Then
+                intv(i).Text = "" : intv(i + 1).Text = ""
+            Else
+                intv(i).Text = xIntv(i) : intv(i + 1).Text = xIntv(i + 1)
+            End If
+        Next
+        UnloadMode = UnloadModeEnum.ulUser
+        xSetFocus(txtEdit(1), False)
+    End Sub
+
+End Class
