@@ -27,8 +27,8 @@ Public Class LineServerTests
         ONLINE1.AppDir = dir & "\"
         ONLINE1.ELS4_Inifile = ONLINE1.AppDir & "els4.ini"
         ONLINE1.LINE_Inifile = ONLINE1.AppDir & "elbemex.ini"
-        ONLINE1.xLineNr = 1
-        ONLINE1.AppTitle = "ELS4 LINE1"
+        ONLINE1.xLineNr = 7                     ' a line of its own, so other tests' queue rows stay apart
+        ONLINE1.AppTitle = "ELS4 LINE7"
         ONLINE1.DebugOn = True                  ' DoMainLoop hands errors to its caller instead of End
         Assert.True(LoadTextFile(ONLINE1.AppDir & "elbemex.lg", "GR", ONLINE1.MAX_SZ), "LoadTextFile")
         ONLINE1.DB_SERV = "els4db"
@@ -39,7 +39,7 @@ Public Class LineServerTests
         Assert.True(ONLINE1.InitOemAndAnsi(d, r), "ONLINE1.InitOemAndAnsi")
         Assert.True(ONLINE1.Start_els4db(), "ONLINE1.Start_els4db")
         ' InitProgram: login as the line server's user, then what follows the licence check
-        Assert.True(WSQLLINE.ConnectAsELSline("LineCon1"), "WSQLLINE.ConnectAsELSline")
+        Assert.True(WSQLLINE.ConnectAsELSline("LineCon7"), "WSQLLINE.ConnectAsELSline")
         Try
             ONLINE1.xLG_DB = 1                  ' InitProgram: VarConfig S4 empty
             Assert.True(HISTORY.Read_EventDesc(), "HISTORY.Read_EventDesc")
@@ -47,19 +47,19 @@ Public Class LineServerTests
             Assert.True(KDS_MIO.Fill_ZZoneMinuten(-1), "KDS_MIO.Fill_ZZoneMinuten")
 
             ' the row 001 writes when a time zone is saved (Send_OnlineCmd "ZE", zeitzoneF)
-            WSQLLINE.SQL_ExecSqlStatement("delete from quadalin.OnlineCmd where LineNr=1", 100, False, True)
-            Assert.True(WSQLLINE.SQL_ExecSqlStatement("insert into quadalin.OnlineCmd values(null,3,1,now(*),'ZE',0,0,'5')", 0, False, True), "insert " & WSQLLINE.LastSqlError)
-            Assert.Equal(1, Rows("quadalin.OnlineCmd", "where LineNr=1 and Kommando='ZE'"))
+            WSQLLINE.SQL_ExecSqlStatement("delete from quadalin.OnlineCmd where LineNr=7", 100, False, True)
+            Assert.True(WSQLLINE.SQL_ExecSqlStatement("insert into quadalin.OnlineCmd values(null,3,7,now(*),'ZE',0,0,'5')", 0, False, True), "insert " & WSQLLINE.LastSqlError)
+            Assert.Equal(1, Rows("quadalin.OnlineCmd", "where LineNr=7 and Kommando='ZE'"))
 
             ' the main loop: the first pass finds no devices, the next polls the queue
             ONLINE1.Counter5 = True
             For i As Integer = 1 To 5
                 ONLINE1.DoMainLoop()
             Next
-            Assert.Equal(0, Rows("quadalin.OnlineCmd", "where LineNr=1"))
+            Assert.Equal(0, Rows("quadalin.OnlineCmd", "where LineNr=7"))
             Assert.Equal(0, Rows("quadalin.OnlineCmd_Failed", "where Kommando='ZE' and Parameter='5'"))
         Finally
-            WSQLLINE.DisconnectELSline("LineCon1")
+            WSQLLINE.DisconnectELSline("LineCon7")
             Try
                 Directory.Delete(dir, True)
             Catch ex As IOException
