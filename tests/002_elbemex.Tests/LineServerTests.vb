@@ -41,6 +41,8 @@ Public Class LineServerTests
         ' InitProgram: login as the line server's user, then what follows the licence check
         Assert.True(WSQLLINE.ConnectAsELSline("LineCon7"), "WSQLLINE.ConnectAsELSline")
         Try
+            Dim err1 As Boolean
+            Assert.True(WSQLLINE.Get_DB_I8_VERSION(err1), "WSQLLINE.Get_DB_I8_VERSION")
             ONLINE1.xLG_DB = 1                  ' InitProgram: VarConfig S4 empty
             Assert.True(HISTORY.Read_EventDesc(), "HISTORY.Read_EventDesc")
             Assert.True(ONLINE1.Create_DalbeVio(), "ONLINE1.Create_DalbeVio")
