@@ -75,6 +75,7 @@ alter schema sys owner to quadalin;
 set role quadalin;
 set search_path = sa, quadalin, pg_catalog, public;
 \i $DB_DIR/20-tables.sql
+\i $DB_DIR/25-keys.sql
 \i $DB_DIR/30-views.sql
 \i $DB_DIR/40-grants.sql
 \i $DB_DIR/50-seed.sql
