@@ -70,7 +70,8 @@ Public Class PortServerTests
     End Function
 
     Private Shared Function SendTelegram(ByVal ip As String, ByVal data() As Byte) As Integer
-        Using c As New TcpClient()
+        ' sent from the listed address itself (on 127.0.1.1 the kernel would pick 127.0.0.1)
+        Using c As New TcpClient(New IPEndPoint(IPAddress.Parse(ip), 0))
             c.Connect(ip, PORT)
             Dim s As NetworkStream = c.GetStream()
             s.ReadTimeout = 10000
