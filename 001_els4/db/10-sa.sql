@@ -92,13 +92,15 @@ create function sa.int_eq_citext(integer, citext) returns boolean language sql i
 create operator sa.= (leftarg = citext, rightarg = integer, function = sa.citext_eq_int, commutator = operator(sa.=));
 create operator sa.= (leftarg = integer, rightarg = citext, function = sa.int_eq_citext, commutator = operator(sa.=));
 
--- A NULL inserted into an autoincrement key gets the next number (max + 1), as in SQL Anywhere.
+-- A NULL inserted into an autoincrement key gets the next number, as in SQL Anywhere: from the
+-- sequence tg_argv[1], which an explicit key moves past.
 create function sa.fill_autoinc() returns trigger language plpgsql as $$
-declare n bigint;
+declare v jsonb := to_jsonb(new) -> tg_argv[0];
 begin
-  if to_jsonb(new) -> tg_argv[0] = 'null'::jsonb then
-    execute format('select coalesce(max(%I), 0) + 1 from %I.%I', tg_argv[0], tg_table_schema, tg_table_name) into n;
-    new := jsonb_populate_record(new, jsonb_build_object(tg_argv[0], n));
+  if v = 'null'::jsonb then
+    new := jsonb_populate_record(new, jsonb_build_object(tg_argv[0], nextval(tg_argv[1])));
+  elsif (v #>> '{}')::bigint > coalesce(pg_sequence_last_value(tg_argv[1]::regclass), 0) then
+    perform setval(tg_argv[1], (v #>> '{}')::bigint);
   end if;
   return new;
 end $$;

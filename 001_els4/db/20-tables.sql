@@ -93,7 +93,8 @@ create table quadalin.Journal (
   primary key (LfdNr)
 );
 
-create trigger Journal_autoinc before insert on quadalin.Journal for each row execute function sa.fill_autoinc('lfdnr');
+create sequence quadalin.journal_lfdnr_seq;
+create trigger Journal_autoinc before insert on quadalin.Journal for each row execute function sa.fill_autoinc('lfdnr', 'quadalin.journal_lfdnr_seq');
 
 create table quadalin.Lines (
   LineNr integer,
@@ -131,7 +132,8 @@ create table quadalin.OnlineCmd (
   primary key (LfdNr)
 );
 
-create trigger OnlineCmd_autoinc before insert on quadalin.OnlineCmd for each row execute function sa.fill_autoinc('lfdnr');
+create sequence quadalin.onlinecmd_lfdnr_seq;
+create trigger OnlineCmd_autoinc before insert on quadalin.OnlineCmd for each row execute function sa.fill_autoinc('lfdnr', 'quadalin.onlinecmd_lfdnr_seq');
 
 create table quadalin.OnlineCmd_Failed (
   LfdNr integer,
@@ -143,7 +145,8 @@ create table quadalin.OnlineCmd_Failed (
   primary key (LfdNr)
 );
 
-create trigger OnlineCmd_Failed_autoinc before insert on quadalin.OnlineCmd_Failed for each row execute function sa.fill_autoinc('lfdnr');
+create sequence quadalin.onlinecmd_failed_lfdnr_seq;
+create trigger OnlineCmd_Failed_autoinc before insert on quadalin.OnlineCmd_Failed for each row execute function sa.fill_autoinc('lfdnr', 'quadalin.onlinecmd_failed_lfdnr_seq');
 
 create table quadalin.Device_Typen (
   DeviceTyp citext,
@@ -227,7 +230,8 @@ create table quadalin.Device_TempRechte (
   primary key (LfdNr)
 );
 
-create trigger Device_TempRechte_autoinc before insert on quadalin.Device_TempRechte for each row execute function sa.fill_autoinc('lfdnr');
+create sequence quadalin.device_temprechte_lfdnr_seq;
+create trigger Device_TempRechte_autoinc before insert on quadalin.Device_TempRechte for each row execute function sa.fill_autoinc('lfdnr', 'quadalin.device_temprechte_lfdnr_seq');
 
 create table quadalin.Device_History (
   LetzteAenderung_am timestamp(3),
@@ -344,7 +348,8 @@ create table quadalin.Feiertage (
   primary key (FeiertagsNr)
 );
 
-create trigger Feiertage_autoinc before insert on quadalin.Feiertage for each row execute function sa.fill_autoinc('feiertagsnr');
+create sequence quadalin.feiertage_feiertagsnr_seq;
+create trigger Feiertage_autoinc before insert on quadalin.Feiertage for each row execute function sa.fill_autoinc('feiertagsnr', 'quadalin.feiertage_feiertagsnr_seq');
 
 create table quadalin.Ferientage (
   FerienNr integer,
@@ -358,7 +363,8 @@ create table quadalin.Ferientage (
   primary key (FerienNr)
 );
 
-create trigger Ferientage_autoinc before insert on quadalin.Ferientage for each row execute function sa.fill_autoinc('feriennr');
+create sequence quadalin.ferientage_feriennr_seq;
+create trigger Ferientage_autoinc before insert on quadalin.Ferientage for each row execute function sa.fill_autoinc('feriennr', 'quadalin.ferientage_feriennr_seq');
 
 create table quadalin.Sommerzeit (
   EinDatum timestamp(3),
@@ -688,7 +694,8 @@ create table quadalin.HandheldCmd (
   primary key (LfdNr)
 );
 
-create trigger HandheldCmd_autoinc before insert on quadalin.HandheldCmd for each row execute function sa.fill_autoinc('lfdnr');
+create sequence quadalin.handheldcmd_lfdnr_seq;
+create trigger HandheldCmd_autoinc before insert on quadalin.HandheldCmd for each row execute function sa.fill_autoinc('lfdnr', 'quadalin.handheldcmd_lfdnr_seq');
 
 create table quadalin.HandheldStamm (
   HandheldNr integer,
@@ -718,7 +725,8 @@ create table quadalin.Ereignisse (
   primary key (LfdNr)
 );
 
-create trigger Ereignisse_autoinc before insert on quadalin.Ereignisse for each row execute function sa.fill_autoinc('lfdnr');
+create sequence quadalin.ereignisse_lfdnr_seq;
+create trigger Ereignisse_autoinc before insert on quadalin.Ereignisse for each row execute function sa.fill_autoinc('lfdnr', 'quadalin.ereignisse_lfdnr_seq');
 
 create table quadalin.Ereignis_Nummern (
   EreignisNr integer,
@@ -747,7 +755,8 @@ create table quadalin.Ereignis_Infos (
   primary key (EreignisInfoNr)
 );
 
-create trigger Ereignis_Infos_autoinc before insert on quadalin.Ereignis_Infos for each row execute function sa.fill_autoinc('ereignisinfonr');
+create sequence quadalin.ereignis_infos_ereignisinfonr_seq;
+create trigger Ereignis_Infos_autoinc before insert on quadalin.Ereignis_Infos for each row execute function sa.fill_autoinc('ereignisinfonr', 'quadalin.ereignis_infos_ereignisinfonr_seq');
 
 create table quadalin.Ereignis_Info_Devices (
   EreignisInfoNr integer,
@@ -771,7 +780,8 @@ create table quadalin.ZE_TransferDaten (
   primary key (LfdNr)
 );
 
-create trigger ZE_TransferDaten_autoinc before insert on quadalin.ZE_TransferDaten for each row execute function sa.fill_autoinc('lfdnr');
+create sequence quadalin.ze_transferdaten_lfdnr_seq;
+create trigger ZE_TransferDaten_autoinc before insert on quadalin.ZE_TransferDaten for each row execute function sa.fill_autoinc('lfdnr', 'quadalin.ze_transferdaten_lfdnr_seq');
 
 create table quadalin.TEMP_Stamms (
   StammNr integer,

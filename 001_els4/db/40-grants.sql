@@ -5,3 +5,4 @@ grant select on all tables in schema quadalin, domtronic, sys to sa_connect;
 grant all on all tables in schema quadalin, domtronic to sa_dba with grant option;
 grant all on all tables in schema quadalin, domtronic to elsline, domtronic;
 grant select on all tables in schema sys to sa_dba, elsline, domtronic;
+grant usage, select, update on all sequences in schema quadalin to sa_connect, sa_dba, elsline, domtronic;
