@@ -133,6 +133,12 @@ create view quadalin.VMandantenStamm as
   join quadalin.Stamms s on s.StammNr = ms.StammNr
   left join quadalin.Mandanten m on m.MandantNr = ms.MandantNr;
 
+-- VBediener2: the operators with their DBA flag in SQL Server's form (groupuid 16384 = db_owner);
+-- read on the MSSQL path and checked for by Check_DatabaseTables.
+create view quadalin.VBediener2 as
+  select p.user_name as name, case when p.dbaauth = 'Y' then 16384 else 0 end as groupuid, u.Zugriffsrechte
+  from sys.sysuserperms p left join quadalin.Users u on u.user_name = p.user_name;
+
 -- domtronic: the same rows under the second privileged owner (DEVICE2, STAMM1.7, trsprogcheckF).
 create view domtronic.Stamms as select * from quadalin.Stamms;
 create view domtronic.Devices as select * from quadalin.Devices;
