@@ -102,7 +102,7 @@ Module DATABASE
         End If
         SqlStart = SearchIniString(ELS4_Inifile, DB_SERV, "SQLstart", "")
         If SqlStart = "" Then
-            MsgBox1(using2S(LG(1447), "SQLstart", DB_SERV) & vbCrLf & ELS4_Inifile, MsgBoxStyle.Exclamation)
+            MsgBox1(using2S(LG(470), "SQLstart", DB_SERV) & vbCrLf & ELS4_Inifile, MsgBoxStyle.Exclamation)
             Exit Function
         End If
         USE_ODBC = InStr(1, SqlStart, "$(ODBC)", CompareMethod.Text) > 0
@@ -150,7 +150,7 @@ Module DATABASE
             pause(200)
             If FindWindowByEnum(DB_SERV, hwnd, True) Then Exit Do
             If xTimer1(0, 2) Then
-                MsgBox1(using1S(LG(1448), DB_SERV), MsgBoxStyle.Critical)
+                MsgBox1(using1S(LG(547), DB_SERV), MsgBoxStyle.Critical)
                 Exit Function
             End If
         Loop
@@ -158,7 +158,7 @@ Module DATABASE
         Start_els4db = True
         Exit Function
 ErrorPath:
-        MsgBox1(SqlStart & vbCrLf & vbCrLf & using1S(LG(1448), DB_SERV) & vbCrLf & Err.Description, MsgBoxStyle.Exclamation)
+        MsgBox1(SqlStart & vbCrLf & vbCrLf & using1S(LG(547), DB_SERV) & vbCrLf & Err.Description, MsgBoxStyle.Exclamation)
     End Function
 
     ''' <summary>
@@ -450,9 +450,9 @@ LCH:
         Select Case ret
             Case INVALID_LOGIN
                 BeepZ()
-                MsgBox1(LG(1557), MsgBoxStyle.Exclamation)
+                MsgBox1(LG(152), MsgBoxStyle.Exclamation)
             Case NOT_CONNECTED, COMMUNICATION_LINK_FAILURE
-                MsgBoxDbg("SQL-EXEC : " & xsql & vbCrLf & errBuf & vbCrLf & vbCrLf & using1S(LG(1561), DB_START), MsgBoxStyle.Critical)
+                MsgBoxDbg("SQL-EXEC : " & xsql & vbCrLf & errBuf & vbCrLf & vbCrLf & using1S(LG(333), DB_START), MsgBoxStyle.Critical)
             Case NO_PERMISSION
                 If IsActionCommand Then
                     NoPermission = True
@@ -585,7 +585,7 @@ LCH:
         retval = SendWsqlExec("EXECUTE IMMEDIATE " & xsql, k, IgnoreRet, IgnoreRetDone)
         IsActionCommand = False
         If Not retval Then
-            If NoPermission Then MsgBox1(using1S(LG(1558), tbl), MsgBoxStyle.Exclamation, "")
+            If NoPermission Then MsgBox1(using1S(LG(295), tbl), MsgBoxStyle.Exclamation, "")
             Exit Function
         End If
 
@@ -670,10 +670,10 @@ LCH:
         If MandantNr < 0 Then Return True
 
         Select Case SqlWhat
-            Case "D" : f = LG(1552)
-            Case "I" : f = LG(1553)
-            Case "U" : f = LG(1554)
-            Case "O" : f = LG(1555)
+            Case "D" : f = LG(112)
+            Case "I" : f = LG(113)
+            Case "U" : f = LG(114)
+            Case "O" : f = LG(115)
             Case Else : Return True
         End Select
 
@@ -767,7 +767,7 @@ LCH:
             DB_VERSION = vers
         End If
         If i8 < 40100 Then
-            MsgBoxDbg(using1S(LG(1500), DB_VERSION), MsgBoxStyle.Critical)
+            MsgBoxDbg(using1S(LG(448), DB_VERSION), MsgBoxStyle.Critical)
             Exit Function
         End If
         Get_DB_I8_VERSION = True

@@ -1,0 +1,66 @@
+Option Strict Off
+Option Explicit On
+
+''' <summary>
+''' IP settings of a network module (the device in ELS_4.device, chosen in deviceF or
+''' directconnectF) through sknetconf4: address, subnet mask and gateway are handed to NETCONF,
+''' which configures the NetManager; its answer (TheklaPara, PRO AES key) goes back into
+''' ELS_4.device for deviceF to store.
+''' </summary>
+Friend Class conf_ipF
+
+    Private UnloadMode As CONSTS.UnloadModeEnum = CONSTS.UnloadModeEnum.ulUser
+
+    Public Sub Unload()
+        UnloadMode = CONSTS.UnloadModeEnum.ulUnload
+        Me.Close()
+    End Sub
+
+    Private Sub conf_ipF_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
+        Dim ipLG, maskLG, gateLG, LabelNrLG As String
+        ipLG = "" : maskLG = "" : gateLG = "" : LabelNrLG = ""
+        LINE1.Translate1IP(ipLG, maskLG, gateLG, LabelNrLG)
+        Me.Text = LG(1303)
+        lblIP.Text = ipLG & " :"
+        lblMask.Text = maskLG & " :"
+        lblGate.Text = gateLG & " :"
+        lblDevice.Text = DEVICE1.Get_LeserName20(device.DeviceNr)
+        txtIP.Text = device.IP_Adresse
+        If txtMask.Text = "" Then txtMask.Text = "255.255.255.0"
+        lblStatus.Text = ""
+        cmdOk.Text = LG(1304)
+        cmdEsc.Text = LG(10)
+    End Sub
+
+    Private Sub cmdOk_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdOk.Click
+        Dim nc As New sknetconf4.NETCONF
+        Dim ErrorCode, LabelNrI, AliveStatus, OnlineStatus As Integer
+        Dim ip, mask, gate, TheklaPara, ProAESKey32, LabelNr As String
+
+        If device.LineNr > 0 Then OnlineStatus = 2 Else OnlineStatus = 0
+        Me.Cursor = Cursors.WaitCursor
+        lblStatus.Text = LG(1305) & " ..."
+        lblStatus.Refresh()
+        If nc.Set_DeviceData(device.DeviceTyp.Value, device.DeviceSNr.Value, Trim(txtIP.Text), Trim(txtMask.Text), Trim(txtGate.Text), device.TheklaPara, device.ProAESKey32, device.ProgFlag, device.LineNr, OnlineStatus, ErrorCode) _
+           AndAlso nc.NetManagerConfig(ErrorCode) Then
+            ip = "" : mask = "" : gate = "" : TheklaPara = "" : ProAESKey32 = "" : LabelNr = ""
+            If nc.Get_DeviceData(device.DeviceTyp.Value, device.DeviceSNr.Value, ip, mask, gate, TheklaPara, ProAESKey32, LabelNr, LabelNrI, AliveStatus, ErrorCode) Then
+                device.TheklaPara = TheklaPara
+                device.ProAESKey32 = ProAESKey32
+                Me.Cursor = Cursors.Default
+                UnloadMode = CONSTS.UnloadModeEnum.ulOk
+                Me.DialogResult = System.Windows.Forms.DialogResult.OK
+                Exit Sub
+            End If
+        End If
+        Me.Cursor = Cursors.Default
+        lblStatus.Text = using1I(LG(1306), ErrorCode)
+        BeepZ()
+    End Sub
+
+    Private Sub cmdEsc_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdEsc.Click
+        UnloadMode = CONSTS.UnloadModeEnum.ulCancel
+        Me.DialogResult = System.Windows.Forms.DialogResult.Cancel
+    End Sub
+
+End Class
