@@ -7,11 +7,17 @@ Imports FUNCS4 = sknetconf4.FUNCTIONS
 Partial Public Class NETCONF
 
     ''' <summary>
-    ''' Loads the key for the next TCP command into dalbevio: the manager's own key from a
+    ''' Takes the manager the next TCP command goes to from TheklaPara (type, serial and version,
+    ''' 2+8+4 characters) and loads its key into dalbevio: the manager's own key from a
     ''' 46-character TheklaPara (characters 15-46, stored encrypted with ELS2Key), otherwise the
     ''' default key, which a manager without a key set answers to.
     ''' </summary>
     Private Sub Set_DalbeVioAES_Thekla(ByVal TheklaPara As String)
+        If Len(TheklaPara) >= 14 Then
+            thekla.Typ.Value = Mid(TheklaPara, 1, 2)
+            thekla.SerienNr.Value = Mid(TheklaPara, 3, 8)
+            thekla.Version.Value = Mid(TheklaPara, 11, 4)
+        End If
         If Len(TheklaPara) = 46 Then
             DC.dalbevio.THK_AESCount = 1
             DC.dalbevio.THK_AESIndex = 1

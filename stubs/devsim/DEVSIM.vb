@@ -7,8 +7,9 @@
 '   request ("Z"). Each device keeps what it is written (clock "D", time zones "L", holidays "K",
 '   cards "F", "H" clears them) and gives back the clock ("E") and the events ("V", "W", "I", "J");
 ' - NetManagers (STX, length, AES blocks, CRC-16, ETX; TCP and UDP broadcast): every command is
-'   echoed with its data, Alive ("A") reports status 0, a key set with "K" holds after the saving
-'   logout, broadcasts "D"/"V" name the module and "P" confirms the new address.
+'   echoed with its data, what is set with S/T/Q/L (device, address, server, push data) is read
+'   back with G/H/R/J, Alive ("A") reports status 0, a key set with "K" holds after the saving
+'   logout, broadcasts "D"/"V" name the module and "P" sets and confirms its address.
 ' Console: "card TTSSSSSSSS [code]" presents a card (transponder type and serial) at every door
 ' device and records an access event (code 128 unless given); "show" prints what the devices keep;
 ' "quit" ends. Settings (arguments): /dev=TTSSSSSSSS per door device (type and serial in hex),
@@ -45,7 +46,11 @@ Module DEVSIM
         Public SNr(3) As Byte
         Public Key As String
         Public NewKey As String
+        ''' <summary>Data written with S, T, Q, L, read back with G, H, R, J.</summary>
+        Public Kept As New Dictionary(Of String, Byte())
     End Class
+
+    Private ReadOnly ReadOf As New Dictionary(Of String, String) From {{"G", "S"}, {"H", "T"}, {"R", "Q"}, {"J", "L"}}
 
     Private ReadOnly Doors As New List(Of Door)
     Private NM As NetManager
@@ -385,13 +390,18 @@ Module DEVSIM
             Case "O" : If p.Length >= 7 AndAlso p(6) = 1 AndAlso NM.NewKey IsNot Nothing Then NM.Key = NM.NewKey : NM.NewKey = Nothing
             Case "V"
                 r = Identity() : r.Insert(0, Asc("v")) : r.AddRange(VersionLabel())
+            Case "S", "T", "Q", "L" : NM.Kept(Chr(p(0))) = p.Skip(6).ToArray()
+            Case "G", "H", "R", "J"
+                r = Identity() : r.Insert(0, CByte(p(0) + 32))
+                If NM.Kept.ContainsKey(ReadOf(Chr(p(0)))) Then r.AddRange(NM.Kept(ReadOf(Chr(p(0)))))
         End Select
         Return Frame(r.ToArray(), key)
     End Function
 
+    ''' <summary>Version 1.6 and the label number in the form 005 reads: "12??01" and the serial's low word.</summary>
     Private Function VersionLabel() As Byte()
         Dim r As New List(Of Byte)({1, 6})
-        r.AddRange(System.Text.Encoding.ASCII.GetBytes("devsim     "))
+        r.AddRange(System.Text.Encoding.ASCII.GetBytes(Hex2({NM.SNr(0)}) & "??01" & Format(NM.SNr(2) * 256 + NM.SNr(3), "00000")))
         Return r.ToArray()
     End Function
 
@@ -409,7 +419,12 @@ Module DEVSIM
             r.Insert(0, CByte(p(0) Xor &H20))
             Select Case Chr(p(0))
                 Case "D", "V" : r.AddRange(VersionLabel())
-                Case "P" : If p.Length >= 18 AndAlso p.Skip(1).Take(5).SequenceEqual(Identity()) Then r.AddRange(p.Skip(6).Take(12)) Else Continue Do
+                Case "P"
+                    If p.Length < 18 OrElse Not p.Skip(1).Take(5).SequenceEqual(Identity()) Then Continue Do
+                    SyncLock Lock
+                        NM.Kept("T") = p.Skip(6).Take(12).ToArray()
+                    End SyncLock
+                    r.AddRange(NM.Kept("T"))
                 Case Else : Continue Do
             End Select
             Dim f() As Byte = Frame(r.ToArray(), Aes(False))
