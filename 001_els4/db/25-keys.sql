@@ -4,3 +4,19 @@
 alter table quadalin.Device_Rechte add foreign key (ZeitzonenNr) references quadalin.Zeitzonen;
 alter table quadalin.Ereignis_Info_Devices add foreign key (EreignisInfoNr) references quadalin.Ereignis_Infos;
 alter table quadalin.Ereignis_Info_Devices add foreign key (DeviceNr) references quadalin.Devices;
+
+-- Unique indexes behind the -196 (index not unique) that the inserts expect and turn into "found":
+-- a transponder (type, serial) and a device (type, serial) are stored once (STAMM1.8, DEVICE1.8);
+-- a PLC configuration and a holiday calendar by name (SPS1.5, ftagkalenderF); a holiday once per
+-- calendar and date; an operator name once (userF); an event info once per person, card, text and
+-- client (HISTORY); an event once per UniqueCheck (HISTORY1, 002 HISTORY).
+create unique index stamms_transponder on quadalin.Stamms (TransponderTyp, TransponderSNr);
+create unique index devices_serial on quadalin.Devices (DeviceTyp, DeviceSerienNr);
+create unique index sps_config_name on quadalin.SPS_Config (Beschreibung);
+create unique index sps_config_oem_name on quadalin.SPS_Config_OEM (Beschreibung);
+create unique index sps_config_acm_name on quadalin.SPS_Config_ACM (Beschreibung);
+create unique index ftagkalender_name on quadalin.FTagKalender (Beschreibung);
+create unique index feiertage_day on quadalin.Feiertage (FTagKalenderNr, Datum);
+create unique index users_name on quadalin.Users (user_name);
+create unique index ereignis_infos_text on quadalin.Ereignis_Infos (StammNr, KartenNr, EreignisInfo, MandantNr);
+create unique index ereignisse_uniquecheck on quadalin.Ereignisse (UniqueCheck);
