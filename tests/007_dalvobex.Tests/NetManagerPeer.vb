@@ -11,8 +11,6 @@ Public Class NetManagerPeer
     Implements IDisposable
 
     Public Key As String
-    ''' <summary>Key that takes over after the next reply (a manager's new key after logout).</summary>
-    Public NextKey As String
     Public Answer As Func(Of Byte(), Byte())
     Public ReadOnly Received As New List(Of Byte())
     ''' <summary>Flip a bit of the CRC of the next reply.</summary>
@@ -59,7 +57,6 @@ Public Class NetManagerPeer
                 Dim reply() As Byte = Frame(Answer(plain), Key)
                 If BadCrc Then reply(reply.Length - 2) = reply(reply.Length - 2) Xor CByte(1)
                 s.Write(reply, 0, reply.Length)
-                If NextKey IsNot Nothing Then Key = NextKey : NextKey = Nothing
             Loop
         Catch ex As Exception
         End Try
