@@ -120,10 +120,18 @@ Module DATABASE
                 Start_els4db = True
                 Exit Function
             End If
+            ' the tools folder is needed by Stop_els4db and the backup
             Check_Sybase6789Win32Dir(0)
             If SybaseWin32Dir = "" Then Check_SqlAny1xWin32Dir(0)
-            SQLSERVER = InStr(1, SqlStart, "$(SERVER)", CompareMethod.Text) > 0
+            ' an ODBC client marked with $(CLIENT) starts nothing
             SQLCLIENT = InStr(1, SqlStart, "$(CLIENT)", CompareMethod.Text) > 0
+            If SQLCLIENT Then
+                Start_els4db = True
+                Exit Function
+            End If
+        End If
+        ' no engine command: the server runs on its own
+        If Trim(SqlStart) = "" Then
             Start_els4db = True
             Exit Function
         End If

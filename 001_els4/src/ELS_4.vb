@@ -3644,7 +3644,7 @@ excerr:
                 xLG_SET.Value = xLG_xx(1)
                 xLG_PG = 1
         End Select
-        xv = LCase(AppDir & "els4.lg")
+        xv = AppDir & "els4.lg"
         If FileExists(xv, False) = False Then
             Select Case LCase(xLG_SET.Value)
                 Case xLG_xx(1) : xmsg = using1S("Textfile: # nicht gefunden !", AddChr34(xv))
