@@ -3619,7 +3619,7 @@ excerr:
                 End If
             End If
         End If
-        ChDrive(AppDir0)
+        If Mid(AppDir0, 2, 1) = ":" Then ChDrive(AppDir0) ' a drive only where paths have one (not on Mono/Linux)
         ChDir(AppDir0)
         AppDir = Add_BS(AppDir0)
         ELS4_DebugFile = AppDir & "els4.err"

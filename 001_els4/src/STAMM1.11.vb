@@ -112,7 +112,7 @@ Update_Device_Rechte_OEM_Err:
 
         TypesFound = False
         ReDim rec(MAX_STAMMTYP + 1, 5)
-        If Not ReadXRowsXFields("quadalin.Stamm_Typen", "StammTyp,Beschreibung,Feld1,Feld2,Feld3", "", "order by StammTyp", 5, MAX_STAMMTYP + 1, rec, 0, n, more, 0, 0) Then Exit Function
+        If Not ReadXRowsXFields("quadalin.Stamm_Typen", "StammTyp,Beschreibung,Feld1,Feld2,Feld3", "", "order by StammTyp", 5, MAX_STAMMTYP + 1, rec, 100, n, more, 0, 0) Then Exit Function
         For typ = 0 To MAX_STAMMTYP
             For i = 1 To 4
                 xFeld(typ, i) = ""
