@@ -39,4 +39,21 @@ Public Class RunClientTests
         Application.OpenForms.Cast(Of Form)().First(Function(f) f.Handle = CType(first.ClientHandle, IntPtr)).Close()
     End Sub
 
+    <Fact>
+    Public Sub MissingDllIsReportedAndLeavesTheSlotFree()
+        ' els4 reports the failed start in a message box; the test answers it.
+        Dim shown As Boolean
+        Dim t As New Timer With {.Interval = 200}
+        AddHandler t.Tick, Sub()
+                               For Each f As Form In Application.OpenForms.Cast(Of Form)().ToList()
+                                   If f.Modal Then shown = True : f.Close()
+                               Next
+                           End Sub
+        t.Start()
+        Run_ELS_Client(7, "importCli454.ELS_Client")
+        t.Stop()
+        Assert.True(shown)
+        Assert.Null(Field("clntApp").GetValue(7))
+    End Sub
+
 End Class
