@@ -4,7 +4,8 @@
 ' It has only the members that 009_exccom4 (splan, zaexport) and 001_els4 (ExcelOk) call. Cells
 ' hold what they are given (values, formulas, formats). A shown workbook (Application.Visible True)
 ' is written as an XML spreadsheet (SpreadsheetML, which Excel and LibreOffice open) to
-' DefaultFilePath\BookN.xml, and again a moment after each later change; what is written into
+' DefaultFilePath\BookN.xml (its path goes to the console), and again a moment after each later
+' change; what is written into
 ' that file meanwhile is read back the next time the workbook's sheets are asked for. So the file
 ' takes the place of the Excel window the user would edit. It speaks as an English Excel 2010.
 Imports System.IO
@@ -57,6 +58,7 @@ Namespace Excel
                 If Value Then
                     For Each b As Workbook In Workbooks.Books
                         b.Save()
+                        Console.WriteLine("Excel (stand-in): " & b.FullName)
                     Next
                 End If
             End Set
