@@ -6,7 +6,8 @@
 ' is written as an XML spreadsheet (SpreadsheetML, which Excel and LibreOffice open) to
 ' DefaultFilePath\BookN.xml (its path goes to the console), and again a moment after each later
 ' change; what is written into that file meanwhile is read back the next time the workbook's
-' sheets are asked for. So the file takes the place of the Excel window the user would edit. It speaks as an English Excel 2010.
+' sheets are asked for. So the file takes the place of the Excel window the user would edit. It
+' speaks as an English Excel 2010.
 Imports System.IO
 Imports System.Xml
 
