@@ -1,0 +1,96 @@
+Imports System.IO
+Imports System.Threading
+Imports els4
+
+' The start of els4 as My.Application runs it (ELS_4.MainInit with els4.ini, els4.lg and
+' OEMANSI.DAT beside the exe), the login of loginF (ConnectAsUser under a connection name of
+' its own) and the jobs els4F_Shown runs after it, on the database of scripts/els-db.sh
+' (DSN els4db-els4, operator DBA with password SQL).
+Public Class StartFixture
+    Public ReadOnly Started As Boolean
+
+    Public Sub New()
+        ' MainInit shows its splash form and, on a failure, a message box; it runs on an STA
+        ' thread of its own so that a message box fails the test instead of blocking the run.
+        Dim ok As Boolean
+        Dim t As New Thread(Sub() ok = ELS_4.MainInit("/NOCHECK"))
+        t.SetApartmentState(ApartmentState.STA)
+        t.IsBackground = True
+        t.Start()
+        Started = t.Join(120000) AndAlso ok
+        ' from here on the program's messages go to els4.err instead of a dialog
+        ELS_4.AUTO_DB_BACKUP = True
+    End Sub
+End Class
+
+Public Class StartTests
+    Implements IClassFixture(Of StartFixture)
+
+    Private ReadOnly fx As StartFixture
+
+    Public Sub New(ByVal f As StartFixture)
+        fx = f
+    End Sub
+
+    Private Shared Function LastMessage() As String
+        Dim f As String = ELS_4.AppDir & "els4.err"
+        If Not File.Exists(f) Then Return ""
+        Return File.ReadAllText(f)
+    End Function
+
+    Private Shared Sub Login()
+        Dim locked As Boolean
+        ELS_4.bediener = "DBA"
+        DATABASE.UserConnName = DATABASE.ConnectionName()
+        Assert.True(DATABASE.ConnectAsUser("DBA", "SQL", 0, locked), "ConnectAsUser " & DATABASE.LastSqlError & vbLf & LastMessage())
+    End Sub
+
+    <Fact>
+    Public Sub StartReadsItsFilesAndFindsTheDatabase()
+        Assert.True(fx.Started, "MainInit" & vbLf & LastMessage())
+        ' the texts of [GR] and the server of els4.ini
+        Assert.Equal("Anmeldung", ELS_4.LG(2))
+        Assert.Equal("els4db:els4", ELS_4.DB_START)
+        Assert.True(DATABASE.USE_ODBC)
+        Assert.False(DATABASE.USE_MSSQL Or DATABASE.USE_FBSQL)
+    End Sub
+
+    <Fact>
+    Public Sub SeededOperatorLogsInAndTheMainWindowJobsRun()
+        Assert.True(fx.Started, "MainInit" & vbLf & LastMessage())
+        Login()
+        Dim DbError As Boolean
+        Assert.Equal("DBA", UCase(ELS_4.Get_Field("", "user_name()", "", DbError)))
+        Assert.False(DbError)
+        ' els4F_Shown: licence (demo serial 0-0-0), lines, the tables of the program
+        Assert.True(ELS_4.Get_ELS_Config(), "Get_ELS_Config" & vbLf & LastMessage())
+        Assert.True(ELS_4.DEMO_VERSION)
+        Assert.True(LINE1.Read_Lines(), "Read_Lines" & vbLf & LastMessage())
+        Assert.True(ELS_4.Check_DatabaseTables(), "Check_DatabaseTables" & vbLf & LastMessage())
+        Assert.True(DATABASE.Get_DB_I8_VERSION(), "Get_DB_I8_VERSION" & vbLf & LastMessage())
+    End Sub
+
+    <Fact>
+    Public Sub WrongPasswordIsRefusedAsInvalidLogin()
+        Assert.True(fx.Started, "MainInit" & vbLf & LastMessage())
+        Dim refused As Boolean
+        DATABASE.UserConnName = DATABASE.ConnectionName()
+        ' loginF counts a failed try by LastSqlError -103; els4F's re-login passes -103 to ignore
+        Assert.False(DATABASE.ConnectAsUser("DBA", "falsch", DATABASE.IGNORE_INVALID_LOGIN, refused))
+        Assert.True(refused)
+        Assert.Equal(-103, DATABASE.LastSqlError)
+    End Sub
+
+    <Fact>
+    Public Sub JournalEntryIsWrittenWithTheOperatorName()
+        Assert.True(fx.Started, "MainInit" & vbLf & LastMessage())
+        Login()
+        Dim DbError As Boolean
+        Dim before As Integer = ELS_4.Get_Count("quadalin.Journal", "where Bediener='DBA'", 0, DbError)
+        Assert.True(DATABASE.Write_Journal("U", ELS_4.LG(119), "7", "Test", "DBA", 0, True), "Write_Journal" & vbLf & LastMessage())
+        Assert.Equal(before + 1, ELS_4.Get_Count("quadalin.Journal", "where Bediener='DBA'", 0, DbError))
+        ' MandantNr below 0 writes nothing
+        Assert.True(DATABASE.Write_Journal("U", ELS_4.LG(119), "7", "Test", "DBA", -1, True))
+        Assert.Equal(before + 1, ELS_4.Get_Count("quadalin.Journal", "where Bediener='DBA'", 0, DbError))
+    End Sub
+End Class
