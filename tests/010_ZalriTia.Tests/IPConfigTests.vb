@@ -24,7 +24,17 @@ Public Class IPConfigTests
             Assert.Equal("OK", f.cmdOk.Text)
             Assert.Equal("IP address :", f.lblIPAddr.Text)
             f.txtIPAddr.Text = "127.0.0.1"
+            ' A module that answers (a device stand-in of another test on this machine) would open
+            ' the selection; it is cancelled so that the test fails instead of waiting.
+            Dim t As New Timer With {.Interval = 500}
+            AddHandler t.Tick, Sub()
+                                   For Each w As Form In Application.OpenForms.Cast(Of Form)().ToList()
+                                       If w.Modal Then w.Close()
+                                   Next
+                               End Sub
+            t.Start()
             f.cmdOk.PerformClick()
+            t.Stop()
             Dim lines As New List(Of String)
             For i As Integer = 0 To f.lstInfo.ListCount - 1
                 lines.Add(f.lstInfo.List(i))
