@@ -53,6 +53,8 @@ Public Class StartTests
         Assert.Equal("els4db:els4", ELS_4.DB_START)
         Assert.True(DATABASE.USE_ODBC)
         Assert.False(DATABASE.USE_MSSQL Or DATABASE.USE_FBSQL)
+        ' the Excel probe answers through the Excel stand-in beside the exe
+        Assert.True(ELS_4.ExcelAvailable)
     End Sub
 
     <Fact>
