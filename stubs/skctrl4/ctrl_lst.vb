@@ -12,9 +12,6 @@ Public Class ctrl_lst
     Public Event DblClick()
     Public Event MouseDownX(ByVal Button As Integer, ByVal Shift As Integer, ByVal X As Integer, ByVal Y As Integer)
 
-    Private mBackColorDefault As Color = Color.Empty
-    Private mEditBackColor As Color = Color.Empty
-    Private mAutoFocus As Boolean
     Private mToolTipText As String = ""
     Private mToolTip As ToolTip
 
@@ -72,32 +69,11 @@ Public Class ctrl_lst
         Items.Clear()
     End Sub
 
-    Public Property BackColorDefault() As Color
-        Get
-            Return mBackColorDefault
-        End Get
-        Set(ByVal value As Color)
-            mBackColorDefault = value
-        End Set
-    End Property
+    Public Property BackColorDefault As Color
 
-    Public Property EditBackColor() As Color
-        Get
-            Return mEditBackColor
-        End Get
-        Set(ByVal value As Color)
-            mEditBackColor = value
-        End Set
-    End Property
+    Public Property EditBackColor As Color
 
-    Public Property AutoFocus() As Boolean
-        Get
-            Return mAutoFocus
-        End Get
-        Set(ByVal value As Boolean)
-            mAutoFocus = value
-        End Set
-    End Property
+    Public Property AutoFocus As Boolean
 
     Public Property ToolTipText() As String
         Get
@@ -105,8 +81,7 @@ Public Class ctrl_lst
         End Get
         Set(ByVal value As String)
             mToolTipText = value
-            If mToolTip Is Nothing AndAlso value <> "" Then mToolTip = New ToolTip
-            If mToolTip IsNot Nothing Then mToolTip.SetToolTip(Me, value)
+            ShowToolTip(Me, mToolTip, value)
         End Set
     End Property
 
@@ -129,16 +104,16 @@ Public Class ctrl_lst
 
     Protected Overrides Sub OnMouseDown(ByVal e As MouseEventArgs)
         MyBase.OnMouseDown(e)
-        RaiseEvent MouseDownX(ctrl_lv.VB6Button(e.Button), ctrl_lv.VB6Shift(ModifierKeys), e.X, e.Y)
+        RaiseEvent MouseDownX(VB6Button(e.Button), VB6Shift(ModifierKeys), e.X, e.Y)
     End Sub
 
     Protected Overrides Sub OnEnter(ByVal e As EventArgs)
         MyBase.OnEnter(e)
-        If mEditBackColor <> Color.Empty Then BackColor = mEditBackColor
+        UseBackColor(Me, EditBackColor)
     End Sub
 
     Protected Overrides Sub OnLeave(ByVal e As EventArgs)
         MyBase.OnLeave(e)
-        If mBackColorDefault <> Color.Empty Then BackColor = mBackColorDefault
+        UseBackColor(Me, BackColorDefault)
     End Sub
 End Class

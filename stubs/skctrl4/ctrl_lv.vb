@@ -42,10 +42,6 @@ Public Class ctrl_lv
     Private mKey As String
     Private mSortKey As Integer = -1
     Private mSortOrder As SortOrder = SortOrder.Ascending
-    Private mBackColorDefault As Color = Color.Empty
-    Private mEditBackColor As Color = Color.Empty
-    Private mDisableBackColorAutoSet As Boolean
-    Private mAutoFocus As Boolean
     Private mAllowDrag As Boolean
     Private mDisplayFind As Boolean
     Private mToolTipText As String = ""
@@ -172,41 +168,13 @@ Public Class ctrl_lv
     End Property
 
     '---------------------------------------------------------------- colours, focus, tooltip
-    Public Property BackColorDefault() As Color
-        Get
-            Return mBackColorDefault
-        End Get
-        Set(ByVal value As Color)
-            mBackColorDefault = value
-        End Set
-    End Property
+    Public Property BackColorDefault As Color
 
-    Public Property EditBackColor() As Color
-        Get
-            Return mEditBackColor
-        End Get
-        Set(ByVal value As Color)
-            mEditBackColor = value
-        End Set
-    End Property
+    Public Property EditBackColor As Color
 
-    Public Property DisableBackColorAutoSet() As Boolean
-        Get
-            Return mDisableBackColorAutoSet
-        End Get
-        Set(ByVal value As Boolean)
-            mDisableBackColorAutoSet = value
-        End Set
-    End Property
+    Public Property DisableBackColorAutoSet As Boolean
 
-    Public Property AutoFocus() As Boolean
-        Get
-            Return mAutoFocus
-        End Get
-        Set(ByVal value As Boolean)
-            mAutoFocus = value
-        End Set
-    End Property
+    Public Property AutoFocus As Boolean
 
     Public Property AllowDrag() As Boolean
         Get
@@ -233,8 +201,7 @@ Public Class ctrl_lv
         End Get
         Set(ByVal value As String)
             mToolTipText = value
-            If mToolTip Is Nothing AndAlso value <> "" Then mToolTip = New ToolTip
-            If mToolTip IsNot Nothing Then mToolTip.SetToolTip(Me, value)
+            ShowToolTip(Me, mToolTip, value)
         End Set
     End Property
 
@@ -480,28 +447,11 @@ Public Class ctrl_lv
 
     Protected Overrides Sub OnEnter(ByVal e As EventArgs)
         MyBase.OnEnter(e)
-        If Not mDisableBackColorAutoSet AndAlso mEditBackColor <> Color.Empty Then BackColor = mEditBackColor
+        If Not DisableBackColorAutoSet Then UseBackColor(Me, EditBackColor)
     End Sub
 
     Protected Overrides Sub OnLeave(ByVal e As EventArgs)
         MyBase.OnLeave(e)
-        If Not mDisableBackColorAutoSet AndAlso mBackColorDefault <> Color.Empty Then BackColor = mBackColorDefault
+        If Not DisableBackColorAutoSet Then UseBackColor(Me, BackColorDefault)
     End Sub
-
-    Friend Shared Function VB6Shift(ByVal m As Keys) As Integer
-        Dim s As Integer = 0
-        If (m And Keys.Shift) = Keys.Shift Then s = s Or 1
-        If (m And Keys.Control) = Keys.Control Then s = s Or 2
-        If (m And Keys.Alt) = Keys.Alt Then s = s Or 4
-        Return s
-    End Function
-
-    Friend Shared Function VB6Button(ByVal b As MouseButtons) As Integer
-        Select Case b
-            Case MouseButtons.Left : Return 1
-            Case MouseButtons.Right : Return 2
-            Case MouseButtons.Middle : Return 4
-        End Select
-        Return 0
-    End Function
 End Class

@@ -6,8 +6,6 @@ Public Class ctrl_rtb
     Inherits RichTextBox
 
     Private mPrintDocument As Printing.PrintDocument
-    Private mBackColorDefault As Color = Color.Empty
-    Private mEditBackColor As Color = Color.Empty
     Private mPrintText As String
     Private mPrintPos As Integer
 
@@ -20,23 +18,9 @@ Public Class ctrl_rtb
         End Set
     End Property
 
-    Public Property BackColorDefault() As Color
-        Get
-            Return mBackColorDefault
-        End Get
-        Set(ByVal value As Color)
-            mBackColorDefault = value
-        End Set
-    End Property
+    Public Property BackColorDefault As Color
 
-    Public Property EditBackColor() As Color
-        Get
-            Return mEditBackColor
-        End Get
-        Set(ByVal value As Color)
-            mEditBackColor = value
-        End Set
-    End Property
+    Public Property EditBackColor As Color
 
     ''' <summary>Prints the selection, or the whole text, page by page in the box's font.</summary>
     Public Sub SelPrint()
@@ -64,11 +48,11 @@ Public Class ctrl_rtb
 
     Protected Overrides Sub OnEnter(ByVal e As EventArgs)
         MyBase.OnEnter(e)
-        If mEditBackColor <> Color.Empty Then BackColor = mEditBackColor
+        UseBackColor(Me, EditBackColor)
     End Sub
 
     Protected Overrides Sub OnLeave(ByVal e As EventArgs)
         MyBase.OnLeave(e)
-        If mBackColorDefault <> Color.Empty Then BackColor = mBackColorDefault
+        UseBackColor(Me, BackColorDefault)
     End Sub
 End Class

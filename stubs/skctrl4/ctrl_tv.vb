@@ -15,10 +15,6 @@ Public Class ctrl_tv
     Private mNoSelectClick As Boolean
     Private mDropNode As TreeNode
     Private mInKey As Boolean
-    Private mBackColorDefault As Color = Color.Empty
-    Private mEditBackColor As Color = Color.Empty
-    Private mDisableBackColorAutoSet As Boolean
-    Private mAutoFocus As Boolean
     Private mToolTipText As String = ""
     Private mToolTip As ToolTip
 
@@ -99,41 +95,13 @@ Public Class ctrl_tv
         End Get
     End Property
 
-    Public Property BackColorDefault() As Color
-        Get
-            Return mBackColorDefault
-        End Get
-        Set(ByVal value As Color)
-            mBackColorDefault = value
-        End Set
-    End Property
+    Public Property BackColorDefault As Color
 
-    Public Property EditBackColor() As Color
-        Get
-            Return mEditBackColor
-        End Get
-        Set(ByVal value As Color)
-            mEditBackColor = value
-        End Set
-    End Property
+    Public Property EditBackColor As Color
 
-    Public Property DisableBackColorAutoSet() As Boolean
-        Get
-            Return mDisableBackColorAutoSet
-        End Get
-        Set(ByVal value As Boolean)
-            mDisableBackColorAutoSet = value
-        End Set
-    End Property
+    Public Property DisableBackColorAutoSet As Boolean
 
-    Public Property AutoFocus() As Boolean
-        Get
-            Return mAutoFocus
-        End Get
-        Set(ByVal value As Boolean)
-            mAutoFocus = value
-        End Set
-    End Property
+    Public Property AutoFocus As Boolean
 
     Public Property ToolTipText() As String
         Get
@@ -141,8 +109,7 @@ Public Class ctrl_tv
         End Get
         Set(ByVal value As String)
             mToolTipText = value
-            If mToolTip Is Nothing AndAlso value <> "" Then mToolTip = New ToolTip
-            If mToolTip IsNot Nothing Then mToolTip.SetToolTip(Me, value)
+            ShowToolTip(Me, mToolTip, value)
         End Set
     End Property
 
@@ -228,11 +195,11 @@ Public Class ctrl_tv
 
     Protected Overrides Sub OnEnter(ByVal e As EventArgs)
         MyBase.OnEnter(e)
-        If Not mDisableBackColorAutoSet AndAlso mEditBackColor <> Color.Empty Then BackColor = mEditBackColor
+        If Not DisableBackColorAutoSet Then UseBackColor(Me, EditBackColor)
     End Sub
 
     Protected Overrides Sub OnLeave(ByVal e As EventArgs)
         MyBase.OnLeave(e)
-        If Not mDisableBackColorAutoSet AndAlso mBackColorDefault <> Color.Empty Then BackColor = mBackColorDefault
+        If Not DisableBackColorAutoSet Then UseBackColor(Me, BackColorDefault)
     End Sub
 End Class

@@ -71,9 +71,6 @@ Public Class ctrl_txt
     Private mMinValue As Long
     Private mMaxValue As Long
     Private mTrimText As Boolean
-    Private mAutoFocus As Boolean
-    Private mBackColorDefault As Color = Color.Empty
-    Private mEditBackColor As Color = Color.Empty
     Private mDefaultForeColor As Color = SystemColors.WindowText
     Private mErrorForeColor As Color = Color.Red
     Private mToolTipText As String = ""
@@ -131,32 +128,11 @@ Public Class ctrl_txt
     End Property
 
     ''' <summary>Select the whole text when the box is entered.</summary>
-    Public Property AutoFocus() As Boolean
-        Get
-            Return mAutoFocus
-        End Get
-        Set(ByVal value As Boolean)
-            mAutoFocus = value
-        End Set
-    End Property
+    Public Property AutoFocus As Boolean
 
-    Public Property BackColorDefault() As Color
-        Get
-            Return mBackColorDefault
-        End Get
-        Set(ByVal value As Color)
-            mBackColorDefault = value
-        End Set
-    End Property
+    Public Property BackColorDefault As Color
 
-    Public Property EditBackColor() As Color
-        Get
-            Return mEditBackColor
-        End Get
-        Set(ByVal value As Color)
-            mEditBackColor = value
-        End Set
-    End Property
+    Public Property EditBackColor As Color
 
     ''' <summary>Fore colour of valid content (Control.DefaultForeColor is shared and read-only).</summary>
     Public Shadows Property DefaultForeColor() As Color
@@ -186,8 +162,7 @@ Public Class ctrl_txt
         End Get
         Set(ByVal value As String)
             mToolTipText = value
-            If mToolTip Is Nothing AndAlso value <> "" Then mToolTip = New ToolTip
-            If mToolTip IsNot Nothing Then mToolTip.SetToolTip(Me, value)
+            ShowToolTip(Me, mToolTip, value)
         End Set
     End Property
 
@@ -265,13 +240,13 @@ Public Class ctrl_txt
 
     Protected Overrides Sub OnEnter(ByVal e As EventArgs)
         MyBase.OnEnter(e)
-        If mEditBackColor <> Color.Empty AndAlso Not [ReadOnly] Then BackColor = mEditBackColor
-        If mAutoFocus Then SelectAll()
+        If Not [ReadOnly] Then UseBackColor(Me, EditBackColor)
+        If AutoFocus Then SelectAll()
     End Sub
 
     Protected Overrides Sub OnLeave(ByVal e As EventArgs)
         If mTrimText AndAlso Text <> Trim(Text) Then Text = Trim(Text)
         MyBase.OnLeave(e)
-        If mBackColorDefault <> Color.Empty AndAlso Not [ReadOnly] Then BackColor = mBackColorDefault
+        If Not [ReadOnly] Then UseBackColor(Me, BackColorDefault)
     End Sub
 End Class
