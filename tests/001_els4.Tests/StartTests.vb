@@ -48,8 +48,10 @@ Public Class StartTests
     <Fact>
     Public Sub StartReadsItsFilesAndFindsTheDatabase()
         Assert.True(fx.Started, "MainInit" & vbLf & LastMessage())
-        ' the texts of [GR] and the server of els4.ini
-        Assert.Equal("Anmeldung", ELS_4.LG(2))
+        ' every text of [GR] and the server of els4.ini
+        For n As Integer = 1 To ELS_4.MAX_SZ
+            Assert.False(String.IsNullOrEmpty(ELS_4.LG(n)), "LG(" & n & ")")
+        Next
         Assert.Equal("els4db:els4", ELS_4.DB_START)
         Assert.True(DATABASE.USE_ODBC)
         Assert.False(DATABASE.USE_MSSQL Or DATABASE.USE_FBSQL)
