@@ -20,14 +20,18 @@ if [ ! -x /usr/lib/postgresql/$PGVER/bin/postgres ] || ! command -v odbcinst >/d
   as_root env DEBIAN_FRONTEND=noninteractive apt-get install -y -q postgresql-$PGVER odbc-postgresql unixodbc
 fi
 
-# 2. cluster: create when missing, let local connections of the service user elsline in without a
-#    password (its password is hidden in 002 and empty in this copy), start when down.
+# 2. cluster: create when missing, let local connections of the service users elsline (002),
+#    quadalin and domtronic (001) in without a password (their passwords are hidden in the code
+#    and empty in this copy), start when down.
 if ! pg_lsclusters -h | awk '{print $1" "$2}' | grep -qx "$PGVER main"; then
   as_root pg_createcluster $PGVER main --port $PORT
 fi
 HBA=/etc/postgresql/$PGVER/main/pg_hba.conf
 if ! grep -q '^# els4: elsline' "$HBA"; then
   as_root sed -i '0,/^[^#]/s//# els4: elsline (002 line server) logs in from this machine without a password\nlocal   els4,evt4   elsline                  trust\nhost    els4,evt4   elsline   127.0.0.1\/32  trust\n&/' "$HBA"
+fi
+if ! grep -q '^# els4: quadalin, domtronic' "$HBA"; then
+  as_root sed -i '0,/^[^#]/s//# els4: quadalin, domtronic (001 service connections, passwords hidden in 001 and empty in this copy) log in from this machine without a password\nlocal   els4,evt4   quadalin,domtronic                  trust\nhost    els4,evt4   quadalin,domtronic   127.0.0.1\/32  trust\n&/' "$HBA"
 fi
 if pg_lsclusters -h | awk '$1=="'$PGVER'" && $2=="main" {print $4}' | grep -q online; then
   as_root pg_ctlcluster $PGVER main reload

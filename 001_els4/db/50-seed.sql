@@ -1,8 +1,9 @@
 -- Rows the start of 001 and the jobs of 002 read. The licence row is the demo serial the code knows.
 insert into quadalin.ELS_Config values ('0-0-0', 'Demo', 0, 0, 0, 0, 0, 1, now(), 'SYS');
 insert into quadalin.EVT_Config values ('0-0-0', 1);
--- I8: database version, at least 40100 (4.1.0) for 001 and 002 to start
-insert into quadalin.ELS_VarConfig (I8) values (40100);
+-- S4: language of the database texts (1, German, as the seeded texts); I8: database version,
+-- at least 40100 (4.1.0) for 001 and 002 to start
+insert into quadalin.ELS_VarConfig (S4, I8) values ('1', 40100);
 insert into quadalin.Mandanten values (0, 'Mandant 0', now(), 'SYS');
 insert into quadalin.Users values (1, 'DBA', 'Administrator', repeat('O', 60), now(), 'SYS', 0);
 insert into quadalin.Stamm_Typen values ('01', 'Person', null, null, null, now(), 'SYS');
