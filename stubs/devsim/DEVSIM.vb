@@ -14,8 +14,9 @@
 ' device and records an access event (code 128 unless given); "show" prints what the devices keep;
 ' "quit" ends. Settings (arguments): /dev=TTSSSSSSSS per door device (type and serial in hex),
 ' /nm=TTSSSSSSSS the NetManager, /tcp=port (door devices and NetManager, default 10001),
-' /thk=port (NetManager, default 19000), /udp=port (broadcasts, default 19001), /pty (serial
-' families on a pseudo-terminal, its path is printed: COMn=<path> in els4.ini).
+' /thk=port (NetManager, default 19000), /udp=port (broadcasts and door devices on UDP,
+' default 19001), /pty (serial families on a pseudo-terminal, its path is printed: COMn=<path>
+' in els4.ini).
 Option Strict Off
 Option Explicit On
 
@@ -46,8 +47,9 @@ Module DEVSIM
         Public SNr(3) As Byte
         Public Key As String
         Public NewKey As String
-        ''' <summary>Data written with S, T, Q, L, read back with G, H, R, J.</summary>
-        Public Kept As New Dictionary(Of String, Byte())
+        ''' <summary>Data written with S, T, Q, L, read back with G, H, R, J; a new module's port
+        ''' server data (Q: port, 2 bytes, and address, 4 bytes) are 0 and 0.0.0.0.</summary>
+        Public Kept As New Dictionary(Of String, Byte()) From {{"Q", New Byte(5) {}}}
     End Class
 
     Private ReadOnly ReadOf As New Dictionary(Of String, String) From {{"G", "S"}, {"H", "T"}, {"R", "Q"}, {"J", "L"}}
@@ -409,11 +411,22 @@ Module DEVSIM
         Do
             Dim from As New IPEndPoint(IPAddress.Any, 0)
             Dim p() As Byte
+            Dim raw() As Byte
             Try
-                p = Unframe(u.Receive(from), Aes(False))
+                raw = u.Receive(from)
             Catch ex As SocketException
                 Continue Do
             End Try
+            If raw.Length > 0 AndAlso raw(0) = &H41 Then
+                ' a door device's frame, as dalbevio sends it to a device on UDP
+                Dim a() As Byte
+                SyncLock Lock
+                    a = DoorFrame(raw)
+                End SyncLock
+                If a IsNot Nothing Then u.Send(a, a.Length, from)
+                Continue Do
+            End If
+            p = Unframe(raw, Aes(False))
             If p Is Nothing OrElse p.Length = 0 Then Continue Do
             Dim r As List(Of Byte) = Identity()
             r.Insert(0, CByte(p(0) Xor &H20))
