@@ -118,10 +118,10 @@ begin
 end $$;
 
 -- User administration of USER1.vb (run by the driver stand-in in place of grant/revoke connect/DBA).
--- Owned by the superuser that loads this file; the caller must hold the dba role.
+-- Owned by the superuser that loads this file; the caller must hold DBA authority (role sa_dba).
 create function sa.sa_check_dba() returns void language plpgsql as $$
 begin
-  if not pg_has_role(session_user, 'dba', 'member') then
+  if not pg_has_role(session_user, 'sa_dba', 'member') then
     raise exception 'permission denied: DBA authority required' using errcode = '42501';
   end if;
 end $$;
@@ -142,10 +142,10 @@ end $$;
 create function sa.sa_grant_dba(u text) returns void language plpgsql security definer as $$
 begin
   perform sa.sa_check_dba();
-  execute format('grant dba to %I', lower(u));
+  execute format('grant sa_dba to %I', lower(u));
 end $$;
 create function sa.sa_revoke_dba(u text) returns void language plpgsql security definer as $$
 begin
   perform sa.sa_check_dba();
-  execute format('revoke dba from %I', lower(u));
+  execute format('revoke sa_dba from %I', lower(u));
 end $$;

@@ -764,6 +764,12 @@ create table quadalin.Ereignis_Info_Devices (
   primary key (EreignisInfoNr, DeviceNr)
 );
 
+-- granted and revoked with the history rights (USER1.vb Grant_Chk_Access); Ereignisse.EreignisLogNr points here
+create table quadalin.Ereignis_Logs (
+  EreignisLogNr integer,
+  primary key (EreignisLogNr)
+);
+
 create table quadalin.Ereignis_LockNr (
   LockNr integer
 );
