@@ -115,7 +115,9 @@ Public Class HliTests
     <Fact>
     Public Sub GrantConnect_NewOperatorLogsIn_RevokeConnectLocksOut()
         Dim ret As Integer
-        Dim HLI = Connect("T_ADM", "DBA", "SQL", ret)
+        ' as 001's user administration runs it: connected as quadalin (ConnectAsQuadalin), whose
+        ' password is empty in this copy
+        Dim HLI = Connect("T_ADM", "quadalin", "", ret)
         Assert.Equal(0, ret)
         Assert.Equal(0, HLI.wsqlexec("EXECUTE IMMEDIATE grant connect to ""TESTOP"" identified by ""Pw 1'x"""))
         Assert.Equal(0, HLI.wsqlexec("EXECUTE IMMEDIATE grant select on quadalin.Stamms to ""TESTOP"""))
