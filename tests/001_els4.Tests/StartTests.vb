@@ -8,8 +8,11 @@ Imports els4
 ' (DSN els4db-els4, operator DBA with password SQL).
 Public Class StartFixture
     Public ReadOnly Started As Boolean
+    ' MainInit runs once a process, as in the program; the fixture of each test class shares it.
+    Private Shared StartedOnce As Boolean?
 
     Public Sub New()
+        If StartedOnce.HasValue Then Started = StartedOnce.Value : Return
         ' MainInit shows its splash form and, on a failure, a message box; it runs on an STA
         ' thread of its own so that a message box fails the test instead of blocking the run.
         Dim ok As Boolean
@@ -18,6 +21,7 @@ Public Class StartFixture
         t.IsBackground = True
         t.Start()
         Started = t.Join(120000) AndAlso ok
+        StartedOnce = Started
         ' from here on the program's messages go to els4.err instead of a dialog
         ELS_4.AUTO_DB_BACKUP = True
     End Sub

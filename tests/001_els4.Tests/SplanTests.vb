@@ -1,0 +1,154 @@
+Imports System.Data.Odbc
+Imports System.IO
+Imports System.Reflection
+Imports System.Xml
+Imports els4
+
+' Datenübertragung > Berechtigungsplan (Excel): splanF's own steps on the database of
+' scripts/els-db.sh and the Excel stand-in (stubs/Excel), behind the demo licence gate (the demo
+' serial allows 0 persons and 0 devices, so splanF's update is refused and stays refused).
+Public Class SplanTests
+    Implements IClassFixture(Of StartFixture)
+
+    Private Const ss As String = "urn:schemas-microsoft-com:office:spreadsheet"
+    Private ReadOnly fx As StartFixture
+
+    Public Sub New(ByVal f As StartFixture)
+        fx = f
+    End Sub
+
+    Private Shared Function Run(ByVal f As splanF, ByVal Name As String, ParamArray args() As Object) As Object
+        Return GetType(splanF).GetMethod(Name, BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(f, args)
+    End Function
+
+    Private Shared Function Rechte(ByVal StammNr As Integer, ByVal DeviceNr As Integer) As Integer
+        Dim z As Integer = -1
+        STAMM1.Get_Device_Rechte(StammNr, DeviceNr, z)
+        Return z
+    End Function
+
+    <Fact>
+    Public Sub PlanIsShownAndAnEditedRightIsWrittenToDeviceRechte()
+        Assert.True(fx.Started, "MainInit")
+        Dim locked As Boolean
+        ELS_4.bediener = "DBA"
+        DATABASE.UserConnName = DATABASE.ConnectionName()
+        Assert.True(DATABASE.ConnectAsUser("DBA", "SQL", 0, locked))
+        Assert.True(ELS_4.Get_ELS_Config())
+        Assert.True(ELS_4.DEMO_VERSION)
+        ' els4F_Shown creates the device library, which the person inserts use for the dates.
+        If DC.dalbevio Is Nothing Then Assert.True(DC.Create_DalbeVio())
+
+        ' Persons, devices, a time zone and one right, written by the program's own inserts.
+        Dim s(2), d(2) As Integer
+        Dim z As Integer = 0
+        Dim ins, upd As Boolean
+        Dim f As splanF = Nothing
+        Dim book As String = Nothing
+        Try
+            For z = 1 To 32
+                If ELS_4.Get_Count("quadalin.Zeitzonen", "where ZeitzonenNr=" & z, 0, ins) = 0 Then Exit For
+            Next
+            Assert.True(ZEITZONE1.Insert_Zeitzone_Dummy(z, "DBA", True))
+            For n As Integer = 1 To 2
+                Dim sNr As String = "7E5" & n & Format(Now, "mmss")
+                Assert.True(STAMM1.Insert_Stamm_Dummy(-1, "01", "01", sNr, "Splan" & n, "Test", "", "", "", "", "DBA", 0, s(n), True))
+                Assert.True(DEVICE1.Insert_Device_Dummy("11", "7E5" & n & Format(Now, "mmss"), "Splan" & n, 0, "DBA", 0, 1, d(n), True))
+            Next
+            Assert.True(STAMM1.Insert_Device_Rechte(s(1), d(1), z, "DBA", 0, False, True, False, True, ins, upd))
+            Assert.True(STAMM1.Insert_Device_Rechte(s(2), d(2), z, "DBA", 0, False, True, False, True, ins, upd))
+
+            ' "Berechtigungsplan anzeigen": the plan goes to the Excel stand-in, which writes it,
+            ' devices in rows 5-6 and persons in columns D-E.
+            f = New splanF
+            Run(f, "splanF_Load", f, EventArgs.Empty)
+            Assert.True(CBool(Run(f, "Create_ExcCom")))
+            Run(f, "cmdShow_Click", f.cmdShow, EventArgs.Empty)
+            Dim xl As Excel.Application = CType(GetObject(, "Excel.Application"), Excel.Application)
+            xl.Workbooks(1).Save()
+            book = xl.Workbooks(1).FullName
+            Dim doc As New XmlDocument
+            doc.Load(book)
+            Dim nm As New XmlNamespaceManager(doc.NameTable)
+            nm.AddNamespace("ss", ss)
+            Dim Cell = Function(r As Integer, c As Integer) doc.SelectSingleNode("/ss:Workbook/ss:Worksheet[@ss:Name='" & ELS_4.LG(380) &
+                                   "']/ss:Table/ss:Row[@ss:Index='" & r & "']/ss:Cell[@ss:Index='" & c & "']", nm)
+            Assert.Equal(CStr(s(1)), Cell(1, 4).InnerText)
+            Assert.Equal(CStr(s(2)), Cell(1, 5).InnerText)
+            Assert.Equal(CStr(d(2)), Cell(6, 1).InnerText)
+            Assert.Equal(CStr(z), Cell(5, 4).InnerText)
+            Assert.Equal(CStr(z), Cell(6, 5).InnerText)
+            Assert.Null(Cell(6, 4))
+
+            ' The user gives the first person zone z on the second device (D6) and clears E6.
+            Dim e6 As XmlNode = Cell(6, 5)
+            Dim d6 As XmlNode = e6.CloneNode(True)
+            CType(d6, XmlElement).SetAttribute("Index", ss, "4")
+            e6.ParentNode.InsertBefore(d6, e6)
+            e6.ParentNode.RemoveChild(e6)
+            doc.Save(book)
+
+            ' "ELS4 aktualisieren" under the demo licence: refused (more devices and persons in the
+            ' plan than it allows; splanF tells it as 10013), nothing written.
+            Dim log As String = ELS_4.AppDir & "els4.err"
+            Dim logLen As Long = If(File.Exists(log), New FileInfo(log).Length, 0)
+            Run(f, "cmdUpdate_Click", f.cmdUpdate, EventArgs.Empty)
+            Using r As New StreamReader(log)
+                r.BaseStream.Seek(logLen, SeekOrigin.Begin)
+                Assert.Contains(ELS_4.LG(1096), r.ReadToEnd())
+            End Using
+            Assert.Equal(-1, Rechte(s(1), d(2)))
+            Assert.Equal(z, Rechte(s(2), d(2)))
+
+            ' What splanF runs once the plan is read back: the callback as SchliessPlanHolen fills
+            ' it from the edited sheet.
+            Dim cb As New Clbk
+            cb.DeviceNrAnz = 2 : cb.StammNrAnz = 2
+            For n As Integer = 1 To 2
+                cb.SetStamm(n, s(n)) : cb.SetDevice(n, d(n))
+            Next
+            cb.SetDeviceRechte(1, 1, z) : cb.SetDeviceRechte(1, 2, z)
+            cb.SetDeviceRechte(2, 1, 0) : cb.SetDeviceRechte(2, 2, 0)
+            GetType(splanF).GetField("elsClbk", BindingFlags.Instance Or BindingFlags.NonPublic).SetValue(f, cb)
+            ELS_4.IsInsertFromExcel = True
+            Assert.True(CBool(Run(f, "CheckSPlanForChanges")))
+            ELS_4.IsInsertFromExcel = False
+            Assert.Equal(z, Rechte(s(1), d(1)))
+            Assert.Equal(z, Rechte(s(1), d(2)))
+            Assert.Equal(-1, Rechte(s(2), d(1)))
+            ' An emptied cell takes the right away (on an Excel import only).
+            Assert.Equal(-1, Rechte(s(2), d(2)))
+        Finally
+            ELS_4.IsInsertFromExcel = False
+            If f IsNot Nothing Then f.Unload()
+            Dim xl As Excel.Application = Excel.Application.Running()
+            If xl IsNot Nothing Then xl.Quit()
+            If book IsNot Nothing Then File.Delete(book)
+            Cleanup(s, d, z)
+        End Try
+    End Sub
+
+    ' The rows the test wrote, with the history rows the program's inserts wrote beside them.
+    Private Shared Sub Cleanup(ByVal s() As Integer, ByVal d() As Integer, ByVal z As Integer)
+        Using cn As New OdbcConnection("DSN=els4db-els4;UID=dba;PWD=SQL")
+            cn.Open()
+            For n As Integer = 1 To 2
+                For Each q As String In {"delete from quadalin.Device_Rechte where StammNr=?",
+                                         "delete from quadalin.Stamm_History where StammNr=?",
+                                         "delete from quadalin.Stamms where StammNr=?",
+                                         "delete from quadalin.Device_Rechte where DeviceNr=?",
+                                         "delete from quadalin.Device_History where DeviceNr=?",
+                                         "delete from quadalin.Devices where DeviceNr=?"}
+                    Using c As New OdbcCommand(q, cn)
+                        c.Parameters.AddWithValue("p", If(q.Contains("StammNr"), s(n), d(n)))
+                        c.ExecuteNonQuery()
+                    End Using
+                Next
+            Next
+            Using c As New OdbcCommand("delete from quadalin.Zeitzonen where ZeitzonenNr=?", cn)
+                c.Parameters.AddWithValue("p", z)
+                c.ExecuteNonQuery()
+            End Using
+        End Using
+    End Sub
+End Class
