@@ -7,8 +7,15 @@ create view quadalin.VUsers as
   select u.*, m.Beschreibung as MNDT_Beschreibung
   from quadalin.Users u left join quadalin.Mandanten m on m.MandantNr = u.MandantNr;
 
+-- VStamms in the column order stammF reads it with "*" (ar(1..39)): the type's text third, the
+-- transponder type's text sixth
 create view quadalin.VStamms as
-  select s.*, tt.Beschreibung as TT_Beschreibung, st.Beschreibung as ST_Beschreibung
+  select s.StammNr, s.StammTyp, st.Beschreibung as ST_Beschreibung, s.TransponderTyp,
+         s.TransponderSNr, tt.Beschreibung as TT_Beschreibung, s.KartenNr, s.Name, s.Vorname,
+         s.Feld1, s.Feld2, s.Feld3, s.AreaDeviceNr, s.Erstellt_am, s.ST_X1, s.ST_X2, s.ST_X3,
+         s.ST_X4, s.ST_X5, s.ST_X6, s.gesperrt, s.Gueltig_von, s.Gueltig_bis, s.gu_von_aktivieren,
+         s.ZE_Buchung_ok, s.ST_S2, s.ST_T2, s.ST_S1, s.ST_T1, s.ST_I1, s.ST_I2, s.ST_C1, s.ST_C2,
+         s.ST_C3, s.ST_C4, s.Bemerkung, s.LetzteAenderung_am, s.LetzteAenderung_von, s.MandantNr
   from quadalin.Stamms s
   left join quadalin.Transponder_Typen tt on tt.TransponderTyp = s.TransponderTyp
   left join quadalin.Stamm_Typen st on st.StammTyp = s.StammTyp;
@@ -139,12 +146,6 @@ create view quadalin.VMandantenStamm as
   from quadalin.MandantenStamm ms
   join quadalin.Stamms s on s.StammNr = ms.StammNr
   left join quadalin.Mandanten m on m.MandantNr = ms.MandantNr;
-
--- VBediener2: the operators with their DBA flag in SQL Server's form (groupuid 16384 = db_owner);
--- read on the MSSQL path and checked for by Check_DatabaseTables.
-create view quadalin.VBediener2 as
-  select p.user_name as name, case when p.dbaauth = 'Y' then 16384 else 0 end as groupuid, u.Zugriffsrechte
-  from sys.sysuserperms p left join quadalin.Users u on u.user_name = p.user_name;
 
 -- domtronic: the same rows under the second privileged owner (DEVICE2, STAMM1.7, trsprogcheckF).
 create view domtronic.Stamms as select * from quadalin.Stamms;
