@@ -33,18 +33,6 @@ create function sa.seconds(timestamp, timestamp) returns integer language sql im
   as $$ select extract(epoch from ($2 - $1))::integer $$;
 create function sa.minutes(timestamp, timestamp) returns integer language sql immutable
   as $$ select (extract(epoch from ($2 - $1)) / 60)::integer $$;
--- datediff(part, a, b); the driver stand-in quotes the date part (datediff(minute, ..) -> datediff('minute', ..))
-create function sa.datediff(text, timestamp, timestamp) returns integer language sql immutable as $$
-  select case lower($1)
-    when 'year' then extract(year from $3)::integer - extract(year from $2)::integer
-    when 'month' then (extract(year from $3)::integer * 12 + extract(month from $3)::integer)
-                    - (extract(year from $2)::integer * 12 + extract(month from $2)::integer)
-    when 'week' then ($3::date - $2::date) / 7
-    when 'day' then $3::date - $2::date
-    when 'hour' then floor(extract(epoch from ($3 - $2)) / 3600)::integer
-    when 'minute' then floor(extract(epoch from ($3 - $2)) / 60)::integer
-    when 'second' then floor(extract(epoch from ($3 - $2)))::integer
-  end $$;
 create function sa.strlen(text) returns integer language sql immutable
   as $$ select length($1) $$;
 

@@ -783,17 +783,21 @@ LCH:
 
     Public Function SelectMinutesToNow(ByVal d As String, ByRef DbError As Boolean) As Integer
         Dim x As String
-        If USE_MSSQL Then
+        If USE_MSSQL Or USE_FBSQL Then
             x = using1S("datediff(minute,now(*),#)", Convert_DateTime(d))
         Else
-            x = using1S("datediff(minute,now(*),#)", Convert_DateTime(d))
+            x = using1S("minutes(now(*),#)", Convert_DateTime(d))
         End If
         SelectMinutesToNow = valI(Get_Field("", Check_SQLSyntax(x), "", DbError))
     End Function
 
     Public Function SelectDaysToDay(ByVal d1 As String, ByVal d2 As String, ByRef DbError As Boolean) As Integer
         Dim x As String
-        x = using2S("datediff(day,#,#)", Convert_DateTime(d1), Convert_DateTime(d2))
+        If USE_MSSQL Or USE_FBSQL Then
+            x = using2S("datediff(day,#,#)", Convert_DateTime(d1), Convert_DateTime(d2))
+        Else
+            x = using2S("days(#,#)", Convert_DateTime(d1), Convert_DateTime(d2))
+        End If
         SelectDaysToDay = valI(Get_Field("", Check_SQLSyntax(x), "", DbError))
     End Function
 

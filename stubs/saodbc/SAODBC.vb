@@ -3,8 +3,8 @@
 ' Each call is handed on to unixODBC (odbc32.dll, which Mono maps to libodbc.so.2) and from there to
 ' PostgreSQL (psqlODBC), the engine standing in for SQL Anywhere. Given SQL is passed as written;
 ' only what no database object can make PostgreSQL accept is rewritten (now(*), declare local
-' temporary table, grant/revoke connect and DBA, select top n, the date part of datediff), and
-' SQL Anywhere's SQLCODEs are returned as native error from the SQLSTATE.
+' temporary table, grant/revoke connect and DBA, select top n), and SQL Anywhere's SQLCODEs are
+' returned as native error from the SQLSTATE.
 
 Option Strict On
 
@@ -287,8 +287,6 @@ Namespace saodbc
         Public Function RewriteStatement(ByVal sql As String, ByVal args As List(Of String)) As String
             Dim m As Match
             sql = MapOutsideLiterals(sql, Function(s) Regex.Replace(s, "\bnow\s*\(\s*\*\s*\)", "now()", RegexOptions.IgnoreCase))
-            ' the date part of datediff is a keyword in SQL Anywhere, a text argument here
-            sql = MapOutsideLiterals(sql, Function(s) Regex.Replace(s, "\bdatediff\s*\(\s*(year|month|week|day|hour|minute|second)\s*,", "datediff('$1',", RegexOptions.IgnoreCase))
             m = Regex.Match(sql, "^\s*declare\s+local\s+temporary\s+table\s+(\w+)\s*(\(.*\))\s*$", RegexOptions.IgnoreCase Or RegexOptions.Singleline)
             If m.Success Then Return "create temporary table if not exists " & m.Groups(1).Value & " " & m.Groups(2).Value & " on commit delete rows"
             m = Regex.Match(sql, "^\s*grant\s+connect\s+to\s+""?([^""\s]+)""?\s+identified\s+by\s+""?([^""]*)""?\s*$", RegexOptions.IgnoreCase)
