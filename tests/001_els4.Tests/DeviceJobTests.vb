@@ -1,0 +1,148 @@
+Imports System.IO
+Imports System.Net
+Imports System.Net.Sockets
+Imports System.Threading
+Imports els4
+
+' The program's modules and default forms are shared by every test of this assembly.
+<Assembly: CollectionBehavior(DisableTestParallelization:=True)>
+
+' The device jobs of els4 behind its demo licence (which disables the device menus): the device
+' dialog's clock read and Datenübertragung > Daten schreiben, run as the menu and the dialog run
+' them, against the device stand-in (stubs/devsim) playing an ACM door device (type 32) on a free
+' UDP port of 127.0.0.1; the device row is written by the program's own routines and points there.
+Public Class DeviceJobTests
+    Implements IClassFixture(Of StartFixture), IDisposable
+
+    Private Const DevTyp As String = "32"
+    Private Const DevSNr As String = "000012AB"
+    Private ReadOnly fx As StartFixture
+    Private ReadOnly Sim As Process
+    Private ReadOnly Port As Integer
+
+    Public Sub New(ByVal f As StartFixture)
+        fx = f
+        Dim u As New UdpClient(New IPEndPoint(IPAddress.Loopback, 0))
+        Port = CType(u.Client.LocalEndPoint, IPEndPoint).Port
+        u.Close()
+        Dim psi As New ProcessStartInfo("mono", """" & Path.Combine(Path.GetDirectoryName(New Uri(GetType(DeviceJobTests).Assembly.CodeBase).LocalPath), "devsim.exe") & """ /dev=" & DevTyp & DevSNr & " /tcp=0 /thk=0 /udp=" & Port)
+        psi.UseShellExecute = False
+        psi.RedirectStandardInput = True
+        psi.RedirectStandardOutput = True
+        Sim = Process.Start(psi)
+        Assert.Equal("ready", Sim.StandardOutput.ReadLine())
+    End Sub
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        Sim.StandardInput.WriteLine("quit")
+        If Not Sim.WaitForExit(5000) Then Sim.Kill()
+    End Sub
+
+    Private Function Show() As List(Of String)
+        Dim r As New List(Of String)
+        Sim.StandardInput.WriteLine("show")
+        Do
+            Dim s As String = Sim.StandardOutput.ReadLine()
+            If s Is Nothing OrElse s = "ok" Then Exit Do
+            r.Add(s)
+        Loop
+        Return r
+    End Function
+
+    Private Shared Function LastMessage() As String
+        Dim f As String = ELS_4.AppDir & "els4.err"
+        If Not File.Exists(f) Then Return ""
+        Return File.ReadAllText(f)
+    End Function
+
+    ''' <summary>
+    ''' Login and els4F's start jobs, then the device row as the new-device path inserts it
+    ''' (Insert_Device_Dummy: type and serial) with its IP address and port.
+    ''' </summary>
+    Private Function PrepareDevice() As Integer
+        Assert.True(fx.Started, "MainInit" & vbLf & LastMessage())
+        Dim locked As Boolean
+        ELS_4.bediener = "DBA"
+        DATABASE.UserConnName = DATABASE.ConnectionName()
+        Assert.True(DATABASE.ConnectAsUser("DBA", "SQL", 0, locked), "ConnectAsUser" & vbLf & LastMessage())
+        Assert.True(ELS_4.Get_ELS_Config(), "Get_ELS_Config" & vbLf & LastMessage())
+        Assert.True(ELS_4.DEMO_VERSION)
+        ' els4F_Shown after its licence checks: event texts, device types, dalbevio and its ports
+        ELS_4.xLG_DB = 1                                ' S4 of ELS_VarConfig, seeded 1
+        Assert.True(HISTORY1.Read_EventDesc(), "Read_EventDesc" & vbLf & LastMessage())
+        Assert.True(DEVICE1.Get_Device_Typen(), "Get_Device_Typen" & vbLf & LastMessage())
+        Assert.True(DC.Create_DalbeVio())
+        DC.dalbevio.CommObject = DC.xComm1
+        DC.dalbevio.SockObject = DC.xSock1
+        DC.xSock1.ConnectTimeout = 10
+        Dim nr As Integer
+        Assert.True(DEVICE1.Insert_Device_Dummy(DevTyp, DevSNr, "devsim", 1, "DBA", 0, 0, nr, True), "Insert_Device_Dummy" & vbLf & LastMessage())
+        Assert.True(DEVICE1.Update_DeviceFeldX(DevTyp, nr, "TCP_HostAdresse", "127.0.0.1", "IP", "DBA", True), "TCP_HostAdresse" & vbLf & LastMessage())
+        Assert.True(DEVICE1.Update_DeviceFeldX(DevTyp, nr, "TCP_HostPort", CStr(Port), "Port", "DBA", True), "TCP_HostPort" & vbLf & LastMessage())
+        Return nr
+    End Function
+
+    ''' <summary>Runs a job that shows modal forms on an STA thread of its own.</summary>
+    Private Shared Sub RunOnSta(ByVal job As ThreadStart)
+        Dim ex As Exception = Nothing
+        Dim t As New Thread(Sub()
+                                Try
+                                    job()
+                                Catch e As Exception
+                                    ex = e
+                                End Try
+                            End Sub)
+        t.SetApartmentState(ApartmentState.STA)
+        t.IsBackground = True
+        t.Start()
+        Assert.True(t.Join(120000), "job hangs" & vbLf & LastMessage())
+        If ex IsNot Nothing Then Throw New Exception("job failed", ex)
+    End Sub
+
+    <Fact>
+    Public Sub DeviceDialogReadsTheDeviceClock()
+        Dim nr As Integer = PrepareDevice()
+        Dim shown As String = Nothing
+        RunOnSta(Sub()
+                     Dim f As deviceF = Global.els4.My.MyProject.Forms.deviceF
+                     AddHandler f.Shown, Sub()
+                                             f.BeginInvoke(Sub()
+                                                               ' the demo licence keeps the dialog's device buttons
+                                                               ' disabled (Buttons_Enable): run what the button runs
+                                                               GetType(deviceF).GetMethod("cmdGetDateTime_Click", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(f, {f.cmdGetDateTime, EventArgs.Empty})
+                                                               shown = f.txtEdit(4).Text
+                                                               f.Unload()
+                                                           End Sub)
+                                         End Sub
+                     DEVICE1.Edit_Device(nr)
+                 End Sub)
+        ' the E reply as the dialog shows it: weekday, date and time of the device
+        Assert.Matches("^ \S+ +\d{1,2}\.\d\d\.\d{4} +\d{1,2}:\d\d:\d\d", shown)
+        Assert.Contains("." & Now.ToString("MM.yyyy") & " ", shown)
+    End Sub
+
+    <Fact>
+    Public Sub WriteDataWritesTheTimeZonesIntoTheDevice()
+        Dim nr As Integer = PrepareDevice()
+        Dim DbError As Boolean
+        If ELS_4.Get_Count("quadalin.Zeitzonen", "where ZeitzonenNr=1", 0, DbError) = 0 Then
+            Assert.True(ZEITZONE1.Insert_Zeitzone_Dummy(1, "DBA", True), "Insert_Zeitzone_Dummy" & vbLf & LastMessage())
+        End If
+        Dim before As Integer = Len(LastMessage())
+        ' the menu's job for one device; progselF is confirmed with its preset steps (daylight
+        ' saving, time zones, holidays, rights), progdevF then writes them
+        RunOnSta(Sub()
+                     Dim p As progselF = Global.els4.My.MyProject.Forms.progselF
+                     AddHandler p.Shown, Sub() p.BeginInvoke(Sub() p.cmdOk.PerformClick())
+                     DEVICE1.Execute_Progdev(CStr(nr), DevTyp, "devsim")
+                 End Sub)
+        Assert.DoesNotContain(ELS_4.LG(384), Mid(LastMessage(), before + 1))
+        ' zone 1 as Insert_Zeitzone_Dummy makes it: 00:00-23:59 on each of the 7 days
+        Dim zone As String = "zone 1 01"
+        For d As Integer = 1 To 7
+            zone &= "0000173B" & New String("F"c, 16)
+        Next
+        Assert.Contains(zone, Show())
+    End Sub
+
+End Class
