@@ -42,7 +42,7 @@ Public Class HliTests
         Dim text As String = ""
         Assert.Equal(100, ret)
         Assert.Equal(100, LastError(HLI, text))
-        Assert.Equal({"04=Typ 04", "05=Typ 05", "06=Typ 06"}, rows.ToArray())
+        Assert.Equal({"04=Handheld (Vendo 22-88)", "05=Handheld (FGR 100)", "06=Handheld (FGR 115)"}, rows.ToArray())
         Assert.Equal(0, HLI.wsqlexec("CLOSE C1"))
         Assert.Equal(0, HLI.wsqlexec("DROP STATEMENT S1"))
         Assert.Equal(0, HLI.wsqlexec("STOP USING DATABASE T_LOOP"))

@@ -12,7 +12,7 @@ Public Class OdbcfctTests
         odbc.ODBC_Disconnect()
         Assert.Equal(3, found)
         Assert.Equal(2, cols)
-        Assert.Equal({"04", "Typ 04", "06", "Typ 06"}, {rows(1, 1), rows(1, 2), rows(3, 1), rows(3, 2)})
+        Assert.Equal({"04", "Handheld (Vendo 22-88)", "06", "Handheld (FGR 115)"}, {rows(1, 1), rows(1, 2), rows(3, 1), rows(3, 2)})
         Assert.EndsWith("devicetyp", rows(0, 1))
         Assert.False(truncated)
     End Sub
