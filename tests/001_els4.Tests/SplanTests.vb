@@ -49,7 +49,8 @@ Public Class SplanTests
             For z = 1 To 32
                 If ELS_4.Get_Count("quadalin.Zeitzonen", "where ZeitzonenNr=" & z, 0, ins) = 0 Then Exit For
             Next
-            Assert.True(ZEITZONE1.Insert_Zeitzone_Dummy(z, "DBA", True))
+            If Not ZEITZONE1.Insert_Zeitzone_Dummy(z, "DBA", True) Then z = 0
+            Assert.NotEqual(0, z)
             For n As Integer = 1 To 2
                 Dim sNr As String = "7E5" & n & Format(Now, "mmss")
                 Assert.True(STAMM1.Insert_Stamm_Dummy(-1, "01", "01", sNr, "Splan" & n, "Test", "", "", "", "", "DBA", 0, s(n), True))
@@ -58,8 +59,7 @@ Public Class SplanTests
             Assert.True(STAMM1.Insert_Device_Rechte(s(1), d(1), z, "DBA", 0, False, True, False, True, ins, upd))
             Assert.True(STAMM1.Insert_Device_Rechte(s(2), d(2), z, "DBA", 0, False, True, False, True, ins, upd))
 
-            ' "Berechtigungsplan anzeigen": the plan goes to the Excel stand-in, which writes it,
-            ' devices in rows 5-6 and persons in columns D-E.
+            ' "Berechtigungsplan anzeigen": the plan goes to the Excel stand-in, which writes it.
             f = New splanF
             Run(f, "splanF_Load", f, EventArgs.Empty)
             Assert.True(CBool(Run(f, "Create_ExcCom")))
@@ -71,21 +71,25 @@ Public Class SplanTests
             doc.Load(book)
             Dim nm As New XmlNamespaceManager(doc.NameTable)
             nm.AddNamespace("ss", ss)
-            Dim Cell = Function(r As Integer, c As Integer) doc.SelectSingleNode("/ss:Workbook/ss:Worksheet[@ss:Name='" & ELS_4.LG(380) &
-                                   "']/ss:Table/ss:Row[@ss:Index='" & r & "']/ss:Cell[@ss:Index='" & c & "']", nm)
-            Assert.Equal(CStr(s(1)), Cell(1, 4).InnerText)
-            Assert.Equal(CStr(s(2)), Cell(1, 5).InnerText)
-            Assert.Equal(CStr(d(2)), Cell(6, 1).InnerText)
-            Assert.Equal(CStr(z), Cell(5, 4).InnerText)
-            Assert.Equal(CStr(z), Cell(6, 5).InnerText)
-            Assert.Null(Cell(6, 4))
+            Dim t As String = "/ss:Workbook/ss:Worksheet[@ss:Name='" & ELS_4.LG(380) & "']/ss:Table/"
+            Dim Cell = Function(r As Integer, c As Integer) doc.SelectSingleNode(t & "ss:Row[@ss:Index='" & r & "']/ss:Cell[@ss:Index='" & c & "']", nm)
+            ' the columns of the two persons (row 1 from D on) and the rows of the two devices
+            ' (column A from row 5 on); other rows of the database may stand beside them
+            Dim c1, c2, r1, r2 As Integer
+            c1 = CInt(doc.SelectSingleNode(t & "ss:Row[@ss:Index='1']/ss:Cell[@ss:Index>=4][ss:Data='" & s(1) & "']/@ss:Index", nm).Value)
+            c2 = CInt(doc.SelectSingleNode(t & "ss:Row[@ss:Index='1']/ss:Cell[@ss:Index>=4][ss:Data='" & s(2) & "']/@ss:Index", nm).Value)
+            r1 = CInt(doc.SelectSingleNode(t & "ss:Row[@ss:Index>=5][ss:Cell[@ss:Index='1']/ss:Data='" & d(1) & "']/@ss:Index", nm).Value)
+            r2 = CInt(doc.SelectSingleNode(t & "ss:Row[@ss:Index>=5][ss:Cell[@ss:Index='1']/ss:Data='" & d(2) & "']/@ss:Index", nm).Value)
+            Assert.Equal(CStr(z), Cell(r1, c1).InnerText)
+            Assert.Equal(CStr(z), Cell(r2, c2).InnerText)
+            Assert.Null(Cell(r2, c1))
 
-            ' The user gives the first person zone z on the second device (D6) and clears E6.
-            Dim e6 As XmlNode = Cell(6, 5)
-            Dim d6 As XmlNode = e6.CloneNode(True)
-            CType(d6, XmlElement).SetAttribute("Index", ss, "4")
-            e6.ParentNode.InsertBefore(d6, e6)
-            e6.ParentNode.RemoveChild(e6)
+            ' The user gives the first person zone z on the second device and empties the second
+            ' person's cell there.
+            Dim e As XmlElement = CType(Cell(r2, c2), XmlElement)
+            Dim n1 As XmlElement = CType(e.CloneNode(True), XmlElement)
+            n1.SetAttribute("Index", ss, CStr(c1))
+            e.ParentNode.ReplaceChild(n1, e)
             doc.Save(book)
 
             ' "ELS4 aktualisieren" under the demo licence: refused (more devices and persons in the
@@ -100,8 +104,8 @@ Public Class SplanTests
             Assert.Equal(-1, Rechte(s(1), d(2)))
             Assert.Equal(z, Rechte(s(2), d(2)))
 
-            ' What splanF runs once the plan is read back: the callback as SchliessPlanHolen fills
-            ' it from the edited sheet.
+            ' What splanF runs once SchliessPlanHolen (which holds the licence limits) has read the
+            ' plan back: the callback as it fills it from the edited sheet.
             Dim cb As New Clbk
             cb.DeviceNrAnz = 2 : cb.StammNrAnz = 2
             For n As Integer = 1 To 2
