@@ -328,7 +328,7 @@ create table quadalin.FTagKalender (
   FeiertageDesc4 citext,
   FeiertageOk citext,
   TagMonat citext,
-  FTagBewegNr integer,
+  FTagBewegNr citext,
   FTagNextYearOk citext,
   LetzteAenderung_am timestamp(3),
   LetzteAenderung_von citext,
