@@ -48,3 +48,7 @@ insert into quadalin.Device_Typen
   on n.DeviceTyp = t.DeviceTyp;
 -- line 1, which the line server (002, elbemex.ini LineNr=1) and Read_Lines of 001 look up
 insert into quadalin.Lines values (1, null, 'Linie 1', null, null, 0, 0, 0, 0, now(), 'SYS', 0);
+-- holiday calendar 0, the standard a device gets when none is chosen (deviceF lists it as
+-- <Standard>, the calendar lists skip it)
+insert into quadalin.FTagKalender (FTagKalenderNr, Beschreibung, LetzteAenderung_am, LetzteAenderung_von, MandantNr)
+  values (0, 'Standard', now(), 'SYS', 0);

@@ -758,6 +758,7 @@ Partial Friend Class deviceF
         ' module FTagKalender
         '-----------------------
         FTKO = valI(ar(FTKL_IDX))
+        FEIERTAG1.Get_FTagKalender_cb(cbFTagKalender)
         With cbFTagKalender
             For Nr = 0 To .Items.Count - 1
                 If VB6.GetItemData(cbFTagKalender, Nr) = FTKO Then
