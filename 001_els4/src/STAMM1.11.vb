@@ -102,8 +102,8 @@ Update_Device_Rechte_OEM_Err:
 
     ''' <summary>
     ''' Loads the master-data types 0..4 from Stamm_Typen: xFeld(typ, 1..3) the captions of Feld1..3,
-    ''' xFeld(typ, 4) the type name, also shown by els4F.mStamm_Typen. TypesFound tells whether any
-    ''' type is defined.
+    ''' xFeld(typ, 0) and xFeld(typ, 4) the type name (propertiesF takes an empty xFeld(typ, 0) for a
+    ''' free slot), also shown by els4F.mStamm_Typen. TypesFound tells whether any type is defined.
     ''' </summary>
     Public Function Get_Stamm_Typen(ByRef TypesFound As Boolean) As Boolean
         Dim rec(,) As String
@@ -114,13 +114,14 @@ Update_Device_Rechte_OEM_Err:
         ReDim rec(MAX_STAMMTYP + 1, 5)
         If Not ReadXRowsXFields("quadalin.Stamm_Typen", "StammTyp,Beschreibung,Feld1,Feld2,Feld3", "", "order by StammTyp", 5, MAX_STAMMTYP + 1, rec, 100, n, more, 0, 0) Then Exit Function
         For typ = 0 To MAX_STAMMTYP
-            For i = 1 To 4
+            For i = 0 To 4
                 xFeld(typ, i) = ""
             Next
         Next
         For i = 1 To n
             typ = valI(rec(i, 1))
             If typ < 0 Or typ > MAX_STAMMTYP Then Continue For
+            xFeld(typ, 0) = rec(i, 2)
             xFeld(typ, 4) = rec(i, 2)
             xFeld(typ, 1) = rec(i, 3)
             xFeld(typ, 2) = rec(i, 4)
