@@ -86,8 +86,8 @@ create table quadalin.User_OtherData (
 create table quadalin.Journal (
   LfdNr integer,
   Datum timestamp(3),
+  SQL_Aktion citext,
   Vorgang citext,
-  Journal citext,
   Bediener citext,
   MandantNr integer,
   primary key (LfdNr)

@@ -150,7 +150,7 @@ Public Class HliTests
         Dim HLI = Connect("T_NOW", "DBA", "SQL", ret)
         Assert.Equal(0, ret)
         Assert.Equal(0, HLI.wsqlexec("EXECUTE IMMEDIATE insert into quadalin.Journal values(null, now(*),'I','now(*) Müller €','DBA',0)"))
-        Assert.Equal(0, HLI.wsqlexec("PREPARE S1 FROM select Journal, date(Datum) - date(now(*)), minutes(Datum, now(*)) from quadalin.Journal where Journal like 'now(*)%'"))
+        Assert.Equal(0, HLI.wsqlexec("PREPARE S1 FROM select Vorgang, date(Datum) - date(now(*)), minutes(Datum, now(*)) from quadalin.Journal where Vorgang like 'now(*)%'"))
         Assert.Equal(0, HLI.wsqlexec("DECLARE C1 CURSOR FOR S1"))
         Assert.Equal(0, HLI.wsqlexec("OPEN C1"))
         Assert.Equal(0, HLI.wsqlexec("FETCH C1"))
