@@ -1,0 +1,99 @@
+Imports System.Data.Odbc
+Imports System.IO
+Imports els4
+
+' What the master-data dialogs of els4 read, as they read it, on the database of
+' scripts/els-db.sh: stammF's row of VStamms by position, deviceF's holiday-calendar list,
+' propertiesF's person types and journalF's list.
+Public Class FormTests
+    Implements IClassFixture(Of StartFixture)
+
+    Private ReadOnly fx As StartFixture
+    Private Const TestStammNr As Integer = 9901
+
+    Public Sub New(ByVal f As StartFixture)
+        fx = f
+    End Sub
+
+    Private Shared Function LastMessage() As String
+        Dim f As String = ELS_4.AppDir & "els4.err"
+        If Not File.Exists(f) Then Return ""
+        Return File.ReadAllText(f)
+    End Function
+
+    Private Sub Login()
+        Assert.True(fx.Started, "MainInit" & vbLf & LastMessage())
+        Dim locked As Boolean
+        ELS_4.bediener = "DBA"
+        DATABASE.UserConnName = DATABASE.ConnectionName()
+        Assert.True(DATABASE.ConnectAsUser("DBA", "SQL", 0, locked), "ConnectAsUser " & DATABASE.LastSqlError & vbLf & LastMessage())
+    End Sub
+
+    Private Shared Sub Exec(ByVal q As String, ByVal ParamArray p() As Object)
+        Using cn As New OdbcConnection("DSN=els4db-els4;UID=dba;PWD=SQL")
+            cn.Open()
+            Using c As New OdbcCommand(q, cn)
+                For Each v As Object In p
+                    c.Parameters.AddWithValue("p", v)
+                Next
+                c.ExecuteNonQuery()
+            End Using
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub StammFReadsThePersonRowByPosition()
+        Login()
+        Exec("delete from quadalin.Stamms where StammNr=?", TestStammNr)
+        Exec("insert into quadalin.Stamms (StammNr, StammTyp, TransponderTyp, TransponderSNr, Name, Vorname, MandantNr, LetzteAenderung_von) values (?, '01', '01', ?, ?, ?, 0, 'DBA')",
+             TestStammNr, "7E990199", "Formtest", "Anna")
+        Try
+            ' stammF's update path (stammF.6.vb): select * from VStamms into ar(1..39)
+            Dim A(1, 39) As String
+            Dim nRead As Integer, more As Boolean
+            Assert.True(ReadXRowsXFields("quadalin.VStamms", "*", STAMM1.WhereStammNr(TestStammNr), "", 39, 1, A, 100, nRead, more, 0, 0), LastMessage())
+            Assert.Equal(1, nRead)
+            Assert.Equal("01", A(1, 2))
+            Assert.Equal("Person", A(1, 3))
+            Assert.Equal("01", A(1, 4))
+            Assert.Equal("7E990199", A(1, 5))
+            Assert.Equal("Formtest", A(1, 8))
+            Assert.Equal("Anna", A(1, 9))
+            Assert.Equal("DBA", A(1, 38))
+            Assert.Equal("0", A(1, 39))
+        Finally
+            Exec("delete from quadalin.Stamms where StammNr=?", TestStammNr)
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub ListsOfTheDialogsHoldWhatTheirCallersSelect()
+        Login()
+        ' deviceF selects the device's calendar, 0 for a new area, in this list
+        Dim cb As New ComboBox
+        Assert.True(FEIERTAG1.Get_FTagKalender_cb(cb), LastMessage())
+        Assert.True(cb.Items.Count > 0)
+        Assert.Equal(0, Compatibility.VB6.GetItemData(cb, 0))
+        ' propertiesF shows a type as defined when xFeld(typ, 0) holds its name
+        Dim found As Boolean
+        Assert.True(STAMM1.Get_Stamm_Typen(found), LastMessage())
+        Assert.True(found)
+        Assert.Equal("Person", ELS_4.xFeld(1, 0))
+        Assert.Equal("", ELS_4.xFeld(2, 0))
+    End Sub
+
+    <Fact>
+    Public Sub JournalListShowsTheTextAndFiltersOnTheAction()
+        Login()
+        Assert.True(DATABASE.Write_Journal("O", "FormTests", "", "Journaltext", "DBA", 0, True), LastMessage())
+        Try
+            ' the columns USER1.Get_Journal_lv1 reads and filters on
+            Dim DbError As Boolean
+            Dim s As String = ELS_4.Get_Field("quadalin.Journal", "Vorgang", "where SQL_Aktion='O' and Vorgang like '%(FormTests)%'", DbError)
+            Assert.False(DbError, LastMessage())
+            Assert.EndsWith("(FormTests) : Journaltext", s)
+        Finally
+            Exec("delete from quadalin.Journal where Vorgang like ?", "%(FormTests)%")
+        End Try
+    End Sub
+End Class
