@@ -34,7 +34,6 @@ Public Class ctrl_txt
         Dez = 2
         KeyCheckDec = 2
         Check_Dec = 2
-        KeyCheck_Integer = 2
         kcInteger = 2
         UInteger_ = 2
         KC_Digit = 2
@@ -62,6 +61,8 @@ Public Class ctrl_txt
         DateFull = 6
         Datum = 6
         KeyCheck_Date = 6
+        ' stammF's validity dates carry it, and DateCheck reads them with their dots
+        KeyCheck_Integer = 6
     End Enum
 
     Public Event KeyPressX(ByRef KeyAscii As Integer)
