@@ -27,10 +27,12 @@ Public Class LineServerTests
         ONLINE1.AppDir = dir & "\"
         ONLINE1.ELS4_Inifile = ONLINE1.AppDir & "els4.ini"
         ONLINE1.LINE_Inifile = ONLINE1.AppDir & "elbemex.ini"
+        ONLINE1.OnlineLogXFile = ""                 ' the line log goes beside this AppDir
         ONLINE1.xLineNr = 7                     ' a line of its own, so other tests' queue rows stay apart
         ONLINE1.AppTitle = "ELS4 LINE7"
         ONLINE1.DebugOn = True                  ' DoMainLoop hands errors to its caller instead of End
-        Assert.True(LoadTextFile(ONLINE1.AppDir & "elbemex.lg", "GR", ONLINE1.MAX_SZ), "LoadTextFile")
+        ' the texts are loaded once a process (a second load reports each one as doubled)
+        If ONLINE1.lg(1) = "" Then Assert.True(LoadTextFile(ONLINE1.AppDir & "elbemex.lg", "GR", ONLINE1.MAX_SZ), "LoadTextFile")
         ONLINE1.DB_SERV = "els4db"
         ONLINE1.DB_START = "els4db:els4"
         ONLINE1.TBL_KOMMANDO = ONLINE1.lg(21)

@@ -1,0 +1,103 @@
+Imports System.IO
+Imports System.Net
+Imports System.Net.Sockets
+Imports elbemex
+
+' The line server's modules are shared by every test of this assembly.
+<Assembly: CollectionBehavior(DisableTestParallelization:=True)>
+
+' The line server's poll of a line device, behind its licence check as in LineServerTests: a door
+' device (ACM, type 32) on a line of its own, reached over TCP at the device stand-in
+' (stubs/devsim) started here on a free port of 127.0.0.1.
+Public Class DevicePollTests
+
+    Private Const LineNr As Integer = 8
+
+    <Fact>
+    Public Sub PolledLineDeviceIsShownOnline()
+        Dim l As New TcpListener(IPAddress.Loopback, 0)
+        l.Start()
+        Dim port As Integer = CType(l.LocalEndpoint, IPEndPoint).Port
+        l.Stop()
+        Dim psi As New ProcessStartInfo("mono", """" & Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "devsim.exe") & """ /dev=32000012AC /tcp=" & port & " /thk=0 /udp=0")
+        psi.UseShellExecute = False
+        psi.RedirectStandardInput = True
+        psi.RedirectStandardOutput = True
+        Dim sim As Process = Process.Start(psi)
+        Assert.Equal("ready", sim.StandardOutput.ReadLine())
+
+        Dim dir As String = Path.Combine(Path.GetTempPath(), "elbemex-test-" & Guid.NewGuid().ToString("N"))
+        Directory.CreateDirectory(dir)
+        For Each n As String In New String() {"elbemex.ini", "elbemex.lg", "OEMANSI.DAT"}
+            File.Copy(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, n), Path.Combine(dir, n))
+        Next
+        File.WriteAllText(Path.Combine(dir, "els4.ini"), "[Settings]" & vbCrLf & "SQLservername=els4db" & vbCrLf & "[els4db]" & vbCrLf & "SQLstart=$(ODBC) $(CLIENT)" & vbCrLf)
+
+        ' MainInit, before the licence check
+        ONLINE1.AppDir = dir & "\"
+        ONLINE1.ELS4_Inifile = ONLINE1.AppDir & "els4.ini"
+        ONLINE1.LINE_Inifile = ONLINE1.AppDir & "elbemex.ini"
+        ONLINE1.OnlineLogXFile = ""                 ' the line log goes beside this AppDir
+        ONLINE1.xLineNr = LineNr
+        ONLINE1.AppTitle = "ELS4 LINE" & LineNr
+        ONLINE1.DebugOn = True
+        ' the texts are loaded once a process (a second load reports each one as doubled)
+        If ONLINE1.lg(1) = "" Then Assert.True(LoadTextFile(ONLINE1.AppDir & "elbemex.lg", "GR", ONLINE1.MAX_SZ), "LoadTextFile")
+        ONLINE1.DB_SERV = "els4db"
+        ONLINE1.DB_START = "els4db:els4"
+        ONLINE1.TBL_KOMMANDO = ONLINE1.lg(21)
+        ONLINE1.TBL_ONLINE_CMD = ONLINE1.lg(21)
+        Dim d As String = "", r As Integer
+        Assert.True(ONLINE1.InitOemAndAnsi(d, r), "ONLINE1.InitOemAndAnsi")
+        Assert.True(ONLINE1.Start_els4db(), "ONLINE1.Start_els4db")
+        Dim con As String = "LineCon" & LineNr
+        Assert.True(WSQLLINE.ConnectAsELSline(con), "WSQLLINE.ConnectAsELSline")
+        Dim f As onlineF = elbemex.My.MyProject.Forms.onlineF
+        Try
+            ' the device row as 001 writes it (Insert_Device_Dummy) with line, address and port
+            WSQLLINE.SQL_ExecSqlStatement("delete from quadalin.Devices where DeviceTyp='32' and DeviceSerienNr='000012AC'", 100, False, True)
+            Assert.True(WSQLLINE.SQL_ExecSqlStatement("insert into quadalin.Devices values(9008,'32','000012AC',null,'127.0.0.1','" & port & "','devsim'," & LineNr & ",1000,0,0,0,null,null,null,-256,0,0,null,null,null,null,null,null,null,null,null,1,0,'" & New String("1"c, 16) & "','" & New String("1"c, 256) & "',now(*),'DBA',0)", 0, False, True), "insert " & WSQLLINE.LastSqlError)
+
+            ' InitProgram after the licence check: database settings, dalbevio and its ports,
+            ' event texts, then the line's devices (RD)
+            Dim err1 As Boolean
+            Assert.True(WSQLLINE.Get_DB_I8_VERSION(err1), "WSQLLINE.Get_DB_I8_VERSION")
+            ONLINE1.xLG_DB = 1
+            ' Get_ELS_Config, before its licence check refuses the demo serial: the licence row's
+            ' device count (the demo row's 0) + 25
+            ONLINE1.MAX_LESER = 25
+            ' onlineF_Load: the sockets and the serial port
+            SOCKET1.xsockUDP = New skwsock4.xsock With {.xProtocol = skwsock4.xsock.ProtocolEnum.UDP_V40}
+            SOCKET1.xsockTCP(0) = New skwsock4.xsock With {.xProtocol = skwsock4.xsock.ProtocolEnum.TCP_V40}
+            ONLINE1.xcomm1 = New skwcomm4.xcomm
+            Assert.True(ONLINE1.Create_DalbeVio(), "ONLINE1.Create_DalbeVio")
+            Assert.True(HISTORY.Read_EventDesc(), "HISTORY.Read_EventDesc")
+            Assert.True(DEVICE1.Execute_OnlineCmd("", "", "RD", 0, 0, ""), "RD" & vbLf & f.txt1.Text)
+            Assert.True(DEVICE1.ActiveDevices = 1, "ActiveDevices " & DEVICE1.ActiveDevices & vbLf & f.txt1.Text)
+
+            ' the main loop polls the device ("R") at most once a second; the fourth failed poll in
+            ' a row would mark it offline (SetNoConnection: "Timeoutfehler bei ...")
+            Dim t As Date = Now
+            Do While (Now - t).TotalSeconds < 6
+                ONLINE1.DoMainLoop()
+                Threading.Thread.Sleep(100)
+            Loop
+            ' onlineF's timer counts the devices online into its status line
+            GetType(onlineF).GetMethod("Timer2_Tick", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(f, {f.Timer2, EventArgs.Empty})
+            Assert.Equal(USINGX.using2I(ONLINE1.lg(12), 1, 1), f.stb2.Items(0).Text)
+            Assert.DoesNotContain(USINGX.using1S(ONLINE1.lg(96), DEVICE1.LeserNameX(DEVICE1.xDevice(1))), f.txt1.Text)
+            Assert.Equal(-1, DEVICE1.xDevice(1).OnlineStatus)
+        Finally
+            WSQLLINE.SQL_ExecSqlStatement("delete from quadalin.Devices where DeviceNr=9008", 100, False, True)
+            DEVICE1.Execute_OnlineCmd("", "", "RD", 0, 0, "")
+            WSQLLINE.DisconnectELSline(con)
+            sim.StandardInput.WriteLine("quit")
+            If Not sim.WaitForExit(5000) Then sim.Kill()
+            Try
+                Directory.Delete(dir, True)
+            Catch ex As IOException
+            End Try
+        End Try
+    End Sub
+
+End Class
