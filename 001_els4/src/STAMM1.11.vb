@@ -103,7 +103,7 @@ Update_Device_Rechte_OEM_Err:
     ''' <summary>
     ''' Loads the master-data types 0..4 from Stamm_Typen: xFeld(typ, 1..3) the captions of Feld1..3,
     ''' xFeld(typ, 0) and xFeld(typ, 4) the type name (propertiesF takes an empty xFeld(typ, 0) for a
-    ''' free slot), also shown by els4F.mStamm_Typen. TypesFound tells whether any type is defined.
+    ''' free slot), also shown by els4F.mStamm_Typen, where only the defined types are visible. TypesFound tells whether any type is defined.
     ''' </summary>
     Public Function Get_Stamm_Typen(ByRef TypesFound As Boolean) As Boolean
         Dim rec(,) As String
@@ -117,6 +117,7 @@ Update_Device_Rechte_OEM_Err:
             For i = 0 To 4
                 xFeld(typ, i) = ""
             Next
+            If els4F.mStamm_Typen(typ) IsNot Nothing Then els4F(els4F.mStamm_Typen(typ)) = False
         Next
         For i = 1 To n
             typ = valI(rec(i, 1))
@@ -126,7 +127,7 @@ Update_Device_Rechte_OEM_Err:
             xFeld(typ, 1) = rec(i, 3)
             xFeld(typ, 2) = rec(i, 4)
             xFeld(typ, 3) = rec(i, 5)
-            If els4F.mStamm_Typen(typ) IsNot Nothing Then els4F.mStamm_Typen(typ).Text = rec(i, 2)
+            If els4F.mStamm_Typen(typ) IsNot Nothing Then els4F.mStamm_Typen(typ).Text = rec(i, 2) : els4F(els4F.mStamm_Typen(typ)) = True
             TypesFound = True
         Next
         Get_Stamm_Typen = True
