@@ -199,11 +199,13 @@ Partial Class els4F
       ' This is true only when all five Stamm types are permitted. The menu items at the enabling
       ' lines below depend on that meaning before the variable is reused.
       NoHKs3 = True
-      StammtypenSelect = "" : StammtypenSelectX = 0
+      StammtypenSelect = "" : StammtypenSelectX = 0 : StammtypenUpdateX = 0
       For n = 0 To 4
          mStamm_Typen(n).Enabled = (ZUGRIFFSRECHT(10 + n) <> 0)
          If Not mStamm_Typen(n).Enabled Then NoHKs3 = False
          If mStamm_Typen(n).Enabled Then StammtypenSelect = StammtypenSelect & "," & str0(n, 2) : StammtypenSelectX = StammtypenSelectX + 1
+         StammTypUpdOk(n) = (ZUGRIFFSRECHT(10 + n) And ZRSET) > 0
+         If StammTypUpdOk(n) Then StammtypenUpdateX = StammtypenUpdateX + 1
       Next n
       StammtypenSelect = Mid(StammtypenSelect, 2)
 
