@@ -47,9 +47,10 @@ Module DEVSIM
         Public SNr(3) As Byte
         Public Key As String
         Public NewKey As String
-        ''' <summary>Data written with S, T, Q, L, read back with G, H, R, J; a new module's port
-        ''' server data (Q: port, 2 bytes, and address, 4 bytes) are 0 and 0.0.0.0.</summary>
-        Public Kept As New Dictionary(Of String, Byte()) From {{"Q", New Byte(5) {}}}
+        ''' <summary>Data written with S, T, Q, L, read back with G, H, R, J; a new module holds
+        ''' zeros: device data (S: type, serial, dialog type, RS232 setting, 7 bytes) and port server
+        ''' data (Q: port, 2 bytes, and address, 4 bytes).</summary>
+        Public Kept As New Dictionary(Of String, Byte()) From {{"S", New Byte(6) {}}, {"Q", New Byte(5) {}}}
     End Class
 
     Private ReadOnly ReadOf As New Dictionary(Of String, String) From {{"G", "S"}, {"H", "T"}, {"R", "Q"}, {"J", "L"}}
