@@ -29,9 +29,6 @@ Module ENUMNET1
 	Private Const RESOURCEUSAGE_CONTAINER As Integer = &H2
 	Private Const RESOURCEUSAGE_RESERVED As Integer = &H80000000
 	
-	Private Declare Function WNet_OpenEnum Lib "vbntsvc.dll" Alias "WNet_OpenEnum" (ByVal dwScope As Integer, ByVal dwType As Integer, ByVal dwUsage As Integer, ByRef lpNetResource As NETRESOURCE, ByRef lphEnum As Integer) As Integer
-	Private Declare Function WNet_EnumResource Lib "vbntsvc.dll" Alias "WNet_EnumResource" (ByVal hEnum As Integer, ByRef lpcCount As Integer, ByRef lpBuffer As Byte, ByRef lpBufferSize As Integer, ByRef lpNetResource As NETRESOURCE, ByVal szRemoteName As String, ByVal dwRemoteNameSize As Integer, ByVal szComment As String, ByVal dwCommentSize As Integer) As Integer
-	Private Declare Function WNet_CloseEnum Lib "vbntsvc.dll" Alias "WNet_CloseEnum" (ByVal hEnum As Integer) As Integer
 	
 	Private Structure NETRESOURCE
 		Dim dwScope As Integer
