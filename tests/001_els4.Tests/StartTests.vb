@@ -85,7 +85,7 @@ Public Class StartTests
         DATABASE.UserConnName = DATABASE.ConnectionName()
         ' loginF counts a failed try by LastSqlError -103; els4F's re-login passes -103 to ignore
         Assert.False(DATABASE.ConnectAsUser("DBA", "falsch", DATABASE.IGNORE_INVALID_LOGIN, refused))
-        Assert.True(refused)
+        Assert.True(refused, "err " & DATABASE.LastSqlError & vbLf & LastMessage())
         Assert.Equal(-103, DATABASE.LastSqlError)
     End Sub
 
