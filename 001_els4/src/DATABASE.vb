@@ -259,6 +259,9 @@ LCH:
 
     Public Sub DisconnectUser()
         If UserConnected Then StopUsing(UserConnName)
+        If QuadalinConnected Then StopUsing(QUADALIN_CON)
+        If DomtronicConnected Then StopUsing(DOMTRONIC_CON)
+        If EvtConnected Then StopUsing(EVT_CON)
         UserConnected = False
         QuadalinConnected = False
         DomtronicConnected = False

@@ -63,6 +63,7 @@ Public Class DeviceJobTests
         Assert.True(fx.Started, "MainInit" & vbLf & LastMessage())
         Dim locked As Boolean
         ELS_4.bediener = "DBA"
+        DATABASE.DisconnectUser()
         DATABASE.UserConnName = DATABASE.ConnectionName()
         Assert.True(DATABASE.ConnectAsUser("DBA", "SQL", 0, locked), "ConnectAsUser" & vbLf & LastMessage())
         Assert.True(ELS_4.Get_ELS_Config(), "Get_ELS_Config" & vbLf & LastMessage())

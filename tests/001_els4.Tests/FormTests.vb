@@ -25,6 +25,7 @@ Public Class FormTests
         Assert.True(fx.Started, "MainInit" & vbLf & LastMessage())
         Dim locked As Boolean
         ELS_4.bediener = "DBA"
+        DATABASE.DisconnectUser()
         DATABASE.UserConnName = DATABASE.ConnectionName()
         Assert.True(DATABASE.ConnectAsUser("DBA", "SQL", 0, locked), "ConnectAsUser " & DATABASE.LastSqlError & vbLf & LastMessage())
     End Sub

@@ -32,6 +32,7 @@ Public Class SplanTests
         Assert.True(fx.Started, "MainInit")
         Dim locked As Boolean
         ELS_4.bediener = "DBA"
+        DATABASE.DisconnectUser()
         DATABASE.UserConnName = DATABASE.ConnectionName()
         Assert.True(DATABASE.ConnectAsUser("DBA", "SQL", 0, locked))
         Assert.True(ELS_4.Get_ELS_Config())

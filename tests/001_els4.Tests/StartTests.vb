@@ -45,6 +45,7 @@ Public Class StartTests
     Private Shared Sub Login()
         Dim locked As Boolean
         ELS_4.bediener = "DBA"
+        DATABASE.DisconnectUser()
         DATABASE.UserConnName = DATABASE.ConnectionName()
         Assert.True(DATABASE.ConnectAsUser("DBA", "SQL", 0, locked), "ConnectAsUser " & DATABASE.LastSqlError & vbLf & LastMessage())
     End Sub
@@ -82,6 +83,7 @@ Public Class StartTests
     Public Sub WrongPasswordIsRefusedAsInvalidLogin()
         Assert.True(fx.Started, "MainInit" & vbLf & LastMessage())
         Dim refused As Boolean
+        DATABASE.DisconnectUser()
         DATABASE.UserConnName = DATABASE.ConnectionName()
         ' loginF counts a failed try by LastSqlError -103; els4F's re-login passes -103 to ignore
         Assert.False(DATABASE.ConnectAsUser("DBA", "falsch", DATABASE.IGNORE_INVALID_LOGIN, refused))
