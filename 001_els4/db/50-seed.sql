@@ -52,3 +52,8 @@ insert into quadalin.Lines values (1, null, 'Linie 1', null, null, 0, 0, 0, 0, n
 -- <Standard>, the calendar lists skip it)
 insert into quadalin.FTagKalender (FTagKalenderNr, Beschreibung, LetzteAenderung_am, LetzteAenderung_von, MandantNr)
   values (0, 'Standard', now(), 'SYS', 0);
+-- holiday calendar 1, which a new device of the other types gets (Get_Default_FTagKalenderNr)
+insert into quadalin.FTagKalender (FTagKalenderNr, Beschreibung, LetzteAenderung_am, LetzteAenderung_von, MandantNr)
+  values (1, 'Kalender 1', now(), 'SYS', 0);
+-- the area (TYP_AREA "FF"), named in the prompts of its dialogs
+insert into quadalin.Device_Typen values ('FF', 'Bereich');
