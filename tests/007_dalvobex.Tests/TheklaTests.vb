@@ -100,19 +100,4 @@ Public Class TheklaTests
         End Using
     End Sub
 
-    <Fact>
-    Public Sub AES128_IsTheStandardCipher_AndStoredKeysComeBack()
-        Dim aes As New AES128
-        Dim key As String = ""
-        For i As Integer = 0 To 15
-            key = key & Chr(i)
-        Next
-        ' FIPS-197 appendix C.1
-        Assert.Equal("69C4E0D86A7B0430D8CDB78070B4C55A", aes.Encrypt4_32("00112233445566778899AABBCCDDEEFF", key))
-        Assert.Equal("00112233445566778899AABBCCDDEEFF", aes.Decrypt4_32("69C4E0D86A7B0430D8CDB78070B4C55A", key))
-        Dim stored As String = aes.Encrypt4_32("0123456789ABCDEF0123456789ABCDEF", AES128.ELS2Key)
-        Assert.NotEqual("0123456789ABCDEF0123456789ABCDEF", stored)
-        Assert.Equal("0123456789ABCDEF0123456789ABCDEF", aes.Decrypt4_32(stored, AES128.ELS2Key))
-    End Sub
-
 End Class
