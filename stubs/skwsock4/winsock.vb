@@ -115,7 +115,9 @@ Namespace skwsock4
             Received = ""
         End Sub
 
-        ''' <summary>Sends a datagram to RemoteHost:RemotePort (binding first if not bound).</summary>
+        ''' <summary>Sends a datagram to RemoteHost:RemotePort (binding first if not bound). The
+        ''' broadcast address the callers name (255.255.255.255) goes to the address of the setting
+        ''' SKWSOCK4_BROADCAST (environment) when that is set; the tests set 127.0.0.1.</summary>
         Public Sub SendData(ByVal data As String)
             If Sock Is Nothing Then Bind(LocalPort, "")
             Dim b(data.Length - 1) As Byte
@@ -123,7 +125,10 @@ Namespace skwsock4
                 b(i) = ByteOf(data(i))
             Next
             Dim a As IPAddress = Nothing
-            If Not IPAddress.TryParse(RemoteHost, a) Then
+            Dim bc As String = Environment.GetEnvironmentVariable("SKWSOCK4_BROADCAST")
+            If RemoteHost = "255.255.255.255" AndAlso bc <> "" Then
+                a = IPAddress.Parse(bc)
+            ElseIf Not IPAddress.TryParse(RemoteHost, a) Then
                 a = Array.Find(Dns.GetHostAddresses(RemoteHost), Function(x) x.AddressFamily = AddressFamily.InterNetwork)
             End If
             Sock.SendTo(b, New IPEndPoint(a, RemotePort))

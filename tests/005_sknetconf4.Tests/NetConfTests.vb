@@ -19,6 +19,8 @@ Public Class NetConfTests
 
     <Fact>
     Public Sub NetManagerConfig_FindsAndKeysTheManager_ThenRechecksWithTheStoredKey()
+        ' the broadcasts go to this machine (setting of the skwsock4 stand-in), not onto the LAN
+        Environment.SetEnvironmentVariable("SKWSOCK4_BROADCAST", "127.0.0.1")
         Dim sim As Process = StartDevsim()
         Try
             Dim err As Integer

@@ -16,6 +16,8 @@ Public Class IPConfigTests
         Dim oldLan As String = GetSetting(App, "Settings", "IPConfigLAN", "0")
         Dim oldLang As String = GetSetting(App, "Settings", "Language", "GR")
         SaveSetting(App, "Settings", "IPConfigLAN", "1")
+        ' the broadcast goes to this machine (setting of the skwsock4 stand-in), not onto the LAN
+        Environment.SetEnvironmentVariable("SKWSOCK4_BROADCAST", "127.0.0.1")
         SaveSetting(App, "Settings", "Language", "UK")
         Try
             Assert.True(CBool(LoadLg.GetMethod("LoadLanguage").Invoke(Nothing, New Object() {"UK"})))
