@@ -273,7 +273,7 @@ Namespace saodbc
             End Select
             If state.StartsWith("08") Then
                 ' psqlODBC reports a refused login as 08001: invalid user ID or password
-                If Regex.IsMatch(text, "authentication failed|role "".*"" does not exist|is not permitted to log in|no pg_hba.conf entry", RegexOptions.IgnoreCase) Then Return -103
+                If Regex.IsMatch(text, "authentication failed|no password supplied|role "".*"" does not exist|is not permitted to log in|no pg_hba.conf entry", RegexOptions.IgnoreCase) Then Return -103
                 If state = "08001" OrElse state = "08004" Then Return -101
                 Return -85
             End If
