@@ -67,6 +67,49 @@ Public Class FormTests
         End Try
     End Sub
 
+    ' The person dialog as Edit_Stamm opens it: its field arrays indexed as the designer built
+    ' them, their events routed to stammF's handlers, and the key check of a validity field.
+    <Fact>
+    Public Sub PersonDialogFillsItsFieldArraysAndChecksTheirKeys()
+        Login()
+        Exec("delete from quadalin.Stamms where StammNr=?", TestStammNr)
+        Exec("insert into quadalin.Stamms (StammNr, StammTyp, TransponderTyp, TransponderSNr, Name, Vorname, MandantNr, LetzteAenderung_von) values (?, '01', '01', ?, ?, ?, 0, 'DBA')",
+             TestStammNr, "7E990198", "Formtest", "Anna")
+        Dim name As String = Nothing, letter As Boolean, digit As Boolean, badge As Boolean = True
+        Try
+            Dim t As New Threading.Thread(
+                Sub()
+                    Dim f As stammF = Global.els4.My.MyProject.Forms.stammF
+                    AddHandler f.Shown, Sub() f.BeginInvoke(
+                        Sub()
+                            name = If(f.txtEdit(1) Is f._txtEdit_1, f.txtEdit(1).Text, "")
+                            Dim key As Reflection.MethodInfo = GetType(Control).GetMethod("OnKeyPress", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance)
+                            Dim a As New KeyPressEventArgs("a"c), d As New KeyPressEventArgs("5"c)
+                            key.Invoke(f.txtEdit(8), {a})
+                            key.Invoke(f.txtEdit(8), {d})
+                            letter = Not a.Handled
+                            digit = Not d.Handled
+                            f.cmdBadge.Enabled = True
+                            f.txtEdit(2).Text = "Berta"
+                            badge = f.cmdBadge.Enabled
+                            f.Unload()
+                        End Sub)
+                    STAMM1.Edit_Stamm(TestStammNr, "01", False)
+                End Sub)
+            t.SetApartmentState(Threading.ApartmentState.STA)
+            t.IsBackground = True
+            t.Start()
+            Assert.True(t.Join(60000), "stammF hangs" & vbLf & LastMessage())
+            Assert.Equal("Formtest", name)
+            Assert.False(letter)
+            Assert.True(digit)
+            ' txtEdit_TextChanged disables the print buttons until the record is saved
+            Assert.False(badge)
+        Finally
+            Exec("delete from quadalin.Stamms where StammNr=?", TestStammNr)
+        End Try
+    End Sub
+
     <Fact>
     Public Sub ListsOfTheDialogsHoldWhatTheirCallersSelect()
         Login()
