@@ -123,6 +123,8 @@ Module DATABASE
             ' the tools folder is needed by Stop_els4db and the backup
             Check_Sybase6789Win32Dir(0)
             If SybaseWin32Dir = "" Then Check_SqlAny1xWin32Dir(0)
+            ' version 12 also where its setting SQLAnywhere12 points, else in the program folder
+            If SybaseWin32Dir = "" Then Check_SqlAny1xWin32Dir(12)
             ' an ODBC client marked with $(CLIENT) starts nothing
             SQLCLIENT = InStr(1, SqlStart, "$(CLIENT)", CompareMethod.Text) > 0
             If SQLCLIENT Then

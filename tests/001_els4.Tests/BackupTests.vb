@@ -1,0 +1,54 @@
+Imports System.IO
+Imports els4
+
+' The backup as els4 /DBBACKUP runs it (AutoDbBackup: dbbackup.exe, here stubs/dbbackup, found
+' by Start_els4db in the program folder's sqlany12\Bin32), on the database of scripts/els-db.sh.
+Public Class BackupTests
+    Implements IClassFixture(Of StartFixture)
+
+    Private ReadOnly fx As StartFixture
+
+    Public Sub New(ByVal f As StartFixture)
+        fx = f
+    End Sub
+
+    Private Shared Function LastMessage() As String
+        Dim f As String = ELS_4.AppDir & "els4.err"
+        If Not File.Exists(f) Then Return ""
+        Return File.ReadAllText(f)
+    End Function
+
+    <Fact>
+    Public Sub UnattendedBackupWritesTheDatabaseIntoTheDaysFolderAndJournalsIt()
+        Assert.True(fx.Started, "MainInit" & vbLf & LastMessage())
+        Dim locked As Boolean
+        DATABASE.DisconnectUser()
+        DATABASE.UserConnName = DATABASE.ConnectionName()
+        Assert.True(DATABASE.ConnectAsUser("DBA", "SQL", 0, locked), "ConnectAsUser " & DATABASE.LastSqlError)
+        Dim dir As String = Path.Combine(Path.GetTempPath(), "els4bak" & Process.GetCurrentProcess().Id)
+        Dim day As Integer = Weekday(Now, FirstDayOfWeek.Monday)
+        Dim log As String = ELS_4.AppDir & "els-bkup" & day & ".log"
+        Try
+            Assert.True(BACKUP.AutoDbBackup("els4", "DBA", "SQL", dir), LastMessage())
+            Dim db As String = Path.Combine(dir, ELS_4.LG(125 + day), "els4.db")
+            Assert.True(File.Exists(db), File.ReadAllText(log))
+            ' pg_restore reads the backup back: the tables are in it
+            Dim psi As New ProcessStartInfo("pg_restore", "--list """ & db & """")
+            psi.UseShellExecute = False
+            psi.RedirectStandardOutput = True
+            Using p As Process = Process.Start(psi)
+                Assert.Contains("TABLE quadalin stamms", p.StandardOutput.ReadToEnd(), StringComparison.OrdinalIgnoreCase)
+                p.WaitForExit()
+            End Using
+            Dim DbError As Boolean
+            Assert.Equal(1, ELS_4.Get_Count("quadalin.Journal", "where Vorgang like '%" & dir & "%'", 0, DbError))
+            ' a wrong password: no backup, and the tool's error stands in the log the program shows
+            File.Delete(db)
+            BACKUP.AutoDbBackup("els4", "DBA", "falsch", dir)
+            Assert.False(File.Exists(db))
+            Assert.Contains("password authentication failed", File.ReadAllText(log))
+        Finally
+            If Directory.Exists(dir) Then Directory.Delete(dir, True)
+        End Try
+    End Sub
+End Class
