@@ -344,11 +344,11 @@ resume_down:
         xUserDir = Add_BS(dd)
         dirname = Extract_Pathname(xUserDir)
 
-        ' MkDir raises error 75 when the folder already exists. Only that number is skipped by the
-        ' handler, and resetting ignore_err to -1 right after makes every later error abort the
-        ' backup.
+        ' MkDir raises error 75 when the folder already exists (Mono's run time 57, so an existing
+        ' folder is not made again). Only that number is skipped by the handler, and resetting
+        ' ignore_err to -1 right after makes every later error abort the backup.
         ignore_err = 75
-        MkDir(dirname)
+        If Dir(dirname, FileAttribute.Directory) = "" Then MkDir(dirname)
         ignore_err = -1
 
         Select Case xDayIdx

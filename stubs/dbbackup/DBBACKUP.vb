@@ -91,17 +91,23 @@ Module DBBACKUP
             Return 1
         End If
         Directory.CreateDirectory(folder)
+        ' pg_dump writes to this process, which writes the file, so that the folder's name is
+        ' mapped here as the program's paths are (MONO_IOMAP)
         Dim psi As New ProcessStartInfo("pg_dump", "-Fc -h """ & If(d.ContainsKey("Servername"), d("Servername"), "127.0.0.1") & """ -p " & If(d.ContainsKey("Port"), d("Port"), "5432") &
-                                        " -U """ & c("uid").ToLower() & """ -w -f """ & target & ".tmp"" """ & d("Database") & """")
+                                        " -U """ & c("uid").ToLower() & """ -w """ & d("Database") & """")
         psi.UseShellExecute = False
+        psi.RedirectStandardOutput = True
         psi.RedirectStandardError = True
         psi.EnvironmentVariables("PGPASSWORD") = If(c.ContainsKey("pwd"), c("pwd"), "")
         Using p As Process = Process.Start(psi)
-            Dim err As String = p.StandardError.ReadToEnd()
+            Dim err As Threading.Tasks.Task(Of String) = p.StandardError.ReadToEndAsync()
+            Using f As FileStream = File.Create(target & ".tmp")
+                p.StandardOutput.BaseStream.CopyTo(f)
+            End Using
             p.WaitForExit()
             If p.ExitCode <> 0 Then
                 File.Delete(target & ".tmp")
-                log.AddRange(Regex.Split(err.Trim(), "\r?\n"))
+                log.AddRange(Regex.Split(err.Result.Trim(), "\r?\n"))
                 log.Add("Database backup not completed")
                 Return 1
             End If
