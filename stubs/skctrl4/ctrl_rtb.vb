@@ -1,11 +1,12 @@
 ' Stand-in for skctrl4.ctrl_rtb, the RichTextBox of the maker's control library skctrl4 (not to
 ' be had): a WinForms RichTextBox that prints its selected text (all of it when nothing is
-' selected) through the PrintDocument the form hands it (VB6 SelPrint).
+' selected) through its PrintDocument (VB6 SelPrint), which it holds from the start, so that a form
+' can set the printer, page and copies on it before printing or hand it another one.
 
 Public Class ctrl_rtb
     Inherits RichTextBox
 
-    Private mPrintDocument As Printing.PrintDocument
+    Private mPrintDocument As New Printing.PrintDocument
     Private mPrintText As String
     Private mPrintPos As Integer
 
