@@ -344,7 +344,7 @@ ErrorHandler:
         Dim z As System.Drawing.Size
 
         '' load back-image and display it
-        u = CType(Image.FromFile(AppDir & "badge.png"), System.Drawing.Bitmap)
+        u = CType(Image.FromFile(Replace(AppDir & "badge.png", "\", "/")), System.Drawing.Bitmap)
         ximage1 = DirectCast(u.Clone(), Image) 'clone image from file
         ' Disposing the loaded bitmap after cloning releases the file handle, so badge.png is not
         ' kept locked while the form is open.
@@ -422,13 +422,12 @@ ErrorHandler:
         ' over the background image.
         DirectCast(ximage3, Bitmap).MakeTransparent(Color.White)
 
-        '' Copy the screen. starting at the rtb-box upper left
-        '' and combine it with a copy of the displayed badge.
+        '' Combine the captured text with a copy of the displayed badge.
         ximage4 = New Bitmap(pic1.Image)
         gImage4 = Graphics.FromImage(ximage4)
-        ' SourceAnd keeps the badge where the screen is white and darkens it where there is text,
-        ' which gives the on-screen preview.
-        gImage4.CopyFromScreen(Me.Left + rtb1.Left, Me.Top + rtb1.Top, 0, 0, z, CopyPixelOperation.SourceAnd)
+        ' The text layer, white made transparent, keeps the badge where the screen was white and
+        ' covers it where there is text, which gives the on-screen preview.
+        gImage4.DrawImage(ximage3, 0, 0, picW, picH)
         pic1.Image = New Bitmap(ximage4)
 
         If PicPosFound Then
@@ -437,7 +436,7 @@ ErrorHandler:
 
                 gImage2 = Graphics.FromImage(ximage2)
                 Dim bmp As System.Drawing.Bitmap
-                bmp = CType(Image.FromFile(AppDir & TS_SESSION_ID & "photo.$$$"), System.Drawing.Bitmap)
+                bmp = CType(Image.FromFile(Replace(AppDir & TS_SESSION_ID & "photo.$$$", "\", "/")), System.Drawing.Bitmap)
                 pic2.SizeMode = PictureBoxSizeMode.Zoom
                 pic2.Image = New Bitmap(bmp)
                 bmp.Dispose()
