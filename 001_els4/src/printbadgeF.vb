@@ -84,7 +84,7 @@ Friend Class printbadgeF
             Dim d0 As String = StringToRTF(xstammx(1, i))
             s = Replace(s, f0, d0, 1, -1, CompareMethod.Text)
         Next
-        Dim tmpStr As String = Chr(160)
+        Dim tmpStr As String = "\'a0" ' Chr(160) as RTF writes it (Mono reads a bare one as "?")
         ' Only the first #(BILD) becomes the photo marker that ShowBadge looks for.
         s = Replace(s, "#(BILD)", tmpStr, 1, 1, CompareMethod.Binary)
 

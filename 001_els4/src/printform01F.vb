@@ -148,9 +148,9 @@ err_Unload:
 exit_SaveRTF:
         Exit Function
 err_MkDir:
-        ' Error 75 from MkDir on an existing folder is ignored. Any other error falls through to
-        ' the save error handler.
-        If Err.Number = 75 Then Resume Next
+        ' Error 75 from MkDir on an existing folder (57 under Mono, which numbers the run-time's
+        ' IOException) is ignored. Any other error falls through to the save error handler.
+        If Err.Number = 75 Or Err.Number = 57 Then Resume Next
 err_SaveRTF:
         Dim errnumber As Integer = Err.Number
         Dim errdescription As String = Err.Description
@@ -472,6 +472,10 @@ err_cbPrinter_Click:
         If xFileValue = CheckState.Checked Then
             xFileValue = CheckState.Indeterminate
             chk.CheckState = CheckState.Indeterminate
+        ElseIf xFileValue = CheckState.Indeterminate And chk.CheckState = CheckState.Checked Then
+            ' Mono's CheckBox goes from Indeterminate to Checked, where .NET's goes to Unchecked:
+            ' that click closes the cycle here too.
+            chk.CheckState = CheckState.Unchecked
         Else
             Select Case chk.CheckState
                 Case CheckState.Unchecked

@@ -1,0 +1,264 @@
+Imports System.Data.Odbc
+Imports System.IO
+Imports System.Threading
+Imports els4
+
+' The print, licence and report jobs of els4 as their menu items and buttons run them, on the
+' database of scripts/els-db.sh and the printer of scripts/setup.sh (CUPS with the PDF printer of
+' cups-pdf as the default, whose pages land as PDF in ~/PDF): the journal's list print, the form
+' letter and the badge of a person, the licence text, the upgrade's serial check and the
+' transponder check's report in the editor (stubs/notepad). Jobs that the demo licence hides are
+' run behind its check, as the menu item runs them after it.
+Public Class PrintTests
+    Implements IClassFixture(Of StartFixture)
+
+    Private ReadOnly fx As StartFixture
+    Private Const TestStammNr As Integer = 9923
+    Private Shared ReadOnly PdfDir As String = Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.UserProfile), "PDF")
+
+    Public Sub New(ByVal f As StartFixture)
+        fx = f
+    End Sub
+
+    Private Shared Function LastMessage() As String
+        Dim f As String = ELS_4.AppDir & "els4.err"
+        If Not File.Exists(f) Then Return ""
+        Return File.ReadAllText(f)
+    End Function
+
+    Private Sub Login()
+        Assert.True(fx.Started, "MainInit" & vbLf & LastMessage())
+        Dim locked As Boolean
+        ELS_4.bediener = "DBA"
+        DATABASE.DisconnectUser()
+        DATABASE.UserConnName = DATABASE.ConnectionName()
+        Assert.True(DATABASE.ConnectAsUser("DBA", "SQL", 0, locked), "ConnectAsUser " & DATABASE.LastSqlError & vbLf & LastMessage())
+        Assert.True(ELS_4.Get_ELS_Config(), "Get_ELS_Config" & vbLf & LastMessage())
+        Assert.True(ELS_4.DEMO_VERSION)
+    End Sub
+
+    Private Shared Sub Exec(ByVal q As String, ByVal ParamArray p() As Object)
+        Using cn As New OdbcConnection("DSN=els4db-els4;UID=dba;PWD=SQL")
+            cn.Open()
+            Using c As New OdbcCommand(q, cn)
+                For Each v As Object In p
+                    c.Parameters.AddWithValue("p", v)
+                Next
+                c.ExecuteNonQuery()
+            End Using
+        End Using
+    End Sub
+
+    ''' <summary>A person of type 01 for the person jobs, as stammF shows it.</summary>
+    Private Shared Sub AddPerson(ByVal TrsTyp As String)
+        Exec("delete from quadalin.Stamms where StammNr=?", TestStammNr)
+        Exec("insert into quadalin.Stamms (StammNr, StammTyp, TransponderTyp, TransponderSNr, Name, Vorname, MandantNr, LetzteAenderung_von, ST_S1, gesperrt) values (?, '01', ?, ?, ?, ?, 0, 'DBA', 1, 0)",
+             TestStammNr, TrsTyp, "7E992399", "Drucktest", "Berta")
+        ELS_4.stamm.StammTyp.Value = "01"
+    End Sub
+
+    ''' <summary>Runs a job that shows forms on an STA thread of its own.</summary>
+    Private Shared Sub RunOnSta(ByVal job As ThreadStart)
+        Dim ex As Exception = Nothing
+        Dim t As New Thread(Sub()
+                                Try
+                                    job()
+                                Catch e As Exception
+                                    ex = e
+                                End Try
+                            End Sub)
+        t.SetApartmentState(ApartmentState.STA)
+        t.IsBackground = True
+        t.Start()
+        Assert.True(t.Join(120000), "job hangs" & vbLf & LastMessage())
+        If ex IsNot Nothing Then Throw New Exception("job failed", ex)
+    End Sub
+
+    ''' <summary>Waits for a PDF that cups-pdf writes after since for which the poppler tool
+    ''' (pdftotext, pdfimages) answers with what; returns that answer.</summary>
+    Private Shared Function PrintedPdf(ByVal since As DateTime, ByVal tool As String, ByVal what As String) As String
+        Dim t0 As DateTime = Now
+        Do While Now < t0.AddSeconds(60)
+            If Directory.Exists(PdfDir) Then
+                For Each f As FileInfo In New DirectoryInfo(PdfDir).GetFiles("*.pdf")
+                    If f.LastWriteTime >= since AndAlso f.Length > 0 Then
+                        Dim p As New ProcessStartInfo(tool, """" & f.FullName & """ -")
+                        If tool = "pdfimages" Then p.Arguments = "-list """ & f.FullName & """"
+                        p.UseShellExecute = False
+                        p.RedirectStandardOutput = True
+                        Using pr As Process = Process.Start(p)
+                            Dim s As String = pr.StandardOutput.ReadToEnd()
+                            pr.WaitForExit()
+                            If s.Contains(what) Then Return s
+                        End Using
+                    End If
+                Next
+            End If
+            Thread.Sleep(500)
+        Loop
+        Throw New Exception("no PDF with " & what & " in " & PdfDir & vbLf & LastMessage())
+    End Function
+
+    <Fact>
+    Public Sub JournalPrintGivesAPdfWithTheListsRows()
+        Login()
+        Assert.True(DATABASE.Write_Journal("O", "PrintTests", "", "Drucktext", "DBA", 0, True), LastMessage())
+        ' the list size els4F_Shown reads (VarConfig S1)
+        Dim DbError As Boolean
+        ELS_4.MaxListEntries = ELS_4.StringToInt(ELS_4.Read_VarConfig("S1", DbError), 1000, 100, 5000)
+        Dim since As DateTime = Now.AddSeconds(-2)
+        Try
+            ' Journal > Anzeigen: search1F confirmed as it opens (all entries), then Datei > Drucken
+            RunOnSta(Sub()
+                         Dim search1F As search1F = Global.els4.My.MyProject.Forms.search1F
+                         Dim journalF As journalF = Global.els4.My.MyProject.Forms.journalF
+                         AddHandler search1F.Shown, Sub() search1F.BeginInvoke(Sub()
+                                                                                     search1F.cmdOk.PerformClick()
+                                                                                 End Sub)
+                         journalF.Show()
+                         Assert.True(journalF.lvJournal.ListItems.Count > 0, LastMessage())
+                         journalF.mFile_Print_Click(journalF.mFile_Print, EventArgs.Empty)
+                         journalF.Unload()
+                     End Sub)
+            PrintedPdf(since, "pdftotext", "(PrintTests) : Drucktext")
+        Finally
+            Exec("delete from quadalin.Journal where Vorgang like ?", "%(PrintTests)%")
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub FormLetterPrintsAndSavesForAPerson()
+        Login()
+        AddPerson("01")
+        Dim saved As String = ELS_4.AppDir & "RTF01\Drucktest, Berta (" & TestStammNr & ").rtf"
+        If File.Exists(saved) Then File.Delete(saved)
+        Dim since As DateTime = Now.AddSeconds(-2)
+        Try
+            ' stammF's Formular button, OK in the mode "print and save" (the check box's third state)
+            RunOnSta(Sub()
+                         Global.els4.My.MyProject.Forms.stammF._txtEdit_1.Text = "Drucktest"
+                         Global.els4.My.MyProject.Forms.stammF._txtEdit_2.Text = "Berta"
+                         Dim f As New printform01F
+                         f.Tag = TestStammNr
+                         AddHandler f.Shown, Sub() f.BeginInvoke(Sub()
+                                                                     f.chkFileRTF.CheckState = CheckState.Indeterminate
+                                                                     f.cmdOk.PerformClick()
+                                                                 End Sub)
+                         f.ShowDialog()
+                         f.Unload()
+                         f.Dispose()
+                     End Sub)
+            Assert.True(File.Exists(saved), saved & vbLf & LastMessage())
+            Dim rtf As String = File.ReadAllText(saved)
+            Assert.Contains("Drucktest", rtf)
+            Assert.DoesNotContain("#(Name)", rtf)
+            Assert.Contains("Berta", PrintedPdf(since, "pdftotext", "Drucktest"))
+        Finally
+            Exec("delete from quadalin.Stamms where StammNr=?", TestStammNr)
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub BadgeOpensWithItsTemplateAndPrints()
+        Login()
+        AddPerson("01")
+        Dim since As DateTime = Now.AddSeconds(-2)
+        Dim badge As Image = Nothing
+        Try
+            ' stammF's Ausweis button: the badge shows, its print dialog is confirmed
+            RunOnSta(Sub()
+                         Dim dlg As New System.Windows.Forms.Timer With {.Interval = 500}
+                         AddHandler dlg.Tick, Sub()
+                                                  For Each frm As Form In Application.OpenForms
+                                                      If frm.AcceptButton IsNot Nothing AndAlso frm.GetType().Namespace = "System.Windows.Forms" Then
+                                                          dlg.Stop() : frm.AcceptButton.PerformClick() : Exit For
+                                                      End If
+                                                  Next
+                                              End Sub
+                         dlg.Start()
+                         Dim f As New printbadgeF
+                         f.Tag = TestStammNr
+                         f.ShowDialog()
+                         dlg.Stop()
+                         badge = f.pic1.Image
+                         f.Dispose()
+                     End Sub)
+            Assert.NotNull(badge)
+            ' the badge is printed as an image: the background with the captured text over it
+            PrintedPdf(since, "pdfimages", "image")
+        Finally
+            Exec("delete from quadalin.Stamms where StammNr=?", TestStammNr)
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub LicenceTextShowsAndTheUpgradeReachesTheSerialCheck()
+        Login()
+        Dim shown As String = Nothing
+        ' Hilfe > Lizenz (hidden under the demo licence) and the upgrade's first step: licenseF
+        RunOnSta(Sub()
+                     Dim licenseF As licenseF = Global.els4.My.MyProject.Forms.licenseF
+                     AddHandler licenseF.Shown, Sub() licenseF.BeginInvoke(Sub()
+                                                                               shown = licenseF.txtLicense.Text
+                                                                               licenseF.cmdOk.PerformClick()
+                                                                           End Sub)
+                     Assert.Equal(DialogResult.OK, licenseF.ShowDialog())
+                     licenseF.Unload()
+                 End Sub)
+        Assert.Equal(File.ReadAllText(ELS_4.AppDir & "Lizenz.txt").Replace(vbCrLf, vbLf), shown.Replace(vbCrLf, vbLf))
+        ' then upgradeF with a serial that is none
+        Dim before As Integer = Len(LastMessage())
+        RunOnSta(Sub()
+                     Dim upgradeF As upgradeF = Global.els4.My.MyProject.Forms.upgradeF
+                     AddHandler upgradeF.Shown, Sub() upgradeF.BeginInvoke(Sub()
+                                                                               upgradeF.txtUpg(0).Text = "12345"
+                                                                               upgradeF.txtUpg(1).Text = "Drucktest"
+                                                                               upgradeF.cmdOk.PerformClick()
+                                                                               upgradeF.cmdEsc.PerformClick()
+                                                                           End Sub)
+                     upgradeF.ShowDialog()
+                     upgradeF.Unload()
+                 End Sub)
+        Assert.Contains(Split(ELS_4.LG(479), "#")(0), Mid(LastMessage(), before + 1))
+    End Sub
+
+    <Fact>
+    Public Sub TransponderCheckReportOpensInTheEditor()
+        Login()
+        AddPerson("0C")
+        ' Personen > Transponderprüfung, shown in the intelligent (PRO) edition only
+        ELS_4.PRO_TRSMODE_INTELLIGENT = True
+        Try
+            RunOnSta(Sub()
+                         Dim f As New trsprogcheckF
+                         AddHandler f.Shown, Sub() f.BeginInvoke(Sub()
+                                                                     f.chkListAll.Checked = True
+                                                                     f.cmdStart.PerformClick()
+                                                                     f.cmdEsc.PerformClick()
+                                                                 End Sub)
+                         f.ShowDialog()
+                         f.Dispose()
+                     End Sub)
+            Assert.Contains(CStr(TestStammNr), File.ReadAllText(ELS_4.TS_SESSION_ID & "HitagSTrsProgCheck.txt"))
+            ' the editor stand-in, started by its name beside els4.exe, shows the report
+            Dim editor As Process = Nothing
+            For i As Integer = 1 To 20
+                For Each p As Process In Process.GetProcesses()
+                    Try
+                        Dim cmd As String = File.ReadAllText("/proc/" & p.Id & "/cmdline")
+                        If cmd.Contains("Notepad.exe") AndAlso cmd.Contains("HitagSTrsProgCheck.txt") Then editor = p
+                    Catch
+                    End Try
+                Next
+                If editor IsNot Nothing Then Exit For
+                Thread.Sleep(500)
+            Next
+            Assert.NotNull(editor)
+            editor.Kill()
+        Finally
+            ELS_4.PRO_TRSMODE_INTELLIGENT = False
+            Exec("delete from quadalin.Stamms where StammNr=?", TestStammNr)
+        End Try
+    End Sub
+
+End Class
