@@ -1,9 +1,10 @@
-' Stand-in for Notepad.exe, the Windows editor, which 001_els4 (the transponder programming check's
-' report), 002_elbemex (its line log) and 010_ZalriTia (its log file) start with Shell("Notepad.exe
-' <file>"). Mono's Shell takes the first word as the program and finds it in the current folder,
-' so Notepad.exe is built beside the programs' exe. It shows the text file it is given (the rest of
-' the command line, a quoted name or not; "\" taken as the folder separator) in a window titled
-' "<file> - Editor", as the editor does; a missing file is opened empty under its name.
+' Stand-in for Notepad.exe, the Windows editor (not to be had here), which the programs start with
+' Shell("Notepad.exe <file>"): 001_els4 for the transponder programming check's report, 010_ZalriTia
+' ("notepad.exe") for its log file, 002_elbemex for its line log. Mono's Shell takes the first word
+' as the program and finds it, when it may be executed, in the current folder or on the PATH; the
+' build puts it beside els4.exe as Notepad.exe and beside ZalriTia.exe as notepad.exe. It shows the
+' text file it is given (the rest of the command line, quoted or not, "\" taken as the folder
+' separator) in a window titled "<file> - Editor"; a file that isn't there opens empty.
 Imports System.IO
 
 Module NOTEPAD
