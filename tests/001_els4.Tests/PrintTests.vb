@@ -228,6 +228,8 @@ Public Class PrintTests
         AddPerson("0C")
         ' Personen > Transponderprüfung, shown in the intelligent (PRO) edition only
         ELS_4.PRO_TRSMODE_INTELLIGENT = True
+        Dim running As New HashSet(Of Integer)(Process.GetProcesses().Select(Function(p) p.Id))
+        File.Delete(ELS_4.TS_SESSION_ID & "HitagSTrsProgCheck.txt")
         Try
             RunOnSta(Sub()
                          Dim f As New trsprogcheckF
@@ -244,6 +246,7 @@ Public Class PrintTests
             Dim editor As Process = Nothing
             For i As Integer = 1 To 20
                 For Each p As Process In Process.GetProcesses()
+                    If running.Contains(p.Id) Then Continue For
                     Try
                         Dim cmd As String = File.ReadAllText("/proc/" & p.Id & "/cmdline")
                         If cmd.Contains("Notepad.exe") AndAlso cmd.Contains("HitagSTrsProgCheck.txt") Then editor = p
