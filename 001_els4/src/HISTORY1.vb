@@ -1138,8 +1138,8 @@ error2:
         Resume Error1
 
 error_erstmgrp:
-        ' Error 75 means the folder already exists, so writing goes on.
-        If Err.Number = 75 Then
+        ' Error 75 (57 under Mono) means the folder already exists, so writing goes on.
+        If Err.Number = 75 Or Err.Number = 57 Then
             Resume Next     ' Fehler-ID: File or Path already exists !
         End If
 

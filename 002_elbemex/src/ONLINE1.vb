@@ -2030,7 +2030,7 @@ ErrorPath:
     End Function
 
     ''' <summary>
-    ''' Error 75 counts as success. Any other error shows a message and sets CancelProgram.
+    ''' Error 75 (57 under Mono) counts as success. Any other error shows a message and sets CancelProgram.
     ''' </summary>
     Public Function MkDirX(ByVal d As String) As Boolean
         Dim msg As String
@@ -2040,7 +2040,7 @@ ErrorPath:
 ErrorExit:
         Exit Function
 ErrorPath:
-        If Err.Number = 75 Then
+        If Err.Number = 75 Or Err.Number = 57 Then
             MkDirX = True
         Else
             msg = Format2(CStr(Err.Number), Err.Description)

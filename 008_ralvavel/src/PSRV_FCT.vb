@@ -164,8 +164,8 @@ Public Function MkDirX(ByVal d As String, ByRef errDesc As String) As Boolean
 LabelExit:
     Exit Function
 FehlerBehandeln:
-    ' Error 75 is accepted as success, so a folder that already exists does not fail the call.
-    If Err.Number = 75 Then
+    ' Error 75 (57 under Mono) is accepted as success, so a folder that already exists does not fail the call.
+    If Err.Number = 75 Or Err.Number = 57 Then
         MkDirX = True
     Else
         Dim x1 As String = Format2(CStr(Err.Number), Err.Description)
