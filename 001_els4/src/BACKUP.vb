@@ -155,7 +155,7 @@ Module BACKUP
 
             ' The save dialog can leave the process's current directory at the chosen folder, so
             ' it is reset to AppDir0 even after a cancel.
-            ChDrive(AppDir0)
+            If Mid(AppDir0, 2, 1) = ":" Then ChDrive(AppDir0)
             ChDir(AppDir0)
             If dlg_cancel Then Exit Sub
 
@@ -535,7 +535,7 @@ err_handler:
                 End If
             Loop
 
-            ChDrive(AppDir0)
+            If Mid(AppDir0, 2, 1) = ":" Then ChDrive(AppDir0)
             ChDir(AppDir0)
             If dlg_cancel Then Exit Sub
 

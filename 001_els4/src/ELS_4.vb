@@ -1259,7 +1259,7 @@ Rek1:
     End Sub
 
     ''' <summary>
-    ''' Returns the text after the last backslash, or the whole input when there is none. Example:
+    ''' Returns the text after the last backslash (or "/"), or the whole input when there is none. Example:
     ''' "C:\a\b.txt" gives "b.txt".
     ''' </summary>
     Public Function Extract_FileName(ByVal dd As String) As String
@@ -1271,7 +1271,7 @@ Rek1:
             Exit Function
         End If
         For i = n To 1 Step -1
-            If Mid(dd, i, 1) = "\" Then
+            If Mid(dd, i, 1) = "\" Or Mid(dd, i, 1) = "/" Then
                 Extract_FileName = Mid(dd, i + 1)
                 Exit Function
             End If
@@ -1280,7 +1280,7 @@ Rek1:
     End Function
 
     ''' <summary>
-    ''' Returns the text before the last backslash. It gives "" without a backslash and for a
+    ''' Returns the text before the last backslash (or "/"). It gives "" without one and for a
     ''' backslash at position 1. Example: "C:\a\b.txt" gives "C:\a".
     ''' </summary>
     Public Function Extract_Pathname(ByVal f As String) As String
@@ -1288,7 +1288,7 @@ Rek1:
         Dim j As Integer
         j = Len(f)
         For i = j To 1 Step -1
-            If Mid(f, i, 1) = "\" Then
+            If Mid(f, i, 1) = "\" Or Mid(f, i, 1) = "/" Then
                 If i > 1 Then
                     Extract_Pathname = Mid(f, 1, i - 1)
                 Else

@@ -119,7 +119,7 @@ Partial Module SPS1
 			' browsed. It is saved for the next dialog before the application directory is
 			' restored.
 			LastUsedDir = CurDir()
-			ChDrive(AppDir0)
+			If Mid(AppDir0, 2, 1) = ":" Then ChDrive(AppDir0)
 			ChDir(AppDir0)
 			
 			If retL Then

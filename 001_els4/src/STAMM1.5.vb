@@ -221,7 +221,7 @@ Partial Module STAMM1
             SaveSetting(AppTitle, "Settings", "CSV_Directory", fName)
         End If
 
-        ChDrive(AppDir0)
+        If Mid(AppDir0, 2, 1) = ":" Then ChDrive(AppDir0)
         ChDir(AppDir0)
 
         On Error GoTo ERR_PATH

@@ -507,7 +507,7 @@ PROC_ERR:
 
         ' The working drive and folder are reset to the application folder before the main form
         ' unloads.
-        ChDrive(AppDir0)
+        If Mid(AppDir0, 2, 1) = ":" Then ChDrive(AppDir0)
         ChDir(AppDir0)
 
         Me.Unload()

@@ -708,7 +708,13 @@ ErrorHandler:
         h = CurDir()
         ' Relative paths in xFile resolve against AppDir0, because the working directory is
         ' switched before Shell. h is used only for this comparison.
-        If StrUnEqual(h, ELS_4.AppDir0) Then ChDrive(ELS_4.AppDir0) : ChDir(ELS_4.AppDir0)
+        If StrUnEqual(h, ELS_4.AppDir0) Then
+            If Mid(ELS_4.AppDir0, 2, 1) = ":" Then ChDrive(ELS_4.AppDir0)
+            ChDir(ELS_4.AppDir0)
+        End If
+        ' The started program takes its own folder from this path, which must therefore use the
+        ' system's separator (Mono finds a file by a "\" path, but takes the folder from "/" only).
+        xFile = Replace(xFile, "\", Path.DirectorySeparatorChar)
         If (WithFocus) Then
             ' xFile and xPara are joined without a blank, so xPara must bring its own leading
             ' blank.

@@ -285,7 +285,7 @@ Friend Class rfioconfigF
         pause(50)
 
         ' ChDrive takes the first two characters of AppDir0 as the drive.
-        ChDrive(Microsoft.VisualBasic.Left(AppDir0, 2))
+        If Mid(AppDir0, 2, 1) = ":" Then ChDrive(Microsoft.VisualBasic.Left(AppDir0, 2))
         ChDir(AppDir0)
         ioDescStr = ""
         rfile = FreeFile()
@@ -365,7 +365,7 @@ Label1:
         MousePointer = 11
         pause(50)
 
-        ChDrive(Microsoft.VisualBasic.Left(AppDir0, 2))
+        If Mid(AppDir0, 2, 1) = ":" Then ChDrive(Microsoft.VisualBasic.Left(AppDir0, 2))
         ChDir(AppDir0)
         aIOWrtBuf = BuildIOConfig16x2()
         ioDescTxt = txtDesc.Text

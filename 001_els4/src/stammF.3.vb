@@ -652,7 +652,7 @@ Get_Device_Rechte_Exit:
         ' The folder chosen last is kept for the next call, and then the working directory is set
         ' back to AppDir0.
         bUser_AttachDirExt = CurDir()
-        ChDrive(AppDir0)
+        If Mid(AppDir0, 2, 1) = ":" Then ChDrive(AppDir0)
         ChDir(AppDir0)
 
         If Cancel1 Then

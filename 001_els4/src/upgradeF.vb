@@ -89,7 +89,7 @@ Friend Class upgradeF
                 DoEvents(False)
 
                 LastUsedDir = VB.CurDir()
-                ChDrive(AppDir0)
+                If Mid(AppDir0, 2, 1) = ":" Then ChDrive(AppDir0)
                 ChDir(AppDir0)
 
                 SaveSetting(AppTitle, "Settings", "upgradeF_LastUsedDir", LastUsedDir)

@@ -1447,6 +1447,10 @@ HostAdresseNotValid:
 
         On Error GoTo StartProgrammErr
 
+        ' The started program takes its own folder from this path, which must therefore use the
+        ' system's separator (Mono finds a file by a "\" path, but takes the folder from "/" only).
+        xFile = Replace(xFile, "\", System.IO.Path.DirectorySeparatorChar)
+
         ' With focus, Shell waits up to 2000 ms for the program to end. Without focus it returns
         ' at once, followed by a 400 ms pause, plus 2 s more when focus will be restored.
         If WithFocus Then
