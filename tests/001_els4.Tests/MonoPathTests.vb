@@ -49,7 +49,7 @@ Public Class MonoPathTests
             ' Timer3_Tick after F11: back to the program folder, the main form unloads, the server
             ' of els4.ini is started and the login form shows
             RunOnSta(Sub()
-                         Dim f As els4F = Global.els4.My.MyProject.Forms.els4F
+                         Dim f As New els4F
                          GetType(els4F).GetMethod("mFileX_Login_Click", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(f, Nothing)
                          Dim l As loginF = Global.els4.My.MyProject.Forms.loginF
                          shown = l.Visible
