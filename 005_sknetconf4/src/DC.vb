@@ -16,11 +16,13 @@ Module DC
     Public DC_Busy As Boolean
 
     ''' <summary>
-    ''' Last TCP host and port set on the socket. A serial call clears them, so the next TCP call
-    ''' always reconfigures the socket.
+    ''' Last TCP host and port set on the socket, and that socket. A serial call clears them, and a
+    ''' new socket (each NETCONF gives DC one) doesn't have them, so the next TCP call always
+    ''' reconfigures the socket.
     ''' </summary>
     Private LastIP As String = ""
     Private LastPort As String = ""
+    Private LastSock As xsock
 
     Public Sub CloseComm(ByVal xcomm As xcomm)
         On Error GoTo ErrorHandler
@@ -129,9 +131,9 @@ ErrorHandler:
         End If
         With dalbevio
             If pr_IsTCP Then
-                ' The socket is closed and retargeted only when host or port changes. The AES
-                ' count is reset only then, and never for block procedures.
-                If xIP <> LastIP Or xPort <> LastPort Then
+                ' The socket is closed and retargeted only when host, port or socket changes. The
+                ' AES count is reset only then, and never for block procedures.
+                If xIP <> LastIP Or xPort <> LastPort Or xSock1 IsNot LastSock Then
                     CloseSock(xSock1)
                     xSock1.Settings = xIP
                     xSock1.CommPort = valI(xPort)
@@ -141,6 +143,7 @@ ErrorHandler:
                     End If
                     LastIP = xIP
                     LastPort = xPort
+                    LastSock = xSock1
                 End If
             Else
                 ' Clearing LastIP forces a socket reconfigure on the next TCP call, even to the

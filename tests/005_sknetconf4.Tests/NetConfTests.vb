@@ -4,9 +4,10 @@
 ''' search and address assignment over UDP 19001, the keyed session over TCP 19000 at the address
 ''' the caller sets, 127.0.0.1.
 ''' </summary>
+<Collection("devsim UDP 19001")>
 Public Class NetConfTests
 
-    Private Shared Function StartDevsim() As Process
+    Friend Shared Function StartDevsim() As Process
         Dim dir As String = IO.Path.GetDirectoryName(New Uri(GetType(NetConfTests).Assembly.CodeBase).LocalPath)
         Dim psi As New ProcessStartInfo("mono", """" & IO.Path.Combine(dir, "devsim.exe") & """ /nm=C012AB34CD /tcp=0")
         psi.UseShellExecute = False
