@@ -11,12 +11,12 @@
 '   back with G/H/R/J, Alive ("A") reports status 0, a key set with "K" holds after the saving
 '   logout, broadcasts "D"/"V" name the module and "P" sets and confirms its address.
 ' Console: "card TTSSSSSSSS [code]" presents a card (transponder type and serial) at every door
-' device and records an access event (code 128 unless given); "show" prints what the devices keep;
-' "quit" ends. Settings (arguments): /dev=TTSSSSSSSS per door device (type and serial in hex),
-' /nm=TTSSSSSSSS the NetManager, /tcp=port (door devices and NetManager, default 10001),
-' /thk=port (NetManager, default 19000), /udp=port (broadcasts and door devices on UDP,
-' default 19001), /pty (serial families on a pseudo-terminal, its path is printed: COMn=<path>
-' in els4.ini).
+' device and records an access event (code 128 unless given); "show" prints what the devices and
+' the NetManager keep; "quit" ends. Settings (arguments): /dev=TTSSSSSSSS per door device (type
+' and serial in hex), /nm=TTSSSSSSSS the NetManager, /tcp=port (door devices and NetManager,
+' default 10001), /thk=port (NetManager, default 19000), /udp=port (broadcasts and door devices
+' on UDP, default 19001), /pty (serial families on a pseudo-terminal, its path is printed:
+' COMn=<path> in els4.ini).
 Option Strict Off
 Option Explicit On
 
@@ -48,9 +48,11 @@ Module DEVSIM
         Public Key As String
         Public NewKey As String
         ''' <summary>Data written with S, T, Q, L, read back with G, H, R, J; a new module holds
-        ''' zeros: device data (S: type, serial, dialog type, RS232 setting, 7 bytes) and port server
-        ''' data (Q: port, 2 bytes, and address, 4 bytes).</summary>
-        Public Kept As New Dictionary(Of String, Byte()) From {{"S", New Byte(6) {}}, {"Q", New Byte(5) {}}}
+        ''' zeros as device data (S: type, serial, dialog type, RS232 setting, 7 bytes) and port
+        ''' server data (Q: port, 2 bytes, and address, 4 bytes), and as IP data (T: address, mask,
+        ''' gateway, 4 bytes each) the address it is reached at, 127.0.0.1/255.0.0.0, no gateway.</summary>
+        Public Kept As New Dictionary(Of String, Byte()) From {{"S", New Byte(6) {}}, {"Q", New Byte(5) {}},
+            {"T", New Byte() {127, 0, 0, 1, 255, 0, 0, 0, 0, 0, 0, 0}}}
     End Class
 
     Private ReadOnly ReadOf As New Dictionary(Of String, String) From {{"G", "S"}, {"H", "T"}, {"R", "Q"}, {"J", "L"}}
@@ -131,6 +133,9 @@ Module DEVSIM
                             Console.WriteLine("events " & d.Events.Count)
                         Next
                         Console.WriteLine("netmanager " & Hex2({NM.Typ}) & Hex2(NM.SNr))
+                        For Each k As KeyValuePair(Of String, Byte()) In NM.Kept
+                            Console.WriteLine("netmanager " & k.Key & " " & Hex2(k.Value))
+                        Next
                         Console.WriteLine("ok")
                 End Select
             End SyncLock

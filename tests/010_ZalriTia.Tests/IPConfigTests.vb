@@ -2,6 +2,7 @@
 ''' ZalriTia's IP configuration window over LAN, started as the program starts it: the language
 ''' file loaded first (LOAD_LG, as My.Application's Startup does), then IPConfigF.
 ''' </summary>
+<Collection("devsim UDP 19001")>
 Public Class IPConfigTests
 
     Private Const App As String = "SolnoRio-IPConfig"
