@@ -293,6 +293,14 @@ Module DEVSIM
                 d.Cards.Add(p)
             Case "H"
                 d.Cards.Clear()
+            Case "T"
+                ' the cards it holds, 21 bytes each as "F" wrote them, five a block (block number
+                ' low byte first, from 0); past the last card the reply is empty
+                If Not IsDirect(d.Typ) OrElse p.Length < 2 Then Exit Select
+                Return d.Cards.SelectMany(Function(c) c).Skip((p(0) + p(1) * 256) * 105).Take(105).ToArray()
+            Case "Q"
+                ' firmware date (day, month, year as BCD digits) and version 1.6 (major, minor nibbles)
+                Return {Bcd(FirmwareDate.Day), Bcd(FirmwareDate.Month), Bcd(FirmwareDate.Year Mod 100), &H16}
             Case "V", "W", "I", "J"
                 Dim r As New List(Of Byte)
                 Do While d.Events.Count > 0 AndAlso r.Count + d.Events(0).Length <= 240
@@ -302,6 +310,13 @@ Module DEVSIM
                 Return r.ToArray()
         End Select
         Return New Byte() {}
+    End Function
+
+    ''' <summary>The date devsim was built, which it gives as its firmware's.</summary>
+    Private ReadOnly FirmwareDate As DateTime = IO.File.GetLastWriteTime(Reflection.Assembly.GetExecutingAssembly().Location)
+
+    Private Function Bcd(ByVal n As Integer) As Byte
+        Return CByte((n \ 10) * 16 + n Mod 10)
     End Function
 
     ''' <summary>

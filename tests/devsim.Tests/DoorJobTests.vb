@@ -1,0 +1,84 @@
+Imports System.Net
+Imports System.Net.Sockets
+Imports skwsock4
+
+''' <summary>
+''' What 001's device jobs send to an ACM door device (type 32 hex), through dalbevio as 001's
+''' DC.Send_DalbeVioX calls it, against the device stand-in (stubs/devsim) on a free TCP port.
+''' </summary>
+Public Class DoorJobTests
+    Implements IDisposable
+
+    Private Const Typ As Byte = &H32
+    Private Const SNr As Integer = &H12AB
+    Private ReadOnly Sim As Process
+    Private ReadOnly Port As Integer
+
+    Public Sub New()
+        Dim l As New TcpListener(IPAddress.Loopback, 0)
+        l.Start()
+        Port = CType(l.LocalEndpoint, IPEndPoint).Port
+        l.Stop()
+        Dim dir As String = IO.Path.GetDirectoryName(New Uri(GetType(DoorJobTests).Assembly.CodeBase).LocalPath)
+        Dim psi As New ProcessStartInfo("mono", """" & IO.Path.Combine(dir, "devsim.exe") & """ /dev=32000012AB /tcp=" & Port & " /thk=0 /udp=0")
+        psi.UseShellExecute = False
+        psi.RedirectStandardInput = True
+        psi.RedirectStandardOutput = True
+        Sim = Process.Start(psi)
+        Assert.Equal("ready", Sim.StandardOutput.ReadLine())
+    End Sub
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        Sim.StandardInput.WriteLine("quit")
+        If Not Sim.WaitForExit(5000) Then Sim.Kill()
+    End Sub
+
+    Private Function Connect() As dalvobex.dalbevio
+        Dim sock As New xsock
+        sock.Settings = "127.0.0.1"
+        sock.CommPort = Port
+        Dim d As New dalvobex.dalbevio
+        d.SockObject = sock
+        Return d
+    End Function
+
+    Private Shared Function Send(ByVal d As dalvobex.dalbevio, ByVal cmd As String, ByVal block As Integer, ByRef retinfo As String) As Integer
+        retinfo = ""
+        Return d.Send_Command(Typ, SNr, cmd, block, 500, 2000, 0, True, True, False, True, False, retinfo)
+    End Function
+
+    <Fact>
+    Public Sub CardsWritten_AreReadBackBlockByBlock()
+        Dim d As dalvobex.dalbevio = Connect()
+        Dim retinfo As String = ""
+        ' seven cards: two "F" blocks of five and two
+        d.DeviceCount = 1
+        d.KeyCount = 7
+        d.KeyDevice = 1
+        d.Set_DevKeyCntBuf(1, 7)
+        For k As Integer = 1 To 7
+            d.Set_KeyBuf(1, k, &HA, &H1000 + k, 1)
+            d.Set_KeyBuf_OEM(1, k, 0, Today.ToOADate(), Today.AddYears(1).ToOADate(), 0, 0)
+        Next
+        Assert.Equal(-4, Send(d, "F", 1, retinfo))
+        Assert.Equal(-4, Send(d, "F", 2, retinfo))
+
+        ' "T" as carddevF reads: blocks from 0 of five 21-byte records, until one is empty
+        Assert.Equal(0, Send(d, "T", 0, retinfo))
+        Assert.Equal(5 * 21, Len(retinfo))
+        Assert.Equal(Chr(&HA) & Chr(0) & Chr(0) & Chr(&H10) & Chr(1), Left(retinfo, 5))
+        Assert.Equal(0, Send(d, "T", 1, retinfo))
+        Assert.Equal(2 * 21, Len(retinfo))
+        Assert.Equal(Chr(&HA) & Chr(0) & Chr(0) & Chr(&H10) & Chr(7), Mid(retinfo, 22, 5))
+        Assert.Equal(-4, Send(d, "T", 2, retinfo))
+        Assert.Equal("", retinfo)
+    End Sub
+
+    <Fact>
+    Public Sub Version_IsShownAsVersionAndDate()
+        Dim retinfo As String = ""
+        Assert.Equal(0, Send(Connect(), "Q", -1, retinfo))
+        Assert.Matches("^V1\.6 - [ \d]\d\.\d\d\.\d\d$", retinfo)
+    End Sub
+
+End Class
