@@ -16,7 +16,8 @@
 ' and serial in hex), /nm=TTSSSSSSSS the NetManager, /tcp=port (door devices and NetManager,
 ' default 10001), /thk=port (NetManager, default 19000), /udp=port (broadcasts and door devices
 ' on UDP, default 19001), /pty (serial families on a pseudo-terminal, its path is printed:
-' COMn=<path> in els4.ini).
+' COMn=<path> in els4.ini), /modem (the pseudo-terminal is a modem line with the devices behind
+' it: AT commands, the dial ATD... connects, +++ gives back the command mode).
 Option Strict Off
 Option Explicit On
 
@@ -77,7 +78,7 @@ Module DEVSIM
 
     Sub Main(ByVal args() As String)
         Dim tcpPort As Integer = 10001, thkPort As Integer = 19000, udpPort As Integer = 19001
-        Dim usePty As Boolean
+        Dim usePty, useModem As Boolean
         NM = New NetManager With {.Typ = &HC0, .SNr = {0, 0, 0, 1}, .Key = Aes(False)}
         For Each a As String In args
             Dim k As String = LCase(a.Split("="c)(0)), v As String = If(a.Contains("="), a.Substring(a.IndexOf("="c) + 1), "")
@@ -90,6 +91,7 @@ Module DEVSIM
                 Case "/thk" : thkPort = CInt(v)
                 Case "/udp" : udpPort = CInt(v)
                 Case "/pty" : usePty = True
+                Case "/modem" : usePty = True : useModem = True
             End Select
         Next
         For Each p As Integer In {tcpPort, thkPort}
@@ -102,7 +104,7 @@ Module DEVSIM
             Dim u As New UdpClient(New IPEndPoint(IPAddress.Any, udpPort))
             StartThread(Sub() UdpLoop(u))
         End If
-        If usePty Then Console.WriteLine("pty " & Pty.Open())
+        If usePty Then Console.WriteLine("pty " & Pty.Open(useModem))
         Console.WriteLine("ready")
         Do
             Dim line As String = Console.ReadLine()
@@ -159,22 +161,44 @@ Module DEVSIM
         Loop
     End Sub
 
-    ''' <summary>Takes frames out of a byte stream (socket or terminal) and writes each reply.</summary>
-    Public Sub Serve(ByVal read As Func(Of Byte(), Integer), ByVal write As Action(Of Byte()))
+    ''' <summary>
+    ''' Takes frames out of a byte stream (socket or terminal) and writes each reply. With modem,
+    ''' the stream is a modem line: its AT commands (lines ending in CR) are answered OK, a dial
+    ''' (ATD...) with CONNECT, after which the frames go to the devices behind it until the escape
+    ''' (+++) gives back OK and the command mode (ATH hangs up: OK).
+    ''' </summary>
+    Public Sub Serve(ByVal read As Func(Of Byte(), Integer), ByVal write As Action(Of Byte()), Optional ByVal modem As Boolean = False)
         Dim buf As New List(Of Byte)
         Dim chunk(4095) As Byte
+        Dim online As Boolean = Not modem
         Try
             Do
                 Dim n As Integer = read(chunk)
                 If n <= 0 Then Exit Do
                 buf.AddRange(chunk.Take(n))
-                Do While buf.Count >= 2
+                Do While Not online
+                    Dim cr As Integer = buf.IndexOf(13)
+                    If cr < 0 Then Exit Do
+                    Dim cmd As String = UCase(Trim(System.Text.Encoding.ASCII.GetString(buf.Take(cr).ToArray()).Replace(vbLf, "")))
+                    buf.RemoveRange(0, cr + 1)
+                    If Not cmd.StartsWith("AT") Then Continue Do
+                    online = cmd.StartsWith("ATD")
+                    write(System.Text.Encoding.ASCII.GetBytes(vbCrLf & If(online, "CONNECT", "OK") & vbCrLf))
+                Loop
+                If modem AndAlso online AndAlso buf.Count >= 3 AndAlso buf.Skip(buf.Count - 3).All(Function(x) x = Asc("+")) Then
+                    buf.Clear()
+                    online = False
+                    write(System.Text.Encoding.ASCII.GetBytes(vbCrLf & "OK" & vbCrLf))
+                End If
+                Do While online AndAlso buf.Count >= 2
                     Dim flen As Integer
                     If buf(0) = 2 Then
                         flen = buf(1) + 3
                     ElseIf buf(0) = &H41 Then
                         If buf.Count < 8 Then Exit Do
                         flen = buf(7) + 10
+                    ElseIf buf(0) = Asc("+") Then
+                        Exit Do
                     Else
                         buf.RemoveAt(0)
                         Continue Do

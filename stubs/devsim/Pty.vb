@@ -23,9 +23,10 @@ Module Pty
 
     ''' <summary>
     ''' Opens a pseudo-terminal, sets its slave side raw (kept open so the master stays readable
-    ''' between the program's sessions), serves the master and returns the slave's path.
+    ''' between the program's sessions), serves the master (as a modem line with modem) and returns
+    ''' the slave's path.
     ''' </summary>
-    Public Function Open() As String
+    Public Function Open(ByVal modem As Boolean) As String
         Dim m As Integer = posix_openpt(O_RDWR Or O_NOCTTY)
         If m < 0 OrElse grantpt(m) <> 0 OrElse unlockpt(m) <> 0 Then Throw New IO.IOException("No pseudo-terminal")
         Dim path As String = Marshal.PtrToStringAnsi(ptsname(m))
@@ -35,7 +36,7 @@ Module Pty
             cfmakeraw(t)
             tcsetattr(s, 0, t)
         End If
-        Dim th As New Threading.Thread(Sub() DEVSIM.Serve(Function(b) CInt(read(m, b, New IntPtr(b.Length))), Sub(b) write(m, b, New IntPtr(b.Length))))
+        Dim th As New Threading.Thread(Sub() DEVSIM.Serve(Function(b) CInt(read(m, b, New IntPtr(b.Length))), Sub(b) write(m, b, New IntPtr(b.Length)), modem))
         th.IsBackground = True
         th.Start()
         Return path
