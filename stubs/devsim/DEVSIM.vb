@@ -5,18 +5,21 @@
 '   the type/serial scramble): OEM (21) and ACM (49-63) answer each command with a data reply;
 '   the other types first with the 12-byte acknowledge and then with the data reply to the data
 '   request ("Z"). Each device keeps what it is written (clock "D", time zones "L", holidays "K",
-'   cards "F", "H" clears them) and gives back the clock ("E") and the events ("V", "W", "I", "J");
+'   cards "F", "H" clears them) and gives back the clock ("E"), the events ("V", "W", "I", "J"),
+'   the cards ("T") and its version ("Q"); a programming reader gives the transponder in its field
+'   ("S") and writes blocks to it ("Z", "Z" with bit 7, all at once "1");
 ' - NetManagers (STX, length, AES blocks, CRC-16, ETX; TCP and UDP broadcast): every command is
 '   echoed with its data, what is set with S/T/Q/L (device, address, server, push data) is read
 '   back with G/H/R/J, Alive ("A") reports status 0, a key set with "K" holds after the saving
 '   logout, broadcasts "D"/"V" name the module and "P" sets and confirms its address.
 ' Console: "card TTSSSSSSSS [code]" presents a card (transponder type and serial) at every door
-' device and records an access event (code 128 unless given); "show" prints what the devices and
-' the NetManager keep; "quit" ends. Settings (arguments): /dev=TTSSSSSSSS per door device (type
-' and serial in hex), /nm=TTSSSSSSSS the NetManager, /tcp=port (door devices and NetManager,
-' default 10001), /thk=port (NetManager, default 19000), /udp=port (broadcasts and door devices
-' on UDP, default 19001), /pty (serial families on a pseudo-terminal, its path is printed:
-' COMn=<path> in els4.ini), /modem (the pseudo-terminal is a modem line with the devices behind
+' device and records an access event (code 128 unless given); "tag TTSSSSSSSS" puts a Hitag-S
+' transponder into the field of every device ("tag" alone takes it out); "show" prints what the
+' devices and the NetManager keep; "quit" ends. Settings (arguments): /dev=TTSSSSSSSS per door
+' device (type and serial in hex), /nm=TTSSSSSSSS the NetManager, /tcp=port (door devices and
+' NetManager, default 10001), /thk=port (NetManager, default 19000), /udp=port (broadcasts and
+' door devices on UDP, default 19001), /pty (serial families on a pseudo-terminal, its path is
+' printed: COMn=<path> in els4.ini), /modem (the pseudo-terminal is a modem line with the devices behind
 ' it: AT commands, the dial ATD... connects, +++ gives back the command mode).
 Option Strict Off
 Option Explicit On
@@ -41,6 +44,10 @@ Module DEVSIM
         Public Events As New List(Of Byte())
         Public PendingCmd As Byte
         Public PendingData() As Byte
+        ''' <summary>The transponder in a programming reader's field (type, serial), and the blocks
+        ''' written to it.</summary>
+        Public Tag() As Byte
+        Public TagBlocks As New SortedDictionary(Of Integer, Byte())
     End Class
 
     Private Class NetManager
@@ -122,6 +129,16 @@ Module DEVSIM
                         Else
                             Console.WriteLine("card TTSSSSSSSS [code]")
                         End If
+                    Case "tag"
+                        ' a Hitag-S transponder put into (or, without one, taken out of) the field
+                        ' of every door device
+                        Dim t As Byte, s(3) As Byte
+                        Dim ok As Boolean = w.Length > 1 AndAlso ParseDevice(w(1), t, s)
+                        For Each d As Door In Doors
+                            d.Tag = If(ok, New Byte() {t}.Concat(s).ToArray(), Nothing)
+                            d.TagBlocks.Clear()
+                        Next
+                        Console.WriteLine("ok")
                     Case "show"
                         For Each d As Door In Doors
                             Console.WriteLine("device " & Hex2({d.Typ}) & Hex2(d.SNr) & " clock " & Format(Now + d.ClockOffset, "dd.MM.yyyy HH:mm:ss"))
@@ -133,6 +150,10 @@ Module DEVSIM
                                 Console.WriteLine("cards " & Hex2(c))
                             Next
                             Console.WriteLine("events " & d.Events.Count)
+                            If d.Tag IsNot Nothing Then Console.WriteLine("tag " & Hex2(d.Tag))
+                            For Each b As KeyValuePair(Of Integer, Byte()) In d.TagBlocks
+                                Console.WriteLine("tag block " & b.Key & " " & Hex2(b.Value))
+                            Next
                         Next
                         Console.WriteLine("netmanager " & Hex2({NM.Typ}) & Hex2(NM.SNr))
                         For Each k As KeyValuePair(Of String, Byte()) In NM.Kept
@@ -322,6 +343,20 @@ Module DEVSIM
                 ' low byte first, from 0); past the last card the reply is empty
                 If Not IsDirect(d.Typ) OrElse p.Length < 2 Then Exit Select
                 Return d.Cards.SelectMany(Function(c) c).Skip((p(0) + p(1) * 256) * 105).Take(105).ToArray()
+            Case "S"
+                ' a programming reader: the transponder in its field (two bytes 001 doesn't read,
+                ' type, serial, authentication mode 1); no transponder, no data
+                If d.Tag IsNot Nothing Then Return New Byte() {0, 0}.Concat(d.Tag).Concat({CByte(1)}).ToArray()
+            Case "Z", Chr(&HDA)
+                ' a block (number, data) written to the transponder in the field
+                If d.Tag IsNot Nothing AndAlso p.Length > 1 Then d.TagBlocks(p(0)) = p.Skip(1).ToArray()
+            Case "1"
+                ' all blocks at once, 16 bytes each from block 1
+                If d.Tag IsNot Nothing Then
+                    For i As Integer = 0 To p.Length \ 16 - 1
+                        d.TagBlocks(i + 1) = p.Skip(i * 16).Take(16).ToArray()
+                    Next
+                End If
             Case "Q"
                 ' firmware date (day, month, year as BCD digits) and version 1.6 (major, minor nibbles)
                 Return {Bcd(FirmwareDate.Day), Bcd(FirmwareDate.Month), Bcd(FirmwareDate.Year Mod 100), &H16}

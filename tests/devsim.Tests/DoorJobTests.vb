@@ -3,8 +3,9 @@ Imports System.Net.Sockets
 Imports skwsock4
 
 ''' <summary>
-''' What 001's device jobs send to an ACM door device (type 32 hex), through dalbevio as 001's
-''' DC.Send_DalbeVioX calls it, against the device stand-in (stubs/devsim) on a free TCP port.
+''' What 001's device jobs send to an ACM door device (type 32 hex) and a programming reader (type
+''' 33 hex), through dalbevio as 001's DC.Send_DalbeVioX calls it, against the device stand-in
+''' (stubs/devsim) on a free TCP port.
 ''' </summary>
 Public Class DoorJobTests
     Implements IDisposable
@@ -20,7 +21,7 @@ Public Class DoorJobTests
         Port = CType(l.LocalEndpoint, IPEndPoint).Port
         l.Stop()
         Dim dir As String = IO.Path.GetDirectoryName(New Uri(GetType(DoorJobTests).Assembly.CodeBase).LocalPath)
-        Dim psi As New ProcessStartInfo("mono", """" & IO.Path.Combine(dir, "devsim.exe") & """ /dev=32000012AB /tcp=" & Port & " /thk=0 /udp=0")
+        Dim psi As New ProcessStartInfo("mono", """" & IO.Path.Combine(dir, "devsim.exe") & """ /dev=32000012AB /dev=33000012AC /tcp=" & Port & " /thk=0 /udp=0")
         psi.UseShellExecute = False
         psi.RedirectStandardInput = True
         psi.RedirectStandardOutput = True
@@ -79,6 +80,42 @@ Public Class DoorJobTests
         Dim retinfo As String = ""
         Assert.Equal(0, Send(Connect(), "Q", -1, retinfo))
         Assert.Matches("^V1\.6 - [ \d]\d\.\d\d\.\d\d$", retinfo)
+    End Sub
+
+    ''' <summary>The reader's commands in the order of 001's HitagSTrsProg (single blocks).</summary>
+    <Fact>
+    Public Sub HitagS_TagIsReadProgrammedAndReadAgain()
+        Dim d As dalvobex.dalbevio = Connect()
+        Dim retinfo As String = ""
+        Dim rdr As Integer = &H12AC
+        ' no transponder in the field: no data, which 001 answers with "present the transponder"
+        Assert.Equal(-4, d.Send_Command(&H33, rdr, "S", 0, 500, 2000, 0, False, True, False, True, False, retinfo))
+        Sim.StandardInput.WriteLine("tag 0C12345678")
+        Assert.Equal("ok", Sim.StandardOutput.ReadLine())
+        Assert.Equal(0, d.Send_Command(&H33, rdr, "S", 0, 500, 2000, 0, False, True, False, True, False, retinfo))
+        Assert.Equal("0C12345678", Mid(retinfo, 5, 10))
+        Assert.Equal("01", Mid(retinfo, 15, 2))
+        Assert.Equal(16, Len(retinfo))
+
+        ' the header block ("Z8": Z with bit 7) and the password parameter (Z, block 11)
+        d.Set_EpromAddr(16, -1)
+        d.Set_EpromHexBuf("00112233445566778899AABBCCDDEEFF")
+        Assert.Equal(-4, d.Send_Command(&H33, rdr, Chr(&HDA), 1, 500, 2000, 0, False, True, False, True, False, retinfo))
+        d.Set_EpromAddr(4, -1)
+        d.Set_EpromHexBuf("0000ABCD")
+        Assert.Equal(-4, d.Send_Command(&H33, rdr, "Z", 11, 500, 2000, 0, False, True, False, True, False, retinfo))
+        Assert.Equal(0, d.Send_Command(&H33, rdr, "S", 0, 500, 2000, 0, False, True, False, True, False, retinfo))
+        Assert.Equal(16, Len(retinfo))
+
+        Sim.StandardInput.WriteLine("show")
+        Dim kept As New List(Of String)
+        Do
+            Dim s As String = Sim.StandardOutput.ReadLine()
+            If s Is Nothing OrElse s = "ok" Then Exit Do
+            kept.Add(s)
+        Loop
+        Assert.Contains("tag block 1 00112233445566778899AABBCCDDEEFF", kept)
+        Assert.Contains("tag block 11 0000ABCD", kept)
     End Sub
 
 End Class
