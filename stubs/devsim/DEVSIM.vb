@@ -2,7 +2,8 @@
 ' dalbevio talks to, on 127.0.0.1 and on a pseudo-terminal, written from dalbevio's own send and
 ' receive code. Each command frame is answered with the reply frame dalbevio's receive side checks:
 ' - door devices (the standard frame: "A", type, serial, command, length, data, checksum, CR, with
-'   the type/serial scramble): OEM (21) and ACM (49-63) answer each command with a data reply;
+'   the type/serial scramble): handhelds (4-9), OEM (21) and ACM (49-63) answer each command with
+'   a data reply (4 and 5 first answer a lone "A" with "a");
 '   the other types first with the 12-byte acknowledge and then with the data reply to the data
 '   request ("Z"). Each device keeps what it is written (clock "D", time zones "L", holidays "K",
 '   cards "F", "H" clears them) and gives back the clock ("E"), the events ("V", "W", "I", "J"),
@@ -211,6 +212,11 @@ Module DEVSIM
                     online = False
                     write(System.Text.Encoding.ASCII.GetBytes(vbCrLf & "OK" & vbCrLf))
                 End If
+                If online AndAlso buf.Count = 1 AndAlso buf(0) = &H41 AndAlso Doors.Any(Function(x) x.Typ = 4 OrElse x.Typ = 5) Then
+                    ' a handheld of type 4 or 5 acknowledges the lone "A" in front of each command
+                    buf.Clear()
+                    write({&H61})
+                End If
                 Do While online AndAlso buf.Count >= 2
                     Dim flen As Integer
                     If buf(0) = 2 Then
@@ -281,8 +287,9 @@ Module DEVSIM
         Return r.Skip(1).ToArray()
     End Function
 
+    ''' <summary>The types that answer each command with its data reply: the handhelds (4-9), OEM and ACM.</summary>
     Private Function IsDirect(ByVal typ As Byte) As Boolean
-        Return typ = 8 OrElse typ = 9 OrElse typ = 21 OrElse (typ >= 49 AndAlso typ <= 63)
+        Return (typ >= 4 AndAlso typ <= 9) OrElse typ = 21 OrElse (typ >= 49 AndAlso typ <= 63)
     End Function
 
     Private Function DoorFrame(ByVal w() As Byte) As Byte()
