@@ -6,6 +6,7 @@ Imports skwcomm4
 ''' device stand-in playing a handheld of type 04 on a pseudo-terminal. The port is found as
 ''' skwcomm4 finds it: COMn in [Settings] of the els4.ini beside the program, here the test's.
 ''' </summary>
+<Collection("els4.ini beside the tests")>
 Public Class HandheldTests
 
     <Fact>

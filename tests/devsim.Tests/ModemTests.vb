@@ -6,6 +6,7 @@ Imports skwcomm4
 ''' ACM door device (type 32 hex) behind it. The port is found as skwcomm4 finds it: COMn in
 ''' [Settings] of the els4.ini beside the program, here the test's.
 ''' </summary>
+<Collection("els4.ini beside the tests")>
 Public Class ModemTests
 
     <Fact>
