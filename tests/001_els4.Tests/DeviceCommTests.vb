@@ -1,0 +1,158 @@
+Imports System.IO
+Imports System.Net
+Imports System.Net.Sockets
+Imports System.Threading
+Imports els4
+
+' Device communication jobs of els4 behind its demo licence (which disables the device menus and
+' buttons): Karten lesen and the device dialog's version, run as the menu item and the button
+' run them after the licence check, against the device stand-in (stubs/devsim) playing an ACM door
+' device (type 32) on a free UDP port of 127.0.0.1; the device row is written by the program's
+' own routines and points there. Message boxes are read and answered as a user would.
+Public Class DeviceCommTests
+    Implements IClassFixture(Of StartFixture), IDisposable
+
+    Private Const DevTyp As String = "32"
+    Private Const DevSNr As String = "000012AD"
+    Private ReadOnly fx As StartFixture
+    Private ReadOnly Sim As Process
+    Private ReadOnly Port As Integer
+    Private ReadOnly Messages As New List(Of String)
+
+    Public Sub New(ByVal f As StartFixture)
+        fx = f
+        Dim u As New UdpClient(New IPEndPoint(IPAddress.Loopback, 0))
+        Port = CType(u.Client.LocalEndPoint, IPEndPoint).Port
+        u.Close()
+        Dim psi As New ProcessStartInfo("mono", """" & Path.Combine(Path.GetDirectoryName(New Uri(GetType(DeviceCommTests).Assembly.CodeBase).LocalPath), "devsim.exe") & """ /dev=" & DevTyp & DevSNr & " /tcp=0 /thk=0 /udp=" & Port)
+        psi.UseShellExecute = False
+        psi.RedirectStandardInput = True
+        psi.RedirectStandardOutput = True
+        Sim = Process.Start(psi)
+        Assert.Equal("ready", Sim.StandardOutput.ReadLine())
+    End Sub
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        Sim.StandardInput.WriteLine("quit")
+        If Not Sim.WaitForExit(5000) Then Sim.Kill()
+    End Sub
+
+    Private Shared Function LastMessage() As String
+        Dim f As String = ELS_4.AppDir & "els4.err"
+        If Not File.Exists(f) Then Return ""
+        Return File.ReadAllText(f)
+    End Function
+
+    ''' <summary>Login, els4F's start jobs, then the device row with its IP address and port.</summary>
+    Private Function PrepareDevice() As Integer
+        Assert.True(fx.Started, "MainInit" & vbLf & LastMessage())
+        Dim locked As Boolean
+        ELS_4.bediener = "DBA"
+        DATABASE.DisconnectUser()
+        DATABASE.UserConnName = DATABASE.ConnectionName()
+        Assert.True(DATABASE.ConnectAsUser("DBA", "SQL", 0, locked), "ConnectAsUser" & vbLf & LastMessage())
+        Assert.True(ELS_4.Get_ELS_Config(), "Get_ELS_Config" & vbLf & LastMessage())
+        Assert.True(ELS_4.DEMO_VERSION)
+        ELS_4.xLG_DB = 1
+        Assert.True(HISTORY1.Read_EventDesc(), "Read_EventDesc" & vbLf & LastMessage())
+        Assert.True(DEVICE1.Get_Device_Typen(), "Get_Device_Typen" & vbLf & LastMessage())
+        Assert.True(DC.Create_DalbeVio())
+        DC.dalbevio.CommObject = DC.xComm1
+        DC.dalbevio.SockObject = DC.xSock1
+        DC.xSock1.ConnectTimeout = 10
+        Dim nr As Integer
+        Assert.True(DEVICE1.Insert_Device_Dummy(DevTyp, DevSNr, "devsim", 1, "DBA", 0, 0, nr, True), "Insert_Device_Dummy" & vbLf & LastMessage())
+        Assert.True(DEVICE1.Update_DeviceFeldX(DevTyp, nr, "TCP_HostAdresse", "127.0.0.1", "IP", "DBA", True), "TCP_HostAdresse" & vbLf & LastMessage())
+        Assert.True(DEVICE1.Update_DeviceFeldX(DevTyp, nr, "TCP_HostPort", CStr(Port), "Port", "DBA", True), "TCP_HostPort" & vbLf & LastMessage())
+        Return nr
+    End Function
+
+    ''' <summary>
+    ''' Runs a job that shows modal forms on an STA thread of its own; each message box it shows
+    ''' is read into Messages and answered with answer.
+    ''' </summary>
+    Private Sub RunOnSta(ByVal answer As DialogResult, ByVal job As ThreadStart)
+        Dim ex As Exception = Nothing
+        Dim t As New Thread(Sub()
+                                Dim tm As New System.Windows.Forms.Timer With {.Interval = 300}
+                                AddHandler tm.Tick, Sub()
+                                                        For Each w As Form In Application.OpenForms.Cast(Of Form)().ToList()
+                                                            If w.GetType().Name <> "MessageBoxForm" Then Continue For
+                                                            Messages.Add(CStr(w.GetType().GetField("msgbox_text", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(w)))
+                                                            w.DialogResult = answer
+                                                        Next
+                                                    End Sub
+                                tm.Start()
+                                Try
+                                    job()
+                                Catch e As Exception
+                                    ex = e
+                                End Try
+                                tm.Stop()
+                            End Sub)
+        t.SetApartmentState(ApartmentState.STA)
+        t.IsBackground = True
+        t.Start()
+        Assert.True(t.Join(120000), "job hangs" & vbLf & LastMessage())
+        If ex IsNot Nothing Then Throw New Exception("job failed", ex)
+    End Sub
+
+    <Fact>
+    Public Sub ReadCardsListsTheCardsWrittenBefore()
+        Dim nr As Integer = PrepareDevice()
+        ' two cards written as the data transfer writes them ("F", block 1)
+        With DC.dalbevio
+            .DeviceCount = 1
+            .KeyCount = 2
+            .KeyDevice = 1
+            .Set_DevKeyCntBuf(1, 2)
+            For k As Integer = 1 To 2
+                .Set_KeyBuf(1, k, &HA, &H12345670 + k, 1)
+                .Set_KeyBuf_OEM(1, k, 0, Today.ToOADate(), Today.AddYears(1).ToOADate(), 0, 0)
+            Next
+        End With
+        Dim ret As String = ""
+        Assert.True(DC.Send_DalbeVio("127.0.0.1", CStr(Port), DevTyp, DevSNr, "devsim", "F", 1, 0, False, ret), ret & vbLf & LastMessage())
+
+        ' Datenübertragung > Karten lesen after the device selection; its question answered Yes
+        ' (the start fixture's unattended mode would answer it Ok, which reads nothing)
+        Dim shown As New List(Of String)
+        ELS_4.AUTO_DB_BACKUP = False
+        Try
+            RunOnSta(DialogResult.Yes, Sub()
+                                           DEVICE1.Execute_CarddevX(CStr(nr))
+                                           ' the list the read leaves in cardreadF (a default form of this thread)
+                                           With Global.els4.My.MyProject.Forms.cardreadF.lvCardread
+                                               For i As Integer = 0 To .ListItems.Count - 1
+                                                   shown.Add(.ListItems(i).Name)
+                                               Next
+                                           End With
+                                       End Sub)
+        Finally
+            ELS_4.AUTO_DB_BACKUP = True
+        End Try
+        ' each card listed under its key: type.serial.device
+        Assert.True(shown.Contains("T-0A.12345671." & nr), String.Join(vbLf, shown.Concat(Messages)))
+        Assert.True(shown.Contains("T-0A.12345672." & nr), String.Join(vbLf, shown.Concat(Messages)))
+    End Sub
+
+    <Fact>
+    Public Sub DeviceDialogShowsTheVersion()
+        Dim nr As Integer = PrepareDevice()
+        Dim before As Integer = Len(LastMessage())
+        RunOnSta(DialogResult.OK, Sub()
+                                      Dim f As deviceF = Global.els4.My.MyProject.Forms.deviceF
+                                      AddHandler f.Shown, Sub()
+                                                              f.BeginInvoke(Sub()
+                                                                                ' what the (licence-disabled) button runs
+                                                                                GetType(deviceF).GetMethod("cmdGetVersion_Click", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(f, {f.cmdGetVersion, EventArgs.Empty})
+                                                                                f.Unload()
+                                                                            End Sub)
+                                                          End Sub
+                                      DEVICE1.Edit_Device(nr)
+                                  End Sub)
+        ' the start fixture's unattended mode writes the message box's text to els4.err
+        Assert.Contains(ELS_4.LG(207) & ": V1.6 - ", Mid(LastMessage(), before + 1))
+    End Sub
+
+End Class
