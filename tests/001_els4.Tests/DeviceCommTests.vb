@@ -155,4 +155,56 @@ Public Class DeviceCommTests
         Assert.Contains(ELS_4.LG(207) & ": V1.6 - ", Mid(LastMessage(), before + 1))
     End Sub
 
+    ''' <summary>
+    ''' Device dialog > IP > NetManager (conf_ipF) configured twice in one session, each time
+    ''' Konfigurieren as a user clicks it, against a NetManager of devsim on its ports 19000/19001
+    ''' (the 005 and 010 NetManager tests use them too: run one at a time); the broadcasts go to
+    ''' this machine (setting of the skwsock4 stand-in).
+    ''' </summary>
+    <Fact>
+    Public Sub NetManagerIsConfiguredTwiceInOneSession()
+        PrepareDevice()
+        Environment.SetEnvironmentVariable("SKWSOCK4_BROADCAST", "127.0.0.1")
+        Dim psi As New ProcessStartInfo("mono", """" & Path.Combine(Path.GetDirectoryName(New Uri(GetType(DeviceCommTests).Assembly.CodeBase).LocalPath), "devsim.exe") & """ /nm=C012AB34CD /tcp=0")
+        psi.UseShellExecute = False
+        psi.RedirectStandardInput = True
+        psi.RedirectStandardOutput = True
+        Dim nm As Process = Process.Start(psi)
+        Try
+            Assert.Equal("ready", nm.StandardOutput.ReadLine())
+            ELS_4.device.Initialize()
+            ELS_4.device.DeviceTyp.Value = "12"
+            ELS_4.device.DeviceSNr.Value = "0000ABCD"
+            ELS_4.device.IP_Adresse = "127.0.0.1"
+            ELS_4.device.ProgFlag = 2
+            Dim results As New List(Of DialogResult)
+            Dim paras As New List(Of String)
+            RunOnSta(DialogResult.OK, Sub()
+                                          For run As Integer = 1 To 2
+                                              Dim f As conf_ipF = Global.els4.My.MyProject.Forms.conf_ipF
+                                              AddHandler f.Shown, Sub()
+                                                                      f.txtGate.Text = "127.0.0.254"
+                                                                      ' Mono's Windows Forms context posts to the thread of the first
+                                                                      ' control (the start fixture's, gone), not to this one: without a
+                                                                      ' context the winsock stand-in raises its events where they arrive
+                                                                      SynchronizationContext.SetSynchronizationContext(Nothing)
+                                                                      f.cmdOk.PerformClick()
+                                                                      ' a failed run leaves the dialog open with its error
+                                                                      If f.DialogResult = DialogResult.None Then paras.Add(f.lblStatus.Text) : f.cmdEsc.PerformClick()
+                                                                  End Sub
+                                              results.Add(f.ShowDialog())
+                                              paras.Add(ELS_4.device.TheklaPara)
+                                              f.Unload()
+                                          Next
+                                      End Sub)
+            Assert.True(results.SequenceEqual({DialogResult.OK, DialogResult.OK}), String.Join(vbLf, paras) & vbLf & LastMessage())
+            ' the manager found (type, serial, version) and its key, read back after each run
+            Assert.Equal(2, paras.Count)
+            Assert.All(paras, Sub(p) Assert.StartsWith("C012AB34CD0106", p))
+        Finally
+            nm.StandardInput.WriteLine("quit")
+            If Not nm.WaitForExit(5000) Then nm.Kill()
+        End Try
+    End Sub
+
 End Class
