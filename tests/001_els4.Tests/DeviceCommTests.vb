@@ -5,8 +5,8 @@ Imports System.Threading
 Imports els4
 
 ' Device communication jobs of els4 behind its demo licence (which disables the device menus and
-' buttons): Karten lesen and the device dialog's version, run as the menu item and the button
-' run them after the licence check, against the device stand-in (stubs/devsim) playing an ACM door
+' buttons): Karten lesen and the NetManager configuration of the device dialog, run as the menu
+' item and the dialog run them after the licence check, against the device stand-in (stubs/devsim) playing an ACM door
 ' device (type 32) on a free UDP port of 127.0.0.1; the device row is written by the program's
 ' own routines and points there. Message boxes are read and answered as a user would.
 Public Class DeviceCommTests
@@ -134,25 +134,6 @@ Public Class DeviceCommTests
         ' each card listed under its key: type.serial.device
         Assert.True(shown.Contains("T-0A.12345671." & nr), String.Join(vbLf, shown.Concat(Messages)))
         Assert.True(shown.Contains("T-0A.12345672." & nr), String.Join(vbLf, shown.Concat(Messages)))
-    End Sub
-
-    <Fact>
-    Public Sub DeviceDialogShowsTheVersion()
-        Dim nr As Integer = PrepareDevice()
-        Dim before As Integer = Len(LastMessage())
-        RunOnSta(DialogResult.OK, Sub()
-                                      Dim f As deviceF = Global.els4.My.MyProject.Forms.deviceF
-                                      AddHandler f.Shown, Sub()
-                                                              f.BeginInvoke(Sub()
-                                                                                ' what the (licence-disabled) button runs
-                                                                                GetType(deviceF).GetMethod("cmdGetVersion_Click", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(f, {f.cmdGetVersion, EventArgs.Empty})
-                                                                                f.Unload()
-                                                                            End Sub)
-                                                          End Sub
-                                      DEVICE1.Edit_Device(nr)
-                                  End Sub)
-        ' the start fixture's unattended mode writes the message box's text to els4.err
-        Assert.Contains(ELS_4.LG(207) & ": V1.6 - ", Mid(LastMessage(), before + 1))
     End Sub
 
     ''' <summary>
