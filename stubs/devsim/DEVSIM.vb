@@ -7,7 +7,7 @@
 '   the other types first with the 12-byte acknowledge and then with the data reply to the data
 '   request ("Z"). Each device keeps what it is written (clock "D", time zones "L", holidays "K",
 '   cards "F", "H" clears them) and gives back the clock ("E"), the events ("V", "W", "I", "J"),
-'   the cards ("T") and its version ("Q"); a programming reader gives the transponder in its field
+'   the cards ("T") and its version ("Q", 1.6; handhelds 4.4); a programming reader gives the transponder in its field
 '   ("S") and writes blocks to it ("Z", "Z" with bit 7, all at once "1");
 ' - NetManagers (STX, length, AES blocks, CRC-16, ETX; TCP and UDP broadcast): every command is
 '   echoed with its data, what is set with S/T/Q/L (device, address, server, push data) is read
@@ -365,8 +365,9 @@ Module DEVSIM
                     Next
                 End If
             Case "Q"
-                ' firmware date (day, month, year as BCD digits) and version 1.6 (major, minor nibbles)
-                Return {Bcd(FirmwareDate.Day), Bcd(FirmwareDate.Month), Bcd(FirmwareDate.Year Mod 100), &H16}
+                ' firmware date (day, month, year as BCD digits) and version (major, minor nibbles):
+                ' 1.6, and 4.4 for the handhelds, the newest handheld layout dalbevio knows (44)
+                Return {Bcd(FirmwareDate.Day), Bcd(FirmwareDate.Month), Bcd(FirmwareDate.Year Mod 100), CByte(If(d.Typ >= 4 AndAlso d.Typ <= 9, &H44, &H16))}
             Case "V", "W", "I", "J"
                 Dim r As New List(Of Byte)
                 Do While d.Events.Count > 0 AndAlso r.Count + d.Events(0).Length <= 240

@@ -34,6 +34,9 @@ Public Class HandheldTests
             d.Set_DevKeyCntBuf(1, 1)
             d.Set_KeyBuf(1, 1, &HA, &H12345678, 1)
             d.Set_KeyBuf_OEM(1, 1, 0, Today.ToOADate(), Today.AddYears(1).ToOADate(), 0, 0)
+            ' the handheld's version, which 001's progdevF wants 2.8 or newer
+            Assert.Equal(0, d.Send_Command(4, &HAB, "Q", -1, 500, 2000, 0, True, True, True, False, False, retinfo))
+            Assert.StartsWith("V4.4 - ", retinfo)
             ' as DC.Send_DalbeVioX sends with DataRequest 0 on a serial port
             Assert.Equal(-4, d.Send_Command(&H32, &H12AB, "F", 1, 500, 2000, 0, True, True, True, False, False, retinfo))
 
