@@ -2,21 +2,26 @@
 ' dalbevio talks to, on 127.0.0.1 and on a pseudo-terminal, written from dalbevio's own send and
 ' receive code. Each command frame is answered with the reply frame dalbevio's receive side checks:
 ' - door devices (the standard frame: "A", type, serial, command, length, data, checksum, CR, with
-'   the type/serial scramble): OEM (21) and ACM (49-63) answer each command with a data reply;
+'   the type/serial scramble): handhelds (4-9), OEM (21) and ACM (49-63) answer each command with
+'   a data reply (4 and 5 first answer a lone "A" with "a");
 '   the other types first with the 12-byte acknowledge and then with the data reply to the data
 '   request ("Z"). Each device keeps what it is written (clock "D", time zones "L", holidays "K",
-'   cards "F", "H" clears them) and gives back the clock ("E") and the events ("V", "W", "I", "J");
+'   cards "F", "H" clears them) and gives back the clock ("E"), the events ("V", "W", "I", "J"),
+'   the cards ("T") and its version ("Q", 1.6; handhelds 4.4); a programming reader gives the transponder in its field
+'   ("S") and writes blocks to it ("Z", "Z" with bit 7, all at once "1");
 ' - NetManagers (STX, length, AES blocks, CRC-16, ETX; TCP and UDP broadcast): every command is
 '   echoed with its data, what is set with S/T/Q/L (device, address, server, push data) is read
 '   back with G/H/R/J, Alive ("A") reports status 0, a key set with "K" holds after the saving
 '   logout, broadcasts "D"/"V" name the module and "P" sets and confirms its address.
 ' Console: "card TTSSSSSSSS [code]" presents a card (transponder type and serial) at every door
-' device and records an access event (code 128 unless given); "show" prints what the devices keep;
-' "quit" ends. Settings (arguments): /dev=TTSSSSSSSS per door device (type and serial in hex),
-' /nm=TTSSSSSSSS the NetManager, /tcp=port (door devices and NetManager, default 10001),
-' /thk=port (NetManager, default 19000), /udp=port (broadcasts and door devices on UDP,
-' default 19001), /pty (serial families on a pseudo-terminal, its path is printed: COMn=<path>
-' in els4.ini).
+' device and records an access event (code 128 unless given); "tag TTSSSSSSSS" puts a Hitag-S
+' transponder into the field of every device ("tag" alone takes it out); "show" prints what the
+' devices and the NetManager keep; "quit" ends. Settings (arguments): /dev=TTSSSSSSSS per door
+' device (type and serial in hex), /nm=TTSSSSSSSS the NetManager, /tcp=port (door devices and
+' NetManager, default 10001), /thk=port (NetManager, default 19000), /udp=port (broadcasts and
+' door devices on UDP, default 19001), /pty (serial families on a pseudo-terminal, its path is
+' printed: COMn=<path> in els4.ini), /modem (the pseudo-terminal is a modem line with the devices behind
+' it: AT commands, the dial ATD... connects, +++ gives back the command mode).
 Option Strict Off
 Option Explicit On
 
@@ -40,6 +45,10 @@ Module DEVSIM
         Public Events As New List(Of Byte())
         Public PendingCmd As Byte
         Public PendingData() As Byte
+        ''' <summary>The transponder in a programming reader's field (type, serial), and the blocks
+        ''' written to it.</summary>
+        Public Tag() As Byte
+        Public TagBlocks As New SortedDictionary(Of Integer, Byte())
     End Class
 
     Private Class NetManager
@@ -48,9 +57,11 @@ Module DEVSIM
         Public Key As String
         Public NewKey As String
         ''' <summary>Data written with S, T, Q, L, read back with G, H, R, J; a new module holds
-        ''' zeros: device data (S: type, serial, dialog type, RS232 setting, 7 bytes) and port server
-        ''' data (Q: port, 2 bytes, and address, 4 bytes).</summary>
-        Public Kept As New Dictionary(Of String, Byte()) From {{"S", New Byte(6) {}}, {"Q", New Byte(5) {}}}
+        ''' zeros as device data (S: type, serial, dialog type, RS232 setting, 7 bytes) and port
+        ''' server data (Q: port, 2 bytes, and address, 4 bytes), and as IP data (T: address, mask,
+        ''' gateway, 4 bytes each) the address it is reached at, 127.0.0.1/255.0.0.0, no gateway.</summary>
+        Public Kept As New Dictionary(Of String, Byte()) From {{"S", New Byte(6) {}}, {"Q", New Byte(5) {}},
+            {"T", New Byte() {127, 0, 0, 1, 255, 0, 0, 0, 0, 0, 0, 0}}}
     End Class
 
     Private ReadOnly ReadOf As New Dictionary(Of String, String) From {{"G", "S"}, {"H", "T"}, {"R", "Q"}, {"J", "L"}}
@@ -75,7 +86,7 @@ Module DEVSIM
 
     Sub Main(ByVal args() As String)
         Dim tcpPort As Integer = 10001, thkPort As Integer = 19000, udpPort As Integer = 19001
-        Dim usePty As Boolean
+        Dim usePty, useModem As Boolean
         NM = New NetManager With {.Typ = &HC0, .SNr = {0, 0, 0, 1}, .Key = Aes(False)}
         For Each a As String In args
             Dim k As String = LCase(a.Split("="c)(0)), v As String = If(a.Contains("="), a.Substring(a.IndexOf("="c) + 1), "")
@@ -88,6 +99,7 @@ Module DEVSIM
                 Case "/thk" : thkPort = CInt(v)
                 Case "/udp" : udpPort = CInt(v)
                 Case "/pty" : usePty = True
+                Case "/modem" : usePty = True : useModem = True
             End Select
         Next
         For Each p As Integer In {tcpPort, thkPort}
@@ -100,7 +112,7 @@ Module DEVSIM
             Dim u As New UdpClient(New IPEndPoint(IPAddress.Any, udpPort))
             StartThread(Sub() UdpLoop(u))
         End If
-        If usePty Then Console.WriteLine("pty " & Pty.Open())
+        If usePty Then Console.WriteLine("pty " & Pty.Open(useModem))
         Console.WriteLine("ready")
         Do
             Dim line As String = Console.ReadLine()
@@ -118,6 +130,16 @@ Module DEVSIM
                         Else
                             Console.WriteLine("card TTSSSSSSSS [code]")
                         End If
+                    Case "tag"
+                        ' a Hitag-S transponder put into (or, without one, taken out of) the field
+                        ' of every door device
+                        Dim t As Byte, s(3) As Byte
+                        Dim ok As Boolean = w.Length > 1 AndAlso ParseDevice(w(1), t, s)
+                        For Each d As Door In Doors
+                            d.Tag = If(ok, New Byte() {t}.Concat(s).ToArray(), Nothing)
+                            d.TagBlocks.Clear()
+                        Next
+                        Console.WriteLine("ok")
                     Case "show"
                         For Each d As Door In Doors
                             Console.WriteLine("device " & Hex2({d.Typ}) & Hex2(d.SNr) & " clock " & Format(Now + d.ClockOffset, "dd.MM.yyyy HH:mm:ss"))
@@ -129,8 +151,15 @@ Module DEVSIM
                                 Console.WriteLine("cards " & Hex2(c))
                             Next
                             Console.WriteLine("events " & d.Events.Count)
+                            If d.Tag IsNot Nothing Then Console.WriteLine("tag " & Hex2(d.Tag))
+                            For Each b As KeyValuePair(Of Integer, Byte()) In d.TagBlocks
+                                Console.WriteLine("tag block " & b.Key & " " & Hex2(b.Value))
+                            Next
                         Next
                         Console.WriteLine("netmanager " & Hex2({NM.Typ}) & Hex2(NM.SNr))
+                        For Each k As KeyValuePair(Of String, Byte()) In NM.Kept
+                            Console.WriteLine("netmanager " & k.Key & " " & Hex2(k.Value))
+                        Next
                         Console.WriteLine("ok")
                 End Select
             End SyncLock
@@ -154,22 +183,49 @@ Module DEVSIM
         Loop
     End Sub
 
-    ''' <summary>Takes frames out of a byte stream (socket or terminal) and writes each reply.</summary>
-    Public Sub Serve(ByVal read As Func(Of Byte(), Integer), ByVal write As Action(Of Byte()))
+    ''' <summary>
+    ''' Takes frames out of a byte stream (socket or terminal) and writes each reply. With modem,
+    ''' the stream is a modem line: its AT commands (lines ending in CR) are answered OK, a dial
+    ''' (ATD...) with CONNECT, after which the frames go to the devices behind it until the escape
+    ''' (+++) gives back OK and the command mode (ATH hangs up: OK).
+    ''' </summary>
+    Public Sub Serve(ByVal read As Func(Of Byte(), Integer), ByVal write As Action(Of Byte()), Optional ByVal modem As Boolean = False)
         Dim buf As New List(Of Byte)
         Dim chunk(4095) As Byte
+        Dim online As Boolean = Not modem
         Try
             Do
                 Dim n As Integer = read(chunk)
                 If n <= 0 Then Exit Do
                 buf.AddRange(chunk.Take(n))
-                Do While buf.Count >= 2
+                Do While Not online
+                    Dim cr As Integer = buf.IndexOf(13)
+                    If cr < 0 Then Exit Do
+                    Dim cmd As String = UCase(Trim(System.Text.Encoding.ASCII.GetString(buf.Take(cr).ToArray()).Replace(vbLf, "")))
+                    buf.RemoveRange(0, cr + 1)
+                    If Not cmd.StartsWith("AT") Then Continue Do
+                    online = cmd.StartsWith("ATD")
+                    write(System.Text.Encoding.ASCII.GetBytes(vbCrLf & If(online, "CONNECT", "OK") & vbCrLf))
+                Loop
+                If modem AndAlso online AndAlso buf.Count >= 3 AndAlso buf.Skip(buf.Count - 3).All(Function(x) x = Asc("+")) Then
+                    buf.Clear()
+                    online = False
+                    write(System.Text.Encoding.ASCII.GetBytes(vbCrLf & "OK" & vbCrLf))
+                End If
+                If online AndAlso buf.Count = 1 AndAlso buf(0) = &H41 AndAlso Doors.Any(Function(x) x.Typ = 4 OrElse x.Typ = 5) Then
+                    ' a handheld of type 4 or 5 acknowledges the lone "A" in front of each command
+                    buf.Clear()
+                    write({&H61})
+                End If
+                Do While online AndAlso buf.Count >= 2
                     Dim flen As Integer
                     If buf(0) = 2 Then
                         flen = buf(1) + 3
                     ElseIf buf(0) = &H41 Then
                         If buf.Count < 8 Then Exit Do
                         flen = buf(7) + 10
+                    ElseIf buf(0) = Asc("+") Then
+                        Exit Do
                     Else
                         buf.RemoveAt(0)
                         Continue Do
@@ -231,8 +287,9 @@ Module DEVSIM
         Return r.Skip(1).ToArray()
     End Function
 
+    ''' <summary>The types that answer each command with its data reply: the handhelds (4-9), OEM and ACM.</summary>
     Private Function IsDirect(ByVal typ As Byte) As Boolean
-        Return typ = 8 OrElse typ = 9 OrElse typ = 21 OrElse (typ >= 49 AndAlso typ <= 63)
+        Return (typ >= 4 AndAlso typ <= 9) OrElse typ = 21 OrElse (typ >= 49 AndAlso typ <= 63)
     End Function
 
     Private Function DoorFrame(ByVal w() As Byte) As Byte()
@@ -288,6 +345,29 @@ Module DEVSIM
                 d.Cards.Add(p)
             Case "H"
                 d.Cards.Clear()
+            Case "T"
+                ' the cards it holds, 21 bytes each as "F" wrote them, five a block (block number
+                ' low byte first, from 0); past the last card the reply is empty
+                If Not IsDirect(d.Typ) OrElse p.Length < 2 Then Exit Select
+                Return d.Cards.SelectMany(Function(c) c).Skip((p(0) + p(1) * 256) * 105).Take(105).ToArray()
+            Case "S"
+                ' a programming reader: the transponder in its field (two bytes 001 doesn't read,
+                ' type, serial, authentication mode 1); no transponder, no data
+                If d.Tag IsNot Nothing Then Return New Byte() {0, 0}.Concat(d.Tag).Concat({CByte(1)}).ToArray()
+            Case "Z", Chr(&HDA)
+                ' a block (number, data) written to the transponder in the field
+                If d.Tag IsNot Nothing AndAlso p.Length > 1 Then d.TagBlocks(p(0)) = p.Skip(1).ToArray()
+            Case "1"
+                ' all blocks at once, 16 bytes each from block 1
+                If d.Tag IsNot Nothing Then
+                    For i As Integer = 0 To p.Length \ 16 - 1
+                        d.TagBlocks(i + 1) = p.Skip(i * 16).Take(16).ToArray()
+                    Next
+                End If
+            Case "Q"
+                ' firmware date (day, month, year as BCD digits) and version (major, minor nibbles):
+                ' 1.6, and 4.4 for the handhelds, the newest handheld layout dalbevio knows (44)
+                Return {Bcd(FirmwareDate.Day), Bcd(FirmwareDate.Month), Bcd(FirmwareDate.Year Mod 100), CByte(If(d.Typ >= 4 AndAlso d.Typ <= 9, &H44, &H16))}
             Case "V", "W", "I", "J"
                 Dim r As New List(Of Byte)
                 Do While d.Events.Count > 0 AndAlso r.Count + d.Events(0).Length <= 240
@@ -297,6 +377,13 @@ Module DEVSIM
                 Return r.ToArray()
         End Select
         Return New Byte() {}
+    End Function
+
+    ''' <summary>The date devsim was built, which it gives as its firmware's.</summary>
+    Private ReadOnly FirmwareDate As DateTime = IO.File.GetLastWriteTime(Reflection.Assembly.GetExecutingAssembly().Location)
+
+    Private Function Bcd(ByVal n As Integer) As Byte
+        Return CByte((n \ 10) * 16 + n Mod 10)
     End Function
 
     ''' <summary>
