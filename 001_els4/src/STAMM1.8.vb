@@ -703,7 +703,7 @@ SetLv2Only:
         On Error Resume Next
         ' Image.FromFile keeps the file locked while the image lives. Copying it into a new Bitmap
         ' and disposing the original frees the file, so it can be replaced or deleted.
-        c = Image.FromFile(filename)
+        c = Image.FromFile(Replace(filename, "\", "/"))   ' GDI+ (libgdiplus) takes no "\" path
         lnr = Err.Number
         lds = "<" & Err.Description & ">"
         On Error GoTo 0
