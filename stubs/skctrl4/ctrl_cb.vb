@@ -42,7 +42,9 @@ Public Class ctrl_cb
         End Set
     End Property
 
+    ''' <summary>The entry's text; as in VB6, index -1 (no entry chosen) answers an empty string.</summary>
     Public Function List(ByVal Index As Integer) As String
+        If Index = -1 Then Return ""
         Return GetItemText(Items(Index))
     End Function
 
