@@ -314,6 +314,9 @@ Friend Class search1F
         cbAktion.SelectedIndex = 0
         cmdOk.Text = LG(9)
         cmdEsc.Text = LG(10)
+        ' cmdEsc_Click closes the dialog after setting ulCancel: a DialogResult of the button itself
+        ' (set by CancelButton) makes Mono raise FormClosing before the Click, in ulUser mode.
+        cmdEsc.DialogResult = Windows.Forms.DialogResult.None
 
     End Sub
     '###############################################################################################################################################
