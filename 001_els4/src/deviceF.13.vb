@@ -80,12 +80,13 @@ Partial Friend Class deviceF
 
     ''' <summary>
     ''' Saves a changed SPS selection or parameter (MFS, OEM, ACM); PTG and PRO keep their I/O
-    ''' configuration in the device record. SPS_changed tells whether anything was written.
+    ''' configuration in the device record. SPS_changed tells whether anything was written. With no
+    ''' configuration chosen in cbSPSConfig (none loaded yet) there is nothing to check.
     ''' </summary>
     Private Function Check_SPS_Config(ByRef SPS_changed As Boolean) As Boolean
         Dim zx(4) As Integer
         SPS_changed = False
-        If Not (IsMfsDevice Or IsOemDevice Or IsAcmDevice) Then Return True
+        If Not (IsMfsDevice Or IsOemDevice Or IsAcmDevice) Or cbSPSConfig.SelectedIndex < 0 Then Return True
         Check_SPS_Config = SPS1.Check_SPS_Config_deviceF(ELS_4.device.DeviceTyp.Value, SPS_ConfigNr, zx, SPS_changed)
     End Function
 
