@@ -182,6 +182,7 @@ Partial Friend Class deviceF
 
         xtable = "quadalin.Devices"
         xview = "quadalin.VDevices"
+        DisplayIPSettings = (SearchIniString(ELS4_Inifile, "Settings", Display_IPSettings, "@") = "1")
 
         Dim s As String
 
