@@ -1,0 +1,278 @@
+Imports System.Data.Odbc
+Imports System.IO
+Imports System.Net
+Imports System.Net.Sockets
+Imports System.Threading
+Imports els4
+
+' The dialogs of els4 that failed in use, each run from what its menu item or button runs, behind
+' the demo licence where that disables the menu item: the new-events window after Ereignisse
+' lesen (against the device stand-in stubs/devsim playing an ACM door device on 127.0.0.1),
+' Zeitauswertung with its Excel export (the Excel stand-in), the journal's delete after a
+' cancelled search, the device dialog's OK for a new ACM device and its IP page.
+Public Class DialogTests
+    Implements IClassFixture(Of StartFixture)
+
+    Private ReadOnly fx As StartFixture
+
+    Public Sub New(ByVal f As StartFixture)
+        fx = f
+    End Sub
+
+    Private Shared Function LastMessage() As String
+        Dim f As String = ELS_4.AppDir & "els4.err"
+        If Not File.Exists(f) Then Return ""
+        Return File.ReadAllText(f)
+    End Function
+
+    Private Shared Sub Exec(ByVal q As String, ByVal ParamArray p() As Object)
+        Using cn As New OdbcConnection("DSN=els4db-els4;UID=dba;PWD=SQL")
+            cn.Open()
+            Using c As New OdbcCommand(q, cn)
+                For Each v As Object In p
+                    c.Parameters.AddWithValue("p", v)
+                Next
+                c.ExecuteNonQuery()
+            End Using
+        End Using
+    End Sub
+
+    ''' <summary>Login and what els4F_Shown reads after its licence checks.</summary>
+    Private Sub Login()
+        Assert.True(fx.Started, "MainInit" & vbLf & LastMessage())
+        Dim locked As Boolean
+        ELS_4.bediener = "DBA"
+        DATABASE.DisconnectUser()
+        DATABASE.UserConnName = DATABASE.ConnectionName()
+        Assert.True(DATABASE.ConnectAsUser("DBA", "SQL", 0, locked), "ConnectAsUser" & vbLf & LastMessage())
+        Assert.True(ELS_4.Get_ELS_Config(), "Get_ELS_Config" & vbLf & LastMessage())
+        Assert.True(ELS_4.DEMO_VERSION)
+        ELS_4.xLG_DB = 1                                ' S4 of ELS_VarConfig, seeded 1
+        Assert.True(HISTORY1.Read_EventDesc(), "Read_EventDesc" & vbLf & LastMessage())
+        Assert.True(DEVICE1.Get_Device_Typen(), "Get_Device_Typen" & vbLf & LastMessage())
+        If DC.dalbevio Is Nothing Then Assert.True(DC.Create_DalbeVio())
+        DC.dalbevio.CommObject = DC.xComm1
+        DC.dalbevio.SockObject = DC.xSock1
+    End Sub
+
+    ''' <summary>
+    ''' Runs a job that shows forms on an STA thread of its own; an exception in one of their
+    ''' handlers ends the thread's forms and fails the test.
+    ''' </summary>
+    Private Shared Sub RunOnSta(ByVal job As ThreadStart)
+        Dim ex As Exception = Nothing
+        Dim h As ThreadExceptionEventHandler = Sub(s, e)
+                                                   If ex Is Nothing Then ex = e.Exception
+                                                   For Each f As Form In Application.OpenForms.Cast(Of Form).ToArray()
+                                                       If Not f.InvokeRequired Then f.Dispose()
+                                                   Next
+                                               End Sub
+        Dim t As New Thread(Sub()
+                                Try
+                                    job()
+                                Catch e As Exception
+                                    If ex Is Nothing Then ex = e
+                                End Try
+                            End Sub)
+        t.SetApartmentState(ApartmentState.STA)
+        t.IsBackground = True
+        AddHandler Application.ThreadException, h
+        Try
+            t.Start()
+            Assert.True(t.Join(120000), "job hangs" & vbLf & LastMessage())
+        Finally
+            RemoveHandler Application.ThreadException, h
+        End Try
+        If ex IsNot Nothing Then Throw New Exception("job failed", ex)
+    End Sub
+
+    <Fact>
+    Public Sub ReadEventsOpensTheNewEventsWindowWithTheEventsRead()
+        Login()
+        Dim u As New UdpClient(New IPEndPoint(IPAddress.Loopback, 0))
+        Dim port As Integer = CType(u.Client.LocalEndPoint, IPEndPoint).Port
+        u.Close()
+        Dim psi As New ProcessStartInfo("mono", """" & Path.Combine(Path.GetDirectoryName(New Uri(GetType(DialogTests).Assembly.CodeBase).LocalPath), "devsim.exe") & """ /dev=320000D121 /tcp=0 /thk=0 /udp=" & port)
+        psi.UseShellExecute = False
+        psi.RedirectStandardInput = True
+        psi.RedirectStandardOutput = True
+        Dim sim As Process = Process.Start(psi)
+        Dim listed As New List(Of String)
+        Try
+            Assert.Equal("ready", sim.StandardOutput.ReadLine())
+            Dim nr As Integer
+            Assert.True(DEVICE1.Insert_Device_Dummy("32", "0000D121", "Dialogtest", 1, "DBA", 0, 0, nr, True), LastMessage())
+            Assert.True(DEVICE1.Update_DeviceFeldX("32", nr, "TCP_HostAdresse", "127.0.0.1", "IP", "DBA", True), LastMessage())
+            Assert.True(DEVICE1.Update_DeviceFeldX("32", nr, "TCP_HostPort", CStr(port), "Port", "DBA", True), LastMessage())
+            ' the device's event filter (Ereignissteuerung) lets every event group and event through
+            Assert.True(DEVICE1.Update_DeviceFeldX("32", nr, "SP_EreigLogs", New String("1"c, 16), "SP", "DBA", True), LastMessage())
+            Assert.True(DEVICE1.Update_DeviceFeldX("32", nr, "SP_Ereignis", New String("1"c, 256), "SP", "DBA", True), LastMessage())
+            DC.xSock1.ConnectTimeout = 10
+            ' a card at the door: one access event waits in the device
+            sim.StandardInput.WriteLine("card 01D1210021")
+            Assert.Equal("ok", sim.StandardOutput.ReadLine())
+            ' Ereignisse lesen of this device (as the direct connection calls it): the event dialog
+            ' reads and stores the events, then the new-events window lists them
+            RunOnSta(Sub()
+                         DEVICE1.Read_Events(CStr(nr))
+                         Dim until As Date = Now.AddSeconds(30)
+                         Do While Not HISTORY1.historyFX_loaded(1) AndAlso Now < until
+                             Application.DoEvents()
+                             Thread.Sleep(20)
+                         Loop
+                         If HISTORY1.historyFX_loaded(1) Then
+                             For Each it As ListViewItem In HISTORY1.historyFX(1).lvHistory.ListItems
+                                 For Each si As ListViewItem.ListViewSubItem In it.SubItems
+                                     listed.Add(si.Text)
+                                 Next
+                             Next
+                             HISTORY1.historyFX(1).Dispose()
+                             HISTORY1.historyFX_loaded(1) = False
+                         End If
+                     End Sub)
+        Finally
+            sim.StandardInput.WriteLine("quit")
+            If Not sim.WaitForExit(5000) Then sim.Kill()
+        End Try
+        Assert.Contains("Dialogtest", listed)
+    End Sub
+
+    <Fact>
+    Public Sub ZeitauswertungOpensWithBookingsAndExportsThem()
+        Login()
+        If STAMM1.StammtypenSelect = "" Then STAMM1.StammtypenSelect = "01"  ' els4F_Shown: the enabled person types
+        Const StammNr As Integer = 9921
+        Exec("delete from quadalin.Ereignisse where EreignisInfoNr in (select EreignisInfoNr from quadalin.Ereignis_Infos where StammNr=?)", StammNr)
+        Exec("delete from quadalin.Ereignis_Infos where StammNr=?", StammNr)
+        Exec("delete from quadalin.Stamms where StammNr=?", StammNr)
+        ' a person who books come and go, and a come and a go of today
+        Exec("insert into quadalin.Stamms (StammNr, StammTyp, TransponderTyp, TransponderSNr, KartenNr, Name, Vorname, ZE_Buchung_Ok, MandantNr, LetzteAenderung_von) values (?, '01', '01', '7E992101', '9921', 'Zeittest', 'Zoe', 1, 0, 'DBA')", StammNr)
+        Exec("insert into quadalin.Ereignis_Infos (EreignisDatum, StammNr, KartenNr, EreignisInfo, MandantNr) values (now(), ?, '9921', 'Zeittest Zoe', 0)", StammNr)
+        For Each b As String() In {New String() {"08:00", "1"}, New String() {"16:30", "2"}}
+            Exec("insert into quadalin.Ereignisse (SystemDatum, EreignisDatum, EreignisNr, DeviceNr, StammNr, EreignisInfoNr, ZE_Buchung, MandantNr) select now(), ?, 128, 0, ?, max(EreignisInfoNr), ?, 0 from quadalin.Ereignis_Infos where StammNr=?",
+                 Now.ToString("yyyy-MM-dd ") & b(0) & ":00", StammNr, CInt(b(1)), StammNr)
+        Next
+        Dim listed As Integer
+        Dim book As String = Nothing
+        Try
+            ' Zeitauswertung > Anzeigen on the whole list, then Alle and Excel
+            RunOnSta(Sub()
+                         Dim f As zeitauswF = Global.els4.My.MyProject.Forms.zeitauswF
+                         f.Tag = "Key_nothing"
+                         AddHandler f.Shown, Sub() f.BeginInvoke(Sub()
+                                                                    f.cmdAll.PerformClick()
+                                                                    listed = f.lvZA.Count
+                                                                    If f.cmdExcel.Enabled Then
+                                                                        f.cmdExcel.PerformClick()
+                                                                        Dim xl As Excel.Application = CType(GetObject(, "Excel.Application"), Excel.Application)
+                                                                        Dim wb As Excel.Workbook = xl.Workbooks(xl.Workbooks.Count)
+                                                                        wb.Save()
+                                                                        book = File.ReadAllText(wb.FullName)
+                                                                    End If
+                                                                    f.Unload()
+                                                                End Sub)
+                         Application.Run(f)
+                     End Sub)
+        Finally
+            Exec("delete from quadalin.Ereignisse where StammNr=?", StammNr)
+            Exec("delete from quadalin.Ereignis_Infos where StammNr=?", StammNr)
+            Exec("delete from quadalin.Stamms where StammNr=?", StammNr)
+        End Try
+        Assert.True(listed > 0, LastMessage())
+        Assert.NotNull(book)
+        ' the person's row with the month's total of the two bookings
+        Assert.Contains("Zeittest", book)
+        Assert.Contains("08:30", book)
+    End Sub
+
+    <Fact>
+    Public Sub JournalDeleteIsOfferedAndRunsAfterACancelledSearch()
+        Login()
+        Dim stillOpen, deleteShown As Boolean
+        Dim before As Integer = Len(LastMessage())
+        ' Journal > Anzeigen; Abbrechen in the search dialog leaves a DBA the delete
+        RunOnSta(Sub()
+                     Dim j As journalF = Global.els4.My.MyProject.Forms.journalF
+                     Dim s As search1F = Global.els4.My.MyProject.Forms.search1F
+                     AddHandler s.Shown, Sub() s.BeginInvoke(Sub() s.cmdEsc.PerformClick())
+                     Dim w As New System.Windows.Forms.Timer With {.Interval = 1000}
+                     AddHandler w.Tick, Sub()
+                                            w.Stop()
+                                            stillOpen = ELS_4.journalF_loaded AndAlso j.Visible
+                                            deleteShown = j.mFile_Delete.Available
+                                            If stillOpen Then j.mFile_Delete_Click(j.mFile_Delete, EventArgs.Empty)
+                                            j.Unload()
+                                        End Sub
+                     AddHandler j.Shown, Sub() w.Start()
+                     HISTORY1.xLfdNr = -1
+                     Application.Run(j)
+                 End Sub)
+        Assert.True(stillOpen, "the journal closed with the search dialog")
+        Assert.True(deleteShown)
+        ' the delete asks whether to delete the journal up to its cut-off month
+        Assert.Contains(ELS_4.LG(689).Substring(0, 7), Mid(LastMessage(), before + 1))
+    End Sub
+
+    <Fact>
+    Public Sub DeviceDialogOkSavesANewAcmDevice()
+        Login()
+        Dim sNr As String = "7E21" & Now.ToString("mmss")
+        Dim DbError, closed As Boolean
+        ' Konfiguration > Geräte, Neu, type 32 and its serial: what Insert_Device runs after its
+        ' licence limit, the dialog in insert mode, then OK
+        RunOnSta(Sub()
+                     ELS_4.device.DeviceNr = 0
+                     ELS_4.device.DeviceTyp.Value = "32"
+                     ELS_4.device.DeviceSNr.Value = sNr
+                     ELS_4.device.DeviceTypDesc = DEVICE1.Get_DeviceTypDesc("32", DbError)
+                     ELS_4.device.LeserNr = ""
+                     ELS_4.device.Max_Transponder = HANDHELD1.Get_MaxTransponder_Typ("32")
+                     ELS_4.device.FTagKalenderNr = FEIERTAG1.Get_Default_FTagKalenderNr("32")
+                     ELS_4.device.LineNr = 0
+                     ' the main window, in whose lists OK shows the new device
+                     Dim m As els4F = Global.els4.My.MyProject.Forms.els4F
+                     m.Show()
+                     m.Select_tv1("tvlv-geraet_X0", False, False)    ' Konfiguration > Offline-Geräte
+                     Application.DoEvents()
+                     Dim f As deviceF = Global.els4.My.MyProject.Forms.deviceF
+                     ELS_4.deviceF_loaded = False               ' this thread's dialog is a new one
+                     AddHandler f.Shown, Sub() f.BeginInvoke(Sub()
+                                                                f.txtEdit(1).Text = "Dialogtest " & sNr
+                                                                Try
+                                                                    f.cmdOk.PerformClick()
+                                                                    ' OK ran to its end: the dialog closes with OK
+                                                                    closed = (f.DialogResult = DialogResult.OK)
+                                                                Finally
+                                                                    If Not closed Then f.Dispose()
+                                                                End Try
+                                                            End Sub)
+                     f.Tag = "insert"
+                     f.ShowDialog()
+                     f.Dispose()
+                 End Sub)
+        Assert.True(closed, LastMessage())
+        Assert.Equal(1, ELS_4.Get_Count("quadalin.Devices", "where DeviceTyp='32' and DeviceSerienNr='" & sNr & "'", 0, DbError))
+    End Sub
+
+    <Fact>
+    Public Sub DeviceDialogShowsTheIpPageAsTheSettingSays()
+        Login()
+        ' els4.ini beside the program ships DisplayIPSettings=1: an active device without an
+        ' address gets the IP page to enter one
+        Assert.Equal("1", ELS_4.SearchIniString(ELS_4.ELS4_Inifile, "Settings", "DisplayIPSettings", "@"))
+        Dim nr As Integer
+        Assert.True(DEVICE1.Insert_Device_Dummy("32", "7E22" & Now.ToString("mmss"), "IP-Test", 1, "DBA", 0, 0, nr, True), LastMessage())
+        Dim shown As Boolean
+        RunOnSta(Sub()
+                     Dim f As deviceF = Global.els4.My.MyProject.Forms.deviceF
+                     ELS_4.deviceF_loaded = False               ' this thread's dialog is a new one
+                     AddHandler f.Shown, Sub() f.BeginInvoke(Sub()
+                                                                shown = f.TabX.TabPages.Contains(f._TabX_IP)
+                                                                f.Unload()
+                                                            End Sub)
+                     DEVICE1.Edit_Device(nr)
+                     f.Dispose()
+                 End Sub)
+        Assert.True(shown)
+    End Sub
+End Class
