@@ -56,6 +56,18 @@ Public Class DialogTests
     End Sub
 
     ''' <summary>
+    ''' The main window as loginF shows it after the login (on the job's thread): its Shown reads
+    ''' the list sizes and the other settings of the jobs.
+    ''' </summary>
+    Private Shared Function MainWindow() As els4F
+        Dim m As els4F = Global.els4.My.MyProject.Forms.els4F
+        ELS_4.els4F_loaded = False                      ' this thread's window is a new one
+        m.Show()
+        Application.DoEvents()
+        Return m
+    End Function
+
+    ''' <summary>
     ''' Runs a job that shows forms on an STA thread of its own; an exception in one of their
     ''' handlers ends the thread's forms and fails the test.
     ''' </summary>
@@ -100,20 +112,24 @@ Public Class DialogTests
         Dim listed As New List(Of String)
         Try
             Assert.Equal("ready", sim.StandardOutput.ReadLine())
-            Dim nr As Integer
-            Assert.True(DEVICE1.Insert_Device_Dummy("32", "0000D121", "Dialogtest", 1, "DBA", 0, 0, nr, True), LastMessage())
+            ' the device (its events keep it in the database from one run to the next)
+            Dim DbError As Boolean
+            Dim nr As Integer = CInt(Val(ELS_4.Get_Field("quadalin.Devices", "DeviceNr", "where DeviceTyp='32' and DeviceSerienNr='0000D121'", DbError)))
+            If nr = 0 Then Assert.True(DEVICE1.Insert_Device_Dummy("32", "0000D121", "Dialogtest", 1, "DBA", 0, 0, nr, True), LastMessage())
             Assert.True(DEVICE1.Update_DeviceFeldX("32", nr, "TCP_HostAdresse", "127.0.0.1", "IP", "DBA", True), LastMessage())
             Assert.True(DEVICE1.Update_DeviceFeldX("32", nr, "TCP_HostPort", CStr(port), "Port", "DBA", True), LastMessage())
             ' the device's event filter (Ereignissteuerung) lets every event group and event through
             Assert.True(DEVICE1.Update_DeviceFeldX("32", nr, "SP_EreigLogs", New String("1"c, 16), "SP", "DBA", True), LastMessage())
             Assert.True(DEVICE1.Update_DeviceFeldX("32", nr, "SP_Ereignis", New String("1"c, 256), "SP", "DBA", True), LastMessage())
             DC.xSock1.ConnectTimeout = 10
-            ' a card at the door: one access event waits in the device
-            sim.StandardInput.WriteLine("card 01D1210021")
+            ' a card at the door: one access event waits in the device (a card of its own, so that
+            ' the event is no double of an earlier run's)
+            sim.StandardInput.WriteLine("card 01D1" & Now.ToString("HHmmss"))
             Assert.Equal("ok", sim.StandardOutput.ReadLine())
             ' Ereignisse lesen of this device (as the direct connection calls it): the event dialog
             ' reads and stores the events, then the new-events window lists them
             RunOnSta(Sub()
+                         MainWindow()
                          DEVICE1.Read_Events(CStr(nr))
                          Dim until As Date = Now.AddSeconds(30)
                          Do While Not HISTORY1.historyFX_loaded(1) AndAlso Now < until
@@ -140,7 +156,6 @@ Public Class DialogTests
     <Fact>
     Public Sub ZeitauswertungOpensWithBookingsAndExportsThem()
         Login()
-        If STAMM1.StammtypenSelect = "" Then STAMM1.StammtypenSelect = "01"  ' els4F_Shown: the enabled person types
         Const StammNr As Integer = 9921
         Exec("delete from quadalin.Ereignisse where EreignisInfoNr in (select EreignisInfoNr from quadalin.Ereignis_Infos where StammNr=?)", StammNr)
         Exec("delete from quadalin.Ereignis_Infos where StammNr=?", StammNr)
@@ -157,6 +172,7 @@ Public Class DialogTests
         Try
             ' Zeitauswertung > Anzeigen on the whole list, then Alle and Excel
             RunOnSta(Sub()
+                         MainWindow()
                          Dim f As zeitauswF = Global.els4.My.MyProject.Forms.zeitauswF
                          f.Tag = "Key_nothing"
                          AddHandler f.Shown, Sub() f.BeginInvoke(Sub()
@@ -192,6 +208,7 @@ Public Class DialogTests
         Dim before As Integer = Len(LastMessage())
         ' Journal > Anzeigen; Abbrechen in the search dialog leaves a DBA the delete
         RunOnSta(Sub()
+                     MainWindow()
                      Dim j As journalF = Global.els4.My.MyProject.Forms.journalF
                      Dim s As search1F = Global.els4.My.MyProject.Forms.search1F
                      AddHandler s.Shown, Sub() s.BeginInvoke(Sub() s.cmdEsc.PerformClick())
@@ -230,9 +247,7 @@ Public Class DialogTests
                      ELS_4.device.FTagKalenderNr = FEIERTAG1.Get_Default_FTagKalenderNr("32")
                      ELS_4.device.LineNr = 0
                      ' the main window, in whose lists OK shows the new device
-                     Dim m As els4F = Global.els4.My.MyProject.Forms.els4F
-                     m.Show()
-                     m.Select_tv1("tvlv-geraet_X0", False, False)    ' Konfiguration > Offline-Geräte
+                     MainWindow().Select_tv1("tvlv-geraet_X0", False, False)    ' Konfiguration > Offline-Geräte
                      Application.DoEvents()
                      Dim f As deviceF = Global.els4.My.MyProject.Forms.deviceF
                      ELS_4.deviceF_loaded = False               ' this thread's dialog is a new one
@@ -250,8 +265,10 @@ Public Class DialogTests
                      f.ShowDialog()
                      f.Dispose()
                  End Sub)
+        Dim saved As Integer = ELS_4.Get_Count("quadalin.Devices", "where DeviceTyp='32' and DeviceSerienNr='" & sNr & "'", 0, DbError)
+        Exec("delete from quadalin.Devices where DeviceTyp='32' and DeviceSerienNr=?", sNr)
         Assert.True(closed, LastMessage())
-        Assert.Equal(1, ELS_4.Get_Count("quadalin.Devices", "where DeviceTyp='32' and DeviceSerienNr='" & sNr & "'", 0, DbError))
+        Assert.Equal(1, saved)
     End Sub
 
     <Fact>
@@ -273,6 +290,7 @@ Public Class DialogTests
                      DEVICE1.Edit_Device(nr)
                      f.Dispose()
                  End Sub)
+        Exec("delete from quadalin.Devices where DeviceNr=?", nr)
         Assert.True(shown)
     End Sub
 End Class
