@@ -1732,6 +1732,9 @@ quit_fromtop:
 
             cmdOk.Text = ELS_4.LG(97)
             cmdEsc.Text = ELS_4.LG(10)
+            ' cmdEsc_Click closes the dialog after setting ulCancel: a DialogResult of the button itself
+            ' (set by CancelButton) makes Mono raise FormClosing before the Click, in ulUser mode.
+            cmdEsc.DialogResult = Windows.Forms.DialogResult.None
 
             'search db
             '--------------

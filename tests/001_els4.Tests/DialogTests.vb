@@ -231,6 +231,33 @@ Public Class DialogTests
     End Sub
 
     <Fact>
+    Public Sub HistoryDeleteIsOfferedAfterACancelledSearch()
+        Login()
+        Dim stillOpen, deleteShown As Boolean
+        ' Journal > Ereignis-Historie (els4F.6.vb); Abbrechen in its search leaves a DBA the delete
+        RunOnSta(Sub()
+                     MainWindow()
+                     HISTORY1.historyFX(0) = New historyF()
+                     Dim h As historyF = HISTORY1.historyFX(0)
+                     Dim s As searchF = Global.els4.My.MyProject.Forms.searchF
+                     AddHandler s.Shown, Sub() s.BeginInvoke(Sub() s.cmdEsc.PerformClick())
+                     Dim w As New System.Windows.Forms.Timer With {.Interval = 1000}
+                     AddHandler w.Tick, Sub()
+                                            w.Stop()
+                                            stillOpen = HISTORY1.historyFX_loaded(0) AndAlso h.Visible
+                                            deleteShown = h.mFile_Delete.Available
+                                            h.Unload()
+                                        End Sub
+                     AddHandler h.Shown, Sub() w.Start()
+                     HISTORY1.xLfdNr = -1
+                     h.Tag = "0"
+                     Application.Run(h)
+                 End Sub)
+        Assert.True(stillOpen, "the history closed with the search dialog")
+        Assert.True(deleteShown)
+    End Sub
+
+    <Fact>
     Public Sub DeviceDialogOkSavesANewAcmDevice()
         Login()
         Dim sNr As String = "7E21" & Now.ToString("mmss")
