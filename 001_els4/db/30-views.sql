@@ -92,11 +92,15 @@ create view quadalin.VDevice_GpZuordnung as
   left join quadalin.Gruppen g on g.GruppenNr = dg.GruppenNr
   left join quadalin.Zeitzonen zz on zz.ZeitzonenNr = dg.ZeitzonenNr;
 
+-- the groups of areas: a group holds areas (type FF), the view gives each area's member devices
+-- (Device_Zuordnung, HandheldNr = the area) with the group's time zone
 create view quadalin.VDevice_BE_GpZuordnung as
-  select dg.*, d.DeviceTyp, d.MandantNr as Device_MandantNr, g.Beschreibung, g.GP_C4,
+  select dg.GruppenNr, z.DeviceNr, dg.ZeitzonenNr, dg.LetzteAenderung_am, dg.LetzteAenderung_von,
+         dg.MandantNr, d.DeviceTyp, d.MandantNr as Device_MandantNr, g.Beschreibung, g.GP_C4,
          m.Beschreibung as Mandant_Beschreibung
   from quadalin.Device_GpZuordnung dg
-  join quadalin.Devices d on d.DeviceNr = dg.DeviceNr
+  join quadalin.Device_Zuordnung z on z.HandheldNr = dg.DeviceNr
+  join quadalin.Devices d on d.DeviceNr = z.DeviceNr
   join quadalin.Gruppen g on g.GruppenNr = dg.GruppenNr
   left join quadalin.Mandanten m on m.MandantNr = g.MandantNr;
 

@@ -103,7 +103,7 @@ Update_Device_Rechte_OEM_Err:
     ''' <summary>
     ''' Loads the master-data types 0..4 from Stamm_Typen: xFeld(typ, 1..3) the captions of Feld1..3,
     ''' xFeld(typ, 0) and xFeld(typ, 4) the type name (propertiesF takes an empty xFeld(typ, 0) for a
-    ''' free slot), also shown by els4F.mStamm_Typen, where only the defined types are visible. TypesFound tells whether any type is defined.
+    ''' free slot: a row without description), also shown by els4F.mStamm_Typen, where only the defined types are visible. TypesFound tells whether any type is defined.
     ''' </summary>
     Public Function Get_Stamm_Typen(ByRef TypesFound As Boolean) As Boolean
         Dim rec(,) As String
@@ -121,7 +121,7 @@ Update_Device_Rechte_OEM_Err:
         Next
         For i = 1 To n
             typ = valI(rec(i, 1))
-            If typ < 0 Or typ > MAX_STAMMTYP Then Continue For
+            If typ < 0 Or typ > MAX_STAMMTYP Or rec(i, 2) = "" Then Continue For
             xFeld(typ, 0) = rec(i, 2)
             xFeld(typ, 4) = rec(i, 2)
             xFeld(typ, 1) = rec(i, 3)
