@@ -154,6 +154,8 @@ create table quadalin.Device_Typen (
   primary key (DeviceTyp)
 );
 
+-- in the column order of Insert_Device_Dummy's insert (DEVICE1.8.vb): the event groups
+-- (SP_EreigLogs, 16 flags) before the events (SP_Ereignis, 256 flags)
 create table quadalin.Devices (
   DeviceNr integer,
   DeviceTyp citext,
@@ -184,8 +186,8 @@ create table quadalin.Devices (
   AreaDeviceNr integer,
   Status integer,
   ZE_Buchung integer,
-  SP_Ereignis citext,
   SP_EreigLogs citext,
+  SP_Ereignis citext,
   LetzteAenderung_am timestamp(3),
   LetzteAenderung_von citext,
   MandantNr integer,
