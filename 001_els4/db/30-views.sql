@@ -110,14 +110,16 @@ create view quadalin.VStamms_GpZuordnung as
   join quadalin.Device_GpZuordnung dg on dg.GruppenNr = gz.GruppenNr
   join quadalin.Stamms s on s.StammNr = gz.StammNr;
 
+-- the persons of groups of areas with the areas' member devices (as VDevice_BE_GpZuordnung), the
+-- area as HandheldNr
 create view quadalin.VStamms_BE_GpZuordnung as
-  select gz.StammNr, gz.GruppenNr, dg.DeviceNr, dg.ZeitzonenNr, s.AreaDeviceNr, s.MandantNr,
+  select gz.StammNr, gz.GruppenNr, z.DeviceNr, dg.ZeitzonenNr, s.AreaDeviceNr, s.MandantNr,
          d.DeviceTyp, z.HandheldNr
   from quadalin.Gruppen_Zuordnung gz
   join quadalin.Device_GpZuordnung dg on dg.GruppenNr = gz.GruppenNr
+  join quadalin.Device_Zuordnung z on z.HandheldNr = dg.DeviceNr
   join quadalin.Stamms s on s.StammNr = gz.StammNr
-  join quadalin.Devices d on d.DeviceNr = dg.DeviceNr
-  left join quadalin.Device_Zuordnung z on z.DeviceNr = d.DeviceNr;
+  join quadalin.Devices d on d.DeviceNr = z.DeviceNr;
 
 create view quadalin.VStamms_GueltigX as
   select s.StammNr, s.TransponderTyp, s.gesperrt, s.Gueltig_von, s.Gueltig_bis, s.Gueltig_bis as StammGueltigBis,
