@@ -530,14 +530,14 @@ Hist:
             ' is opened.
             If ZUGRIFFSRECHT(Historie) = schreibrecht Then
                 If ZUGRIFFSRECHT(His_Ereignisse) = schreibrecht Then
-                    ' Window slot 0 is always closed and replaced by a new window with the current
-                    ' device list.
-                    If historyFX_loaded(0) Then historyFX(0).Close()
-                    historyFX(0) = New historyF
-                    historyFX(0).Tag = "1"
-                    historyFX(0).HelpContextID = 6210  ' Hilfethema
-                    historyFX(0).DeviceList = DeviceList
-                    historyFX(0).Show()
+                    ' Window slot 1 (Tag "1", the events of the read) is always closed and replaced
+                    ' by a new window with the current device list.
+                    If historyFX_loaded(1) Then historyFX(1).Close()
+                    historyFX(1) = New historyF
+                    historyFX(1).Tag = "1"
+                    historyFX(1).HelpContextID = 6210  ' Hilfethema
+                    historyFX(1).DeviceList = DeviceList
+                    historyFX(1).Show()
                 End If
             End If
         End If
