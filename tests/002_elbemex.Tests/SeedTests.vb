@@ -1,0 +1,159 @@
+Imports System.IO
+Imports System.Net
+Imports System.Net.Sockets
+Imports elbemex
+
+' What the seed rows of the database (001_els4/db/50-seed.sql) let the line server do, behind its
+' licence check as in LineServerTests: a card presented at the device stand-in (stubs/devsim, an ACM
+' door device polled over TCP) stored as a person's access and booking; a device numbered as 001
+' numbers new devices kept in an area of elbemex.ini (areaconfigF's InDeviceID) when the line
+' reloads its devices.
+Public Class SeedTests
+
+    Private Const TestStammNr As Integer = 9930
+
+    ''' <summary>MainInit and InitProgram of line LineNr as DevicePollTests runs them, in a folder
+    ''' of its own that gets elbemex.ini with the lines of ini.</summary>
+    Private Shared Function StartLine(ByVal LineNr As Integer, ByVal ini As String) As String
+        Dim dir As String = Path.Combine(Path.GetTempPath(), "elbemex-test-" & Guid.NewGuid().ToString("N"))
+        Directory.CreateDirectory(dir)
+        For Each n As String In New String() {"elbemex.ini", "elbemex.lg", "OEMANSI.DAT"}
+            File.Copy(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, n), Path.Combine(dir, n))
+        Next
+        File.AppendAllText(Path.Combine(dir, "elbemex.ini"), vbCrLf & ini)
+        File.WriteAllText(Path.Combine(dir, "els4.ini"), "[Settings]" & vbCrLf & "SQLservername=els4db" & vbCrLf & "[els4db]" & vbCrLf & "SQLstart=$(ODBC) $(CLIENT)" & vbCrLf)
+        ONLINE1.AppDir = dir & "\"
+        ONLINE1.ELS4_Inifile = ONLINE1.AppDir & "els4.ini"
+        ONLINE1.LINE_Inifile = ONLINE1.AppDir & "elbemex.ini"
+        ONLINE1.OnlineLogXFile = ""
+        ONLINE1.xLineNr = LineNr
+        ONLINE1.AppTitle = "ELS4 LINE" & LineNr
+        ONLINE1.DebugOn = True
+        If ONLINE1.lg(1) = "" Then Assert.True(LoadTextFile(ONLINE1.AppDir & "elbemex.lg", "GR", ONLINE1.MAX_SZ), "LoadTextFile")
+        ONLINE1.DB_SERV = "els4db"
+        ONLINE1.DB_START = "els4db:els4"
+        ONLINE1.TBL_KOMMANDO = ONLINE1.lg(21)
+        ONLINE1.TBL_ONLINE_CMD = ONLINE1.lg(21)
+        Dim d As String = "", r As Integer
+        Assert.True(ONLINE1.InitOemAndAnsi(d, r), "ONLINE1.InitOemAndAnsi")
+        Assert.True(ONLINE1.Start_els4db(), "ONLINE1.Start_els4db")
+        Assert.True(WSQLLINE.ConnectAsELSline("LineCon" & LineNr), "WSQLLINE.ConnectAsELSline")
+        Dim err1 As Boolean
+        Assert.True(WSQLLINE.Get_DB_I8_VERSION(err1), "WSQLLINE.Get_DB_I8_VERSION")
+        ONLINE1.xLG_DB = 1
+        ONLINE1.MAX_LESER = 25
+        SOCKET1.xsockUDP = New skwsock4.xsock With {.xProtocol = skwsock4.xsock.ProtocolEnum.UDP_V40}
+        SOCKET1.xsockTCP(0) = New skwsock4.xsock With {.xProtocol = skwsock4.xsock.ProtocolEnum.TCP_V40}
+        ONLINE1.xcomm1 = New skwcomm4.xcomm
+        Assert.True(ONLINE1.Create_DalbeVio(), "ONLINE1.Create_DalbeVio")
+        Assert.True(HISTORY.Read_EventDesc(), "HISTORY.Read_EventDesc")
+        Assert.True(HISTORY.Read_ZEBucDesc(), "HISTORY.Read_ZEBucDesc")
+        Return dir
+    End Function
+
+    Private Shared Sub StopLine(ByVal LineNr As Integer, ByVal dir As String)
+        DEVICE1.Execute_OnlineCmd("", "", "RD", 0, 0, "")
+        WSQLLINE.DisconnectELSline("LineCon" & LineNr)
+        Try
+            Directory.Delete(dir, True)
+        Catch ex As IOException
+        End Try
+    End Sub
+
+    Private Shared Sub Exec(ByVal q As String)
+        Assert.True(WSQLLINE.SQL_ExecSqlStatement(q, 100, False, True), q & vbLf & WSQLLINE.LastSqlError)
+    End Sub
+
+    Private Shared Function Field(ByVal t As String, ByVal f As String, ByVal w As String) As String
+        Dim DbError As Boolean
+        Field = ONLINE1.Get_Field(t, f, w, DbError)
+        Assert.False(DbError, CStr(WSQLLINE.LastSqlError))
+    End Function
+
+    Private Shared Sub CleanPoll(ByVal DevNr As Integer)
+        For Each q As String In {"delete from quadalin.Ereignisse where DeviceNr=" & DevNr,
+                                 "delete from quadalin.Ereignis_Info_Devices where DeviceNr=" & DevNr,
+                                 "delete from quadalin.Ereignis_Infos where StammNr=" & TestStammNr,
+                                 "delete from quadalin.Stamm_History where StammNr=" & TestStammNr,
+                                 "delete from quadalin.Stamms where StammNr=" & TestStammNr,
+                                 "delete from quadalin.Device_History where DeviceTypSNr='32000020AC'",
+                                 "delete from quadalin.Devices where DeviceNr=" & DevNr}
+            WSQLLINE.SQL_ExecSqlStatement(q, 100, False, True)
+        Next
+    End Sub
+
+    <Fact>
+    Public Sub PolledCardIsStoredAsAPersonsAccessAndBooking()
+        Const LineNr As Integer = 9, DevNr As Integer = 10909
+        Dim l As New TcpListener(IPAddress.Loopback, 0)
+        l.Start()
+        Dim port As Integer = CType(l.LocalEndpoint, IPEndPoint).Port
+        l.Stop()
+        Dim psi As New ProcessStartInfo("mono", """" & Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "devsim.exe") & """ /dev=32000020AC /tcp=" & port & " /thk=0 /udp=0")
+        psi.UseShellExecute = False
+        psi.RedirectStandardInput = True
+        psi.RedirectStandardOutput = True
+        Dim sim As Process = Process.Start(psi)
+        Assert.Equal("ready", sim.StandardOutput.ReadLine())
+        Dim dir As String = StartLine(LineNr, "")
+        Dim f As onlineF = elbemex.My.MyProject.Forms.onlineF
+        Try
+            ' the device row and its history row as 001 writes them, a booking device (Kommen); a
+            ' person who may book, in the person history as 001 saves it
+            CleanPoll(DevNr)
+            Exec("insert into quadalin.Devices values(" & DevNr & ",'32','000020AC',null,'127.0.0.1','" & port & "','seedpoll'," & LineNr & ",1000,0,0,0,null,null,null,-256,0,0,null,null,null,null,null,null,null,null,null,1,1,'" & New String("1"c, 16) & "','" & New String("1"c, 256) & "',now(*),'DBA',0)")
+            Exec("insert into quadalin.Device_History values (now(*), '32000020AC', null, 'seedpoll', " & DevNr & ", 1, 'DBA', 0)")
+            Exec("insert into quadalin.Stamms (StammNr, StammTyp, TransponderTyp, TransponderSNr, KartenNr, Name, Vorname, ZE_Buchung_Ok, MandantNr, LetzteAenderung_von) values (" & TestStammNr & ", '01', '0C', '55667788', '4712', 'Seedpoll', 'Dora', 1, 0, 'DBA')")
+            Exec("insert into quadalin.Stamm_History values (now(*), '0C55667788', '4712', 'Seedpoll', 'Dora', " & TestStammNr & ", '01', 1, 'DBA', 0)")
+            Assert.True(DEVICE1.Execute_OnlineCmd("", "", "RD", 0, 0, ""), "RD" & vbLf & f.txt1.Text)
+
+            sim.StandardInput.WriteLine("card 0C55667788")
+            Assert.Equal("ok", sim.StandardOutput.ReadLine())
+            ' one poll of the main loop, then the event read the line server runs for a device whose
+            ' status reports a message (Send_Status_Command: Get_Events "V"); the stand-in's status
+            ' reply carries no such report
+            Dim t As Date = Now
+            Do While (Now - t).TotalSeconds < 2
+                ONLINE1.DoMainLoop()
+                Threading.Thread.Sleep(100)
+            Loop
+            Dim found, inserted As Integer
+            Assert.True(HISTORY.Get_Events(2, DEVICE1.xDevice(1), "V", found, inserted), f.txt1.Text)
+            Assert.Equal(1, inserted)
+            Assert.Equal("128|1|" & TestStammNr & "|0C|55667788|4712|1", Field("quadalin.Ereignisse", "EreignisNr||'|'||EreignisLogNr||'|'||StammNr||'|'||TransponderTyp||'|'||TransponderSNr||'|'||KartenNr||'|'||ZE_Buchung", "where DeviceNr=" & DevNr))
+            Assert.Equal("Transponder --> OK Relais 1", HISTORY.xEventDesc(128))
+        Finally
+            CleanPoll(DevNr)
+            StopLine(LineNr, dir)
+            sim.StandardInput.WriteLine("quit")
+            If Not sim.WaitForExit(5000) Then sim.Kill()
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub DeviceNumberedAs001NumbersStaysInItsAreaOnReload()
+        Const LineNr As Integer = 10
+        Dim dir As String = StartLine(LineNr, "")
+        Dim f As onlineF = elbemex.My.MyProject.Forms.onlineF
+        Dim nr As Integer
+        Try
+            ' the number 001 gives its next device (Get_NextFreeDeviceNr: above the devices and the
+            ' last number handed out, DeviceNrX)
+            nr = Math.Max(ONLINE1.valI(Field("quadalin.Devices", "max(DeviceNr)", "")), ONLINE1.valI(Field("quadalin.DeviceNrX", "max(DeviceNr)", ""))) + 1
+            Exec("insert into quadalin.Devices values(" & nr & ",'32','000020AD',null,'127.0.0.1','1','seedarea'," & LineNr & ",1000,0,0,0,null,null,null,-256,0,0,null,null,null,null,null,null,null,null,null,0,0,'" & New String("1"c, 16) & "','" & New String("1"c, 256) & "',now(*),'DBA',0)")
+            ' area 1 with the device as entry reader, as areaconfigF saves it
+            File.AppendAllText(ONLINE1.LINE_Inifile, vbCrLf & "[AREA_XX]" & vbCrLf & "AreaControlMainDescription=Seedbereiche" & vbCrLf &
+                               "[AREA_01]" & vbCrLf & "AreaDescription=Seedbereich" & vbCrLf & "InDeviceID=" & nr & vbCrLf & "OutDeviceID=" & vbCrLf & "TimeDuration=60" & vbCrLf)
+            Assert.True(DEVICE1.Execute_OnlineCmd("", "", "RD", 0, 0, ""), "RD" & vbLf & f.txt1.Text)
+            Assert.Equal(1, DEVICE1.ActiveDevices)
+            Assert.Equal(nr, DEVICE1.xDevice(1).DeviceNr)
+            Assert.Equal(1, DEVICE2.AreaCtrl_AreaCount)
+            Assert.Equal(60, DEVICE1.xDevice(1).ausgZeit(1))
+        Finally
+            WSQLLINE.SQL_ExecSqlStatement("delete from quadalin.Devices where DeviceNr=" & nr, 100, False, True)
+            File.WriteAllText(ONLINE1.LINE_Inifile, "")
+            StopLine(LineNr, dir)
+        End Try
+    End Sub
+
+End Class
