@@ -219,40 +219,34 @@ Public Class SeedTests
                               End Sub
         clean()
         Try
-            ' an area with a door device in it (Device_Zuordnung), a group holding the area, a person
+            ' an area with a door device in it (Device_Zuordnung), a group holding the area, a valid
+            ' person
             Exec("insert into quadalin.Devices (DeviceNr, DeviceTyp, DeviceSerienNr, Beschreibung, LineNr, Status, MandantNr) values (?, 'FF', '00099021', 'Seedbereich', 0, 0, 0)", AreaNr)
             Exec("insert into quadalin.Devices (DeviceNr, DeviceTyp, DeviceSerienNr, Beschreibung, LineNr, Max_Transponder, FTagKalenderNr, Status, MandantNr) values (?, '32', '00099022', 'Seedleser', 0, 1000, 1, 0, 0)", ReaderNr)
             Exec("insert into quadalin.Device_Zuordnung values (?, ?, now(), 'DBA')", AreaNr, ReaderNr)
             Exec("insert into quadalin.Gruppen (GruppenNr, Beschreibung, MandantNr) values (?, 'Seedgruppe', 0)", GroupNr)
             Exec("insert into quadalin.Device_GpZuordnung values (?, ?, 1, now(), 'DBA', 0)", GroupNr, AreaNr)
-            Exec("insert into quadalin.Stamms (StammNr, StammTyp, TransponderTyp, TransponderSNr, Name, Vorname, MandantNr, LetzteAenderung_von) values (?, '01', '01', '7E992199', 'Seedtest', 'Carla', 0, 'DBA')", TestStammNr)
+            Exec("insert into quadalin.Stamms (StammNr, StammTyp, TransponderTyp, TransponderSNr, Name, Vorname, gesperrt, Gueltig_von, Gueltig_bis, MandantNr, LetzteAenderung_von) values (?, '01', '01', '7E992199', 'Seedtest', 'Carla', 0, '2020-01-01 00:00:00', '2099-12-31 23:59:00', 0, 'DBA')", TestStammNr)
             ' the person dialog: the group moved to the assigned groups, then OK
-            Dim diag As String = ""
             RunOnSta(Sub()
                          Dim f As stammF = Global.els4.My.MyProject.Forms.stammF
                          AddHandler f.Shown, Sub()
                                                  f.BeginInvoke(Sub()
+                                                                   ' the Gruppen tab, its available groups: the area's group selected
                                                                    f.TabStamm.SelectedTab = f._TabStamm_TabPage1
                                                                    Application.DoEvents()
-                                                                   diag &= "items0=" & f._lvGroup_0.Items.Count
                                                                    For Each it As ListViewItem In f._lvGroup_0.Items
                                                                        it.Selected = (it.SubItems(1).Text = CStr(GroupNr))
                                                                    Next
-                                                                   diag &= " sel=" & f._lvGroup_0.SelectCount
                                                                    Dim t As Type = GetType(stammF)
                                                                    t.GetMethod("cmdGrpZuo_Click", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(f, {f._cmdGrpZuo_0, EventArgs.Empty})
-                                                                   Try
-                                                                       t.GetMethod("cmdOk_Click", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(f, {f.cmdOk, EventArgs.Empty})
-                                                                   Catch ex As Exception
-                                                                       diag &= ex.ToString()
-                                                                   End Try
-                                                                   diag &= " items1=" & f._lvGroup_1.Items.Count & " vis=" & f.Visible & " name=" & f.txtEdit(1).Text & " rechte=" & f.lvRechte.Items.Count & " dr=" & CStr(Row("select count(*) from quadalin.Device_Rechte where StammNr=?", TestStammNr)(0))
+                                                                   t.GetMethod("cmdOk_Click", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(f, {f.cmdOk, EventArgs.Empty})
                                                                    If f.Visible Then f.Close()
                                                                End Sub)
                                              End Sub
                          STAMM1.Edit_Stamm(TestStammNr, "01", False)
                      End Sub)
-            Assert.True(Row("select 1 from quadalin.Gruppen_Zuordnung where StammNr=? and GruppenNr=?", TestStammNr, GroupNr) IsNot Nothing, "not in the group " & diag & vbLf & LastMessage())
+            Assert.True(Row("select 1 from quadalin.Gruppen_Zuordnung where StammNr=? and GruppenNr=?", TestStammNr, GroupNr) IsNot Nothing, "not in the group" & vbLf & LastMessage())
             Assert.Equal("1", CStr(Row("select ZeitzonenNr from quadalin.Device_Rechte where StammNr=? and DeviceNr=?", TestStammNr, ReaderNr)(0)))
         Finally
             clean()
