@@ -21,13 +21,13 @@ create view quadalin.VStamms as
   left join quadalin.Stamm_Typen st on st.StammTyp = s.StammTyp;
 
 -- VDevices in the column order deviceF reads it with "*" (ar(1..36)): the type's text third,
--- the mandant 36th
+-- the event groups (SP_L_IDX) 32nd and the events (SP_E_IDX) 33rd, the mandant 36th
 create view quadalin.VDevices as
   select d.DeviceNr, d.DeviceTyp, dt.Beschreibung as DT_Beschreibung, d.DeviceSerienNr, d.LeserNr,
          d.TCP_HostAdresse, d.TCP_HostPort, d.Beschreibung, d.LineNr, d.Max_Transponder,
          d.FTagKalenderNr, d.DX_S0, d.DX_S1, d.DX_S2, d.DX_S3, d.DX_S4, d.DX_I1, d.DX_I2, d.DX_I3,
          d.DX_I4, d.DX_T1, d.DX_T2, d.DX_T3, d.ZeitzonenNr, d.DX_C1, d.DX_C2, d.DX_C3,
-         d.AreaDeviceNr, d.Status, d.ZE_Buchung, z.HandheldNr, d.SP_Ereignis, d.SP_EreigLogs,
+         d.AreaDeviceNr, d.Status, d.ZE_Buchung, z.HandheldNr, d.SP_EreigLogs, d.SP_Ereignis,
          d.LetzteAenderung_am, d.LetzteAenderung_von, d.MandantNr
   from quadalin.Devices d
   left join quadalin.Device_Typen dt on dt.DeviceTyp = d.DeviceTyp
@@ -92,11 +92,15 @@ create view quadalin.VDevice_GpZuordnung as
   left join quadalin.Gruppen g on g.GruppenNr = dg.GruppenNr
   left join quadalin.Zeitzonen zz on zz.ZeitzonenNr = dg.ZeitzonenNr;
 
+-- the groups of areas: a group holds areas (type FF), the view gives each area's member devices
+-- (Device_Zuordnung, HandheldNr = the area) with the group's time zone
 create view quadalin.VDevice_BE_GpZuordnung as
-  select dg.*, d.DeviceTyp, d.MandantNr as Device_MandantNr, g.Beschreibung, g.GP_C4,
+  select dg.GruppenNr, z.DeviceNr, dg.ZeitzonenNr, dg.LetzteAenderung_am, dg.LetzteAenderung_von,
+         dg.MandantNr, d.DeviceTyp, d.MandantNr as Device_MandantNr, g.Beschreibung, g.GP_C4,
          m.Beschreibung as Mandant_Beschreibung
   from quadalin.Device_GpZuordnung dg
-  join quadalin.Devices d on d.DeviceNr = dg.DeviceNr
+  join quadalin.Device_Zuordnung z on z.HandheldNr = dg.DeviceNr
+  join quadalin.Devices d on d.DeviceNr = z.DeviceNr
   join quadalin.Gruppen g on g.GruppenNr = dg.GruppenNr
   left join quadalin.Mandanten m on m.MandantNr = g.MandantNr;
 
@@ -106,14 +110,16 @@ create view quadalin.VStamms_GpZuordnung as
   join quadalin.Device_GpZuordnung dg on dg.GruppenNr = gz.GruppenNr
   join quadalin.Stamms s on s.StammNr = gz.StammNr;
 
+-- the persons of groups of areas with the areas' member devices (as VDevice_BE_GpZuordnung), the
+-- area as HandheldNr
 create view quadalin.VStamms_BE_GpZuordnung as
-  select gz.StammNr, gz.GruppenNr, dg.DeviceNr, dg.ZeitzonenNr, s.AreaDeviceNr, s.MandantNr,
+  select gz.StammNr, gz.GruppenNr, z.DeviceNr, dg.ZeitzonenNr, s.AreaDeviceNr, s.MandantNr,
          d.DeviceTyp, z.HandheldNr
   from quadalin.Gruppen_Zuordnung gz
   join quadalin.Device_GpZuordnung dg on dg.GruppenNr = gz.GruppenNr
+  join quadalin.Device_Zuordnung z on z.HandheldNr = dg.DeviceNr
   join quadalin.Stamms s on s.StammNr = gz.StammNr
-  join quadalin.Devices d on d.DeviceNr = dg.DeviceNr
-  left join quadalin.Device_Zuordnung z on z.DeviceNr = d.DeviceNr;
+  join quadalin.Devices d on d.DeviceNr = z.DeviceNr;
 
 create view quadalin.VStamms_GueltigX as
   select s.StammNr, s.TransponderTyp, s.gesperrt, s.Gueltig_von, s.Gueltig_bis, s.Gueltig_bis as StammGueltigBis,
