@@ -211,6 +211,7 @@ Public Class DialogTests
                      MainWindow()
                      Dim j As journalF = Global.els4.My.MyProject.Forms.journalF
                      Dim s As search1F = Global.els4.My.MyProject.Forms.search1F
+                     ELS_4.journalF_loaded = False : ELS_4.search1F_loaded = False   ' this thread's forms are new ones
                      AddHandler s.Shown, Sub() s.BeginInvoke(Sub() s.cmdEsc.PerformClick())
                      Dim w As New System.Windows.Forms.Timer With {.Interval = 1000}
                      AddHandler w.Tick, Sub()
@@ -240,6 +241,7 @@ Public Class DialogTests
                      HISTORY1.historyFX(0) = New historyF()
                      Dim h As historyF = HISTORY1.historyFX(0)
                      Dim s As searchF = Global.els4.My.MyProject.Forms.searchF
+                     ELS_4.searchF_loaded = False                ' this thread's search is a new one
                      AddHandler s.Shown, Sub() s.BeginInvoke(Sub() s.cmdEsc.PerformClick())
                      Dim w As New System.Windows.Forms.Timer With {.Interval = 1000}
                      AddHandler w.Tick, Sub()

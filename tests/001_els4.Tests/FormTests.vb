@@ -80,6 +80,7 @@ Public Class FormTests
             Dim t As New Threading.Thread(
                 Sub()
                     Dim f As stammF = Global.els4.My.MyProject.Forms.stammF
+                    ELS_4.stammF_loaded = False                 ' this thread's dialog is a new one
                     AddHandler f.Shown, Sub() f.BeginInvoke(
                         Sub()
                             name = If(f.txtEdit(1) Is f._txtEdit_1, f.txtEdit(1).Text, "")

@@ -48,6 +48,8 @@ Public Class SeedTests
         Assert.True(ONLINE1.Create_DalbeVio(), "ONLINE1.Create_DalbeVio")
         Assert.True(HISTORY.Read_EventDesc(), "HISTORY.Read_EventDesc")
         Assert.True(HISTORY.Read_ZEBucDesc(), "HISTORY.Read_ZEBucDesc")
+        ' the date the events are checked against, as onlineF's Timer2 sets it before the main loop
+        HISTORY.xActualDate = ONLINE1.DateToLong()
         Return dir
     End Function
 
