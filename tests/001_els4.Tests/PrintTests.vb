@@ -112,6 +112,7 @@ Public Class PrintTests
             RunOnSta(Sub()
                          Dim search1F As search1F = Global.els4.My.MyProject.Forms.search1F
                          Dim journalF As journalF = Global.els4.My.MyProject.Forms.journalF
+                         ELS_4.journalF_loaded = False : ELS_4.search1F_loaded = False   ' this thread's forms are new ones
                          AddHandler search1F.Shown, Sub() search1F.BeginInvoke(Sub()
                                                                                      search1F.cmdOk.PerformClick()
                                                                                  End Sub)

@@ -230,6 +230,7 @@ Public Class SeedTests
             ' the person dialog: the group moved to the assigned groups, then OK
             RunOnSta(Sub()
                          Dim f As stammF = Global.els4.My.MyProject.Forms.stammF
+                         ELS_4.stammF_loaded = False                 ' this thread's dialog is a new one
                          AddHandler f.Shown, Sub()
                                                  f.BeginInvoke(Sub()
                                                                    ' the Gruppen tab, its available groups: the area's group selected
