@@ -1,0 +1,169 @@
+Imports System.IO
+Imports System.Threading
+Imports els4
+
+' The device jobs of els4 that go to a programming reader, a modem and a handheld, behind the
+' demo licence (which disables the device menus): each run as its menu item or button runs it
+' after the licence check, against the device stand-in (stubs/devsim) on a pseudo-terminal (its
+' path as COMn in [Settings] of the els4.ini beside the program) or on 127.0.0.1. The device rows
+' are written by the program's own routines. Message boxes are read and answered as a user would.
+Public Class DeviceJobs2Tests
+    Implements IClassFixture(Of StartFixture)
+
+    Private ReadOnly fx As StartFixture
+    Private ReadOnly Messages As New List(Of String)
+
+    Public Sub New(ByVal f As StartFixture)
+        fx = f
+    End Sub
+
+    Private Shared Function LastMessage() As String
+        Dim f As String = ELS_4.AppDir & "els4.err"
+        If Not File.Exists(f) Then Return ""
+        Return File.ReadAllText(f)
+    End Function
+
+    ''' <summary>Starts devsim with args; with a pseudo-terminal its path is returned in pty.</summary>
+    Private Shared Function StartSim(ByVal args As String, ByRef pty As String) As Process
+        Dim psi As New ProcessStartInfo("mono", """" & Path.Combine(Path.GetDirectoryName(New Uri(GetType(DeviceJobs2Tests).Assembly.CodeBase).LocalPath), "devsim.exe") & """ " & args)
+        psi.UseShellExecute = False
+        psi.RedirectStandardInput = True
+        psi.RedirectStandardOutput = True
+        Dim sim As Process = Process.Start(psi)
+        Dim s As String = sim.StandardOutput.ReadLine()
+        If s IsNot Nothing AndAlso s.StartsWith("pty ") Then pty = Mid(s, 5) : s = sim.StandardOutput.ReadLine()
+        Assert.Equal("ready", s)
+        Return sim
+    End Function
+
+    Private Shared Sub StopSim(ByVal sim As Process)
+        sim.StandardInput.WriteLine("quit")
+        If Not sim.WaitForExit(5000) Then sim.Kill()
+    End Sub
+
+    Private Shared Function Show(ByVal sim As Process) As List(Of String)
+        Dim r As New List(Of String)
+        sim.StandardInput.WriteLine("show")
+        Do
+            Dim s As String = sim.StandardOutput.ReadLine()
+            If s Is Nothing OrElse s = "ok" Then Exit Do
+            r.Add(s)
+        Loop
+        Return r
+    End Function
+
+    ''' <summary>Login and what els4F_Shown reads after its licence checks.</summary>
+    Private Sub Login()
+        Assert.True(fx.Started, "MainInit" & vbLf & LastMessage())
+        Dim locked As Boolean
+        ELS_4.bediener = "DBA"
+        DATABASE.DisconnectUser()
+        DATABASE.UserConnName = DATABASE.ConnectionName()
+        Assert.True(DATABASE.ConnectAsUser("DBA", "SQL", 0, locked), "ConnectAsUser" & vbLf & LastMessage())
+        Assert.True(ELS_4.Get_ELS_Config(), "Get_ELS_Config" & vbLf & LastMessage())
+        Assert.True(ELS_4.DEMO_VERSION)
+        ELS_4.xLG_DB = 1                                ' S4 of ELS_VarConfig, seeded 1
+        Assert.True(HISTORY1.Read_EventDesc(), "Read_EventDesc" & vbLf & LastMessage())
+        Assert.True(DEVICE1.Get_Device_Typen(), "Get_Device_Typen" & vbLf & LastMessage())
+        If DC.dalbevio Is Nothing Then Assert.True(DC.Create_DalbeVio())
+        DC.dalbevio.CommObject = DC.xComm1
+        DC.dalbevio.SockObject = DC.xSock1
+        DC.xSock1.ConnectTimeout = 10
+    End Sub
+
+    ''' <summary>A device row as the new-device path inserts it, made once and kept.</summary>
+    Private Shared Function DeviceRow(ByVal typ As String, ByVal snr As String, ByVal desc As String, Optional ByVal status As Integer = 1) As Integer
+        Dim DbError As Boolean
+        Dim nr As Integer = CInt(Val(ELS_4.Get_Field("quadalin.Devices", "DeviceNr", "where DeviceTyp='" & typ & "' and DeviceSerienNr='" & snr & "'", DbError)))
+        If nr = 0 Then Assert.True(DEVICE1.Insert_Device_Dummy(typ, snr, desc, status, "DBA", 0, 0, nr, True), "Insert_Device_Dummy" & vbLf & LastMessage())
+        Return nr
+    End Function
+
+    ''' <summary>
+    ''' Runs a job that shows modal forms on an STA thread of its own; each message box it shows
+    ''' is read into Messages and answered with answer.
+    ''' </summary>
+    Private Sub RunOnSta(ByVal answer As DialogResult, ByVal job As ThreadStart)
+        Dim ex As Exception = Nothing
+        Dim t As New Thread(Sub()
+                                Dim tm As New System.Windows.Forms.Timer With {.Interval = 300}
+                                AddHandler tm.Tick, Sub()
+                                                        For Each w As Form In Application.OpenForms.Cast(Of Form)().ToList()
+                                                            If TypeOf w Is handheldF AndAlso CStr(w.Tag) = "done" Then
+                                                                ' the transfer's list of the devices done, closed with Fertig
+                                                                Messages.Add(w.Text)
+                                                                CType(w, handheldF).cmdEsc.PerformClick()
+                                                                Continue For
+                                                            End If
+                                                            If TypeOf w Is lvselF Then
+                                                                ' a device choice: all devices offered
+                                                                Dim l As lvselF = CType(w, lvselF)
+                                                                l.cmdSetAll.PerformClick() : l.cmdOk.PerformClick()
+                                                                Continue For
+                                                            End If
+                                                            If w.GetType().Name <> "MessageBoxForm" Then Continue For
+                                                            Messages.Add(CStr(w.GetType().GetField("msgbox_text", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(w)))
+                                                            w.DialogResult = answer
+                                                        Next
+                                                    End Sub
+                                tm.Start()
+                                Try
+                                    job()
+                                Catch e As Exception
+                                    ex = e
+                                End Try
+                                tm.Stop()
+                            End Sub)
+        t.SetApartmentState(ApartmentState.STA)
+        t.IsBackground = True
+        ELS_4.AUTO_DB_BACKUP = False
+        Try
+            t.Start()
+            Assert.True(t.Join(180000), "job hangs" & vbLf & String.Join(vbLf, Messages) & vbLf & LastMessage())
+        Finally
+            ELS_4.AUTO_DB_BACKUP = True
+        End Try
+        If ex IsNot Nothing Then Throw New Exception("job failed", ex)
+    End Sub
+
+    ''' <summary>
+    ''' Datenübertragung > Daten schreiben for a handheld (type 04) on the handheld port, COM7 of
+    ''' els4.ini: progselF confirmed with its preset steps, progdevF writes them into the handheld.
+    ''' </summary>
+    <Fact>
+    Public Sub HandheldTransferWritesIntoTheHandheld()
+        Login()
+        Dim pty As String = ""
+        Dim sim As Process = StartSim("/dev=04000000AB /tcp=0 /thk=0 /udp=0 /pty", pty)
+        Try
+            ELS_4.WriteIniString(ELS_4.ELS4_Inifile, "Settings", "COM7", pty)
+            DC.xxCOM(1) = 7                             ' Handheld_ComPort of els4.ini, read by els4F_Shown
+            Dim DbError As Boolean
+            Dim nr As Integer = DeviceRow("04", "000000AB", "Handheld")
+            ' an area (type FF) with an offline door device (status 0) of a type the handheld
+            ' carries data to
+            Dim area As Integer = DeviceRow("FF", "000000B1", "Bereich Handheld")
+            Dim door As Integer = DeviceRow("12", "000000B3", "Tür Handheld", 0)
+            Dim ins, upd As Integer
+            If ELS_4.Get_Count("quadalin.Device_Zuordnung", "where HandheldNr=" & area & " and DeviceNr=" & door, 0, DbError) = 0 Then
+                Assert.True(DEVICE1.Insert_Device_Zuordnung(area, door, "DBA", 0, True, ins, upd), "Insert_Device_Zuordnung" & vbLf & LastMessage())
+            End If
+            If ELS_4.Get_Count("quadalin.Zeitzonen", "where ZeitzonenNr=1", 0, DbError) = 0 Then
+                Assert.True(ZEITZONE1.Insert_Zeitzone_Dummy(1, "DBA", True), "Insert_Zeitzone_Dummy" & vbLf & LastMessage())
+            End If
+            RunOnSta(DialogResult.OK, Sub()
+                                          Dim p As progselF = Global.els4.My.MyProject.Forms.progselF
+                                          AddHandler p.Shown, Sub() p.BeginInvoke(Sub() p.cmdOk.PerformClick())
+                                          DEVICE1.Execute_Progdev(CStr(nr), "04", "Handheld")
+                                      End Sub)
+            Dim kept As List(Of String) = Show(sim)
+            ' the time zone written into the handheld, and the list of the devices done shown
+            Assert.True(kept.Any(Function(s) s.StartsWith("zone 1 ")), String.Join(vbLf, kept.Concat(Messages)) & vbLf & LastMessage())
+            Assert.Contains(ELS_4.LG(332) & " <Handheld>", Messages)
+        Finally
+            StopSim(sim)
+            DC.CloseComm(DC.xComm1)
+        End Try
+    End Sub
+
+End Class
