@@ -166,4 +166,82 @@ Public Class DeviceJobs2Tests
         End Try
     End Sub
 
+    ''' <summary>
+    ''' Geräte-Kommunikation > Modem verbinden (Connect_Modem) for a modem row (type 0A) with an ACM
+    ''' door device behind it, the modem on its port Mod_ISDN_ComPort, COM6 of els4.ini: the dial-in
+    ''' lists the device, Programmieren writes its data, Lesen reads its events, Schliessen hangs up.
+    ''' </summary>
+    <Fact>
+    Public Sub ModemDialInWritesDataAndReadsEvents()
+        Login()
+        Dim pty As String = ""
+        Dim sim As Process = StartSim("/dev=32000012C1 /tcp=0 /thk=0 /udp=0 /modem", pty)
+        Dim devices, afterRead As Integer
+        Dim kept As List(Of String)
+        Try
+            ELS_4.WriteIniString(ELS_4.ELS4_Inifile, "Settings", "COM6", pty)
+            DC.xxCOM(3) = 6                             ' Mod_ISDN_ComPort of els4.ini, read by els4F_Shown
+            Dim DbError As Boolean
+            Dim modem As Integer = DeviceRow("0A", "000000C0", "Modem")
+            ' the dial prefix and the number of the modem dialog
+            Assert.True(DEVICE1.Update_DeviceFeldX("0A", modem, "DX_C1", "ATDT", "Modem", "DBA", True), LastMessage())
+            Assert.True(DEVICE1.Update_DeviceFeldX("0A", modem, "DX_C2", "0301234", "Modem", "DBA", True), LastMessage())
+            Dim door As Integer = DeviceRow("32", "000012C1", "Tür Modem")
+            Dim ins, upd As Integer
+            If ELS_4.Get_Count("quadalin.Device_Zuordnung", "where HandheldNr=" & modem & " and DeviceNr=" & door, 0, DbError) = 0 Then
+                Assert.True(DEVICE1.Insert_Device_Zuordnung(modem, door, "DBA", 0, True, ins, upd), "Insert_Device_Zuordnung" & vbLf & LastMessage())
+            End If
+            ' the device's event filter lets every event group and event through
+            Assert.True(DEVICE1.Update_DeviceFeldX("32", door, "SP_EreigLogs", New String("1"c, 16), "SP", "DBA", True), LastMessage())
+            Assert.True(DEVICE1.Update_DeviceFeldX("32", door, "SP_Ereignis", New String("1"c, 256), "SP", "DBA", True), LastMessage())
+            If ELS_4.Get_Count("quadalin.Zeitzonen", "where ZeitzonenNr=1", 0, DbError) = 0 Then
+                Assert.True(ZEITZONE1.Insert_Zeitzone_Dummy(1, "DBA", True), "Insert_Zeitzone_Dummy" & vbLf & LastMessage())
+            End If
+            ' a card at the door (a card of its own, so that the event is no double of an earlier run's)
+            sim.StandardInput.WriteLine("card 01C1" & Now.ToString("HHmmss"))
+            Assert.Equal("ok", sim.StandardOutput.ReadLine())
+            RunOnSta(DialogResult.OK, Sub()
+                                          Dim p As progselF = Global.els4.My.MyProject.Forms.progselF
+                                          AddHandler p.Shown, Sub() p.BeginInvoke(Sub() p.cmdOk.PerformClick())
+                                          MODEM1.Connect_Modem(modem)
+                                          Dim m As modemconnectF = Global.els4.My.MyProject.Forms.modemconnectF
+                                          Dim until As Date = Now.AddSeconds(30)
+                                          Do While Not DC.ModemProgIsActive AndAlso m.Visible AndAlso Now < until
+                                              Application.DoEvents()
+                                              Thread.Sleep(20)
+                                          Loop
+                                          devices = m.lvDevices.ListItems.Count
+                                          If devices = 0 Then m.Unload() : Return
+                                          m.lvDevices.ListItems(0).Selected = True
+                                          m.cmdAction(1).PerformClick()       ' Programmieren
+                                          m.cmdAction(2).PerformClick()       ' Lesen
+                                          until = Now.AddSeconds(30)
+                                          Do While Not HISTORY1.historyFX_loaded(1) AndAlso Now < until
+                                              Application.DoEvents()
+                                              Thread.Sleep(20)
+                                          Loop
+                                          If HISTORY1.historyFX_loaded(1) Then
+                                              HISTORY1.historyFX(1).Dispose()
+                                              HISTORY1.historyFX_loaded(1) = False
+                                          End If
+                                          m.cmdAction(6).PerformClick()       ' Schliessen: hang up
+                                          until = Now.AddSeconds(30)
+                                          Do While m.Visible AndAlso Now < until
+                                              Application.DoEvents()
+                                              Thread.Sleep(20)
+                                          Loop
+                                      End Sub)
+            kept = Show(sim)
+        Finally
+            StopSim(sim)
+            DC.CloseComm(DC.xComm1)
+        End Try
+        Dim info As String = String.Join(vbLf, kept.Concat(Messages)) & vbLf & LastMessage()
+        Assert.True(devices = 1, info)
+        ' the time zone written into the door device, its event read and stored
+        Assert.True(kept.Any(Function(s) s.StartsWith("zone 1 ")), info)
+        Assert.Contains("events 0", kept)
+        Assert.True(Messages.Contains(ELS_4.LG(624)), info)
+    End Sub
+
 End Class
