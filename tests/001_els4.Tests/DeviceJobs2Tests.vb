@@ -1,4 +1,7 @@
+Imports System.Data.Odbc
 Imports System.IO
+Imports System.Net
+Imports System.Net.Sockets
 Imports System.Threading
 Imports els4
 
@@ -71,6 +74,18 @@ Public Class DeviceJobs2Tests
         DC.xSock1.ConnectTimeout = 10
     End Sub
 
+    Private Shared Sub Exec(ByVal q As String, ByVal ParamArray p() As Object)
+        Using cn As New OdbcConnection("DSN=els4db-els4;UID=dba;PWD=SQL")
+            cn.Open()
+            Using c As New OdbcCommand(q, cn)
+                For Each v As Object In p
+                    c.Parameters.AddWithValue("p", v)
+                Next
+                c.ExecuteNonQuery()
+            End Using
+        End Using
+    End Sub
+
     ''' <summary>A device row as the new-device path inserts it, made once and kept.</summary>
     Private Shared Function DeviceRow(ByVal typ As String, ByVal snr As String, ByVal desc As String, Optional ByVal status As Integer = 1) As Integer
         Dim DbError As Boolean
@@ -93,6 +108,11 @@ Public Class DeviceJobs2Tests
                                                                 ' the transfer's list of the devices done, closed with Fertig
                                                                 Messages.Add(w.Text)
                                                                 CType(w, handheldF).cmdEsc.PerformClick()
+                                                                Continue For
+                                                            End If
+                                                            If TypeOf w Is gueltigx4F Then
+                                                                ' the validity's end, as offered
+                                                                CType(w, gueltigx4F).cmdOk.PerformClick()
                                                                 Continue For
                                                             End If
                                                             If TypeOf w Is lvselF Then
@@ -242,6 +262,70 @@ Public Class DeviceJobs2Tests
         Assert.True(kept.Any(Function(s) s.StartsWith("zone 1 ")), info)
         Assert.Contains("events 0", kept)
         Assert.True(Messages.Contains(ELS_4.LG(624)), info)
+    End Sub
+
+    ''' <summary>
+    ''' Hitag-S programming (device dialog of a programming reader, type 35, on UDP at 127.0.0.1) of
+    ''' the tag in the reader's field for the person who holds it, then the transponder programming
+    ''' check (trsprogcheckF) listing it. Both run only with a licence option that sets the
+    ''' intelligent transponder mode (OPTIONEN 8192, as Get_ELS_Config sets PRO_TRSMODE_INTELLIGENT):
+    ''' tried behind that check, with the mode set as the option sets it.
+    ''' </summary>
+    <Fact>
+    Public Sub HitagSTagIsProgrammedAndChecked()
+        Login()
+        Const StammNr As Integer = 9922
+        Dim u As New UdpClient(New IPEndPoint(IPAddress.Loopback, 0))
+        Dim port As Integer = CType(u.Client.LocalEndPoint, IPEndPoint).Port
+        u.Close()
+        Dim sim As Process = StartSim("/dev=35000012D1 /tcp=0 /thk=0 /udp=" & port, Nothing)
+        Dim kept As List(Of String)
+        Dim report As String = ""
+        Dim started As Date = Now
+        Try
+            Dim nr As Integer = DeviceRow("35", "000012D1", "Programmierleser")
+            Assert.True(DEVICE1.Update_DeviceFeldX("35", nr, "TCP_HostAdresse", "127.0.0.1", "IP", "DBA", True), LastMessage())
+            Assert.True(DEVICE1.Update_DeviceFeldX("35", nr, "TCP_HostPort", CStr(port), "Port", "DBA", True), LastMessage())
+            ' the person who holds the Hitag-S tag (type 0C), valid from yesterday for a year
+            Exec("delete from quadalin.Stamms where StammNr=?", StammNr)
+            Exec("insert into quadalin.Stamms (StammNr, StammTyp, TransponderTyp, TransponderSNr, KartenNr, Name, Vorname, gesperrt, Gueltig_von, Gueltig_bis, ST_S1, ST_I1, ST_I2, MandantNr, LetzteAenderung_von) values (?, '01', '0C', '5A5A12D1', '9922', 'Hitagtest', 'Hanna', 0, ?, ?, 1, 0, 0, 0, 'DBA')",
+                 StammNr, Today.AddDays(-1), Today.AddYears(1))
+            sim.StandardInput.WriteLine("tag 0C5A5A12D1")
+            Assert.Equal("ok", sim.StandardOutput.ReadLine())
+            ELS_4.PRO_TRSMODE_INTELLIGENT = True
+            RunOnSta(DialogResult.OK, Sub()
+                                          ' the device dialog's Hitag-S button
+                                          DEVICE2.HitagSTrsProg(nr)
+                                          ' Personen > Transponder-Programmierung prüfen, all listed
+                                          Dim c As trsprogcheckF = Global.els4.My.MyProject.Forms.trsprogcheckF
+                                          AddHandler c.Shown, Sub() c.BeginInvoke(Sub()
+                                                                                      c.chkListAll.Checked = True
+                                                                                      c.cmdStart.PerformClick()
+                                                                                  End Sub)
+                                          c.ShowDialog()
+                                      End Sub)
+            kept = Show(sim)
+            Dim f As String = Path.GetFullPath(ELS_4.TS_SESSION_ID & "HitagSTrsProgCheck.txt")
+            If File.Exists(f) Then report = File.ReadAllText(f)
+        Finally
+            ELS_4.PRO_TRSMODE_INTELLIGENT = False
+            StopSim(sim)
+            Exec("delete from quadalin.Stamms where StammNr=?", StammNr)
+            ' the report's editor (stubs/notepad) started by the check
+            For Each p As Process In Process.GetProcesses()
+                Try
+                    If p.StartTime >= started AndAlso File.ReadAllText("/proc/" & p.Id & "/cmdline").Contains("HitagSTrsProgCheck.txt") Then p.Kill()
+                Catch ex As Exception
+                End Try
+            Next
+        End Try
+        Dim info As String = String.Join(vbLf, kept.Concat(Messages)) & vbLf & LastMessage()
+        ' the header block on the tag (zeros until the other blocks are on it), the message of its
+        ' validity
+        Assert.True(kept.Any(Function(s) s.StartsWith("tag block 1 ") AndAlso Not s.EndsWith(New String("0"c, 32))), info)
+        Assert.True(Messages.Any(Function(m) m.StartsWith(Split(ELS_4.LG(1405), "#")(0))), info)
+        ' the check lists the person
+        Assert.Contains("Hitagtest", report)
     End Sub
 
 End Class
