@@ -292,6 +292,8 @@ Public Class DeviceJobs2Tests
                  StammNr, Today.AddDays(-1), Today.AddYears(1))
             sim.StandardInput.WriteLine("tag 0C5A5A12D1")
             Assert.Equal("ok", sim.StandardOutput.ReadLine())
+            Dim rep As String = Path.GetFullPath(ELS_4.TS_SESSION_ID & "HitagSTrsProgCheck.txt")
+            If File.Exists(rep) Then File.Delete(rep)
             ELS_4.PRO_TRSMODE_INTELLIGENT = True
             RunOnSta(DialogResult.OK, Sub()
                                           ' the device dialog's Hitag-S button
@@ -301,12 +303,13 @@ Public Class DeviceJobs2Tests
                                           AddHandler c.Shown, Sub() c.BeginInvoke(Sub()
                                                                                       c.chkListAll.Checked = True
                                                                                       c.cmdStart.PerformClick()
+                                                                                      ' a failed check leaves the dialog open
+                                                                                      If c.DialogResult = DialogResult.None Then c.cmdEsc.PerformClick()
                                                                                   End Sub)
                                           c.ShowDialog()
                                       End Sub)
             kept = Show(sim)
-            Dim f As String = Path.GetFullPath(ELS_4.TS_SESSION_ID & "HitagSTrsProgCheck.txt")
-            If File.Exists(f) Then report = File.ReadAllText(f)
+            If File.Exists(rep) Then report = File.ReadAllText(rep)
         Finally
             ELS_4.PRO_TRSMODE_INTELLIGENT = False
             StopSim(sim)
