@@ -1,0 +1,334 @@
+Imports System.Data.Odbc
+Imports System.IO
+Imports System.Net
+Imports System.Net.Sockets
+Imports System.Threading
+Imports els4
+
+' The device jobs of els4 that go to a programming reader, a modem and a handheld, behind the
+' demo licence (which disables the device menus): each run as its menu item or button runs it
+' after the licence check, against the device stand-in (stubs/devsim) on a pseudo-terminal (its
+' path as COMn in [Settings] of the els4.ini beside the program) or on 127.0.0.1. The device rows
+' are written by the program's own routines. Message boxes are read and answered as a user would.
+Public Class DeviceJobs2Tests
+    Implements IClassFixture(Of StartFixture)
+
+    Private ReadOnly fx As StartFixture
+    Private ReadOnly Messages As New List(Of String)
+
+    Public Sub New(ByVal f As StartFixture)
+        fx = f
+    End Sub
+
+    Private Shared Function LastMessage() As String
+        Dim f As String = ELS_4.AppDir & "els4.err"
+        If Not File.Exists(f) Then Return ""
+        Return File.ReadAllText(f)
+    End Function
+
+    ''' <summary>Starts devsim with args; with a pseudo-terminal its path is returned in pty.</summary>
+    Private Shared Function StartSim(ByVal args As String, ByRef pty As String) As Process
+        Dim psi As New ProcessStartInfo("mono", """" & Path.Combine(Path.GetDirectoryName(New Uri(GetType(DeviceJobs2Tests).Assembly.CodeBase).LocalPath), "devsim.exe") & """ " & args)
+        psi.UseShellExecute = False
+        psi.RedirectStandardInput = True
+        psi.RedirectStandardOutput = True
+        Dim sim As Process = Process.Start(psi)
+        Dim s As String = sim.StandardOutput.ReadLine()
+        If s IsNot Nothing AndAlso s.StartsWith("pty ") Then pty = Mid(s, 5) : s = sim.StandardOutput.ReadLine()
+        Assert.Equal("ready", s)
+        Return sim
+    End Function
+
+    Private Shared Sub StopSim(ByVal sim As Process)
+        sim.StandardInput.WriteLine("quit")
+        If Not sim.WaitForExit(5000) Then sim.Kill()
+    End Sub
+
+    Private Shared Function Show(ByVal sim As Process) As List(Of String)
+        Dim r As New List(Of String)
+        sim.StandardInput.WriteLine("show")
+        Do
+            Dim s As String = sim.StandardOutput.ReadLine()
+            If s Is Nothing OrElse s = "ok" Then Exit Do
+            r.Add(s)
+        Loop
+        Return r
+    End Function
+
+    ''' <summary>Login and what els4F_Shown reads after its licence checks.</summary>
+    Private Sub Login()
+        Assert.True(fx.Started, "MainInit" & vbLf & LastMessage())
+        Dim locked As Boolean
+        ELS_4.bediener = "DBA"
+        DATABASE.DisconnectUser()
+        DATABASE.UserConnName = DATABASE.ConnectionName()
+        Assert.True(DATABASE.ConnectAsUser("DBA", "SQL", 0, locked), "ConnectAsUser" & vbLf & LastMessage())
+        Assert.True(ELS_4.Get_ELS_Config(), "Get_ELS_Config" & vbLf & LastMessage())
+        Assert.True(ELS_4.DEMO_VERSION)
+        ELS_4.xLG_DB = 1                                ' S4 of ELS_VarConfig, seeded 1
+        Assert.True(HISTORY1.Read_EventDesc(), "Read_EventDesc" & vbLf & LastMessage())
+        Assert.True(DEVICE1.Get_Device_Typen(), "Get_Device_Typen" & vbLf & LastMessage())
+        If DC.dalbevio Is Nothing Then Assert.True(DC.Create_DalbeVio())
+        DC.dalbevio.CommObject = DC.xComm1
+        DC.dalbevio.SockObject = DC.xSock1
+        DC.xSock1.ConnectTimeout = 10
+    End Sub
+
+    Private Shared Sub Exec(ByVal q As String, ByVal ParamArray p() As Object)
+        Using cn As New OdbcConnection("DSN=els4db-els4;UID=dba;PWD=SQL")
+            cn.Open()
+            Using c As New OdbcCommand(q, cn)
+                For Each v As Object In p
+                    c.Parameters.AddWithValue("p", v)
+                Next
+                c.ExecuteNonQuery()
+            End Using
+        End Using
+    End Sub
+
+    ''' <summary>A device row as the new-device path inserts it, made once and kept.</summary>
+    Private Shared Function DeviceRow(ByVal typ As String, ByVal snr As String, ByVal desc As String, Optional ByVal status As Integer = 1) As Integer
+        Dim DbError As Boolean
+        Dim nr As Integer = CInt(Val(ELS_4.Get_Field("quadalin.Devices", "DeviceNr", "where DeviceTyp='" & typ & "' and DeviceSerienNr='" & snr & "'", DbError)))
+        If nr = 0 Then Assert.True(DEVICE1.Insert_Device_Dummy(typ, snr, desc, status, "DBA", 0, 0, nr, True), "Insert_Device_Dummy" & vbLf & LastMessage())
+        Return nr
+    End Function
+
+    ''' <summary>
+    ''' Runs a job that shows modal forms on an STA thread of its own; each message box it shows
+    ''' is read into Messages and answered with answer.
+    ''' </summary>
+    Private Sub RunOnSta(ByVal answer As DialogResult, ByVal job As ThreadStart)
+        Dim ex As Exception = Nothing
+        Dim t As New Thread(Sub()
+                                Dim tm As New System.Windows.Forms.Timer With {.Interval = 300}
+                                AddHandler tm.Tick, Sub()
+                                                        For Each w As Form In Application.OpenForms.Cast(Of Form)().ToList()
+                                                            If TypeOf w Is handheldF AndAlso CStr(w.Tag) = "done" Then
+                                                                ' the transfer's list of the devices done, closed with Fertig
+                                                                Messages.Add(w.Text)
+                                                                CType(w, handheldF).cmdEsc.PerformClick()
+                                                                Continue For
+                                                            End If
+                                                            If TypeOf w Is gueltigx4F Then
+                                                                ' the validity's end, as offered
+                                                                CType(w, gueltigx4F).cmdOk.PerformClick()
+                                                                Continue For
+                                                            End If
+                                                            If TypeOf w Is lvselF Then
+                                                                ' a device choice: all devices offered
+                                                                Dim l As lvselF = CType(w, lvselF)
+                                                                l.cmdSetAll.PerformClick() : l.cmdOk.PerformClick()
+                                                                Continue For
+                                                            End If
+                                                            If w.GetType().Name <> "MessageBoxForm" Then Continue For
+                                                            Messages.Add(CStr(w.GetType().GetField("msgbox_text", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(w)))
+                                                            w.DialogResult = answer
+                                                        Next
+                                                    End Sub
+                                tm.Start()
+                                Try
+                                    job()
+                                Catch e As Exception
+                                    ex = e
+                                End Try
+                                tm.Stop()
+                            End Sub)
+        t.SetApartmentState(ApartmentState.STA)
+        t.IsBackground = True
+        ELS_4.AUTO_DB_BACKUP = False
+        Try
+            t.Start()
+            Assert.True(t.Join(180000), "job hangs" & vbLf & String.Join(vbLf, Messages) & vbLf & LastMessage())
+        Finally
+            ELS_4.AUTO_DB_BACKUP = True
+        End Try
+        If ex IsNot Nothing Then Throw New Exception("job failed", ex)
+    End Sub
+
+    ''' <summary>
+    ''' Datenübertragung > Daten schreiben for a handheld (type 04) on the handheld port, COM7 of
+    ''' els4.ini: progselF confirmed with its preset steps, progdevF writes them into the handheld.
+    ''' </summary>
+    <Fact>
+    Public Sub HandheldTransferWritesIntoTheHandheld()
+        Login()
+        Dim pty As String = ""
+        Dim sim As Process = StartSim("/dev=04000000AB /tcp=0 /thk=0 /udp=0 /pty", pty)
+        Try
+            ELS_4.WriteIniString(ELS_4.ELS4_Inifile, "Settings", "COM7", pty)
+            DC.xxCOM(1) = 7                             ' Handheld_ComPort of els4.ini, read by els4F_Shown
+            Dim DbError As Boolean
+            Dim nr As Integer = DeviceRow("04", "000000AB", "Handheld")
+            ' an area (type FF) with an offline door device (status 0) of a type the handheld
+            ' carries data to
+            Dim area As Integer = DeviceRow("FF", "000000B1", "Bereich Handheld")
+            Dim door As Integer = DeviceRow("12", "000000B3", "Tür Handheld", 0)
+            Dim ins, upd As Integer
+            If ELS_4.Get_Count("quadalin.Device_Zuordnung", "where HandheldNr=" & area & " and DeviceNr=" & door, 0, DbError) = 0 Then
+                Assert.True(DEVICE1.Insert_Device_Zuordnung(area, door, "DBA", 0, True, ins, upd), "Insert_Device_Zuordnung" & vbLf & LastMessage())
+            End If
+            If ELS_4.Get_Count("quadalin.Zeitzonen", "where ZeitzonenNr=1", 0, DbError) = 0 Then
+                Assert.True(ZEITZONE1.Insert_Zeitzone_Dummy(1, "DBA", True), "Insert_Zeitzone_Dummy" & vbLf & LastMessage())
+            End If
+            RunOnSta(DialogResult.OK, Sub()
+                                          Dim p As progselF = Global.els4.My.MyProject.Forms.progselF
+                                          AddHandler p.Shown, Sub() p.BeginInvoke(Sub() p.cmdOk.PerformClick())
+                                          DEVICE1.Execute_Progdev(CStr(nr), "04", "Handheld")
+                                      End Sub)
+            Dim kept As List(Of String) = Show(sim)
+            ' the time zone written into the handheld, and the list of the devices done shown
+            Assert.True(kept.Any(Function(s) s.StartsWith("zone 1 ")), String.Join(vbLf, kept.Concat(Messages)) & vbLf & LastMessage())
+            Assert.Contains(ELS_4.LG(332) & " <Handheld>", Messages)
+        Finally
+            StopSim(sim)
+            DC.CloseComm(DC.xComm1)
+        End Try
+    End Sub
+
+    ''' <summary>
+    ''' Geräte-Kommunikation > Modem verbinden (Connect_Modem) for a modem row (type 0A) with an ACM
+    ''' door device behind it, the modem on its port Mod_ISDN_ComPort, COM6 of els4.ini: the dial-in
+    ''' lists the device, Programmieren writes its data, Lesen reads its events, Schliessen hangs up.
+    ''' </summary>
+    <Fact>
+    Public Sub ModemDialInWritesDataAndReadsEvents()
+        Login()
+        Dim pty As String = ""
+        Dim sim As Process = StartSim("/dev=32000012C1 /tcp=0 /thk=0 /udp=0 /modem", pty)
+        Dim devices, afterRead As Integer
+        Dim kept As List(Of String)
+        Try
+            ELS_4.WriteIniString(ELS_4.ELS4_Inifile, "Settings", "COM6", pty)
+            DC.xxCOM(3) = 6                             ' Mod_ISDN_ComPort of els4.ini, read by els4F_Shown
+            Dim DbError As Boolean
+            Dim modem As Integer = DeviceRow("0A", "000000C0", "Modem")
+            ' the dial prefix and the number of the modem dialog
+            Assert.True(DEVICE1.Update_DeviceFeldX("0A", modem, "DX_C1", "ATDT", "Modem", "DBA", True), LastMessage())
+            Assert.True(DEVICE1.Update_DeviceFeldX("0A", modem, "DX_C2", "0301234", "Modem", "DBA", True), LastMessage())
+            Dim door As Integer = DeviceRow("32", "000012C1", "Tür Modem")
+            Dim ins, upd As Integer
+            If ELS_4.Get_Count("quadalin.Device_Zuordnung", "where HandheldNr=" & modem & " and DeviceNr=" & door, 0, DbError) = 0 Then
+                Assert.True(DEVICE1.Insert_Device_Zuordnung(modem, door, "DBA", 0, True, ins, upd), "Insert_Device_Zuordnung" & vbLf & LastMessage())
+            End If
+            ' the device's event filter lets every event group and event through
+            Assert.True(DEVICE1.Update_DeviceFeldX("32", door, "SP_EreigLogs", New String("1"c, 16), "SP", "DBA", True), LastMessage())
+            Assert.True(DEVICE1.Update_DeviceFeldX("32", door, "SP_Ereignis", New String("1"c, 256), "SP", "DBA", True), LastMessage())
+            If ELS_4.Get_Count("quadalin.Zeitzonen", "where ZeitzonenNr=1", 0, DbError) = 0 Then
+                Assert.True(ZEITZONE1.Insert_Zeitzone_Dummy(1, "DBA", True), "Insert_Zeitzone_Dummy" & vbLf & LastMessage())
+            End If
+            ' a card at the door (a card of its own, so that the event is no double of an earlier run's)
+            sim.StandardInput.WriteLine("card 01C1" & Now.ToString("HHmmss"))
+            Assert.Equal("ok", sim.StandardOutput.ReadLine())
+            RunOnSta(DialogResult.OK, Sub()
+                                          Dim p As progselF = Global.els4.My.MyProject.Forms.progselF
+                                          AddHandler p.Shown, Sub() p.BeginInvoke(Sub() p.cmdOk.PerformClick())
+                                          MODEM1.Connect_Modem(modem)
+                                          Dim m As modemconnectF = Global.els4.My.MyProject.Forms.modemconnectF
+                                          Dim until As Date = Now.AddSeconds(30)
+                                          Do While Not DC.ModemProgIsActive AndAlso m.Visible AndAlso Now < until
+                                              Application.DoEvents()
+                                              Thread.Sleep(20)
+                                          Loop
+                                          devices = m.lvDevices.ListItems.Count
+                                          If devices = 0 Then m.Unload() : Return
+                                          m.lvDevices.ListItems(0).Selected = True
+                                          m.cmdAction(1).PerformClick()       ' Programmieren
+                                          m.cmdAction(2).PerformClick()       ' Lesen
+                                          until = Now.AddSeconds(30)
+                                          Do While Not HISTORY1.historyFX_loaded(1) AndAlso Now < until
+                                              Application.DoEvents()
+                                              Thread.Sleep(20)
+                                          Loop
+                                          If HISTORY1.historyFX_loaded(1) Then
+                                              HISTORY1.historyFX(1).Dispose()
+                                              HISTORY1.historyFX_loaded(1) = False
+                                          End If
+                                          m.cmdAction(6).PerformClick()       ' Schliessen: hang up
+                                          until = Now.AddSeconds(30)
+                                          Do While m.Visible AndAlso Now < until
+                                              Application.DoEvents()
+                                              Thread.Sleep(20)
+                                          Loop
+                                      End Sub)
+            kept = Show(sim)
+        Finally
+            StopSim(sim)
+            DC.CloseComm(DC.xComm1)
+        End Try
+        Dim info As String = String.Join(vbLf, kept.Concat(Messages)) & vbLf & LastMessage()
+        Assert.True(devices = 1, info)
+        ' the time zone written into the door device, its event read and stored
+        Assert.True(kept.Any(Function(s) s.StartsWith("zone 1 ")), info)
+        Assert.Contains("events 0", kept)
+        Assert.True(Messages.Contains(ELS_4.LG(624)), info)
+    End Sub
+
+    ''' <summary>
+    ''' Hitag-S programming (device dialog of a programming reader, type 35, on UDP at 127.0.0.1) of
+    ''' the tag in the reader's field for the person who holds it, then the transponder programming
+    ''' check (trsprogcheckF) listing it. Both run only with a licence option that sets the
+    ''' intelligent transponder mode (OPTIONEN 8192, as Get_ELS_Config sets PRO_TRSMODE_INTELLIGENT):
+    ''' tried behind that check, with the mode set as the option sets it.
+    ''' </summary>
+    <Fact>
+    Public Sub HitagSTagIsProgrammedAndChecked()
+        Login()
+        Const StammNr As Integer = 9922
+        Dim u As New UdpClient(New IPEndPoint(IPAddress.Loopback, 0))
+        Dim port As Integer = CType(u.Client.LocalEndPoint, IPEndPoint).Port
+        u.Close()
+        Dim sim As Process = StartSim("/dev=35000012D1 /tcp=0 /thk=0 /udp=" & port, Nothing)
+        Dim kept As List(Of String)
+        Dim report As String = ""
+        Dim started As Date = Now
+        Try
+            Dim nr As Integer = DeviceRow("35", "000012D1", "Programmierleser")
+            Assert.True(DEVICE1.Update_DeviceFeldX("35", nr, "TCP_HostAdresse", "127.0.0.1", "IP", "DBA", True), LastMessage())
+            Assert.True(DEVICE1.Update_DeviceFeldX("35", nr, "TCP_HostPort", CStr(port), "Port", "DBA", True), LastMessage())
+            ' the person who holds the Hitag-S tag (type 0C), valid from yesterday for a year
+            Exec("delete from quadalin.Stamms where StammNr=?", StammNr)
+            Exec("insert into quadalin.Stamms (StammNr, StammTyp, TransponderTyp, TransponderSNr, KartenNr, Name, Vorname, gesperrt, Gueltig_von, Gueltig_bis, ST_S1, ST_I1, ST_I2, MandantNr, LetzteAenderung_von) values (?, '01', '0C', '5A5A12D1', '9922', 'Hitagtest', 'Hanna', 0, ?, ?, 1, 0, 0, 0, 'DBA')",
+                 StammNr, Today.AddDays(-1), Today.AddYears(1))
+            sim.StandardInput.WriteLine("tag 0C5A5A12D1")
+            Assert.Equal("ok", sim.StandardOutput.ReadLine())
+            Dim rep As String = Path.GetFullPath(ELS_4.TS_SESSION_ID & "HitagSTrsProgCheck.txt")
+            If File.Exists(rep) Then File.Delete(rep)
+            ELS_4.PRO_TRSMODE_INTELLIGENT = True
+            RunOnSta(DialogResult.OK, Sub()
+                                          ' the device dialog's Hitag-S button
+                                          DEVICE2.HitagSTrsProg(nr)
+                                          ' Personen > Transponder-Programmierung prüfen, all listed
+                                          Dim c As trsprogcheckF = Global.els4.My.MyProject.Forms.trsprogcheckF
+                                          AddHandler c.Shown, Sub() c.BeginInvoke(Sub()
+                                                                                      c.chkListAll.Checked = True
+                                                                                      c.cmdStart.PerformClick()
+                                                                                      ' a failed check leaves the dialog open
+                                                                                      If c.DialogResult = DialogResult.None Then c.cmdEsc.PerformClick()
+                                                                                  End Sub)
+                                          c.ShowDialog()
+                                      End Sub)
+            kept = Show(sim)
+            If File.Exists(rep) Then report = File.ReadAllText(rep)
+        Finally
+            ELS_4.PRO_TRSMODE_INTELLIGENT = False
+            StopSim(sim)
+            Exec("delete from quadalin.Stamms where StammNr=?", StammNr)
+            ' the report's editor (stubs/notepad) started by the check
+            For Each p As Process In Process.GetProcesses()
+                Try
+                    If p.StartTime >= started AndAlso File.ReadAllText("/proc/" & p.Id & "/cmdline").Contains("HitagSTrsProgCheck.txt") Then p.Kill()
+                Catch ex As Exception
+                End Try
+            Next
+        End Try
+        Dim info As String = String.Join(vbLf, kept.Concat(Messages)) & vbLf & LastMessage()
+        ' the header block on the tag (zeros until the other blocks are on it), the message of its
+        ' validity
+        Assert.True(kept.Any(Function(s) s.StartsWith("tag block 1 ") AndAlso Not s.EndsWith(New String("0"c, 32))), info)
+        Assert.True(Messages.Any(Function(m) m.StartsWith(Split(ELS_4.LG(1405), "#")(0))), info)
+        ' the check lists the person
+        Assert.Contains("Hitagtest", report)
+    End Sub
+
+End Class
