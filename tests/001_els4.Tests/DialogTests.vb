@@ -255,6 +255,9 @@ Public Class DialogTests
                      h.Tag = "0"
                      Application.Run(h)
                  End Sub)
+        ' the window of this test's thread is gone with it, whatever its Unload left
+        HISTORY1.historyFX_loaded(0) = False
+        HISTORY1.historyFX(0) = Nothing
         Assert.True(stillOpen, "the history closed with the search dialog")
         Assert.True(deleteShown)
     End Sub

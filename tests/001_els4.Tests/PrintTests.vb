@@ -106,7 +106,7 @@ Public Class PrintTests
         ' the list size els4F_Shown reads (VarConfig S1)
         Dim DbError As Boolean
         ELS_4.MaxListEntries = ELS_4.StringToInt(ELS_4.Read_VarConfig("S1", DbError), 1000, 100, 5000)
-        Dim since As DateTime = Now.AddSeconds(-2)
+        Dim since As DateTime = Now.AddSeconds(-2), lastRow As String = Nothing
         Try
             ' Journal > Anzeigen: search1F confirmed as it opens (all entries), then Datei > Drucken
             RunOnSta(Sub()
@@ -118,10 +118,12 @@ Public Class PrintTests
                                                                                  End Sub)
                          journalF.Show()
                          Assert.True(journalF.lvJournal.ListItems.Count > 0, LastMessage())
+                         ' the list's last row as it shows it (its date and time), on the last page
+                         lastRow = journalF.lvJournal.ListItems(journalF.lvJournal.ListItems.Count - 1).Text
                          journalF.mFile_Print_Click(journalF.mFile_Print, EventArgs.Empty)
                          journalF.Unload()
                      End Sub)
-            PrintedPdf(since, "pdftotext", "(PrintTests) : Drucktext")
+            PrintedPdf(since, "pdftotext", lastRow)
         Finally
             Exec("delete from quadalin.Journal where Vorgang like ?", "%(PrintTests)%")
         End Try
