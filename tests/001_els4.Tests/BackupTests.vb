@@ -12,11 +12,6 @@ Public Class BackupTests
         fx = f
     End Sub
 
-    Private Shared Function LastMessage() As String
-        Dim f As String = ELS_4.AppDir & "els4.err"
-        If Not File.Exists(f) Then Return ""
-        Return File.ReadAllText(f)
-    End Function
 
     <Fact>
     Public Sub UnattendedBackupWritesTheDatabaseIntoTheDaysFolderAndJournalsIt()

@@ -37,11 +37,6 @@ Public Class DeviceCommTests
         If Not Sim.WaitForExit(5000) Then Sim.Kill()
     End Sub
 
-    Private Shared Function LastMessage() As String
-        Dim f As String = ELS_4.AppDir & "els4.err"
-        If Not File.Exists(f) Then Return ""
-        Return File.ReadAllText(f)
-    End Function
 
     ''' <summary>Login, els4F's start jobs, then the device row with its IP address and port.</summary>
     Private Function PrepareDevice() As Integer

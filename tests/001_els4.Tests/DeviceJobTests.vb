@@ -49,11 +49,6 @@ Public Class DeviceJobTests
         Return r
     End Function
 
-    Private Shared Function LastMessage() As String
-        Dim f As String = ELS_4.AppDir & "els4.err"
-        If Not File.Exists(f) Then Return ""
-        Return File.ReadAllText(f)
-    End Function
 
     ''' <summary>
     ''' Login and els4F's start jobs, then the device row as the new-device path inserts it

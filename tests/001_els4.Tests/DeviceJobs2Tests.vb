@@ -20,11 +20,6 @@ Public Class DeviceJobs2Tests
         fx = f
     End Sub
 
-    Private Shared Function LastMessage() As String
-        Dim f As String = ELS_4.AppDir & "els4.err"
-        If Not File.Exists(f) Then Return ""
-        Return File.ReadAllText(f)
-    End Function
 
     ''' <summary>Starts devsim with args; with a pseudo-terminal its path is returned in pty.</summary>
     Private Shared Function StartSim(ByVal args As String, ByRef pty As String) As Process
@@ -74,17 +69,6 @@ Public Class DeviceJobs2Tests
         DC.xSock1.ConnectTimeout = 10
     End Sub
 
-    Private Shared Sub Exec(ByVal q As String, ByVal ParamArray p() As Object)
-        Using cn As New OdbcConnection("DSN=els4db-els4;UID=dba;PWD=SQL")
-            cn.Open()
-            Using c As New OdbcCommand(q, cn)
-                For Each v As Object In p
-                    c.Parameters.AddWithValue("p", v)
-                Next
-                c.ExecuteNonQuery()
-            End Using
-        End Using
-    End Sub
 
     ''' <summary>A device row as the new-device path inserts it, made once and kept.</summary>
     Private Shared Function DeviceRow(ByVal typ As String, ByVal snr As String, ByVal desc As String, Optional ByVal status As Integer = 1) As Integer

@@ -19,23 +19,7 @@ Public Class DialogTests
         fx = f
     End Sub
 
-    Private Shared Function LastMessage() As String
-        Dim f As String = ELS_4.AppDir & "els4.err"
-        If Not File.Exists(f) Then Return ""
-        Return File.ReadAllText(f)
-    End Function
 
-    Private Shared Sub Exec(ByVal q As String, ByVal ParamArray p() As Object)
-        Using cn As New OdbcConnection("DSN=els4db-els4;UID=dba;PWD=SQL")
-            cn.Open()
-            Using c As New OdbcCommand(q, cn)
-                For Each v As Object In p
-                    c.Parameters.AddWithValue("p", v)
-                Next
-                c.ExecuteNonQuery()
-            End Using
-        End Using
-    End Sub
 
     ''' <summary>Login and what els4F_Shown reads after its licence checks.</summary>
     Private Sub Login()

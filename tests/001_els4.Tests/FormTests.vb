@@ -15,11 +15,6 @@ Public Class FormTests
         fx = f
     End Sub
 
-    Private Shared Function LastMessage() As String
-        Dim f As String = ELS_4.AppDir & "els4.err"
-        If Not File.Exists(f) Then Return ""
-        Return File.ReadAllText(f)
-    End Function
 
     Private Sub Login()
         Assert.True(fx.Started, "MainInit" & vbLf & LastMessage())
@@ -30,17 +25,6 @@ Public Class FormTests
         Assert.True(DATABASE.ConnectAsUser("DBA", "SQL", 0, locked), "ConnectAsUser " & DATABASE.LastSqlError & vbLf & LastMessage())
     End Sub
 
-    Private Shared Sub Exec(ByVal q As String, ByVal ParamArray p() As Object)
-        Using cn As New OdbcConnection("DSN=els4db-els4;UID=dba;PWD=SQL")
-            cn.Open()
-            Using c As New OdbcCommand(q, cn)
-                For Each v As Object In p
-                    c.Parameters.AddWithValue("p", v)
-                Next
-                c.ExecuteNonQuery()
-            End Using
-        End Using
-    End Sub
 
     <Fact>
     Public Sub StammFReadsThePersonRowByPosition()

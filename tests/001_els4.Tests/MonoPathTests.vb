@@ -14,11 +14,6 @@ Public Class MonoPathTests
         fx = f
     End Sub
 
-    Private Shared Function LastMessage() As String
-        Dim f As String = ELS_4.AppDir & "els4.err"
-        If Not File.Exists(f) Then Return ""
-        Return File.ReadAllText(f)
-    End Function
 
     ''' <summary>Runs a job that shows forms on an STA thread of its own.</summary>
     Private Shared Sub RunOnSta(ByVal job As ThreadStart)

@@ -1,3 +1,4 @@
+Imports System.Data.Odbc
 Imports System.IO
 Imports System.Threading
 Imports els4
@@ -6,6 +7,28 @@ Imports els4
 ' OEMANSI.DAT beside the exe), the login of loginF (ConnectAsUser under a connection name of
 ' its own) and the jobs els4F_Shown runs after it, on the database of scripts/els-db.sh
 ' (DSN els4db-els4, operator DBA with password SQL).
+' What the tests of els4 share: the program's last message (els4.err, where MsgBox1 writes
+' while AUTO_DB_BACKUP is set) and a statement run as DBA on the database of scripts/els-db.sh.
+Public Module Els4Test
+    Public Function LastMessage() As String
+        Dim f As String = ELS_4.AppDir & "els4.err"
+        If Not File.Exists(f) Then Return ""
+        Return File.ReadAllText(f)
+    End Function
+
+    Public Sub Exec(ByVal q As String, ByVal ParamArray p() As Object)
+        Using cn As New OdbcConnection("DSN=els4db-els4;UID=dba;PWD=SQL")
+            cn.Open()
+            Using c As New OdbcCommand(q, cn)
+                For Each v As Object In p
+                    c.Parameters.AddWithValue("p", v)
+                Next
+                c.ExecuteNonQuery()
+            End Using
+        End Using
+    End Sub
+End Module
+
 Public Class StartFixture
     Public ReadOnly Started As Boolean
     ' MainInit runs once a process, as in the program; the fixture of each test class shares it.
@@ -36,11 +59,6 @@ Public Class StartTests
         fx = f
     End Sub
 
-    Private Shared Function LastMessage() As String
-        Dim f As String = ELS_4.AppDir & "els4.err"
-        If Not File.Exists(f) Then Return ""
-        Return File.ReadAllText(f)
-    End Function
 
     Private Shared Sub Login()
         Dim locked As Boolean
