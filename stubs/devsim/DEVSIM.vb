@@ -6,7 +6,8 @@
 '   a data reply (4 and 5 first answer a lone "A" with "a");
 '   the other types first with the 12-byte acknowledge and then with the data reply to the data
 '   request ("Z"). Each device keeps what it is written (clock "D", time zones "L", holidays "K",
-'   cards "F", "H" clears them) and gives back the clock ("E"), the events ("V", "W", "I", "J"),
+'   cards "F", "H" clears them) and gives back the clock ("E"), its status ("R", the message bit
+'   set while it holds events), the events ("V", "W", "I", "J"),
 '   the cards ("T") and its version ("Q", 1.6; handhelds 4.4); a programming reader gives the transponder in its field
 '   ("S") and writes blocks to it ("Z", "Z" with bit 7, all at once "1");
 ' - NetManagers (STX, length, AES blocks, CRC-16, ETX; TCP and UDP broadcast): every command is
@@ -368,6 +369,13 @@ Module DEVSIM
                 ' firmware date (day, month, year as BCD digits) and version (major, minor nibbles):
                 ' 1.6, and 4.4 for the handhelds, the newest handheld layout dalbevio knows (44)
                 Return {Bcd(FirmwareDate.Day), Bcd(FirmwareDate.Month), Bcd(FirmwareDate.Year Mod 100), CByte(If(d.Typ >= 4 AndAlso d.Typ <= 9, &H44, &H16))}
+            Case "R"
+                ' the status: two bytes, the message bit (bit 7) of the second set while events
+                ' wait; ACM and OEM (with handhelds 8 and 9) give six, of which 002 takes the first
+                ' and the fifth
+                Dim msg As Byte = CByte(If(d.Events.Count > 0, &H80, 0))
+                If d.Typ = 8 OrElse d.Typ = 9 OrElse d.Typ = 21 OrElse d.Typ >= 49 AndAlso d.Typ <= 63 Then Return {0, 0, 0, 0, msg, 0}
+                Return {0, msg}
             Case "V", "W", "I", "J"
                 Dim r As New List(Of Byte)
                 Do While d.Events.Count > 0 AndAlso r.Count + d.Events(0).Length <= 240

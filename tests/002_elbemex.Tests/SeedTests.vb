@@ -111,17 +111,12 @@ Public Class SeedTests
 
             sim.StandardInput.WriteLine("card 0C55667788")
             Assert.Equal("ok", sim.StandardOutput.ReadLine())
-            ' one poll of the main loop, then the event read the line server runs for a device whose
-            ' status reports a message (Send_Status_Command: Get_Events "V"); the stand-in's status
-            ' reply carries no such report
+            ' the main loop alone: its status poll sees the device's message bit and reads the event
             Dim t As Date = Now
-            Do While (Now - t).TotalSeconds < 2
+            Do While (Now - t).TotalSeconds < 15 AndAlso Field("quadalin.Ereignisse", "count(*)", "where DeviceNr=" & DevNr) = "0"
                 ONLINE1.DoMainLoop()
                 Threading.Thread.Sleep(100)
             Loop
-            Dim found, inserted As Integer
-            Assert.True(HISTORY.Get_Events(2, DEVICE1.xDevice(1), "V", found, inserted), f.txt1.Text)
-            Assert.Equal(1, inserted)
             Assert.Equal("128|1|" & TestStammNr & "|0C|55667788|4712|1", Field("quadalin.Ereignisse", "EreignisNr||'|'||EreignisLogNr||'|'||StammNr||'|'||TransponderTyp||'|'||TransponderSNr||'|'||KartenNr||'|'||ZE_Buchung", "where DeviceNr=" & DevNr))
             Assert.Equal("Transponder --> OK Relais 1", HISTORY.xEventDesc(128))
         Finally

@@ -10,17 +10,13 @@ Public Class PortServerTests
     Const PORT As Integer = 9601            ' PortNr of the shipped elbemex.ini
     Const DEV_KEY As String = "K3y-of-dev-0032!"
 
-    ' The address the listener takes: IPAddress of elbemex.ini when the machine has it, else its
+    ' The address the listener takes with the shipped elbemex.ini's empty IPAddress: the machine's
     ' first IPv4 address (pservtcpF.StartListener).
     Private Shared Function ListenerIP() As String
-        Dim first As String = ""
         For Each a As IPAddress In Dns.GetHostEntry("").AddressList
-            If a.AddressFamily = AddressFamily.InterNetwork Then
-                If a.ToString = "127.0.0.1" Then Return "127.0.0.1"
-                If first = "" Then first = a.ToString
-            End If
+            If a.AddressFamily = AddressFamily.InterNetwork Then Return a.ToString
         Next
-        Return first
+        Return ""
     End Function
 
     Private Shared Function Field(ByVal tag As Byte, ByVal text As String) As Byte()
