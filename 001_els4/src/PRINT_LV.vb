@@ -12,6 +12,8 @@ Module PRINT_LV
     Private PrintLines As List(Of String)
     Private PrintLineIdx As Integer
     Private PrintTitle As String
+    Private PrintFont As Font
+    Private PrintWidths() As Single
 
     Public Function Get_Printer_DeviceName() As String
         On Error Resume Next
@@ -40,12 +42,15 @@ Module PRINT_LV
 
         PrintLines = New List(Of String)
         PrintTitle = Title
+        PrintFont = lv.Font
+        ReDim PrintWidths(lv.Columns.Count - 1)
         PrintLines.Add(SubTitle)
         PrintLines.Add(DateTimeDbToGr(DateTimeToDB()) & "  " & bediener)
         PrintLines.Add("")
         line = ""
         For i = 0 To lv.Columns.Count - 1
             line = line & lv.Columns(i).Text & vbTab
+            PrintWidths(i) = lv.Columns(i).Width
         Next
         PrintLines.Add(line)
         If lv.SelectedItems.Count > 1 Then rows = lv.SelectedItems Else rows = lv.Items
@@ -74,25 +79,39 @@ PrintError:
     End Sub
 
     Private Sub PrintPage(ByVal sender As Object, ByVal e As PrintPageEventArgs)
-        Dim fnt As New Font("Courier New", 9)
+        ' the list's font and column widths, narrowed alike where the columns are wider than the margins
+        Dim k As Single = Math.Min(1, e.MarginBounds.Width / PrintWidths.Sum())
+        Dim fnt As New Font(PrintFont.FontFamily, PrintFont.SizeInPoints * k, PrintFont.Style)
         Dim fntTitle As New Font("Arial", 12, FontStyle.Bold)
         Dim y As Single = e.MarginBounds.Top
-        Dim tabs() As Single = {120}
+        Dim x, w As Single
+        Dim cells() As String
+        Dim i As Integer
 
+        ' Mono draws text in points, where the page's bounds count in hundredths of an inch
+        If Type.GetType("Mono.Runtime") IsNot Nothing Then e.Graphics.ScaleTransform(0.72, 0.72)
         e.Graphics.DrawString(PrintTitle, fntTitle, Brushes.Black, e.MarginBounds.Left, y)
         y = y + fntTitle.GetHeight(e.Graphics) * 2
-        Using fmt As New StringFormat
-            fmt.SetTabStops(0, tabs)
-            Do While PrintLineIdx < PrintLines.Count
-                If y + fnt.GetHeight(e.Graphics) > e.MarginBounds.Bottom Then
-                    e.HasMorePages = True
-                    Exit Sub
-                End If
-                e.Graphics.DrawString(PrintLines(PrintLineIdx), fnt, Brushes.Black, e.MarginBounds.Left, y, fmt)
-                y = y + fnt.GetHeight(e.Graphics)
-                PrintLineIdx = PrintLineIdx + 1
-            Loop
-        End Using
+        Do While PrintLineIdx < PrintLines.Count
+            If y + fnt.GetHeight(e.Graphics) > e.MarginBounds.Bottom Then
+                e.HasMorePages = True
+                Exit Sub
+            End If
+            ' each column's text cut to its width, the last one to the right margin
+            x = e.MarginBounds.Left
+            cells = Split(PrintLines(PrintLineIdx), vbTab)
+            For i = 0 To UBound(cells)
+                w = e.MarginBounds.Right - x
+                If i < UBound(cells) Then w = Math.Min(w, PrintWidths(i) * k)
+                Do While cells(i) <> "" AndAlso e.Graphics.MeasureString(cells(i), fnt).Width > w
+                    cells(i) = Left(cells(i), Len(cells(i)) - 1)
+                Loop
+                e.Graphics.DrawString(cells(i), fnt, Brushes.Black, x, y)
+                x = x + w
+            Next
+            y = y + fnt.GetHeight(e.Graphics)
+            PrintLineIdx = PrintLineIdx + 1
+        Loop
         e.HasMorePages = False
     End Sub
 

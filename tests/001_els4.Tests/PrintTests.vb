@@ -1,5 +1,6 @@
 Imports System.Data.Odbc
 Imports System.IO
+Imports System.Text.RegularExpressions
 Imports System.Threading
 Imports els4
 
@@ -59,14 +60,14 @@ Public Class PrintTests
     End Sub
 
     ''' <summary>Waits for a PDF that cups-pdf writes after since for which the poppler tool
-    ''' (pdftotext, pdfimages) answers with what; returns that answer.</summary>
-    Private Shared Function PrintedPdf(ByVal since As DateTime, ByVal tool As String, ByVal what As String) As String
+    ''' (pdftotext, pdfimages; with the options opts) answers with what; returns that answer.</summary>
+    Private Shared Function PrintedPdf(ByVal since As DateTime, ByVal tool As String, ByVal what As String, Optional ByVal opts As String = "") As String
         Dim t0 As DateTime = Now
         Do While Now < t0.AddSeconds(60)
             If Directory.Exists(PdfDir) Then
                 For Each f As FileInfo In New DirectoryInfo(PdfDir).GetFiles("*.pdf")
                     If f.LastWriteTime >= since AndAlso f.Length > 0 Then
-                        Dim p As New ProcessStartInfo(tool, """" & f.FullName & """ -")
+                        Dim p As New ProcessStartInfo(tool, opts & """" & f.FullName & """ -")
                         If tool = "pdfimages" Then p.Arguments = "-list """ & f.FullName & """"
                         p.UseShellExecute = False
                         p.RedirectStandardOutput = True
@@ -91,6 +92,7 @@ Public Class PrintTests
         Dim DbError As Boolean
         ELS_4.MaxListEntries = ELS_4.StringToInt(ELS_4.Read_VarConfig("S1", DbError), 1000, 100, 5000)
         Dim since As DateTime = Now.AddSeconds(-2), lastRow As String = Nothing
+        Dim heads As New List(Of String), cells As New List(Of String)
         Try
             ' Journal > Anzeigen: search1F confirmed as it opens (all entries), then Datei > Drucken
             RunOnSta(Sub()
@@ -104,10 +106,25 @@ Public Class PrintTests
                          Assert.True(journalF.lvJournal.ListItems.Count > 0, LastMessage())
                          ' the list's last row as it shows it (its date and time), on the last page
                          lastRow = journalF.lvJournal.ListItems(journalF.lvJournal.ListItems.Count - 1).Text
+                         For Each c As ColumnHeader In journalF.lvJournal.Columns
+                             heads.Add(c.Text)
+                             cells.Add(journalF.lvJournal.xSubItems(0, c.Index))
+                         Next
                          journalF.mFile_Print_Click(journalF.mFile_Print, EventArgs.Empty)
                          journalF.Unload()
                      End Sub)
-            PrintedPdf(since, "pdftotext", lastRow)
+            ' each column's value in the first row under its header (at a pitch of 2 points, as the
+            ' page places them), and no word past the right margin (an inch)
+            Dim page() As String = Split(PrintedPdf(since, "pdftotext", Split(lastRow)(1), "-layout -fixed 2 "), vbLf)
+            Dim head As Integer = Array.FindIndex(page, Function(l) l.Contains(heads(0)) AndAlso l.Contains(heads(1)))
+            For i As Integer = 0 To heads.Count - 1
+                Assert.Equal(Split(cells(i))(0), Split(Mid(page(head + 1), page(head).IndexOf(heads(i)) + 1))(0))
+            Next
+            Dim box As String = PrintedPdf(since, "pdftotext", ">" & Split(lastRow)(1) & "<", "-bbox ")
+            Dim right As Double = Val(Regex.Match(box, "page width=""([\d.]+)""").Groups(1).Value) - 72
+            For Each m As Match In Regex.Matches(box, "xMax=""([\d.]+)""")
+                Assert.True(Val(m.Groups(1).Value) <= right, m.Value & " > " & right)
+            Next
         Finally
             Exec("delete from quadalin.Journal where Vorgang like ?", "%(PrintTests)%")
         End Try
