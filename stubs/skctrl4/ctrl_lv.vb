@@ -81,7 +81,7 @@ Public Class ctrl_lv
     ''' <summary>The focused item when it is selected, else the first selected item, else Nothing.</summary>
     Public ReadOnly Property SelectedItem() As ListViewItem
         Get
-            If SelectedItems.Count = 0 Then Return Nothing
+            If Selection.Count = 0 Then Return Nothing
             If FocusedItem IsNot Nothing AndAlso FocusedItem.Selected Then Return FocusedItem
             Return SelectedItems(0)
         End Get
@@ -102,9 +102,16 @@ Public Class ctrl_lv
         End Get
     End Property
 
+    ''' <summary>SelectedItems; a list with no window yet (a hidden one) gets its window first: Mono
+    ''' counts no selected item without one, where .NET answers from the items' Selected state.</summary>
+    Private Function Selection() As ListView.SelectedListViewItemCollection
+        If Not IsHandleCreated AndAlso Not IsDisposed Then CreateHandle()
+        Return SelectedItems
+    End Function
+
     Public ReadOnly Property SelectCount() As Integer
         Get
-            Return SelectedItems.Count
+            Return Selection.Count
         End Get
     End Property
 
@@ -289,7 +296,7 @@ Public Class ctrl_lv
     ''' <summary>Texts of column ColIndex of all selected items, joined by Separator.</summary>
     Public Function SelectedItemsString(ByVal ColIndex As Integer, ByVal Separator As String) As String
         Dim s As String = ""
-        For Each itm As ListViewItem In SelectedItems
+        For Each itm As ListViewItem In Selection()
             Dim t As String = ""
             If ColIndex < itm.SubItems.Count Then t = itm.SubItems(ColIndex).Text
             If s = "" Then s = t Else s = s & Separator & t
@@ -320,14 +327,14 @@ Public Class ctrl_lv
     End Sub
 
     Public Sub UnSelectAll()
-        For Each itm As ListViewItem In SelectedItems.Cast(Of ListViewItem).ToArray()
+        For Each itm As ListViewItem In Selection.Cast(Of ListViewItem).ToArray()
             itm.Selected = False
         Next
     End Sub
 
     Public Sub RemoveSelectedItems()
         BeginUpdate()
-        For Each itm As ListViewItem In SelectedItems.Cast(Of ListViewItem).ToArray()
+        For Each itm As ListViewItem In Selection.Cast(Of ListViewItem).ToArray()
             Items.Remove(itm)
         Next
         EndUpdate()

@@ -1,0 +1,72 @@
+Imports System.Threading
+Imports els4
+
+' The main window with its second list hidden (Ansicht > Liste anzeigen off, saved as
+' els4F_lv2_Ok = 0): a person selected in the first list opens with Bearbeiten > Ändern.
+Public Class HiddenListTests
+    Implements IClassFixture(Of StartFixture)
+
+    Private ReadOnly fx As StartFixture
+    Private Const TestStammNr As Integer = 9929
+
+    Public Sub New(ByVal f As StartFixture)
+        fx = f
+    End Sub
+
+    <Fact>
+    Public Sub PersonOpensWithEditWhileTheSecondListIsHidden()
+        Assert.True(fx.Started, "MainInit" & vbLf & LastMessage())
+        Dim locked As Boolean
+        ELS_4.bediener = "DBA"
+        DATABASE.DisconnectUser()
+        DATABASE.UserConnName = DATABASE.ConnectionName()
+        Assert.True(DATABASE.ConnectAsUser("DBA", "SQL", 0, locked), "ConnectAsUser" & vbLf & LastMessage())
+        Assert.True(ELS_4.Get_ELS_Config(), "Get_ELS_Config" & vbLf & LastMessage())
+        Exec("delete from quadalin.Stamms where StammNr=?", TestStammNr)
+        Exec("insert into quadalin.Stamms (StammNr, StammTyp, TransponderTyp, TransponderSNr, Name, Vorname, MandantNr, LetzteAenderung_von) values (?, '01', '01', ?, ?, ?, 0, 'DBA')",
+             TestStammNr, "7E992901", "Listtest", "Hanna")
+        ' the user's setting, put back as it was found ("?": none saved)
+        Dim was As String = GetSetting(ELS_4.AppTitle, "Settings", "els4F_lv2_Ok", "?")
+        SaveSetting(ELS_4.AppTitle, "Settings", "els4F_lv2_Ok", "0")
+        Dim hidden As Boolean, opened As String = Nothing
+        Try
+            Dim t As New Thread(
+                Sub()
+                    Dim m As els4F = Global.els4.My.MyProject.Forms.els4F
+                    ELS_4.els4F_loaded = False                  ' this thread's window is a new one
+                    m.Show()
+                    Application.DoEvents()
+                    hidden = Not m.mView_lv2Visible.Checked
+                    ' Personen > Person, the person selected in the first list
+                    m.tv1.FindNode("tvlv-trspndr").Expand()
+                    m.tv1.NodeSelect(m.tv1.FindNode("tvlv-trspndr_01"))
+                    m.tv1.DoClick()
+                    For Each it As ListViewItem In m.lv1.ListItems
+                        If it.Text.StartsWith("Listtest") Then it.Selected = True : it.Focused = True
+                    Next
+                    m.lv1.DoClick()
+                    Dim f As stammF = Global.els4.My.MyProject.Forms.stammF
+                    ELS_4.stammF_loaded = False                 ' this thread's dialog is a new one
+                    AddHandler f.Shown, Sub() f.BeginInvoke(Sub()
+                                                                opened = f.txtEdit(1).Text
+                                                                f.Unload()
+                                                            End Sub)
+                    m.mEdit_EditMode_Edit.PerformClick()
+                    Dim until As Date = Now.AddSeconds(30)
+                    Do While opened Is Nothing AndAlso Now < until
+                        Application.DoEvents()
+                        Thread.Sleep(20)
+                    Loop
+                End Sub)
+            t.SetApartmentState(ApartmentState.STA)
+            t.IsBackground = True
+            t.Start()
+            Assert.True(t.Join(60000), "els4F hangs" & vbLf & LastMessage())
+        Finally
+            If was = "?" Then DeleteSetting(ELS_4.AppTitle, "Settings", "els4F_lv2_Ok") Else SaveSetting(ELS_4.AppTitle, "Settings", "els4F_lv2_Ok", was)
+            Exec("delete from quadalin.Stamms where StammNr=?", TestStammNr)
+        End Try
+        Assert.True(hidden)
+        Assert.True(opened = "Listtest", "no person dialog" & vbLf & LastMessage())
+    End Sub
+End Class
