@@ -4,8 +4,8 @@ Option Explicit On
 ''' <summary>
 ''' IP settings of a network module (the device in ELS_4.device, chosen in deviceF or
 ''' directconnectF) through sknetconf4: address, subnet mask and gateway are handed to NETCONF,
-''' which configures the NetManager; its answer (TheklaPara, PRO AES key) goes back into
-''' ELS_4.device for deviceF to store.
+''' which configures the NetManager to send to the line's port server; its answer (TheklaPara,
+''' PRO AES key) is stored in the device row and goes back into ELS_4.device for deviceF.
 ''' </summary>
 Friend Class conf_ipF
 
@@ -26,6 +26,8 @@ Friend Class conf_ipF
         lblGate.Text = gateLG & " :"
         lblDevice.Text = DEVICE1.Get_LeserName20(device.DeviceNr)
         txtIP.Text = device.IP_Adresse
+        txtMask.Text = device.IP_SubnetMask
+        txtGate.Text = device.IP_Gateway
         If txtMask.Text = "" Then txtMask.Text = "255.255.255.0"
         lblStatus.Text = ""
         cmdOk.Text = LG(1304)
@@ -36,21 +38,28 @@ Friend Class conf_ipF
         Dim nc As New sknetconf4.NETCONF
         Dim ErrorCode, LabelNrI, AliveStatus, OnlineStatus As Integer
         Dim ip, mask, gate, TheklaPara, ProAESKey32, LabelNr As String
+        Dim PSrvIP As String = "", PSrvPort As Integer, DbError As Boolean
 
         If device.LineNr > 0 Then OnlineStatus = 2 Else OnlineStatus = 0
         Me.Cursor = Cursors.WaitCursor
         lblStatus.Text = LG(1305) & " ..."
         lblStatus.Refresh()
         If nc.Set_DeviceData(device.DeviceTyp.Value, device.DeviceSNr.Value, Trim(txtIP.Text), Trim(txtMask.Text), Trim(txtGate.Text), device.TheklaPara, device.ProAESKey32, device.ProgFlag, device.LineNr, OnlineStatus, ErrorCode) _
+           AndAlso (Not LINE1.Get_LineIPData(device.LineNr, device.ProgFlag, PSrvIP, PSrvPort, DbError) OrElse nc.Set_PSrvData(PSrvIP, PSrvPort, ErrorCode)) _
            AndAlso nc.NetManagerConfig(ErrorCode) Then
             ip = "" : mask = "" : gate = "" : TheklaPara = "" : ProAESKey32 = "" : LabelNr = ""
             If nc.Get_DeviceData(device.DeviceTyp.Value, device.DeviceSNr.Value, ip, mask, gate, TheklaPara, ProAESKey32, LabelNr, LabelNrI, AliveStatus, ErrorCode) Then
                 device.TheklaPara = TheklaPara
                 device.ProAESKey32 = ProAESKey32
-                Me.Cursor = Cursors.Default
-                UnloadMode = CONSTS.UnloadModeEnum.ulOk
-                Me.DialogResult = System.Windows.Forms.DialogResult.OK
-                Exit Sub
+                ' The row keeps what the module answered: the next configuration logs in with its key.
+                If Update_DeviceFeldX(device.DeviceTyp.Value, device.DeviceNr, "DX_C3", TheklaPara, LG(1303), bediener, True) _
+                   AndAlso (device.ProgFlag <> 4 OrElse Update_DeviceFeldX(device.DeviceTyp.Value, device.DeviceNr, "DX_C1", ProAESKey32, LG(1303), bediener, True)) _
+                   AndAlso Update_DeviceAenderung(device.DeviceTyp.Value, CStr(device.DeviceNr), "", bediener, -1, True) Then
+                    Me.Cursor = Cursors.Default
+                    UnloadMode = CONSTS.UnloadModeEnum.ulOk
+                    Me.DialogResult = System.Windows.Forms.DialogResult.OK
+                    Exit Sub
+                End If
             End If
         End If
         Me.Cursor = Cursors.Default

@@ -132,55 +132,86 @@ Public Class DeviceCommTests
     End Sub
 
     ''' <summary>
-    ''' Device dialog > IP > NetManager (conf_ipF) configured twice in one session, each time
-    ''' Konfigurieren as a user clicks it, against a NetManager of devsim on its ports 19000/19001
-    ''' (the 005 and 010 NetManager tests use them too: run one at a time); the broadcasts go to
-    ''' this machine (setting of the skwsock4 stand-in).
+    ''' Device dialog > IP > NetManager (conf_ipF) of a NetManager device (IP kind 2) on a line of
+    ''' this machine: configured, the device dialog closed, opened anew and configured again, each
+    ''' time Konfigurieren as a user clicks it, against a NetManager of devsim on its ports
+    ''' 19000/19001 (the 005 and 010 NetManager tests use them too: run one at a time); the
+    ''' broadcasts go to this machine (setting of the skwsock4 stand-in). The line's port server is
+    ''' handed over only with the licence's line option (ELSLINE_ONLINE2): tried behind that check,
+    ''' with the flag set as Get_ELS_Config sets it.
     ''' </summary>
     <Fact>
-    Public Sub NetManagerIsConfiguredTwiceInOneSession()
-        PrepareDevice()
+    Public Sub NetManagerConfigurationIsKeptForTheNextDialog()
+        Dim nr As Integer = PrepareDevice()
+        Dim DbError As Boolean
+        Dim line As Integer = 16
+        While ELS_4.Get_Count("quadalin.Lines", "where LineNr=" & line, 0, DbError) > 0 : line -= 1 : End While
+        Exec("insert into quadalin.Lines (LineNr, PC_Name, Beschreibung, LX_I2) values (?, ?, 'NetManager-Test', ?)", line, Environment.MachineName, 19100 + line)
+        Dim ipf As New IP_FCT
+        Assert.True(DEVICE1.Update_DeviceFeldX(DevTyp, nr, "DX_S0", "2", "IP", "DBA", True), LastMessage())
+        Assert.True(DEVICE1.Update_DeviceFeldX(DevTyp, nr, "DX_I1", CStr(ipf.IpToLong("255.255.0.0")), "IP", "DBA", True), LastMessage())
+        Assert.True(DEVICE1.Update_DeviceFeldX(DevTyp, nr, "DX_I2", CStr(ipf.IpToLong("127.0.0.254")), "IP", "DBA", True), LastMessage())
+        Assert.True(DEVICE1.Update_DeviceFeldX(DevTyp, nr, "LineNr", CStr(line), "Linie", "DBA", True), LastMessage())
         Environment.SetEnvironmentVariable("SKWSOCK4_BROADCAST", "127.0.0.1")
         Dim psi As New ProcessStartInfo("mono", """" & Path.Combine(Path.GetDirectoryName(New Uri(GetType(DeviceCommTests).Assembly.CodeBase).LocalPath), "devsim.exe") & """ /nm=C012AB34CD /tcp=0")
         psi.UseShellExecute = False
         psi.RedirectStandardInput = True
         psi.RedirectStandardOutput = True
         Dim nm As Process = Process.Start(psi)
+        Dim kept As New List(Of String)
+        Dim results As New List(Of DialogResult)
+        Dim paras As New List(Of String)
         Try
             Assert.Equal("ready", nm.StandardOutput.ReadLine())
-            ELS_4.device.Initialize()
-            ELS_4.device.DeviceTyp.Value = "12"
-            ELS_4.device.DeviceSNr.Value = "0000ABCD"
-            ELS_4.device.IP_Adresse = "127.0.0.1"
-            ELS_4.device.ProgFlag = 2
-            Dim results As New List(Of DialogResult)
-            Dim paras As New List(Of String)
+            ELS_4.ELSLINE_ONLINE2 = True
             RunOnSta(DialogResult.OK, Sub()
                                           For run As Integer = 1 To 2
-                                              Dim f As conf_ipF = Global.els4.My.MyProject.Forms.conf_ipF
-                                              AddHandler f.Shown, Sub()
-                                                                      f.txtGate.Text = "127.0.0.254"
+                                              Dim c As conf_ipF = Global.els4.My.MyProject.Forms.conf_ipF
+                                              AddHandler c.Shown, Sub()
+                                                                      ' what the dialog offers: the device's stored mask and gateway
+                                                                      paras.Add(c.txtMask.Text & " " & c.txtGate.Text)
                                                                       ' Mono's Windows Forms context posts to the thread of the first
                                                                       ' control (the start fixture's, gone), not to this one: without a
                                                                       ' context the winsock stand-in raises its events where they arrive
                                                                       SynchronizationContext.SetSynchronizationContext(Nothing)
-                                                                      f.cmdOk.PerformClick()
+                                                                      c.cmdOk.PerformClick()
+                                                                      results.Add(c.DialogResult)
                                                                       ' a failed run leaves the dialog open with its error
-                                                                      If f.DialogResult = DialogResult.None Then paras.Add(f.lblStatus.Text) : f.cmdEsc.PerformClick()
+                                                                      If c.DialogResult = DialogResult.None Then paras.Add(c.lblStatus.Text) : c.cmdEsc.PerformClick()
                                                                   End Sub
-                                              results.Add(f.ShowDialog())
-                                              paras.Add(ELS_4.device.TheklaPara)
-                                              f.Unload()
+                                              ' the device dialog opened anew, its button run as the demo licence keeps it disabled
+                                              Dim f As deviceF = Global.els4.My.MyProject.Forms.deviceF
+                                              ELS_4.deviceF_loaded = False
+                                              AddHandler f.Shown, Sub() f.BeginInvoke(Sub()
+                                                                                          GetType(deviceF).GetMethod("cmdConfigIPDevice_Click", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(f, {f.cmdConfigIPDevice, EventArgs.Empty})
+                                                                                          f.Unload()
+                                                                                      End Sub)
+                                              DEVICE1.Edit_Device(nr)
+                                              f.Dispose()
                                           Next
                                       End Sub)
-            Assert.True(results.SequenceEqual({DialogResult.OK, DialogResult.OK}), String.Join(vbLf, paras) & vbLf & LastMessage())
-            ' the manager found (type, serial, version) and its key, read back after each run
-            Assert.Equal(2, paras.Count)
-            Assert.All(paras, Sub(p) Assert.StartsWith("C012AB34CD0106", p))
+            nm.StandardInput.WriteLine("show")
+            Do
+                Dim s As String = nm.StandardOutput.ReadLine()
+                If s Is Nothing OrElse s = "ok" Then Exit Do
+                kept.Add(s)
+            Loop
         Finally
+            ELS_4.ELSLINE_ONLINE2 = False
             nm.StandardInput.WriteLine("quit")
             If Not nm.WaitForExit(5000) Then nm.Kill()
+            Exec("delete from quadalin.Lines where LineNr=?", line)
         End Try
+        Dim dxc3 As String = ELS_4.Get_Field("quadalin.Devices", "DX_C3", "where DeviceNr=" & nr, DbError)
+        Exec("delete from quadalin.Devices where DeviceNr=?", nr)
+        Dim info As String = String.Join(vbLf, paras.Concat(kept).Concat(Messages)) & vbLf & LastMessage()
+        Assert.True(results.SequenceEqual({DialogResult.OK, DialogResult.OK}), info)
+        Assert.Equal({"255.255.0.0 127.0.0.254", "255.255.0.0 127.0.0.254"}, paras)
+        ' the manager found (type, serial, version) and its key, as the line server reads them
+        Assert.Matches("^C012AB34CD0106[0-9A-F]{32}$", dxc3)
+        ' the module sends to the line's port server: its port and this machine's address
+        Dim ip() As Byte = Dns.GetHostEntry(Environment.MachineName).AddressList.First(Function(a) a.AddressFamily = AddressFamily.InterNetwork).GetAddressBytes()
+        Assert.Contains("netmanager Q " & (19100 + line).ToString("X4") & String.Concat(ip.Select(Function(x) x.ToString("X2"))), kept)
     End Sub
 
 End Class
