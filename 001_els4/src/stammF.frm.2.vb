@@ -862,13 +862,13 @@ next_GruppenNr:
                             If .SelectedItem IsNot Nothing Then
                                 ' The list row is matched by StammNr in SubItems(1). If no row is
                                 ' found, the key is built as "S-<type>-<StammNr>".
-                                If CStr(StammNr) = .SelectedItem.SubItems(1).Text Then
+                                If valI(.SelectedItem.SubItems(1).Text) = StammNr Then
                                     cx = .SelectedItem
                                     LvSelStammKey = .SelectedItem.Name
                                 Else
                                     els4F.lv2.UnSelectAll() 'V20131113
                                     For X = 1 To .ListItems.Count
-                                        If .ListItems(X - 1).SubItems(1).Text = CStr(StammNr) Then 'V20131128
+                                        If valI(.ListItems(X - 1).SubItems(1).Text) = StammNr Then 'V20131128
                                             .ListItems(X - 1).EnsureVisible()
                                             .ListItems(X - 1).Selected = True
                                             cx = .ListItems(X - 1)

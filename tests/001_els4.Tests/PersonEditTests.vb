@@ -1,0 +1,72 @@
+Imports System.Threading
+Imports els4
+
+' A person edited from the main window's list (Bearbeiten > Ändern): after OK the list shows the
+' saved name.
+Public Class PersonEditTests
+    Implements IClassFixture(Of StartFixture)
+
+    Private ReadOnly fx As StartFixture
+    Private Const TestStammNr As Integer = 9931
+
+    Public Sub New(ByVal f As StartFixture)
+        fx = f
+    End Sub
+
+    <Fact>
+    Public Sub EditedNameShowsInTheMainList()
+        Assert.True(fx.Started, "MainInit" & vbLf & LastMessage())
+        Dim locked As Boolean
+        ELS_4.bediener = "DBA"
+        DATABASE.DisconnectUser()
+        DATABASE.UserConnName = DATABASE.ConnectionName()
+        Assert.True(DATABASE.ConnectAsUser("DBA", "SQL", 0, locked), "ConnectAsUser" & vbLf & LastMessage())
+        Assert.True(ELS_4.Get_ELS_Config(), "Get_ELS_Config" & vbLf & LastMessage())
+        Exec("delete from quadalin.Stamms where StammNr=?", TestStammNr)
+        Exec("insert into quadalin.Stamms (StammNr, StammTyp, TransponderTyp, TransponderSNr, Name, Vorname, MandantNr, Gueltig_von, Gueltig_bis, LetzteAenderung_von) values (?, '01', '01', ?, ?, ?, 0, ?, ?, 'DBA')",
+             TestStammNr, "7E993101", "Editprobe", "Hanna", New Date(2020, 1, 1), New Date(2099, 12, 31, 23, 59, 0))
+        Dim saved As String = Nothing, listed As String = Nothing
+        Try
+            Dim t As New Thread(
+                Sub()
+                    Dim m As els4F = Global.els4.My.MyProject.Forms.els4F
+                    ELS_4.els4F_loaded = False                  ' this thread's window is a new one
+                    m.Show()
+                    Application.DoEvents()
+                    m.tv1.FindNode("tvlv-trspndr").Expand()
+                    m.tv1.NodeSelect(m.tv1.FindNode("tvlv-trspndr_01"))
+                    m.tv1.DoClick()
+                    For Each it As ListViewItem In m.lv1.ListItems
+                        If it.Text.StartsWith("Editprobe") Then it.Selected = True : it.Focused = True
+                    Next
+                    m.lv1.DoClick()
+                    Dim f As stammF = Global.els4.My.MyProject.Forms.stammF
+                    ELS_4.stammF_loaded = False                 ' this thread's dialog is a new one
+                    AddHandler f.Shown, Sub() f.BeginInvoke(Sub()
+                                                                f.txtEdit(1).Text = "Neuname"
+                                                                f.cmdOk.PerformClick()
+                                                                saved = CStr(f.Tag)
+                                                                If saved <> "ok" Then f.Unload()
+                                                            End Sub)
+                    m.mEdit_EditMode_Edit.PerformClick()
+                    Dim until As Date = Now.AddSeconds(30)
+                    Do While saved Is Nothing AndAlso Now < until
+                        Application.DoEvents()
+                        Thread.Sleep(20)
+                    Loop
+                    Application.DoEvents()
+                    For Each it As ListViewItem In m.lv1.ListItems
+                        If it.Name.EndsWith("_" & TestStammNr) Then listed = it.Text
+                    Next
+                End Sub)
+            t.SetApartmentState(ApartmentState.STA)
+            t.IsBackground = True
+            t.Start()
+            Assert.True(t.Join(60000), "els4F hangs" & vbLf & LastMessage())
+        Finally
+            Exec("delete from quadalin.Stamms where StammNr=?", TestStammNr)
+        End Try
+        Assert.True(saved = "ok", "not saved" & vbLf & LastMessage())
+        Assert.Equal("Neuname, Hanna", listed)
+    End Sub
+End Class
