@@ -64,7 +64,7 @@ Partial Module DEVICE1
          If ELSLINE_ONLINE2 Then
             .Text = LG(308) '"Leser"
          Else
-            .Text = LG(309) & " ..." '"Output_OLD auswählen ..."
+            .Text = LG(309) & " ..." '"Ereignisse lesen ..."
          End If
          .lblSelect.Text = LG(310) '"Bitte Leser, welcher entfernt oder aktualisiert werden soll markieren:"
 
@@ -283,7 +283,7 @@ subNext:
          ' An item of an old-output type must be the only counted item.
          If NrXL > 1 Then
             S = selectF.lvSelect.SelectedItemsString(3, ",")
-            TmpS = LG(309) & " ..." '"Output_OLD auswählen ..."
+            TmpS = LG(309) & " ..." '"Ereignisse lesen ..."
             TmpS = Format2(TmpS, S)
             TmpS = TmpS & vbCrLf & LG(315)
             MsgBox1(TmpS, MsgBoxStyle.Exclamation, "")

@@ -459,7 +459,7 @@ UnloadNow:
 		
 		
 		frmSettings.Text = LG(681)
-		frmSettings.BackColor = System.Drawing.ColorTranslator.FromOle(-2147483633)
+		frmSettings.BackColor = System.Drawing.SystemColors.Control
 		
 		' Eight ports, and each item's data is its port number 1 to 8.
 		For i = 0 To 7
@@ -478,7 +478,7 @@ UnloadNow:
 		lblPort(1).Text = ".........."
 		
 		frmXDev.Text = LG(720)
-		frmXDev.BackColor = System.Drawing.ColorTranslator.FromOle(-2147483633)
+		frmXDev.BackColor = System.Drawing.SystemColors.Control
 		lblDesc(0).Text = LG(120) & " :"
 		lblDesc(1).Text = ""
 		lblTyp(0).Text = LG(256) & " :"
@@ -491,7 +491,7 @@ UnloadNow:
 		FEIERTAG1.Get_FTagKalender_cb(cbFtagKalender)
 		
 		frmAction.Text = LG(325)
-		frmAction.BackColor = System.Drawing.ColorTranslator.FromOle(-2147483633)
+		frmAction.BackColor = System.Drawing.SystemColors.Control
 		
 		' With the designer values (Top 22, Left 14, Width 165), buttons 1 and 2 go to (14,22) and
 		' (187,22), and 3 and 4 to (14,46) and (187,46). Button 1 takes the place of hidden button

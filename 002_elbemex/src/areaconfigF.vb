@@ -1463,7 +1463,7 @@ Exit_Err:
 
         ' Initialisieren
         Me.frmXX.Text = ""
-        Me.frmXX.BackColor = ColorTranslator.FromOle(&H8000000F)
+        Me.frmXX.BackColor = SystemColors.Control
         lblXXDesc.Text = lg(199) & ": "
         txtXXDesc.Text = ""
 
@@ -1517,7 +1517,7 @@ Exit_Err:
         frmFrames.Text = ""
         Me.frmAlarm.ForeColor = ColorTranslator.FromOle(&HC00000)
         frmAlarm.Text = " " & lg(215) + " ..."
-        Me.frmAlarm.BackColor = ColorTranslator.FromOle(&H8000000F)
+        Me.frmAlarm.BackColor = SystemColors.Control
         Me.chkAlarmDoubleAccess.Text = lg(216) ' " falsche Bereichstür öffnen"
         Me.chkAlarmTimeOver.Text = lg(217) ' "Aufenthaltsdauer überschritten"
         Me.chkAlarmIfTriggered.Text = lg(218) ' " bei unter/überschreiten der Personenanzahl"
@@ -1529,7 +1529,7 @@ Exit_Err:
 
         Me.frmTime.ForeColor = ColorTranslator.FromOle(&HC00000)
         frmTime.Text = " " & lg(209) + " "
-        frmTime.BackColor = ColorTranslator.FromOle(&H8000000F)
+        frmTime.BackColor = SystemColors.Control
         optTime(0).Text = lg(207)
         optTime(1).Text = lg(208)
         lblTime.Text = lg(210) & ": "
@@ -1540,14 +1540,14 @@ Exit_Err:
         
         Me.frmCount.ForeColor = ColorTranslator.FromOle(&HC00000)
         frmCount.Text = " " & lg(212) + " "
-        frmCount.BackColor = ColorTranslator.FromOle(&H8000000F)
+        frmCount.BackColor = SystemColors.Control
         lblCount.Text = lg(213) & ": "
         txtCount.Text = ""
         lblCountInfo.Text = lg(214)
 
 
         frmButtons.Text = ""
-        frmButtons.BackColor = ColorTranslator.FromOle(&H8000000F)
+        frmButtons.BackColor = SystemColors.Control
         Me.cmdDel.Text = "&" & lg(221)
         Me.cmdOk.Text = "&" & lg(220)
         Me.cmdShow.Text = "&" & lg(18) + " ..."

@@ -1,0 +1,73 @@
+Imports System.Drawing
+Imports System.Threading
+Imports els4
+
+' Device jobs of els4 walked as a user sees them, behind the demo licence: the direct connection
+' dialog (directconnectF, Bearbeiten index 13 on a selected device once the licence's line
+' option is on) opened for a device row of its own, as the menu's code opens it.
+Public Class DeviceWalkTests
+    Implements IClassFixture(Of StartFixture)
+
+    Private Const DevNr As Integer = 10985
+    Private ReadOnly fx As StartFixture
+
+    Public Sub New(ByVal f As StartFixture)
+        fx = f
+    End Sub
+
+    ''' <summary>
+    ''' The dialog's frames take the control colour (ColorTranslator.FromOle(-2147483633) is the
+    ''' control colour under Windows only; Mono made it near-black and its buttons unreadable), and
+    ''' its third action, which reads the device's events (Read_Events), is captioned so.
+    ''' </summary>
+    <Fact>
+    Public Sub DirectConnectionShowsItsActionsReadable()
+        Assert.True(fx.Started, "MainInit" & vbLf & LastMessage())
+        Dim locked As Boolean
+        ELS_4.bediener = "DBA"
+        DATABASE.DisconnectUser()
+        DATABASE.UserConnName = DATABASE.ConnectionName()
+        Assert.True(DATABASE.ConnectAsUser("DBA", "SQL", 0, locked), "ConnectAsUser" & vbLf & LastMessage())
+        Assert.True(ELS_4.Get_ELS_Config(), "Get_ELS_Config" & vbLf & LastMessage())
+        Assert.True(DEVICE1.Get_Device_Typen(), "Get_Device_Typen" & vbLf & LastMessage())
+        If DC.dalbevio Is Nothing Then Assert.True(DC.Create_DalbeVio())
+        Exec("delete from quadalin.Devices where DeviceNr=?", DevNr)
+        Exec("insert into quadalin.Devices values(?,'32','0000A985',null,'127.0.0.1','1','Walk Direkt',0,1000,1,0,0,0,null,null,-256,0,0,null,null,null,null,null,null,null,null,null,1,0,'1111111111111111',repeat('1',256),now(),'DBA',0)", DevNr)
+        Dim frames As New List(Of Color)
+        Dim caption As String = ""
+        Dim ex As Exception = Nothing
+        Dim t As New Thread(Sub()
+                                Try
+                                    Dim f As directconnectF = Global.els4.My.MyProject.Forms.directconnectF
+                                    Dim done As Boolean
+                                    AddHandler f.Shown, Sub() f.BeginInvoke(Sub()
+                                                                                frames.AddRange({f.frmSettings.BackColor, f.frmXDev.BackColor, f.frmAction.BackColor})
+                                                                                caption = f.cmdAction(3).Text
+                                                                                f.Unload()
+                                                                                done = True
+                                                                            End Sub)
+                                    f.Tag = CStr(DevNr)
+                                    f.Show()
+                                    Dim until As Date = Now.AddSeconds(60)
+                                    Do While Not done AndAlso Now < until
+                                        Application.DoEvents()
+                                        Thread.Sleep(20)
+                                    Loop
+                                Catch e As Exception
+                                    ex = e
+                                End Try
+                            End Sub)
+        t.SetApartmentState(ApartmentState.STA)
+        t.IsBackground = True
+        Try
+            t.Start()
+            Assert.True(t.Join(120000), "directconnectF hangs" & vbLf & LastMessage())
+        Finally
+            Exec("delete from quadalin.Devices where DeviceNr=?", DevNr)
+        End Try
+        If ex IsNot Nothing Then Throw New Exception("directconnectF failed", ex)
+        Assert.Equal({SystemColors.Control, SystemColors.Control, SystemColors.Control}, frames)
+        Assert.Equal(ELS_4.RemoveShortCut(ELS_4.LG(46)), caption)
+    End Sub
+
+End Class
