@@ -17,7 +17,7 @@ Friend Class BatteryDepassivF
 
         txtSet(0) = txtSet0 : txtSet(1) = txtSet1 : txtSet(2) = txtSet2 : txtSet(3) = txtSet3
         Me.Text = LG(1551)
-        lblInfo.Text = Format2(LG(1552), xDeviceTypen(73))
+        lblInfo.Text = using1S(LG(1552), xDeviceTypen(73))
         s = Read_VarConfig(BATTERY_DEPASSIV_PARAMS, DbError)
         If DbError Then s = ""
         If Len(s) <> 12 * 4 Then s = ""

@@ -485,6 +485,7 @@ PROC_ERR:
 
         languageF.ShowDialog()
         DoEvents(False)
+        languageF.Unload()
 
         ' The cursor must be reset before the exit call, or its busy guard would reject it.
         MousePointer = MousePointerConstants.vbDefault
