@@ -1360,12 +1360,12 @@ HH_Ok:
 
         '-------------------------------------------------------------------------------------
         If cbAK.Enabled Then  ' Online ===========================================
-            cbAK.BackColor = ColorTranslator.FromOle(-2147483643)
+            cbAK.BackColor = SystemColors.Window
         Else
             cbAK.BackColor = ColorTranslator.FromOle(&HC0FFFF)
         End If
         If cbHandheld.Enabled Then
-            cbHandheld.BackColor = ColorTranslator.FromOle(-2147483643)
+            cbHandheld.BackColor = SystemColors.Window
         Else
             cbHandheld.BackColor = ColorTranslator.FromOle(&HC0FFFF)
         End If

@@ -215,7 +215,7 @@ ReadRESTOfInputData2:
         End If
 
         If cbAK.Enabled = True Then
-          cbAK.BackColor = System.Drawing.ColorTranslator.FromOle(-2147483643)
+          cbAK.BackColor = System.Drawing.SystemColors.Window
         End If
       End If
     End If

@@ -327,7 +327,7 @@ Friend Class geraetenrF
         UnloadMode = CONSTS.UnloadModeEnum.ulLoading
         CenterToParent()
         Text = LG(155) '"Gerätenummer eingeben"
-        Frame1.BackColor = System.Drawing.ColorTranslator.FromOle(&H8000000F)
+        Frame1.BackColor = System.Drawing.SystemColors.Control
         Frame1.Text = ""
         ' The Tags keep the default texts that Shown copies back for the types that use them.
         lblInfo.Tag = LG(156) '"Nummer als Hexadezimalzahl in der linken Spalte eingeben!"
@@ -335,7 +335,7 @@ Friend Class geraetenrF
         cbDeviceTyp.Enabled = False
         cbDeviceTyp.Visible = False
         txtDeviceNr.Text = ""
-        lblDeviceDesc.BackColor = System.Drawing.ColorTranslator.FromOle(&H8000000F)
+        lblDeviceDesc.BackColor = System.Drawing.SystemColors.Control
         lblDeviceDesc.Text = ""
         cmdOK.Text = LG(9)
         cmdEsc.Text = LG(10)

@@ -42,7 +42,11 @@ Namespace Microsoft.VisualBasic.Compatibility.VB6
             If TypeOf o Is ListBoxItem Then
                 DirectCast(o, ListBoxItem).ItemData = ItemData
             Else
+                ' a CheckedListBox of Mono clears the check mark of a replaced entry; it is kept
+                Dim chk As CheckedListBox = TryCast(List, CheckedListBox)
+                Dim st As CheckState = If(chk Is Nothing, CheckState.Unchecked, chk.GetItemCheckState(Index))
                 Items(Index) = New ListBoxItem(o.ToString(), ItemData)
+                If chk IsNot Nothing Then chk.SetItemCheckState(Index, st)
             End If
         End Sub
 

@@ -1,0 +1,79 @@
+Imports System.Drawing
+Imports System.Threading
+Imports els4
+
+' The jobs of the Konfiguration menu that gave a wrong result in use: the device dialog's event
+' settings and its colours.
+Public Class KonfigMenuTests
+    Implements IClassFixture(Of StartFixture)
+
+    Private ReadOnly fx As StartFixture
+    Private Const TestDeviceNr As Integer = 19525
+
+    Public Sub New(ByVal f As StartFixture)
+        fx = f
+    End Sub
+
+    ''' <summary>Login and what els4F_Shown reads after its licence checks.</summary>
+    Private Sub Login()
+        Assert.True(fx.Started, "MainInit" & vbLf & LastMessage())
+        Dim locked As Boolean
+        ELS_4.bediener = "DBA"
+        DATABASE.DisconnectUser()
+        DATABASE.UserConnName = DATABASE.ConnectionName()
+        Assert.True(DATABASE.ConnectAsUser("DBA", "SQL", 0, locked), "ConnectAsUser" & vbLf & LastMessage())
+        Assert.True(ELS_4.Get_ELS_Config(), "Get_ELS_Config" & vbLf & LastMessage())
+        ELS_4.xLG_DB = 1
+        Assert.True(HISTORY1.Read_EventDesc(), "Read_EventDesc" & vbLf & LastMessage())
+        Assert.True(DEVICE1.Get_Device_Typen(), "Get_Device_Typen" & vbLf & LastMessage())
+    End Sub
+
+    ''' <summary>Runs a job that shows forms on an STA thread of its own.</summary>
+    Private Shared Sub RunOnSta(ByVal job As ThreadStart)
+        Dim t As New Thread(job)
+        t.SetApartmentState(ApartmentState.STA)
+        t.IsBackground = True
+        t.Start()
+        Assert.True(t.Join(60000), "the dialog hangs" & vbLf & LastMessage())
+    End Sub
+
+    <Fact>
+    Public Sub DeviceDialogOkKeepsTheStoredEventSettings()
+        Login()
+        Exec("delete from quadalin.Devices where DeviceNr=?", TestDeviceNr)
+        Exec("insert into quadalin.Devices (DeviceNr, DeviceTyp, DeviceSerienNr, TCP_HostPort, Beschreibung, LineNr, Max_Transponder, FTagKalenderNr, DX_S0, DX_S1, DX_I1, DX_I2, DX_I3, Status, ZE_Buchung, SP_EreigLogs, SP_Ereignis, LetzteAenderung_von, MandantNr) values (?, '32', ?, '0', 'Ereignistest', 0, 1000, 1, 0, 0, -256, 0, 0, 1, 0, ?, ?, 'DBA', 0)",
+             TestDeviceNr, "0000B955", New String("1"c, 16), New String("1"c, 256))
+        Dim DbError As Boolean, listed, checkedOnes As Integer, stored As String, statusBack As Color
+        Try
+            ' Konfiguration > Geräte, the device opened with Ändern, its name changed, OK
+            RunOnSta(Sub()
+                         ' the main window, in whose lists OK shows the changed device
+                         Dim m As els4F = Global.els4.My.MyProject.Forms.els4F
+                         ELS_4.els4F_loaded = False                 ' this thread's window is a new one
+                         m.Show()
+                         m.Select_tv1("tvlv-geraet_X1", False, False)
+                         Application.DoEvents()
+                         Dim f As deviceF = Global.els4.My.MyProject.Forms.deviceF
+                         ELS_4.deviceF_loaded = False               ' this thread's dialog is a new one
+                         AddHandler f.Shown, Sub() f.BeginInvoke(Sub()
+                                                                    listed = f.lstSpEreig.Items.Count
+                                                                    checkedOnes = f.lstSpEreig.CheckedItems.Count
+                                                                    statusBack = f.cbAK.BackColor
+                                                                    f.txtEdit(1).Text = "Ereignistest 2"
+                                                                    f.cmdOk.PerformClick()
+                                                                End Sub)
+                         DEVICE1.Edit_Device(TestDeviceNr)
+                         f.Dispose()
+                     End Sub)
+            stored = ELS_4.Get_Field("quadalin.Devices", "SP_Ereignis", "where DeviceNr=" & TestDeviceNr, DbError)
+        Finally
+            Exec("delete from quadalin.Devices where DeviceNr=?", TestDeviceNr)
+        End Try
+        ' every event the device may log shows checked, as stored, and OK keeps them
+        Assert.True(listed > 0)
+        Assert.Equal(listed, checkedOnes)
+        Assert.Equal(New String("1"c, 256), stored)
+        ' the status list of an editable device on the window colour (not OLE's black &H80000005)
+        Assert.Equal(SystemColors.Window, statusBack)
+    End Sub
+End Class
