@@ -351,7 +351,7 @@ ExitFunction:
 		frm1.Text = " " & Format2(LG(494), LG(1368)) & " " '- Bediener
 
 		'------------- nur Text -------------
-		frm1.BackColor = System.Drawing.ColorTranslator.FromOle(&H8000000F)
+		frm1.BackColor = System.Drawing.SystemColors.Control
 		lblInfo.Text = ".........."
 		pic1.Image = els4F.imgLargeIcons.Images(63)
 

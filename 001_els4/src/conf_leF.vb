@@ -747,7 +747,7 @@ Private Sub conf_leF_Load(ByVal eventSender As System.Object, ByVal eventArgs As
 
         j = i + 1
         frmx(i).Text = " " & Format2(LG(494), LG(13) & ": " & CStr(j)) & " " '=>> Leser Nr. " Zusatzleser.
-        frmx(i).BackColor = System.Drawing.ColorTranslator.FromOle(&H8000000F)
+        frmx(i).BackColor = System.Drawing.SystemColors.Control
         lblInfo(i).Text = ".........." '10 x
 
         pic(i).Image = My.Forms.els4F.imgLargeIcons.Images(57)

@@ -398,7 +398,7 @@ Partial Friend Class els4F
 
             Case "Key_Gruppen"
 
-                Key = "G-" & SplitKey(1)
+                Key = "G-" & str0S(SplitKey(1), 4)
                 If DoEditMode Then DoEditModeAll()
 
             Case "Key_Group_Devices"

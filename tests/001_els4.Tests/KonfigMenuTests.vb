@@ -3,12 +3,13 @@ Imports System.Threading
 Imports els4
 
 ' The jobs of the Konfiguration menu that gave a wrong result in use: the device dialog's event
-' settings and its colours.
+' settings and its colours, a group chosen in the list of Konfiguration > Gruppen.
 Public Class KonfigMenuTests
     Implements IClassFixture(Of StartFixture)
 
     Private ReadOnly fx As StartFixture
     Private Const TestDeviceNr As Integer = 19525
+    Private Const TestGruppenNr As Integer = 95
 
     Public Sub New(ByVal f As StartFixture)
         fx = f
@@ -75,5 +76,43 @@ Public Class KonfigMenuTests
         Assert.Equal(New String("1"c, 256), stored)
         ' the status list of an editable device on the window colour (not OLE's black &H80000005)
         Assert.Equal(SystemColors.Window, statusBack)
+    End Sub
+
+    <Fact>
+    Public Sub GroupChosenInTheListOpensWithEdit()
+        Login()
+        Exec("delete from quadalin.Gruppen where GruppenNr=?", TestGruppenNr)
+        Exec("insert into quadalin.Gruppen (GruppenNr, Beschreibung, LetzteAenderung_von, MandantNr) values (?, 'Listgruppe', 'DBA', 1)", TestGruppenNr)
+        Dim opened As String = Nothing
+        Try
+            RunOnSta(Sub()
+                         Dim m As els4F = Global.els4.My.MyProject.Forms.els4F
+                         ELS_4.els4F_loaded = False                 ' this thread's window is a new one
+                         m.Show()
+                         Application.DoEvents()
+                         ' Konfiguration > Gruppen, the group clicked in the list, Bearbeiten > Ändern
+                         m.tv1.NodeSelect(m.tv1.FindNode("tvlv-gruppe"))
+                         m.tv1.DoClick()
+                         For Each it As ListViewItem In m.lv1.ListItems
+                             If it.Text = "Listgruppe" Then it.Selected = True : it.Focused = True
+                         Next
+                         m.lv1.DoClick()
+                         Dim f As gruppeF = Global.els4.My.MyProject.Forms.gruppeF
+                         ELS_4.gruppeF_loaded = False                ' this thread's dialog is a new one
+                         AddHandler f.Shown, Sub() f.BeginInvoke(Sub()
+                                                                    opened = f.txtEdit(1).Text
+                                                                    f.Unload()
+                                                                End Sub)
+                         m.mEdit_EditMode_Edit.PerformClick()
+                         Dim until As Date = Now.AddSeconds(20)
+                         Do While opened Is Nothing AndAlso Now < until
+                             Application.DoEvents()
+                             Thread.Sleep(20)
+                         Loop
+                     End Sub)
+        Finally
+            Exec("delete from quadalin.Gruppen where GruppenNr=?", TestGruppenNr)
+        End Try
+        Assert.True(opened = "Listgruppe", "no group dialog: " & LastMessage())
     End Sub
 End Class
