@@ -3,13 +3,15 @@ Imports System.Threading
 Imports els4
 
 ' The jobs of the Konfiguration menu that gave a wrong result in use: the device dialog's event
-' settings and its colours, a group chosen in the list of Konfiguration > Gruppen.
+' settings and its colours, a group chosen in the list of Konfiguration > Gruppen, the question
+' before a holiday calendar is deleted.
 Public Class KonfigMenuTests
     Implements IClassFixture(Of StartFixture)
 
     Private ReadOnly fx As StartFixture
     Private Const TestDeviceNr As Integer = 19525
     Private Const TestGruppenNr As Integer = 95
+    Private Const TestKalenderNr As Integer = 95
 
     Public Sub New(ByVal f As StartFixture)
         fx = f
@@ -114,5 +116,39 @@ Public Class KonfigMenuTests
             Exec("delete from quadalin.Gruppen where GruppenNr=?", TestGruppenNr)
         End Try
         Assert.True(opened = "Listgruppe", "no group dialog: " & LastMessage())
+    End Sub
+
+    <Fact>
+    Public Sub HolidayCalendarDeleteAsksToDelete()
+        Login()
+        Exec("delete from quadalin.FTagKalender where FTagKalenderNr=?", TestKalenderNr)
+        Exec("insert into quadalin.FTagKalender (FTagKalenderNr, Beschreibung, LetzteAenderung_von, MandantNr) values (?, 'Löschprobe', 'DBA', 0)", TestKalenderNr)
+        Dim asked As String = "", before As Integer = LastMessage().Length
+        Try
+            RunOnSta(Sub()
+                         Dim m As els4F = Global.els4.My.MyProject.Forms.els4F
+                         ELS_4.els4F_loaded = False                 ' this thread's window is a new one
+                         m.Show()
+                         Application.DoEvents()
+                         ' Konfiguration > Feiertage, the calendar clicked in the list, Bearbeiten > Löschen
+                         m.tv1.NodeSelect(m.tv1.FindNode("tvlv-ftagkl"))
+                         m.tv1.DoClick()
+                         For Each it As ListViewItem In m.lv1.ListItems
+                             If it.Text = "Löschprobe" Then it.Selected = True : it.Focused = True
+                         Next
+                         m.lv1.DoClick()
+                         m.mEdit_EditMode_Delete.PerformClick()
+                         ' the question goes to els4.err in the unattended mode, which answers it Ok (not Yes)
+                         Dim until As Date = Now.AddSeconds(20)
+                         Do While Not asked.Contains("Löschprobe") AndAlso Now < until
+                             Application.DoEvents()
+                             Thread.Sleep(20)
+                             asked = LastMessage().Substring(before)
+                         Loop
+                     End Sub)
+        Finally
+            Exec("delete from quadalin.FTagKalender where FTagKalenderNr=?", TestKalenderNr)
+        End Try
+        Assert.Contains("Feiertagskalender Löschprobe wirklich löschen?", asked)
     End Sub
 End Class
