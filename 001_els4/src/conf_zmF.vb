@@ -89,11 +89,11 @@ Friend Class conf_zmF
         On Error GoTo L1
 
         If cb(idx).SelectedIndex = 0 Then
-            cb(idx).BackColor = System.Drawing.ColorTranslator.FromOle(&H80000005)
+            cb(idx).BackColor = System.Drawing.SystemColors.Window
             ' Modules must be contiguous, so clearing one clears and disables every module after
             ' it.
             For i = idx + 1 To 4
-                cb(i).BackColor = System.Drawing.ColorTranslator.FromOle(&H80000005)
+                cb(i).BackColor = System.Drawing.SystemColors.Window
                 cb(i).ForeColor = System.Drawing.ColorTranslator.FromOle(&H80000012)
                 cb(i).SelectedIndex = 0
                 cb(i).Enabled = False
