@@ -70,6 +70,7 @@ Public Class KonfigMenuTests
                      End Sub)
             stored = ELS_4.Get_Field("quadalin.Devices", "SP_Ereignis", "where DeviceNr=" & TestDeviceNr, DbError)
         Finally
+            Exec("delete from quadalin.Device_History where DeviceNr=?", TestDeviceNr)
             Exec("delete from quadalin.Devices where DeviceNr=?", TestDeviceNr)
         End Try
         ' every event the device may log shows checked, as stored, and OK keeps them
