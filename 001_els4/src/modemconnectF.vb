@@ -602,9 +602,9 @@ ausSB:
 
 
         frmConnect.Text = "" ' "frmConnect"
-        frmConnect.BackColor = System.Drawing.ColorTranslator.FromOle(&H8000000F)
+        frmConnect.BackColor = System.Drawing.SystemColors.Control
         frmConnected.Text = "" 'frmConnecred"
-        frmConnected.BackColor = System.Drawing.ColorTranslator.FromOle(&H8000000F)
+        frmConnected.BackColor = System.Drawing.SystemColors.Control
         lblConnectInfo.Text = "" ' "ConnectInfo"
 
         cmdEsc.Text = LG(10) ' "Abbruch"
