@@ -114,11 +114,13 @@ Public Class PrintTests
                          journalF.Unload()
                      End Sub)
             ' each column's value in the first row under its header (at a pitch of 2 points, as the
-            ' page places them), and no word past the right margin (an inch)
+            ' page places them; pdftotext rounds a word to one place either side), and no word past
+            ' the right margin (an inch)
             Dim page() As String = Split(PrintedPdf(since, "pdftotext", Split(lastRow)(1), "-layout -fixed 2 "), vbLf)
             Dim head As Integer = Array.FindIndex(page, Function(l) l.Contains(heads(0)) AndAlso l.Contains(heads(1)))
             For i As Integer = 0 To heads.Count - 1
-                Assert.Equal(Split(cells(i))(0), Split(Mid(page(head + 1), page(head).IndexOf(heads(i)) + 1))(0))
+                Dim at As Integer = page(head).IndexOf(heads(i))
+                Assert.Contains(Split(cells(i))(0), {Split(Mid(page(head + 1), Math.Max(1, at)))(0), Split(Mid(page(head + 1), at + 1))(0), Split(Mid(page(head + 1), at + 2))(0)})
             Next
             Dim box As String = PrintedPdf(since, "pdftotext", ">" & Split(lastRow)(1) & "<", "-bbox ")
             Dim right As Double = Val(Regex.Match(box, "page width=""([\d.]+)""").Groups(1).Value) - 72
