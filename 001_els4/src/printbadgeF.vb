@@ -116,6 +116,8 @@ Friend Class printbadgeF
         Dim dest As Rectangle = New Rectangle
         Dim src As Rectangle = New Rectangle
 
+        ' Mono draws in points, where the page counts in hundredths of an inch
+        If Type.GetType("Mono.Runtime") IsNot Nothing Then ev.Graphics.ScaleTransform(0.72, 0.72)
         src.Location = New Point(0, 0)
         src.Size = ximage1.Size
         dest.Location = New Point(0, 0)
@@ -570,7 +572,7 @@ ErrorHandler:
 
         '' Form limits larger 1 Pixel, sonst wird das
         '' bottom/right border nicht gezeichnet
-        Me.Size = New System.Drawing.Size(picW + 2, picH + 2)
+        Me.ClientSize = New System.Drawing.Size(picW + 2, picH + 2)
 
         rtb1.Size = pic1.Size
         rtb1.Location = pic1.Location

@@ -65,7 +65,7 @@ Partial Friend Class stammF
             picUser.Image = New Bitmap(bmp)
             bmp.Dispose()
             v = AppDir & TS_SESSION_ID & "PicData1.$$$"
-            picUser.Image.Save(v)
+            picUser.Image.Save(Replace(v, "\", "/"))   ' GDI+ (libgdiplus) takes no "\" path
         End If
         w = FreeFile()
         FileOpen(w, v, OpenMode.Binary)
@@ -328,7 +328,7 @@ ende:
         On Error GoTo Ere
         ' The file is what paste loads. arX(15) becomes "1" only if both saving and the clipboard
         ' succeed.
-        picTemp.Image.Save(v)
+        picTemp.Image.Save(Replace(v, "\", "/"))   ' GDI+ (libgdiplus) takes no "\" path
         My.Computer.Clipboard.SetImage(picTemp.Image)
         arX(15) = "1"
         GoTo ende
