@@ -125,6 +125,7 @@ Public Class PersonJobsTests
         Finally
             Exec("delete from quadalin.Stamm_PicData where StammNr=?", StammNr)
             Exec("delete from quadalin.Stamms where StammNr=?", StammNr)
+            Exec("delete from quadalin.Journal where Vorgang like ?", "%[Person: " & StammNr & "]%")
             File.Delete(photo)
         End Try
     End Sub
