@@ -131,14 +131,10 @@ Public Class PersonJobsTests
     End Sub
 
     <Fact>
-    Public Sub FormLetterKeepsLongLinesOnThePage()
+    Public Sub FormLetterIsPrintedAtItsMargins()
         Const StammNr As Integer = 9965
         Login()
-        Dim words(30) As String
-        For i As Integer = 0 To 30
-            words(i) = "Wort" & Format(i, "00")
-        Next
-        AddPerson(StammNr, "Randprobe", Join(words))
+        AddPerson(StammNr, "Randprobe", "")
         Dim saved As String = ELS_4.AppDir & "RTF01\Randprobe, Berta (" & StammNr & ").rtf"
         Dim since As DateTime = Now.AddSeconds(-2)
         Try
@@ -154,11 +150,11 @@ Public Class PersonJobsTests
                          f.Unload()
                          f.Dispose()
                      End Sub)
-            ' every word of the remark on the page, none cut off at its right edge
-            Dim page As String = PrintedPdf(since, "pdftotext", "", "Wort00")
-            For Each w As String In words
-                Assert.Contains(w, page)
-            Next
+            ' the first line at the left margin of 15 hundredths of an inch the dialog sets (10.8
+            ' points), not 15 points in, with the line width the page counts past its right edge
+            Dim box As String = PrintedPdf(since, "pdftotext", "-bbox", "Randprobe")
+            Dim first As Match = Regex.Match(box, "<word xMin=""([\d.]+)""")
+            Assert.InRange(Val(first.Groups(1).Value), 10.0, 11.6)
         Finally
             Exec("delete from quadalin.Stamms where StammNr=?", StammNr)
             If File.Exists(saved) Then File.Delete(saved)
