@@ -645,7 +645,7 @@ err_ConvertRTF:
         prnDoc = rtb.PrintDocument
 
         frmPaperBin.Text = LG(1153)
-        Me.frmPaperBin.BackColor = System.Drawing.ColorTranslator.FromOle(&H8000000F)
+        Me.frmPaperBin.BackColor = System.Drawing.SystemColors.Control
         ' Each Tag is a PaperSource RawKind. PrintRTF assigns it, and cbPrinter_ClickX matches it
         ' against the printer's sources.
         optPaperBin(0).Text = LG(1154) : optPaperBin(0).Tag = "15"
@@ -672,7 +672,7 @@ err_ConvertRTF:
         End If
 
         Me.frmPaperX.Text = LG(1159)
-        Me.frmPaperX.BackColor = System.Drawing.ColorTranslator.FromOle(&H8000000F)
+        Me.frmPaperX.BackColor = System.Drawing.SystemColors.Control
         chkOrientation.Text = LG(1160)
         chkSecondCopy.Text = LG(1161)
         chkFileRTF.Text = StammNrRTF()

@@ -177,7 +177,7 @@ Friend Class transpondernrF
         Me.Text = LG(158)
 
         'Label
-        Me.Frame1.BackColor = System.Drawing.ColorTranslator.FromOle(&H8000000F)
+        Me.Frame1.BackColor = System.Drawing.SystemColors.Control
         Me.Frame1.Text = ""
 
         lblInfo.Tag = LG(159)
