@@ -113,19 +113,19 @@ Public Class PrintTests
                          journalF.mFile_Print_Click(journalF.mFile_Print, EventArgs.Empty)
                          journalF.Unload()
                      End Sub)
-            ' each column's value in the first row under its header (at a pitch of 2 points, as the
-            ' page places them; pdftotext rounds a word to one place either side), and no word past
-            ' the right margin (an inch)
-            Dim page() As String = Split(PrintedPdf(since, "pdftotext", Split(lastRow)(1), "-layout -fixed 2 "), vbLf)
-            Dim head As Integer = Array.FindIndex(page, Function(l) l.Contains(heads(0)) AndAlso l.Contains(heads(1)))
-            For i As Integer = 0 To heads.Count - 1
-                Dim at As Integer = page(head).IndexOf(heads(i))
-                Assert.Contains(Split(cells(i))(0), {Split(Mid(page(head + 1), Math.Max(1, at)))(0), Split(Mid(page(head + 1), at + 1))(0), Split(Mid(page(head + 1), at + 2))(0)})
-            Next
+            ' on the first page each column's value in the first row starts where its header starts,
+            ' and no word passes the right margin (an inch)
             Dim box As String = PrintedPdf(since, "pdftotext", ">" & Split(lastRow)(1) & "<", "-bbox ")
             Dim right As Double = Val(Regex.Match(box, "page width=""([\d.]+)""").Groups(1).Value) - 72
             For Each m As Match In Regex.Matches(box, "xMax=""([\d.]+)""")
                 Assert.True(Val(m.Groups(1).Value) <= right, m.Value & " > " & right)
+            Next
+            Dim words = Regex.Matches(Split(box, "</page>")(0), "xMin=""([\d.]+)"" yMin=""([\d.]+)""[^>]*>([^<]*)<").Cast(Of Match)().Select(Function(m) Tuple.Create(Val(m.Groups(1).Value), Val(m.Groups(2).Value), m.Groups(3).Value)).ToList()
+            Dim headY As Double = words.First(Function(w) w.Item3 = Split(heads(1))(0)).Item2
+            Dim rowY As Double = words.Where(Function(w) w.Item2 > headY + 1).Min(Function(w) w.Item2)
+            For i As Integer = 0 To heads.Count - 1
+                Dim headX As Double = words.First(Function(w) Math.Abs(w.Item2 - headY) < 1 AndAlso w.Item3 = Split(heads(i))(0)).Item1
+                Assert.True(words.Exists(Function(w) Math.Abs(w.Item2 - rowY) < 1 AndAlso Math.Abs(w.Item1 - headX) < 1 AndAlso w.Item3 = Split(cells(i))(0)), heads(i) & ": " & cells(i))
             Next
         Finally
             Exec("delete from quadalin.Journal where Vorgang like ?", "%(PrintTests)%")
