@@ -12,36 +12,11 @@ Public Class DateiMenuTests
         fx = f
     End Sub
 
-    Private Sub Login()
-        Assert.True(fx.Started, "MainInit" & vbLf & LastMessage())
-        Dim locked As Boolean
-        ELS_4.bediener = "DBA"
-        DATABASE.DisconnectUser()
-        DATABASE.UserConnName = DATABASE.ConnectionName()
-        Assert.True(DATABASE.ConnectAsUser("DBA", "SQL", 0, locked), "ConnectAsUser" & vbLf & LastMessage())
-    End Sub
-
-    Private Shared Sub RunOnSta(ByVal job As ThreadStart)
-        Dim ex As Exception = Nothing
-        Dim t As New Thread(Sub()
-                                Try
-                                    job()
-                                Catch e As Exception
-                                    ex = e
-                                End Try
-                            End Sub)
-        t.SetApartmentState(ApartmentState.STA)
-        t.IsBackground = True
-        t.Start()
-        Assert.True(t.Join(120000), "job hangs" & vbLf & LastMessage())
-        If ex IsNot Nothing Then Throw New Exception("job failed", ex)
-    End Sub
-
     ' The dialog left undisposed after Datei > Sprache was finalized at the program's end, when
     ' the main window it belonged to was gone, and ended the program with an unhandled exception.
     <Fact>
     Public Sub LanguageDialogIsUnloadedAfterTheMenuItem()
-        Login()
+        LoginAsDba(fx)
         Dim dlg As languageF = Nothing
         RunOnSta(Sub()
                      Dim m As els4F = Global.els4.My.MyProject.Forms.els4F
@@ -59,7 +34,7 @@ Public Class DateiMenuTests
     ' The heading named the PRO device type in place of its "#", not after it.
     <Fact>
     Public Sub BatteryDialogNamesTheDeviceTypeInItsHeading()
-        Login()
+        LoginAsDba(fx)
         Assert.True(DEVICE1.Get_Device_Typen(), "Get_Device_Typen" & vbLf & LastMessage())
         Dim info As String = Nothing
         RunOnSta(Sub()

@@ -40,12 +40,7 @@ Public Class DeviceCommTests
 
     ''' <summary>Login, els4F's start jobs, then the device row with its IP address and port.</summary>
     Private Function PrepareDevice() As Integer
-        Assert.True(fx.Started, "MainInit" & vbLf & LastMessage())
-        Dim locked As Boolean
-        ELS_4.bediener = "DBA"
-        DATABASE.DisconnectUser()
-        DATABASE.UserConnName = DATABASE.ConnectionName()
-        Assert.True(DATABASE.ConnectAsUser("DBA", "SQL", 0, locked), "ConnectAsUser" & vbLf & LastMessage())
+        LoginAsDba(fx)
         Assert.True(ELS_4.Get_ELS_Config(), "Get_ELS_Config" & vbLf & LastMessage())
         Assert.True(ELS_4.DEMO_VERSION)
         ELS_4.xLG_DB = 1

@@ -55,12 +55,7 @@ Public Class DeviceJobTests
     ''' (Insert_Device_Dummy: type and serial) with its IP address and port.
     ''' </summary>
     Private Function PrepareDevice() As Integer
-        Assert.True(fx.Started, "MainInit" & vbLf & LastMessage())
-        Dim locked As Boolean
-        ELS_4.bediener = "DBA"
-        DATABASE.DisconnectUser()
-        DATABASE.UserConnName = DATABASE.ConnectionName()
-        Assert.True(DATABASE.ConnectAsUser("DBA", "SQL", 0, locked), "ConnectAsUser" & vbLf & LastMessage())
+        LoginAsDba(fx)
         Assert.True(ELS_4.Get_ELS_Config(), "Get_ELS_Config" & vbLf & LastMessage())
         Assert.True(ELS_4.DEMO_VERSION)
         ' els4F_Shown after its licence checks: event texts, device types, dalbevio and its ports
@@ -77,23 +72,6 @@ Public Class DeviceJobTests
         Assert.True(DEVICE1.Update_DeviceFeldX(DevTyp, nr, "TCP_HostPort", CStr(Port), "Port", "DBA", True), "TCP_HostPort" & vbLf & LastMessage())
         Return nr
     End Function
-
-    ''' <summary>Runs a job that shows modal forms on an STA thread of its own.</summary>
-    Private Shared Sub RunOnSta(ByVal job As ThreadStart)
-        Dim ex As Exception = Nothing
-        Dim t As New Thread(Sub()
-                                Try
-                                    job()
-                                Catch e As Exception
-                                    ex = e
-                                End Try
-                            End Sub)
-        t.SetApartmentState(ApartmentState.STA)
-        t.IsBackground = True
-        t.Start()
-        Assert.True(t.Join(120000), "job hangs" & vbLf & LastMessage())
-        If ex IsNot Nothing Then Throw New Exception("job failed", ex)
-    End Sub
 
     <Fact>
     Public Sub DeviceDialogReadsTheDeviceClock()

@@ -22,12 +22,7 @@ Public Class DeviceWalkTests
     ''' </summary>
     <Fact>
     Public Sub DirectConnectionShowsItsActionsReadable()
-        Assert.True(fx.Started, "MainInit" & vbLf & LastMessage())
-        Dim locked As Boolean
-        ELS_4.bediener = "DBA"
-        DATABASE.DisconnectUser()
-        DATABASE.UserConnName = DATABASE.ConnectionName()
-        Assert.True(DATABASE.ConnectAsUser("DBA", "SQL", 0, locked), "ConnectAsUser" & vbLf & LastMessage())
+        LoginAsDba(fx)
         Assert.True(ELS_4.Get_ELS_Config(), "Get_ELS_Config" & vbLf & LastMessage())
         Assert.True(DEVICE1.Get_Device_Typen(), "Get_Device_Typen" & vbLf & LastMessage())
         If DC.dalbevio Is Nothing Then Assert.True(DC.Create_DalbeVio())

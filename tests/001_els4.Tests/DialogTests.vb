@@ -23,12 +23,7 @@ Public Class DialogTests
 
     ''' <summary>Login and what els4F_Shown reads after its licence checks.</summary>
     Private Sub Login()
-        Assert.True(fx.Started, "MainInit" & vbLf & LastMessage())
-        Dim locked As Boolean
-        ELS_4.bediener = "DBA"
-        DATABASE.DisconnectUser()
-        DATABASE.UserConnName = DATABASE.ConnectionName()
-        Assert.True(DATABASE.ConnectAsUser("DBA", "SQL", 0, locked), "ConnectAsUser" & vbLf & LastMessage())
+        LoginAsDba(fx)
         Assert.True(ELS_4.Get_ELS_Config(), "Get_ELS_Config" & vbLf & LastMessage())
         Assert.True(ELS_4.DEMO_VERSION)
         ELS_4.xLG_DB = 1                                ' S4 of ELS_VarConfig, seeded 1

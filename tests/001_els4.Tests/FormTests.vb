@@ -16,19 +16,9 @@ Public Class FormTests
     End Sub
 
 
-    Private Sub Login()
-        Assert.True(fx.Started, "MainInit" & vbLf & LastMessage())
-        Dim locked As Boolean
-        ELS_4.bediener = "DBA"
-        DATABASE.DisconnectUser()
-        DATABASE.UserConnName = DATABASE.ConnectionName()
-        Assert.True(DATABASE.ConnectAsUser("DBA", "SQL", 0, locked), "ConnectAsUser " & DATABASE.LastSqlError & vbLf & LastMessage())
-    End Sub
-
-
     <Fact>
     Public Sub StammFReadsThePersonRowByPosition()
-        Login()
+        LoginAsDba(fx)
         Exec("delete from quadalin.Stamms where StammNr=?", TestStammNr)
         Exec("insert into quadalin.Stamms (StammNr, StammTyp, TransponderTyp, TransponderSNr, Name, Vorname, MandantNr, LetzteAenderung_von) values (?, '01', '01', ?, ?, ?, 0, 'DBA')",
              TestStammNr, "7E990199", "Formtest", "Anna")
@@ -55,7 +45,7 @@ Public Class FormTests
     ' them, their events routed to stammF's handlers, and the key check of a validity field.
     <Fact>
     Public Sub PersonDialogFillsItsFieldArraysAndChecksTheirKeys()
-        Login()
+        LoginAsDba(fx)
         Exec("delete from quadalin.Stamms where StammNr=?", TestStammNr)
         Exec("insert into quadalin.Stamms (StammNr, StammTyp, TransponderTyp, TransponderSNr, Name, Vorname, MandantNr, LetzteAenderung_von) values (?, '01', '01', ?, ?, ?, 0, 'DBA')",
              TestStammNr, "7E990198", "Formtest", "Anna")
@@ -97,7 +87,7 @@ Public Class FormTests
 
     <Fact>
     Public Sub ListsOfTheDialogsHoldWhatTheirCallersSelect()
-        Login()
+        LoginAsDba(fx)
         ' deviceF selects the device's calendar, 0 for a new area, in this list
         Dim cb As New ComboBox
         Assert.True(FEIERTAG1.Get_FTagKalender_cb(cb), LastMessage())
@@ -113,7 +103,7 @@ Public Class FormTests
 
     <Fact>
     Public Sub JournalListShowsTheTextAndFiltersOnTheAction()
-        Login()
+        LoginAsDba(fx)
         Assert.True(DATABASE.Write_Journal("O", "FormTests", "", "Journaltext", "DBA", 0, True), LastMessage())
         Try
             ' the columns USER1.Get_Journal_lv1 reads and filters on

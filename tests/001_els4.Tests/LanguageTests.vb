@@ -65,12 +65,8 @@ Public Class LanguageTests
 
     <Fact>
     Public Sub SwitchWritesTheSettingAndAppliesTheDatabaseSection()
-        Assert.True(fx.Started, "MainInit" & vbLf & LastMessage())
-        Dim locked, DbError As Boolean
-        ELS_4.bediener = "DBA"
-        DATABASE.DisconnectUser()
-        DATABASE.UserConnName = DATABASE.ConnectionName()
-        Assert.True(DATABASE.ConnectAsUser("DBA", "SQL", 0, locked), "ConnectAsUser" & vbLf & LastMessage())
+        Dim DbError As Boolean
+        LoginAsDba(fx)
         Dim ini As String = File.ReadAllText(ELS_4.ELS4_Inifile)
         ' as els4F_Shown leaves them on the seeded database: German program and database texts
         ELS_4.xLG_PG = 1

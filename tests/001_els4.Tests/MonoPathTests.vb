@@ -15,23 +15,6 @@ Public Class MonoPathTests
     End Sub
 
 
-    ''' <summary>Runs a job that shows forms on an STA thread of its own.</summary>
-    Private Shared Sub RunOnSta(ByVal job As ThreadStart)
-        Dim ex As Exception = Nothing
-        Dim t As New Thread(Sub()
-                                Try
-                                    job()
-                                Catch e As Exception
-                                    ex = e
-                                End Try
-                            End Sub)
-        t.SetApartmentState(ApartmentState.STA)
-        t.IsBackground = True
-        t.Start()
-        Assert.True(t.Join(120000), "job hangs" & vbLf & LastMessage())
-        If ex IsNot Nothing Then Throw New Exception("job failed", ex)
-    End Sub
-
     <Fact>
     Public Sub ReloginTakesTheServerOfEls4IniAndShowsTheLoginForm()
         Assert.True(fx.Started, "MainInit" & vbLf & LastMessage())

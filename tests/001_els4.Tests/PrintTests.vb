@@ -23,12 +23,7 @@ Public Class PrintTests
 
 
     Private Sub Login()
-        Assert.True(fx.Started, "MainInit" & vbLf & LastMessage())
-        Dim locked As Boolean
-        ELS_4.bediener = "DBA"
-        DATABASE.DisconnectUser()
-        DATABASE.UserConnName = DATABASE.ConnectionName()
-        Assert.True(DATABASE.ConnectAsUser("DBA", "SQL", 0, locked), "ConnectAsUser " & DATABASE.LastSqlError & vbLf & LastMessage())
+        LoginAsDba(fx)
         Assert.True(ELS_4.Get_ELS_Config(), "Get_ELS_Config" & vbLf & LastMessage())
         Assert.True(ELS_4.DEMO_VERSION)
     End Sub
@@ -40,23 +35,6 @@ Public Class PrintTests
         Exec("insert into quadalin.Stamms (StammNr, StammTyp, TransponderTyp, TransponderSNr, Name, Vorname, MandantNr, LetzteAenderung_von, ST_S1, gesperrt) values (?, '01', ?, ?, ?, ?, 0, 'DBA', 1, 0)",
              TestStammNr, TrsTyp, "7E992399", "Drucktest", "Berta")
         ELS_4.stamm.StammTyp.Value = "01"
-    End Sub
-
-    ''' <summary>Runs a job that shows forms on an STA thread of its own.</summary>
-    Private Shared Sub RunOnSta(ByVal job As ThreadStart)
-        Dim ex As Exception = Nothing
-        Dim t As New Thread(Sub()
-                                Try
-                                    job()
-                                Catch e As Exception
-                                    ex = e
-                                End Try
-                            End Sub)
-        t.SetApartmentState(ApartmentState.STA)
-        t.IsBackground = True
-        t.Start()
-        Assert.True(t.Join(120000), "job hangs" & vbLf & LastMessage())
-        If ex IsNot Nothing Then Throw New Exception("job failed", ex)
     End Sub
 
     ''' <summary>Waits for a PDF that cups-pdf writes after since for which the poppler tool
@@ -159,6 +137,10 @@ Public Class PrintTests
             Assert.Contains("Drucktest", rtf)
             Assert.DoesNotContain("#(Name)", rtf)
             Assert.Contains("Berta", PrintedPdf(since, "pdftotext", "Drucktest"))
+            ' the first line at the left margin of 15 hundredths of an inch the dialog sets (10.8
+            ' points), not 15 points in, with the line width the page counts past its right edge
+            Dim first As Match = Regex.Match(PrintedPdf(since, "pdftotext", "Drucktest", "-bbox "), "<word xMin=""([\d.]+)""")
+            Assert.InRange(Val(first.Groups(1).Value), 10.0, 11.6)
         Finally
             Exec("delete from quadalin.Stamms where StammNr=?", TestStammNr)
         End Try
@@ -170,6 +152,7 @@ Public Class PrintTests
         AddPerson("01")
         Dim since As DateTime = Now.AddSeconds(-2)
         Dim badge As Image = Nothing
+        Dim whole As Boolean
         Try
             ' stammF's Ausweis button: the badge shows, its print dialog is confirmed
             RunOnSta(Sub()
@@ -187,11 +170,18 @@ Public Class PrintTests
                          f.ShowDialog()
                          dlg.Stop()
                          badge = f.pic1.Image
+                         ' the text box taken from the screen lies within the form, so that the badge
+                         ' takes nothing of what the screen shows beside it
+                         whole = f.ClientRectangle.Contains(f.rtb1.Bounds)
                          f.Dispose()
                      End Sub)
             Assert.NotNull(badge)
-            ' the badge is printed as an image: the background with the captured text over it
-            PrintedPdf(since, "pdfimages", "image")
+            Assert.True(whole)
+            ' the badge is printed as an image: the background with the captured text over it, its
+            ' 321 pixels at 100 per inch, as the page counts, not at 72 (one a point)
+            Dim list As String = PrintedPdf(since, "pdfimages", " 321 ")
+            Dim row() As String = Regex.Split(Array.Find(Split(list, vbLf), Function(l) l.Contains(" 321 ")).Trim(), "\s+")
+            Assert.Equal("100", row(12))
         Finally
             Exec("delete from quadalin.Stamms where StammNr=?", TestStammNr)
         End Try

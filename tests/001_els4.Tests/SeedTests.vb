@@ -23,12 +23,7 @@ Public Class SeedTests
 
 
     Private Sub Login()
-        Assert.True(fx.Started, "MainInit" & vbLf & LastMessage())
-        Dim locked As Boolean
-        ELS_4.bediener = "DBA"
-        DATABASE.DisconnectUser()
-        DATABASE.UserConnName = DATABASE.ConnectionName()
-        Assert.True(DATABASE.ConnectAsUser("DBA", "SQL", 0, locked), "ConnectAsUser " & DATABASE.LastSqlError & vbLf & LastMessage())
+        LoginAsDba(fx)
         Assert.True(ELS_4.Get_ELS_Config(), "Get_ELS_Config" & vbLf & LastMessage())
         ELS_4.xLG_DB = 1                                ' S4 of ELS_VarConfig, seeded 1
     End Sub
@@ -50,23 +45,6 @@ Public Class SeedTests
             End Using
         End Using
     End Function
-
-    ''' <summary>Runs a job that shows forms on an STA thread of its own.</summary>
-    Private Shared Sub RunOnSta(ByVal job As ThreadStart)
-        Dim ex As Exception = Nothing
-        Dim t As New Thread(Sub()
-                                Try
-                                    job()
-                                Catch e As Exception
-                                    ex = e
-                                End Try
-                            End Sub)
-        t.SetApartmentState(ApartmentState.STA)
-        t.IsBackground = True
-        t.Start()
-        Assert.True(t.Join(120000), "job hangs" & vbLf & LastMessage())
-        If ex IsNot Nothing Then Throw New Exception("job failed", ex)
-    End Sub
 
     Private Shared Sub CleanCardRead()
         Const dev As String = "(select DeviceNr from quadalin.Devices where DeviceTyp='" & DevTyp & "' and DeviceSerienNr='" & DevSNr & "')"

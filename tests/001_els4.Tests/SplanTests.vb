@@ -29,12 +29,7 @@ Public Class SplanTests
 
     <Fact>
     Public Sub PlanIsShownAndAnEditedRightIsWrittenToDeviceRechte()
-        Assert.True(fx.Started, "MainInit")
-        Dim locked As Boolean
-        ELS_4.bediener = "DBA"
-        DATABASE.DisconnectUser()
-        DATABASE.UserConnName = DATABASE.ConnectionName()
-        Assert.True(DATABASE.ConnectAsUser("DBA", "SQL", 0, locked))
+        LoginAsDba(fx)
         Assert.True(ELS_4.Get_ELS_Config())
         Assert.True(ELS_4.DEMO_VERSION)
         ' els4F_Shown creates the device library, which the person inserts use for the dates.

@@ -8,7 +8,8 @@ Imports els4
 ' its own) and the jobs els4F_Shown runs after it, on the database of scripts/els-db.sh
 ' (DSN els4db-els4, operator DBA with password SQL).
 ' What the tests of els4 share: the program's last message (els4.err, where MsgBox1 writes
-' while AUTO_DB_BACKUP is set) and a statement run as DBA on the database of scripts/els-db.sh.
+' while AUTO_DB_BACKUP is set), a statement run as DBA on the database of scripts/els-db.sh, the
+' login as DBA and a job run on an STA thread of its own.
 Public Module Els4Test
     Public Function LastMessage() As String
         Dim f As String = ELS_4.AppDir & "els4.err"
@@ -26,6 +27,33 @@ Public Module Els4Test
                 c.ExecuteNonQuery()
             End Using
         End Using
+    End Sub
+
+    ''' <summary>DBA logs in, as loginF does after MainInit.</summary>
+    Public Sub LoginAsDba(ByVal fx As StartFixture)
+        Assert.True(fx.Started, "MainInit" & vbLf & LastMessage())
+        Dim locked As Boolean
+        ELS_4.bediener = "DBA"
+        DATABASE.DisconnectUser()
+        DATABASE.UserConnName = DATABASE.ConnectionName()
+        Assert.True(DATABASE.ConnectAsUser("DBA", "SQL", 0, locked), "ConnectAsUser " & DATABASE.LastSqlError & vbLf & LastMessage())
+    End Sub
+
+    ''' <summary>Runs a job that shows (modal) forms on an STA thread of its own.</summary>
+    Public Sub RunOnSta(ByVal job As ThreadStart)
+        Dim ex As Exception = Nothing
+        Dim t As New Thread(Sub()
+                                Try
+                                    job()
+                                Catch e As Exception
+                                    ex = e
+                                End Try
+                            End Sub)
+        t.SetApartmentState(ApartmentState.STA)
+        t.IsBackground = True
+        t.Start()
+        Assert.True(t.Join(120000), "job hangs" & vbLf & LastMessage())
+        If ex IsNot Nothing Then Throw New Exception("job failed", ex)
     End Sub
 End Module
 
@@ -60,14 +88,6 @@ Public Class StartTests
     End Sub
 
 
-    Private Shared Sub Login()
-        Dim locked As Boolean
-        ELS_4.bediener = "DBA"
-        DATABASE.DisconnectUser()
-        DATABASE.UserConnName = DATABASE.ConnectionName()
-        Assert.True(DATABASE.ConnectAsUser("DBA", "SQL", 0, locked), "ConnectAsUser " & DATABASE.LastSqlError & vbLf & LastMessage())
-    End Sub
-
     <Fact>
     Public Sub StartReadsItsFilesAndFindsTheDatabase()
         Assert.True(fx.Started, "MainInit" & vbLf & LastMessage())
@@ -84,8 +104,7 @@ Public Class StartTests
 
     <Fact>
     Public Sub SeededOperatorLogsInAndTheMainWindowJobsRun()
-        Assert.True(fx.Started, "MainInit" & vbLf & LastMessage())
-        Login()
+        LoginAsDba(fx)
         Dim DbError As Boolean
         Assert.Equal("DBA", UCase(ELS_4.Get_Field("", "user_name()", "", DbError)))
         Assert.False(DbError)
@@ -111,8 +130,7 @@ Public Class StartTests
 
     <Fact>
     Public Sub JournalEntryIsWrittenWithTheOperatorName()
-        Assert.True(fx.Started, "MainInit" & vbLf & LastMessage())
-        Login()
+        LoginAsDba(fx)
         Dim DbError As Boolean
         Dim before As Integer = ELS_4.Get_Count("quadalin.Journal", "where Bediener='DBA'", 0, DbError)
         Assert.True(DATABASE.Write_Journal("U", ELS_4.LG(119), "7", "Test", "DBA", 0, True), "Write_Journal" & vbLf & LastMessage())
