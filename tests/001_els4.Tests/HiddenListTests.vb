@@ -27,31 +27,12 @@ Public Class HiddenListTests
         Try
             Dim t As New Thread(
                 Sub()
-                    Dim m As els4F = Global.els4.My.MyProject.Forms.els4F
-                    ELS_4.els4F_loaded = False                  ' this thread's window is a new one
-                    m.Show()
-                    Application.DoEvents()
-                    hidden = Not m.mView_lv2Visible.Checked
                     ' Personen > Person, the person selected in the first list
-                    m.tv1.FindNode("tvlv-trspndr").Expand()
-                    m.tv1.NodeSelect(m.tv1.FindNode("tvlv-trspndr_01"))
-                    m.tv1.DoClick()
-                    For Each it As ListViewItem In m.lv1.ListItems
-                        If it.Text.StartsWith("Listtest") Then it.Selected = True : it.Focused = True
-                    Next
-                    m.lv1.DoClick()
-                    Dim f As stammF = Global.els4.My.MyProject.Forms.stammF
-                    ELS_4.stammF_loaded = False                 ' this thread's dialog is a new one
-                    AddHandler f.Shown, Sub() f.BeginInvoke(Sub()
-                                                                opened = f.txtEdit(1).Text
-                                                                f.Unload()
-                                                            End Sub)
-                    m.mEdit_EditMode_Edit.PerformClick()
-                    Dim until As Date = Now.AddSeconds(30)
-                    Do While opened Is Nothing AndAlso Now < until
-                        Application.DoEvents()
-                        Thread.Sleep(20)
-                    Loop
+                    Dim m As els4F = EditPersonFromMainList(TestStammNr, Sub(f)
+                                                                             opened = f.txtEdit(1).Text
+                                                                             f.Unload()
+                                                                         End Sub)
+                    hidden = Not m.mView_lv2Visible.Checked
                 End Sub)
             t.SetApartmentState(ApartmentState.STA)
             t.IsBackground = True

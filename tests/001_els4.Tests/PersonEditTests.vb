@@ -24,31 +24,12 @@ Public Class PersonEditTests
         Try
             Dim t As New Thread(
                 Sub()
-                    Dim m As els4F = Global.els4.My.MyProject.Forms.els4F
-                    ELS_4.els4F_loaded = False                  ' this thread's window is a new one
-                    m.Show()
-                    Application.DoEvents()
-                    m.tv1.FindNode("tvlv-trspndr").Expand()
-                    m.tv1.NodeSelect(m.tv1.FindNode("tvlv-trspndr_01"))
-                    m.tv1.DoClick()
-                    For Each it As ListViewItem In m.lv1.ListItems
-                        If it.Text.StartsWith("Editprobe") Then it.Selected = True : it.Focused = True
-                    Next
-                    m.lv1.DoClick()
-                    Dim f As stammF = Global.els4.My.MyProject.Forms.stammF
-                    ELS_4.stammF_loaded = False                 ' this thread's dialog is a new one
-                    AddHandler f.Shown, Sub() f.BeginInvoke(Sub()
-                                                                f.txtEdit(1).Text = "Neuname"
-                                                                f.cmdOk.PerformClick()
-                                                                saved = CStr(f.Tag)
-                                                                If saved <> "ok" Then f.Unload()
-                                                            End Sub)
-                    m.mEdit_EditMode_Edit.PerformClick()
-                    Dim until As Date = Now.AddSeconds(30)
-                    Do While saved Is Nothing AndAlso Now < until
-                        Application.DoEvents()
-                        Thread.Sleep(20)
-                    Loop
+                    Dim m As els4F = EditPersonFromMainList(TestStammNr, Sub(f)
+                                                                             f.txtEdit(1).Text = "Neuname"
+                                                                             f.cmdOk.PerformClick()
+                                                                             saved = CStr(f.Tag)
+                                                                             If saved <> "ok" Then f.Unload()
+                                                                         End Sub)
                     Application.DoEvents()
                     For Each it As ListViewItem In m.lv1.ListItems
                         If it.Name.EndsWith("_" & TestStammNr) Then listed = it.Text

@@ -46,33 +46,14 @@ Public Class PersonJobsTests
         File.Delete(Replace(ELS_4.AppDir & ELS_4.TS_SESSION_ID & "PicData1.$$$", "\", "/"))
         Try
             RunOnSta(Sub()
-                         Dim m As els4F = Global.els4.My.MyProject.Forms.els4F
-                         ELS_4.els4F_loaded = False
-                         m.Show()
-                         Application.DoEvents()
-                         m.tv1.FindNode("tvlv-trspndr").Expand()
-                         m.tv1.NodeSelect(m.tv1.FindNode("tvlv-trspndr_01"))
-                         m.tv1.DoClick()
-                         For Each it As ListViewItem In m.lv1.ListItems
-                             If it.Name.EndsWith("_" & StammNr) Then it.Selected = True : it.Focused = True
-                         Next
-                         m.lv1.DoClick()
-                         Dim f As stammF = Global.els4.My.MyProject.Forms.stammF
-                         ELS_4.stammF_loaded = False
                          ' the picture as the person dialog takes it from the file dialog, then OK
-                         AddHandler f.Shown, Sub() f.BeginInvoke(Sub()
-                                                                     Assert.True(STAMM1.Load_Picture(f.picTemp, f.picUser, photo, False))
-                                                                     f.picUser.Visible = True : f.picUser.Tag = photo
-                                                                     f.cmdOk.PerformClick()
-                                                                     saved = CStr(f.Tag)
-                                                                     If saved <> "ok" Then f.Unload()
-                                                                 End Sub)
-                         m.mEdit_EditMode_Edit.PerformClick()
-                         Dim until As Date = Now.AddSeconds(30)
-                         Do While saved Is Nothing AndAlso Now < until
-                             Application.DoEvents()
-                             Thread.Sleep(20)
-                         Loop
+                         EditPersonFromMainList(StammNr, Sub(f)
+                                                             Assert.True(STAMM1.Load_Picture(f.picTemp, f.picUser, photo, False))
+                                                             f.picUser.Visible = True : f.picUser.Tag = photo
+                                                             f.cmdOk.PerformClick()
+                                                             saved = CStr(f.Tag)
+                                                             If saved <> "ok" Then f.Unload()
+                                                         End Sub)
                      End Sub)
             Assert.True(saved = "ok", "not saved" & vbLf & LastMessage())
             ' stored as the dialog shows it, not as an empty picture

@@ -9,7 +9,7 @@ Imports els4
 ' (DSN els4db-els4, operator DBA with password SQL).
 ' What the tests of els4 share: the program's last message (els4.err, where MsgBox1 writes
 ' while AUTO_DB_BACKUP is set), a statement run as DBA on the database of scripts/els-db.sh, the
-' login as DBA and a job run on an STA thread of its own.
+' login as DBA, a job run on an STA thread of its own and a person opened from the main list.
 Public Module Els4Test
     Public Function LastMessage() As String
         Dim f As String = ELS_4.AppDir & "els4.err"
@@ -55,6 +55,39 @@ Public Module Els4Test
         Assert.True(t.Join(120000), "job hangs" & vbLf & LastMessage())
         If ex IsNot Nothing Then Throw New Exception("job failed", ex)
     End Sub
+
+    ''' <summary>
+    ''' The main window opened on this thread (a new one), Personen > Person, the person StammNr
+    ''' selected in the first list and Bearbeiten > Ändern; onShown runs in the person dialog as
+    ''' it shows, and the window is returned after it ran (or 30 s).
+    ''' </summary>
+    Friend Function EditPersonFromMainList(ByVal StammNr As Integer, ByVal onShown As Action(Of stammF)) As els4F
+        Dim m As els4F = Global.els4.My.MyProject.Forms.els4F
+        ELS_4.els4F_loaded = False
+        m.Show()
+        Application.DoEvents()
+        m.tv1.FindNode("tvlv-trspndr").Expand()
+        m.tv1.NodeSelect(m.tv1.FindNode("tvlv-trspndr_01"))
+        m.tv1.DoClick()
+        For Each it As ListViewItem In m.lv1.ListItems
+            If it.Name.EndsWith("_" & StammNr) Then it.Selected = True : it.Focused = True
+        Next
+        m.lv1.DoClick()
+        Dim f As stammF = Global.els4.My.MyProject.Forms.stammF
+        ELS_4.stammF_loaded = False
+        Dim ran As Boolean
+        AddHandler f.Shown, Sub() f.BeginInvoke(Sub()
+                                                    onShown(f)
+                                                    ran = True
+                                                End Sub)
+        m.mEdit_EditMode_Edit.PerformClick()
+        Dim until As Date = Now.AddSeconds(30)
+        Do While Not ran AndAlso Now < until
+            Application.DoEvents()
+            Thread.Sleep(20)
+        Loop
+        Return m
+    End Function
 End Module
 
 Public Class StartFixture
