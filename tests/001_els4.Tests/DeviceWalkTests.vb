@@ -30,37 +30,27 @@ Public Class DeviceWalkTests
         Exec("insert into quadalin.Devices values(?,'32','0000A985',null,'127.0.0.1','1','Walk Direkt',0,1000,1,0,0,0,null,null,-256,0,0,null,null,null,null,null,null,null,null,null,1,0,'1111111111111111',repeat('1',256),now(),'DBA',0)", DevNr)
         Dim frames As New List(Of Color)
         Dim caption As String = ""
-        Dim ex As Exception = Nothing
-        Dim t As New Thread(Sub()
-                                Try
-                                    Dim f As directconnectF = Global.els4.My.MyProject.Forms.directconnectF
-                                    Dim done As Boolean
-                                    AddHandler f.Shown, Sub() f.BeginInvoke(Sub()
-                                                                                frames.AddRange({f.frmSettings.BackColor, f.frmXDev.BackColor, f.frmAction.BackColor})
-                                                                                caption = f.cmdAction(3).Text
-                                                                                f.Unload()
-                                                                                done = True
-                                                                            End Sub)
-                                    f.Tag = CStr(DevNr)
-                                    f.Show()
-                                    Dim until As Date = Now.AddSeconds(60)
-                                    Do While Not done AndAlso Now < until
-                                        Application.DoEvents()
-                                        Thread.Sleep(20)
-                                    Loop
-                                Catch e As Exception
-                                    ex = e
-                                End Try
-                            End Sub)
-        t.SetApartmentState(ApartmentState.STA)
-        t.IsBackground = True
         Try
-            t.Start()
-            Assert.True(t.Join(120000), "directconnectF hangs" & vbLf & LastMessage())
+            RunOnSta(Sub()
+                         Dim f As directconnectF = Global.els4.My.MyProject.Forms.directconnectF
+                         Dim done As Boolean
+                         AddHandler f.Shown, Sub() f.BeginInvoke(Sub()
+                                                                     frames.AddRange({f.frmSettings.BackColor, f.frmXDev.BackColor, f.frmAction.BackColor})
+                                                                     caption = f.cmdAction(3).Text
+                                                                     f.Unload()
+                                                                     done = True
+                                                                 End Sub)
+                         f.Tag = CStr(DevNr)
+                         f.Show()
+                         Dim until As Date = Now.AddSeconds(60)
+                         Do While Not done AndAlso Now < until
+                             Application.DoEvents()
+                             Thread.Sleep(20)
+                         Loop
+                     End Sub)
         Finally
             Exec("delete from quadalin.Devices where DeviceNr=?", DevNr)
         End Try
-        If ex IsNot Nothing Then Throw New Exception("directconnectF failed", ex)
         Assert.Equal({SystemColors.Control, SystemColors.Control, SystemColors.Control}, frames)
         Assert.Equal(ELS_4.RemoveShortCut(ELS_4.LG(46)), caption)
     End Sub
