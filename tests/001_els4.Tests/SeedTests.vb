@@ -115,6 +115,7 @@ Public Class SeedTests
                                  listed.Add(s)
                              Next
                              h.Close()
+                             HISTORY1.historyFX_loaded(1) = False   ' gone with this thread: no later Unload of els4F reaches it
                          End If
                      End Sub)
 
