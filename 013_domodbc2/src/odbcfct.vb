@@ -314,8 +314,6 @@
     ' ---------------------------------------------------------------------------------------
     Private Function ByteArray(ByRef cb As cString) As String
         Dim found As Integer
-        Dim result As String
-        Dim c As Integer
         Select Case cb.rlen
             Case -1
                 If (DisableNull = True) Then
@@ -337,11 +335,7 @@
                     found = cb.rlen - 1
                 End If
         End Select
-        result = ""
-        For c = 0 To found
-            result = result & Chr(cb.x(c))
-        Next c
-        ByteArray = result
+        ByteArray = System.Text.Encoding.UTF8.GetString(cb.x, 0, found + 1)
     End Function
 
     ' ------------------------------------------------------------------------------

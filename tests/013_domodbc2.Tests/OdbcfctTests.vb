@@ -17,4 +17,17 @@ Public Class OdbcfctTests
         Assert.False(truncated)
     End Sub
 
+    <Fact>
+    Public Sub Read_TextWithUmlaut_DecodesTheDriversUtf8()
+        Dim odbc As New domodbc2.odbcfct
+        Dim rows(1, 2) As String
+        Dim cols As Short
+        Dim truncated As Boolean
+        Assert.True(odbc.ODBC_Connect("els4db-els4", "dba", "SQL"))
+        Dim found As Integer = odbc.HandleSQLExec(0, "select 'QF Tür', char_length('QF Tür')", 1, 2, rows, cols, truncated)
+        odbc.ODBC_Disconnect()
+        Assert.Equal(1, found)
+        Assert.Equal({"QF Tür", "6"}, {rows(1, 1), rows(1, 2)})
+    End Sub
+
 End Class
