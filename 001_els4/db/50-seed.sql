@@ -13,7 +13,10 @@ insert into quadalin.Stamm_Typen values ('00', null, null, null, null, now(), 'S
 insert into quadalin.Stamm_Typen values ('02', null, null, null, null, now(), 'SYS');
 insert into quadalin.Stamm_Typen values ('03', null, null, null, null, now(), 'SYS');
 insert into quadalin.Stamm_Typen values ('04', null, null, null, null, now(), 'SYS');
-insert into quadalin.Transponder_Typen values ('01', 'Transponder');
+-- the transponder types STAMM1 names (TTYP_*), as its comments name them; the new-person dialog
+-- offers those the licence allows, the card-read list and Hitag-S programming name them
+insert into quadalin.Transponder_Typen values ('00', 'Hitag2'), ('01', 'Hitag1'), ('02', 'Deister alt'),
+ ('03', 'Deister neu'), ('0A', 'Butler'), ('0C', 'Hitag S'), ('2A', 'EM'), ('2B', 'EM'), ('FF', 'undefiniert');
 insert into quadalin.ZE_Buchungen values (0, '-');
 -- the bookings a device makes (Write_KomGeh: KO, GE, KG, DG; zeitauswF: 1 opens, 2 closes, 3 and 4
 -- close and open)

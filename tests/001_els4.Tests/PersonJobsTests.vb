@@ -3,7 +3,8 @@ Imports System.Threading
 Imports els4
 
 ' The person jobs of els4 as their buttons run them: a photo too large to store as it is, stored
-' from the person dialog (the form letter and the badge are printed in PrintTests).
+' from the person dialog, and a new person of a transponder type other than 01 (the form letter
+' and the badge are printed in PrintTests).
 Public Class PersonJobsTests
     Implements IClassFixture(Of StartFixture)
 
@@ -63,6 +64,61 @@ Public Class PersonJobsTests
             Exec("delete from quadalin.Stamms where StammNr=?", StammNr)
             Exec("delete from quadalin.Journal where Vorgang like ?", "%[Person: " & StammNr & "]%")
             File.Delete(photo)
+        End Try
+    End Sub
+
+    ''' <summary>
+    ''' Personen > Person, Bearbeiten > Neu: the new-person dialog offers the transponder types of
+    ''' quadalin.Transponder_Typen that the licence allows (the demo licence allows Hitag S, 0C);
+    ''' Hitag S chosen, its serial entered and a name given in the person dialog, OK stores the
+    ''' person with type 0C. The demo licence row allows no person (its Max_Personen 0): tried behind
+    ''' that check with a licence's count of persons, as Get_ELS_Config sets MAX_PERSON from the row.
+    ''' </summary>
+    <Fact>
+    Public Sub NewHitagSPersonIsMadeInTheNewPersonDialog()
+        Const Snr As String = "5A5A0C39"
+        Login()
+        Dim offered As New List(Of String), DbError, done As Boolean
+        Dim clean As Action = Sub()
+                                  Exec("delete from quadalin.Journal where Vorgang like ?", "%Hitagneu%")
+                                  Exec("delete from quadalin.Stamm_History where TransponderTypSNr=?", "0C" & Snr)
+                                  Exec("delete from quadalin.Stamms where TransponderTyp='0C' and TransponderSNr=?", Snr)
+                              End Sub
+        clean()
+        Try
+            RunOnSta(Sub()
+                         Dim m As els4F = ShowPersonList()
+                         ELS_4.MAX_PERSON = 1000                ' after the main window's start read the licence row
+                         Dim s As selectF = Global.els4.My.MyProject.Forms.selectF
+                         AddHandler s.Shown, Sub() s.BeginInvoke(Sub()
+                                                                     For Each it As ListViewItem In s.lvSelect.ListItems
+                                                                         offered.Add(it.SubItems(1).Text & " " & it.Text)
+                                                                         it.Selected = (it.SubItems(1).Text = STAMM1.TTYP_HITAG_S)
+                                                                     Next
+                                                                     If offered.Any(Function(o) o.StartsWith(STAMM1.TTYP_HITAG_S)) Then s.cmdOK.PerformClick() Else s.cmdEsc.PerformClick() : done = True
+                                                                 End Sub)
+                         Dim t As transpondernrF = Global.els4.My.MyProject.Forms.transpondernrF
+                         AddHandler t.Shown, Sub() t.BeginInvoke(Sub()
+                                                                     t.txtTrspNr.Text = Snr
+                                                                     t.cmdOK.PerformClick()
+                                                                 End Sub)
+                         Dim f As stammF = Global.els4.My.MyProject.Forms.stammF
+                         ELS_4.stammF_loaded = False
+                         AddHandler f.Shown, Sub() f.BeginInvoke(Sub()
+                                                                     f.txtEdit(1).Text = "Hitagneu"
+                                                                     f.cmdOk.PerformClick()
+                                                                     If CStr(f.Tag) <> "ok" Then f.Unload()
+                                                                     done = True
+                                                                 End Sub)
+                         ' the menu item's job runs on the main window's timer
+                         m.mEdit_EditMode_New.PerformClick()
+                         PumpUntil(Function() done, 30)
+                     End Sub)
+            Assert.True(ELS_4.Get_Count("quadalin.Stamms", "where TransponderTyp='0C' and TransponderSNr='" & Snr & "' and Name='Hitagneu'", 0, DbError) = 1,
+                        String.Join(vbLf, offered) & vbLf & LastMessage())
+        Finally
+            ELS_4.MAX_PERSON = 0
+            clean()
         End Try
     End Sub
 End Class

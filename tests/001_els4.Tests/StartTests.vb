@@ -56,12 +56,8 @@ Public Module Els4Test
         If ex IsNot Nothing Then Throw New Exception("job failed", ex)
     End Sub
 
-    ''' <summary>
-    ''' The main window opened on this thread (a new one), Personen > Person, the person StammNr
-    ''' selected in the first list and Bearbeiten > Ändern; onShown runs in the person dialog as
-    ''' it shows, and the window is returned after it ran (or 30 s).
-    ''' </summary>
-    Friend Function EditPersonFromMainList(ByVal StammNr As Integer, ByVal onShown As Action(Of stammF)) As els4F
+    ''' <summary>The main window opened on this thread (a new one) and Personen > Person clicked.</summary>
+    Friend Function ShowPersonList() As els4F
         Dim m As els4F = Global.els4.My.MyProject.Forms.els4F
         ELS_4.els4F_loaded = False
         m.Show()
@@ -69,6 +65,16 @@ Public Module Els4Test
         m.tv1.FindNode("tvlv-trspndr").Expand()
         m.tv1.NodeSelect(m.tv1.FindNode("tvlv-trspndr_01"))
         m.tv1.DoClick()
+        Return m
+    End Function
+
+    ''' <summary>
+    ''' The person list (ShowPersonList), the person StammNr selected in the first list and
+    ''' Bearbeiten > Ändern; onShown runs in the person dialog as it shows, and the window is
+    ''' returned after it ran (or 30 s).
+    ''' </summary>
+    Friend Function EditPersonFromMainList(ByVal StammNr As Integer, ByVal onShown As Action(Of stammF)) As els4F
+        Dim m As els4F = ShowPersonList()
         For Each it As ListViewItem In m.lv1.ListItems
             If it.Name.EndsWith("_" & StammNr) Then it.Selected = True : it.Focused = True
         Next
@@ -81,13 +87,18 @@ Public Module Els4Test
                                                     ran = True
                                                 End Sub)
         m.mEdit_EditMode_Edit.PerformClick()
-        Dim until As Date = Now.AddSeconds(30)
-        Do While Not ran AndAlso Now < until
+        PumpUntil(Function() ran, 30)
+        Return m
+    End Function
+
+    ''' <summary>Runs this thread's messages until done() or the seconds have passed.</summary>
+    Friend Sub PumpUntil(ByVal done As Func(Of Boolean), ByVal seconds As Integer)
+        Dim until As Date = Now.AddSeconds(seconds)
+        Do While Not done() AndAlso Now < until
             Application.DoEvents()
             Thread.Sleep(20)
         Loop
-        Return m
-    End Function
+    End Sub
 End Module
 
 Public Class StartFixture
