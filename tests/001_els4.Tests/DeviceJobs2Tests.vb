@@ -140,7 +140,7 @@ Public Class DeviceJobs2Tests
             Dim DbError As Boolean
             Dim nr As Integer = DeviceRow("04", "000000AB", "Handheld")
             ' an area (type FF) with an offline door device (status 0) of a type the handheld
-            ' carries data to
+            ' carries data to; the area is removed afterwards (Finally)
             Dim area As Integer = DeviceRow("FF", "000000B1", "Bereich Handheld")
             Dim door As Integer = DeviceRow("12", "000000B3", "Tür Handheld", 0)
             Dim ins, upd As Integer
@@ -162,6 +162,11 @@ Public Class DeviceJobs2Tests
         Finally
             StopSim(sim)
             DC.CloseComm(DC.xComm1)
+            ' Bereiche numbers a new area as the highest FF serial plus one, read as a decimal
+            ' number: the area of serial 000000B1 would leave it at 00000001 for good
+            Exec("delete from quadalin.Device_Zuordnung where HandheldNr in (select DeviceNr from quadalin.Devices where DeviceTyp='FF' and DeviceSerienNr='000000B1')")
+            Exec("delete from quadalin.Device_History where DeviceTypSNr='FF000000B1'")
+            Exec("delete from quadalin.Devices where DeviceTyp='FF' and DeviceSerienNr='000000B1'")
         End Try
     End Sub
 
