@@ -183,11 +183,11 @@ Friend Class cardreadF
         ' This column uses the wider of 1200 and 105 per character of LeserNrLen, e.g. a length of
         ' 14 gives 1470.
         Me.lvCardread.ColumnHeaders.Add(leser, CPixelsX(MaxI(1200, DEVICE1.LeserNrLen * 105)), HorizontalAlignment.Center) '"Card Reader Model"
-        Me.lvCardread.ColumnHeaders.Add(LG(673), CPixelsX(1500), HorizontalAlignment.Center) '"Active Mandants"
+        Me.lvCardread.ColumnHeaders.Add(LG(673), CPixelsX(1500), HorizontalAlignment.Center) '"Time zone stored / read"
         ' These extra columns appear only for administrators, so the column count depends on the
         ' user and the device flags.
         If ELS_4.UserIsDBA Then
-            Me.lvCardread.ColumnHeaders.Add(LG(674), CPixelsX(1800)) '"Speicherzeiten"
+            Me.lvCardread.ColumnHeaders.Add(LG(674), CPixelsX(1800)) '"Transponder"
             If MANDANTEN_VERSION Then
                 Me.lvCardread.ColumnHeaders.Add(LG(291), CPixelsX(685), HorizontalAlignment.Center) 'Kartentyp
             End If
