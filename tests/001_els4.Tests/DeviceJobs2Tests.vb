@@ -186,7 +186,7 @@ Public Class DeviceJobs2Tests
             ELS_4.WriteIniString(ELS_4.ELS4_Inifile, "Settings", "COM6", pty)
             DC.xxCOM(3) = 6                             ' Mod_ISDN_ComPort of els4.ini, read by els4F_Shown
             Dim DbError As Boolean
-            Dim modem As Integer = DeviceRow("0A", "000000C0", "Modem")
+            Dim modem As Integer = DeviceRow("0A", "00000090", "Modem")    ' a serial of the decimal form Insert_Device numbers modems by
             ' the dial prefix and the number of the modem dialog
             Assert.True(DEVICE1.Update_DeviceFeldX("0A", modem, "DX_C1", "ATDT", "Modem", "DBA", True), LastMessage())
             Assert.True(DEVICE1.Update_DeviceFeldX("0A", modem, "DX_C2", "0301234", "Modem", "DBA", True), LastMessage())
