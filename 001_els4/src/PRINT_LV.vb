@@ -88,8 +88,8 @@ PrintError:
         Dim cells() As String
         Dim i As Integer
 
-        ' Mono draws text in points, where the page's bounds count in hundredths of an inch
-        If Type.GetType("Mono.Runtime") IsNot Nothing Then e.Graphics.ScaleTransform(0.72, 0.72)
+        ' Mono draws text in points, where the page's bounds count in hundredths of an inch (set anew: every page has the same Graphics)
+        If Type.GetType("Mono.Runtime") IsNot Nothing Then e.Graphics.ResetTransform() : e.Graphics.ScaleTransform(0.72, 0.72)
         e.Graphics.DrawString(PrintTitle, fntTitle, Brushes.Black, e.MarginBounds.Left, y)
         y = y + fntTitle.GetHeight(e.Graphics) * 2
         Do While PrintLineIdx < PrintLines.Count
@@ -97,13 +97,13 @@ PrintError:
                 e.HasMorePages = True
                 Exit Sub
             End If
-            ' each column's text cut to its width, the last one to the right margin
+            ' each column's text cut to its width less a blank (measured as a dot), the last one to the right margin
             x = e.MarginBounds.Left
             cells = Split(PrintLines(PrintLineIdx), vbTab)
             For i = 0 To UBound(cells)
                 w = e.MarginBounds.Right - x
                 If i < UBound(cells) Then w = Math.Min(w, PrintWidths(i) * k)
-                Do While cells(i) <> "" AndAlso e.Graphics.MeasureString(cells(i), fnt).Width > w
+                Do While cells(i) <> "" AndAlso e.Graphics.MeasureString(cells(i) & ".", fnt).Width > w
                     cells(i) = Left(cells(i), Len(cells(i)) - 1)
                 Loop
                 e.Graphics.DrawString(cells(i), fnt, Brushes.Black, x, y)

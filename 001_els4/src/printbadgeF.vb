@@ -116,8 +116,8 @@ Friend Class printbadgeF
         Dim dest As Rectangle = New Rectangle
         Dim src As Rectangle = New Rectangle
 
-        ' Mono draws in points, where the page counts in hundredths of an inch
-        If Type.GetType("Mono.Runtime") IsNot Nothing Then ev.Graphics.ScaleTransform(0.72, 0.72)
+        ' Mono draws in points, where the page counts in hundredths of an inch (set anew: every page has the same Graphics)
+        If Type.GetType("Mono.Runtime") IsNot Nothing Then ev.Graphics.ResetTransform() : ev.Graphics.ScaleTransform(0.72, 0.72)
         src.Location = New Point(0, 0)
         src.Size = ximage1.Size
         dest.Location = New Point(0, 0)

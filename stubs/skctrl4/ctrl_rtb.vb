@@ -40,8 +40,8 @@ Public Class ctrl_rtb
         Dim chars, lines As Integer
         Dim rest As String = mPrintText.Substring(mPrintPos)
         Dim fmt As New StringFormat(StringFormat.GenericTypographic)
-        ' Mono draws text in points, where the page's bounds count in hundredths of an inch
-        If Type.GetType("Mono.Runtime") IsNot Nothing Then e.Graphics.ScaleTransform(0.72, 0.72)
+        ' Mono draws text in points, where the page's bounds count in hundredths of an inch (set anew: every page has the same Graphics)
+        If Type.GetType("Mono.Runtime") IsNot Nothing Then e.Graphics.ResetTransform() : e.Graphics.ScaleTransform(0.72, 0.72)
         e.Graphics.MeasureString(rest, Font, e.MarginBounds.Size, fmt, chars, lines)
         If chars = 0 AndAlso rest.Length > 0 Then chars = rest.Length
         e.Graphics.DrawString(rest.Substring(0, chars), Font, Brushes.Black, e.MarginBounds, fmt)

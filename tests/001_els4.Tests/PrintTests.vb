@@ -65,12 +65,16 @@ Public Class PrintTests
     <Fact>
     Public Sub JournalPrintGivesAPdfWithTheListsRows()
         Login()
-        Assert.True(DATABASE.Write_Journal("O", "PrintTests", "", "Drucktext", "DBA", 0, True), LastMessage())
+        ' more rows than a page holds, the newest (the list's last) longer than its column
+        For n As Integer = 1 To 120
+            Assert.True(DATABASE.Write_Journal("O", "PrintTests", "", "Drucktext " & n, "DBA", 0, True), LastMessage())
+        Next
+        Assert.True(DATABASE.Write_Journal("O", "PrintTests", "", "Drucktext " & StrDup(210, "l"), "DBA", 0, True), LastMessage())
         ' the list size els4F_Shown reads (VarConfig S1)
         Dim DbError As Boolean
         ELS_4.MaxListEntries = ELS_4.StringToInt(ELS_4.Read_VarConfig("S1", DbError), 1000, 100, 5000)
         Dim since As DateTime = Now.AddSeconds(-2), lastRow As String = Nothing
-        Dim heads As New List(Of String), cells As New List(Of String)
+        Dim heads As New List(Of String), cells As New List(Of String), lastCells As New List(Of String)
         Try
             ' Journal > Anzeigen: search1F confirmed as it opens (all entries), then Datei > Drucken
             RunOnSta(Sub()
@@ -87,6 +91,7 @@ Public Class PrintTests
                          For Each c As ColumnHeader In journalF.lvJournal.Columns
                              heads.Add(c.Text)
                              cells.Add(journalF.lvJournal.xSubItems(0, c.Index))
+                             lastCells.Add(journalF.lvJournal.xSubItems(journalF.lvJournal.ListItems.Count - 1, c.Index))
                          Next
                          journalF.mFile_Print_Click(journalF.mFile_Print, EventArgs.Empty)
                          journalF.Unload()
@@ -98,13 +103,26 @@ Public Class PrintTests
             For Each m As Match In Regex.Matches(box, "xMax=""([\d.]+)""")
                 Assert.True(Val(m.Groups(1).Value) <= right, m.Value & " > " & right)
             Next
-            Dim words = Regex.Matches(Split(box, "</page>")(0), "xMin=""([\d.]+)"" yMin=""([\d.]+)""[^>]*>([^<]*)<").Cast(Of Match)().Select(Function(m) Tuple.Create(Val(m.Groups(1).Value), Val(m.Groups(2).Value), m.Groups(3).Value)).ToList()
-            Dim headY As Double = words.First(Function(w) w.Item3 = Split(heads(1))(0)).Item2
+            Dim pages() As String = Split(box, "</page>")
+            Assert.True(pages.Length > 2, "one page")
+            Dim wordsOf = Function(pg As String) Regex.Matches(pg, "xMin=""([\d.]+)"" yMin=""([\d.]+)"" xMax=""([\d.]+)"" yMax=""([\d.]+)"">([^<]*)<").Cast(Of Match)().Select(Function(m) Tuple.Create(Val(m.Groups(1).Value), Val(m.Groups(2).Value), Val(m.Groups(3).Value), Val(m.Groups(4).Value), m.Groups(5).Value)).ToList()
+            Dim words = wordsOf(pages(0))
+            Dim headY As Double = words.First(Function(w) w.Item5 = Split(heads(1))(0)).Item2
             Dim rowY As Double = words.Where(Function(w) w.Item2 > headY + 1).Min(Function(w) w.Item2)
+            ' on the last page the newest row (its long entry cut) at the same positions and height,
+            ' each value a word of its own, apart from the cut entry before it
+            Dim last = wordsOf(pages(pages.Length - 2))
+            Dim lastY As Double = last.Max(Function(w) w.Item2)
+            Dim rowH As Double = words.First(Function(w) Math.Abs(w.Item2 - rowY) < 1).Item4 - rowY
+            Dim headX = heads.Select(Function(h) words.First(Function(w) Math.Abs(w.Item2 - headY) < 1 AndAlso w.Item5 = Split(h)(0)).Item1).ToList()
             For i As Integer = 0 To heads.Count - 1
-                Dim headX As Double = words.First(Function(w) Math.Abs(w.Item2 - headY) < 1 AndAlso w.Item3 = Split(heads(i))(0)).Item1
-                Assert.True(words.Exists(Function(w) Math.Abs(w.Item2 - rowY) < 1 AndAlso Math.Abs(w.Item1 - headX) < 1 AndAlso w.Item3 = Split(cells(i))(0)), heads(i) & ": " & cells(i))
+                Assert.True(words.Exists(Function(w) Math.Abs(w.Item2 - rowY) < 1 AndAlso Math.Abs(w.Item1 - headX(i)) < 1 AndAlso w.Item5 = Split(cells(i))(0)), heads(i) & ": " & cells(i))
+                Assert.True(last.Exists(Function(w) Math.Abs(w.Item2 - lastY) < 1 AndAlso Math.Abs(w.Item1 - headX(i)) < 1 AndAlso Math.Abs(w.Item4 - w.Item2 - rowH) < 0.5 AndAlso w.Item5 = Split(lastCells(i))(0)), "last page " & heads(i) & ": " & lastCells(i))
             Next
+            ' the entry, cut, ends at least a blank (as wide as the one after its first word) before the next column
+            Dim entry = last.Where(Function(w) Math.Abs(w.Item2 - lastY) < 1 AndAlso w.Item1 > headX(1) - 1 AndAlso w.Item1 < headX(2) - 1).ToList()
+            Assert.NotEqual(lastCells(1), String.Join(" ", entry.Select(Function(w) w.Item5)))
+            Assert.True(headX(2) - entry.Last().Item3 >= entry(1).Item1 - entry(0).Item3 - 0.1, entry.Last().Item3 & " against " & headX(2))
         Finally
             Exec("delete from quadalin.Journal where Vorgang like ?", "%(PrintTests)%")
         End Try
