@@ -247,12 +247,12 @@ Partial Friend Class deviceF
 					End If
 				End If
 				Do
-					bIPTypChg = Not LINE1.CheckForDoubleIPAddress(sDxs1, txtEdit(0).Text, iLeseNrDbl, iDxs3Dbl, retVal)
+					bIPTypChg = LINE1.CheckForDoubleIPAddress(sDxs1, txtEdit(0).Text, iLeseNrDbl, iDxs3Dbl, retVal)
 					If (retVal = True) Then
 						MousePointer = 0
 						Exit Sub
 					End If
-					If (bIPTypChg = False) Then
+					If (bIPTypChg) Then
 						If (iDxs3 = 2 Or iDxs3 = 3 And IsButDevice) Then Exit Do 'IP-Client Dev.
 						If (iDxs3 = 1) Then 'RS232 & TCP-Server
 							bIPTypChg = (iDxs3Dbl = 1)

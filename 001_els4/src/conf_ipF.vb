@@ -5,7 +5,8 @@ Option Explicit On
 ''' IP settings of a network module (the device in ELS_4.device, chosen in deviceF or
 ''' directconnectF) through sknetconf4: address, subnet mask and gateway are handed to NETCONF,
 ''' which configures the NetManager to send to the line's port server; its answer (TheklaPara,
-''' PRO AES key) is stored in the device row and goes back into ELS_4.device for deviceF.
+''' PRO AES key, mask and gateway) is stored in the device row and goes back into ELS_4.device
+''' for deviceF.
 ''' </summary>
 Friend Class conf_ipF
 
@@ -39,6 +40,7 @@ Friend Class conf_ipF
         Dim ErrorCode, LabelNrI, AliveStatus, OnlineStatus As Integer
         Dim ip, mask, gate, TheklaPara, ProAESKey32, LabelNr As String
         Dim PSrvIP As String = "", PSrvPort As Integer, DbError As Boolean
+        Dim ipFct As New IP_FCT
 
         If device.LineNr > 0 Then OnlineStatus = 2 Else OnlineStatus = 0
         Me.Cursor = Cursors.WaitCursor
@@ -51,9 +53,14 @@ Friend Class conf_ipF
             If nc.Get_DeviceData(device.DeviceTyp.Value, device.DeviceSNr.Value, ip, mask, gate, TheklaPara, ProAESKey32, LabelNr, LabelNrI, AliveStatus, ErrorCode) Then
                 device.TheklaPara = TheklaPara
                 device.ProAESKey32 = ProAESKey32
-                ' The row keeps what the module answered: the next configuration logs in with its key.
+                device.IP_SubnetMask = mask
+                device.IP_Gateway = gate
+                ' The row keeps what the module answered: the next configuration logs in with its key
+                ' and offers its mask and gateway.
                 If Update_DeviceFeldX(device.DeviceTyp.Value, device.DeviceNr, "DX_C3", TheklaPara, LG(1303), bediener, True) _
                    AndAlso (device.ProgFlag <> 4 OrElse Update_DeviceFeldX(device.DeviceTyp.Value, device.DeviceNr, "DX_C1", ProAESKey32, LG(1303), bediener, True)) _
+                   AndAlso Update_DeviceFeldX(device.DeviceTyp.Value, device.DeviceNr, "DX_I1", CStr(ipFct.IpToLong(mask)), LG(1303), bediener, True) _
+                   AndAlso Update_DeviceFeldX(device.DeviceTyp.Value, device.DeviceNr, "DX_I2", CStr(ipFct.IpToLong(gate)), LG(1303), bediener, True) _
                    AndAlso Update_DeviceAenderung(device.DeviceTyp.Value, CStr(device.DeviceNr), "", bediener, -1, True) Then
                     Me.Cursor = Cursors.Default
                     UnloadMode = CONSTS.UnloadModeEnum.ulOk

@@ -195,6 +195,9 @@ ReadRESTOfInputData2:
       conf_ipF.ShowDialog()
       DoEvents(False)
       conf_ipF.Unload()
+      ' The mask and gateway the module answered (or those the dialog started with).
+      txtEdit(DXS3_IDX).Text = device.IP_SubnetMask
+      txtEdit(16).Text = device.IP_Gateway
     End If
 
     ' A 46-character parameter after the dialog locks the network fields, and cbAK opens for

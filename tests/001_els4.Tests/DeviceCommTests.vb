@@ -127,13 +127,73 @@ Public Class DeviceCommTests
     End Sub
 
     ''' <summary>
+    ''' Konfiguration > Geräte, Ändern, IP page of TCP server devices (IP kind 1): an address that
+    ''' no other device uses is saved with OK; a second TCP server given the same address gets the
+    ''' conflict message, which names the first, and keeps its own; an IP client (kind 2) may
+    ''' share it.
+    ''' </summary>
+    <Fact>
+    Public Sub NewAddressIsSavedAndASecondServerOnItIsRefused()
+        Dim devs() As Integer = {PrepareDevice(), 0, 0}
+        Dim DbError As Boolean
+        Dim addr As String = "127.0.37.2"
+        Assert.Equal(0, ELS_4.Get_Count("quadalin.Devices", "where TCP_HostAdresse='" & addr & "'", 0, DbError))
+        Assert.True(DEVICE1.Insert_Device_Dummy(DevTyp, "000012AE", "devsim 2", 1, "DBA", 0, 0, devs(1), True), LastMessage())
+        Assert.True(DEVICE1.Insert_Device_Dummy(DevTyp, "000012AF", "devsim 3", 1, "DBA", 0, 0, devs(2), True), LastMessage())
+        Dim stored As New List(Of String)
+        Dim before As Integer = LastMessage().Length, shown, first As String
+        Try
+            For Each n As Integer In devs
+                Assert.True(DEVICE1.Update_DeviceFeldX(DevTyp, n, "TCP_HostAdresse", "127.0.0.1", "IP", "DBA", True), LastMessage())
+                ' a port the dialog takes (1024-32767)
+                Assert.True(DEVICE1.Update_DeviceFeldX(DevTyp, n, "TCP_HostPort", "10001", "Port", "DBA", True), LastMessage())
+                Assert.True(DEVICE1.Update_DeviceFeldX(DevTyp, n, "DX_S0", If(n = devs(2), "2", "1"), "IP", "DBA", True), LastMessage())
+            Next
+            RunOnSta(DialogResult.OK, Sub()
+                                          ' Konfiguration > Geräte in the main window, whose lists OK updates
+                                          Dim m As els4F = Global.els4.My.MyProject.Forms.els4F
+                                          ELS_4.els4F_loaded = False
+                                          m.Show()
+                                          m.Select_tv1("tvlv-geraet_X1", False, False)
+                                          Application.DoEvents()
+                                          For Each n As Integer In devs
+                                              Dim f As deviceF = Global.els4.My.MyProject.Forms.deviceF
+                                              ELS_4.deviceF_loaded = False
+                                              AddHandler f.Shown, Sub() f.BeginInvoke(Sub()
+                                                                                          f.TabX.SelectedTab = f._TabX_IP
+                                                                                          f.txtEdit(5).Text = addr
+                                                                                          f.cmdOk.PerformClick()
+                                                                                          ' a refused OK leaves the dialog open
+                                                                                          If f.DialogResult = DialogResult.None Then f.Unload()
+                                                                                      End Sub)
+                                              DEVICE1.Edit_Device(n)
+                                              f.Dispose()
+                                          Next
+                                      End Sub)
+            ' the messages go to els4.err in the unattended mode
+            shown = LastMessage().Substring(before)
+            first = DEVICE1.Get_LeserName20(devs(0))
+            For Each n As Integer In devs
+                stored.Add(ELS_4.Get_Field("quadalin.Devices", "TCP_HostAdresse", "where DeviceNr=" & n, DbError))
+            Next
+        Finally
+            Exec("delete from quadalin.Device_History where DeviceNr in (?, ?, ?)", devs(0), devs(1), devs(2))
+            Exec("delete from quadalin.Devices where DeviceNr in (?, ?, ?)", devs(0), devs(1), devs(2))
+        End Try
+        Assert.True(stored.SequenceEqual({addr, "127.0.0.1", addr}), String.Join(" ", stored) & vbLf & shown)
+        ' the conflict message names the address and the first device
+        Assert.Contains(ELS_4.LG(209) & ": " & addr, shown)
+        Assert.Contains("(" & first & ")", shown)
+    End Sub
+
+    ''' <summary>
     ''' Device dialog > IP > NetManager (conf_ipF) of a NetManager device (IP kind 2) on a line of
-    ''' this machine: configured, the device dialog closed, opened anew and configured again, each
-    ''' time Konfigurieren as a user clicks it, against a NetManager of devsim on its ports
-    ''' 19000/19001 (the 005 and 010 NetManager tests use them too: run one at a time); the
-    ''' broadcasts go to this machine (setting of the skwsock4 stand-in). The line's port server is
-    ''' handed over only with the licence's line option (ELSLINE_ONLINE2): tried behind that check,
-    ''' with the flag set as Get_ELS_Config sets it.
+    ''' this machine: configured, the device dialog closed with OK, opened anew and configured again
+    ''' with another mask and gateway, each time Konfigurieren as a user clicks it, against a
+    ''' NetManager of devsim on its ports 19000/19001 (the 005 and 010 NetManager tests use them
+    ''' too: run one at a time); the broadcasts go to this machine (setting of the skwsock4
+    ''' stand-in). The line's port server is handed over only with the licence's line option
+    ''' (ELSLINE_ONLINE2): tried behind that check, with the flag set as Get_ELS_Config sets it.
     ''' </summary>
     <Fact>
     Public Sub NetManagerConfigurationIsKeptForTheNextDialog()
@@ -156,15 +216,19 @@ Public Class DeviceCommTests
         Dim kept As New List(Of String)
         Dim results As New List(Of DialogResult)
         Dim paras As New List(Of String)
+        Dim fields As New List(Of String)
         Try
             Assert.Equal("ready", nm.StandardOutput.ReadLine())
             ELS_4.ELSLINE_ONLINE2 = True
             RunOnSta(DialogResult.OK, Sub()
                                           For run As Integer = 1 To 2
                                               Dim c As conf_ipF = Global.els4.My.MyProject.Forms.conf_ipF
+                                              Dim given() As String = If(run = 1, {"255.255.252.0", "127.0.0.30"}, {"255.255.255.192", "127.0.0.29"})
                                               AddHandler c.Shown, Sub()
                                                                       ' what the dialog offers: the device's stored mask and gateway
                                                                       paras.Add(c.txtMask.Text & " " & c.txtGate.Text)
+                                                                      c.txtMask.Text = given(0)
+                                                                      c.txtGate.Text = given(1)
                                                                       ' Mono's Windows Forms context posts to the thread of the first
                                                                       ' control (the start fixture's, gone), not to this one: without a
                                                                       ' context the winsock stand-in raises its events where they arrive
@@ -179,7 +243,9 @@ Public Class DeviceCommTests
                                               ELS_4.deviceF_loaded = False
                                               AddHandler f.Shown, Sub() f.BeginInvoke(Sub()
                                                                                           GetType(deviceF).GetMethod("cmdConfigIPDevice_Click", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(f, {f.cmdConfigIPDevice, EventArgs.Empty})
-                                                                                          f.Unload()
+                                                                                          ' the mask and gateway the device dialog shows after it
+                                                                                          fields.Add(f.txtEdit(15).Text & " " & f.txtEdit(16).Text)
+                                                                                          f.cmdOk.PerformClick()
                                                                                       End Sub)
                                               DEVICE1.Edit_Device(nr)
                                               f.Dispose()
@@ -198,10 +264,14 @@ Public Class DeviceCommTests
             Exec("delete from quadalin.Lines where LineNr=?", line)
         End Try
         Dim dxc3 As String = ELS_4.Get_Field("quadalin.Devices", "DX_C3", "where DeviceNr=" & nr, DbError)
+        Dim row As String = ipf.LongToIP(ELS_4.Get_Result("quadalin.Devices", "DX_I1", "where DeviceNr=" & nr, DbError)) & " " & ipf.LongToIP(ELS_4.Get_Result("quadalin.Devices", "DX_I2", "where DeviceNr=" & nr, DbError))
         Exec("delete from quadalin.Devices where DeviceNr=?", nr)
         Dim info As String = String.Join(vbLf, paras.Concat(kept).Concat(Messages)) & vbLf & LastMessage()
         Assert.True(results.SequenceEqual({DialogResult.OK, DialogResult.OK}), info)
-        Assert.Equal({"255.255.0.0 127.0.0.254", "255.255.0.0 127.0.0.254"}, paras)
+        ' each dialog offers, and the device dialog and its row keep, what the module last answered
+        Assert.Equal({"255.255.0.0 127.0.0.254", "255.255.252.0 127.0.0.30"}, paras)
+        Assert.Equal({"255.255.252.0 127.0.0.30", "255.255.255.192 127.0.0.29"}, fields)
+        Assert.Equal("255.255.255.192 127.0.0.29", row)
         ' the manager found (type, serial, version) and its key, as the line server reads them
         Assert.Matches("^C012AB34CD0106[0-9A-F]{32}$", dxc3)
         ' the module sends to the line's port server: its port and this machine's address
