@@ -751,9 +751,10 @@ InsertFeiertag_Error:
         End If
 
         ' The row leaves the list before the calendar is saved, so the stored slots are rebuilt
-        ' without it.
+        ' without it. Its False also means nothing in the calendar changed (a row without a slot),
+        ' so the reload and the "FE" below, whose commit takes the delete, still run.
         lvFTag.Items.RemoveAt(lvItem.Index)
-        If UpdateFTagKalender() = False Then Return False
+        UpdateFTagKalender()
         If LoadFeiertage(Nothing) = False Then Return False
         ' Main views and devices are updated only when table rows were deleted.
         If AnzahlGefunden > 0 Then

@@ -604,6 +604,10 @@ Partial Friend Class zeitzoneF
     ' Index + 1
     Private Sub intv_Enter(ByVal Sender As System.Object, ByVal e As System.EventArgs) Handles intv.Enter
         Dim Index As Short = intv.GetIndex(Sender)
+        ' A click raises Enter before MouseDown, so the check waits until MouseDown has run.
+        BeginInvoke(Sub() intv_EnterX(Index))
+    End Sub
+    Private Sub intv_EnterX(ByVal Index As Short)
         If txtIntvMouseDown Then
             txtIntvMouseDown = 0
             Exit Sub

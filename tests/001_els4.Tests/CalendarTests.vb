@@ -1,0 +1,123 @@
+Imports System.Data.Odbc
+Imports System.Threading
+Imports els4
+
+' The time zone and holiday dialogs of the Konfiguration menu that gave a wrong result in use: a
+' click into an empty time field took the time of the row above, and a holiday deleted in its
+' calendar stayed in the table for every other connection.
+Public Class CalendarTests
+    Implements IClassFixture(Of StartFixture)
+
+    Private ReadOnly fx As StartFixture
+    Private Const TestZoneNr As Integer = 28
+    Private Const TestKalenderNr As Integer = 96
+
+    Public Sub New(ByVal f As StartFixture)
+        fx = f
+    End Sub
+
+    ''' <summary>Rows of quadalin.Feiertage as another connection sees them.</summary>
+    Private Shared Function StoredHolidays(ByVal desc As String) As Integer
+        Using cn As New OdbcConnection("DSN=els4db-els4;UID=dba;PWD=SQL")
+            cn.Open()
+            Using c As New OdbcCommand("select count(*) from quadalin.Feiertage where FTagKalenderNr=? and Beschreibung=?", cn)
+                c.Parameters.AddWithValue("p", TestKalenderNr)
+                c.Parameters.AddWithValue("p", desc)
+                Return CInt(c.ExecuteScalar())
+            End Using
+        End Using
+    End Function
+
+    <Fact>
+    Public Sub ClickIntoAnEmptyTimeFieldLeavesItEmpty()
+        LoginAsDba(fx)
+        Exec("delete from quadalin.Zeitzonen where ZeitzonenNr=?", TestZoneNr)
+        ' Monday 08:00-12:00, every other field empty
+        Exec("insert into quadalin.Zeitzonen values (?, 'Klickprobe', ?, ?, now(), 'DBA', 0)", TestZoneNr, "08001200" & New String("0"c, 160), New String("0"c, 96))
+        Dim clicked As String = Nothing, tabbed As String = Nothing
+        Try
+            RunOnSta(Sub()
+                         Dim f As zeitzoneF = Global.els4.My.MyProject.Forms.zeitzoneF
+                         ELS_4.zeitzoneF_loaded = False             ' this thread's dialog is a new one
+                         AddHandler f.Shown, Sub() f.BeginInvoke(Sub()
+                                                                    ' Tuesday's first field clicked: WM_LBUTTONDOWN and WM_LBUTTONUP
+                                                                    ' through the box's WndProc, as the platform delivers a click
+                                                                    Dim tb As TextBox = f.intv(7)
+                                                                    Dim wndProc As Reflection.MethodInfo = GetType(Control).GetMethod("WndProc", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance)
+                                                                    wndProc.Invoke(tb, New Object() {Message.Create(tb.Handle, &H201, New IntPtr(1), New IntPtr(&H50005))})
+                                                                    wndProc.Invoke(tb, New Object() {Message.Create(tb.Handle, &H202, IntPtr.Zero, New IntPtr(&H50005))})
+                                                                    Application.DoEvents()
+                                                                    clicked = tb.Text
+                                                                    ' Tuesday's second field reached with the keyboard takes Monday's
+                                                                    f.intv(8).Focus()
+                                                                    Application.DoEvents()
+                                                                    tabbed = f.intv(8).Text
+                                                                    f.cmdEsc.PerformClick()
+                                                                End Sub)
+                         ZEITZONE1.Edit_Zeitzone(TestZoneNr)
+                         f.Dispose()
+                     End Sub)
+        Finally
+            Exec("delete from quadalin.Zeitzonen where ZeitzonenNr=?", TestZoneNr)
+        End Try
+        Assert.Equal("", clicked)
+        Assert.Equal("1200", tabbed)
+    End Sub
+
+    <Fact>
+    Public Sub HolidayDeletedInItsCalendarLeavesTheTable()
+        LoginAsDba(fx)
+        Assert.True(ELS_4.Get_ELS_Config(), "Get_ELS_Config" & vbLf & LastMessage())
+        Exec("delete from quadalin.Feiertage where FTagKalenderNr=?", TestKalenderNr)
+        Exec("delete from quadalin.FTagKalender where FTagKalenderNr=?", TestKalenderNr)
+        ' a calendar with New Year's Day, stored as the dialog stores it, and a one-off day next year
+        Exec("insert into quadalin.FTagKalender values (?, 'Löschtage', 'Neujahr', '', '', '', '1', '0101', '0', '1', now(), 'DBA', 0)", TestKalenderNr)
+        For y As Integer = Today.Year To Today.Year + 2
+            If DateSerial(y, 1, 1) >= Today Then Exec("insert into quadalin.Feiertage values (null, 'Neujahr', ?, ?, 1, now(), 'DBA', 0)", DateSerial(y, 1, 1), TestKalenderNr)
+        Next
+        Exec("insert into quadalin.Feiertage values (null, 'Probetag', ?, ?, 0, now(), 'DBA', 0)", DateSerial(Today.Year + 1, 1, 20), TestKalenderNr)
+        Dim listed, ran As Boolean
+        Try
+            RunOnSta(Sub()
+                         Dim m As els4F = Global.els4.My.MyProject.Forms.els4F
+                         ELS_4.els4F_loaded = False                 ' this thread's window is a new one
+                         m.Show()
+                         Application.DoEvents()
+                         ' Konfiguration > Feiertage, the calendar clicked in the list, Bearbeiten > Ändern
+                         m.tv1.NodeSelect(m.tv1.FindNode("tvlv-ftagkl"))
+                         m.tv1.DoClick()
+                         For Each it As ListViewItem In m.lv1.ListItems
+                             If it.Text = "Löschtage" Then it.Selected = True : it.Focused = True
+                         Next
+                         m.lv1.DoClick()
+                         Dim f As ftagkalenderF = Global.els4.My.MyProject.Forms.ftagkalenderF
+                         AddHandler f.Shown, Sub() f.BeginInvoke(Sub()
+                                                                    ' the one-off day selected, Löschen, the question answered Yes
+                                                                    For Each it As ListViewItem In f.lvFTag.Items
+                                                                        If it.Text = "Probetag" Then it.Selected = True : it.Focused = True : listed = True
+                                                                    Next
+                                                                    f.cmdDelete.PerformClick()
+                                                                    f.cmdEsc.PerformClick()
+                                                                    ran = True
+                                                                End Sub)
+                         ' the unattended mode of a remote start answers the question Yes
+                         ELS_4.AUTO_DB_BACKUP = False
+                         ELS_4.IsRemoteApplication = True : ELS_4.DO_SILENTMODE = True
+                         m.mEdit_EditMode_Edit.PerformClick()
+                         Dim until As Date = Now.AddSeconds(20)
+                         Do While Not ran AndAlso Now < until
+                             Application.DoEvents()
+                             Thread.Sleep(20)
+                         Loop
+                     End Sub)
+            Assert.True(listed, "the day is not in the dialog: " & LastMessage())
+            Assert.Equal(0, StoredHolidays("Probetag"))
+        Finally
+            ELS_4.IsRemoteApplication = False : ELS_4.DO_SILENTMODE = False
+            ELS_4.AUTO_DB_BACKUP = True
+            DATABASE.Rollback()                                 ' a delete left open would hold the rows
+            Exec("delete from quadalin.Feiertage where FTagKalenderNr=?", TestKalenderNr)
+            Exec("delete from quadalin.FTagKalender where FTagKalenderNr=?", TestKalenderNr)
+        End Try
+    End Sub
+End Class
