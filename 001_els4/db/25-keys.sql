@@ -4,6 +4,10 @@
 alter table quadalin.Device_Rechte add foreign key (ZeitzonenNr) references quadalin.Zeitzonen;
 alter table quadalin.Ereignis_Info_Devices add foreign key (EreignisInfoNr) references quadalin.Ereignis_Infos;
 alter table quadalin.Ereignis_Info_Devices add foreign key (DeviceNr) references quadalin.Devices;
+-- A calendar's holidays and school holidays go with it (Delete_FTagKalender deletes only the
+-- calendar, and a new one takes the lowest free number).
+alter table quadalin.Feiertage add foreign key (FTagKalenderNr) references quadalin.FTagKalender on delete cascade;
+alter table quadalin.Ferientage add foreign key (FTagKalenderNr) references quadalin.FTagKalender on delete cascade;
 
 -- Unique indexes behind the -196 (index not unique) that the inserts expect and turn into "found":
 -- a transponder (type, serial) and a device (type, serial) are stored once (STAMM1.8, DEVICE1.8);
