@@ -111,9 +111,9 @@ create view quadalin.VStamms_GpZuordnung as
   join quadalin.Stamms s on s.StammNr = gz.StammNr;
 
 -- the persons of groups of areas with the areas' member devices (as VDevice_BE_GpZuordnung), the
--- area as HandheldNr
+-- area as HandheldNr and as AreaDeviceNr, which GRUPPE1 filters by the area
 create view quadalin.VStamms_BE_GpZuordnung as
-  select gz.StammNr, gz.GruppenNr, z.DeviceNr, dg.ZeitzonenNr, s.AreaDeviceNr, s.MandantNr,
+  select gz.StammNr, gz.GruppenNr, z.DeviceNr, dg.ZeitzonenNr, z.HandheldNr as AreaDeviceNr, s.MandantNr,
          d.DeviceTyp, z.HandheldNr
   from quadalin.Gruppen_Zuordnung gz
   join quadalin.Device_GpZuordnung dg on dg.GruppenNr = gz.GruppenNr

@@ -28,9 +28,11 @@ Public Class ctrl_cb
         End Get
     End Property
 
-    ''' <summary>Adds Text with the number ItemData; returns the new entry's index.</summary>
-    Public Function AddItem(ByVal Text As String, Optional ByVal ItemData As Integer = 0) As Integer
-        Return Items.Add(New VB6.ListBoxItem(Text, ItemData))
+    ''' <summary>Adds Text at Index as VB6's AddItem does (-1 appends); returns the new entry's index.</summary>
+    Public Function AddItem(ByVal Text As String, Optional ByVal Index As Integer = -1) As Integer
+        If Index < 0 Then Return Items.Add(New VB6.ListBoxItem(Text, 0))
+        Items.Insert(Index, New VB6.ListBoxItem(Text, 0))
+        Return Index
     End Function
 
     Public Property ItemData(ByVal Index As Integer) As Integer

@@ -1,0 +1,136 @@
+Imports System.Threading
+Imports els4
+
+' Jobs walked through as a user does them that gave a wrong result: an area assigned to a group in
+' Konfiguration > Gruppen gives the group's members their rights on the area's devices; the
+' journal (Journal > Anzeigen) filtered by the operator chosen in its search dialog.
+Public Class WalkTests
+    Implements IClassFixture(Of StartFixture)
+
+    Private ReadOnly fx As StartFixture
+    Private Const TestGruppenNr As Integer = 96
+    Private Const TestAreaNr As Integer = 19546
+    Private Const TestDeviceNr As Integer = 19547
+    Private Const TestStammNr As Integer = 4146
+    Private Const TestZoneNr As Integer = 31
+
+    Public Sub New(ByVal f As StartFixture)
+        fx = f
+    End Sub
+
+    Private Sub Login()
+        LoginAsDba(fx)
+        Assert.True(ELS_4.Get_ELS_Config(), "Get_ELS_Config" & vbLf & LastMessage())
+    End Sub
+
+    Private Shared Sub CleanGroup()
+        Exec("delete from quadalin.Device_Rechte where StammNr=?", TestStammNr)
+        Exec("delete from quadalin.Gruppen_Zuordnung where GruppenNr=?", TestGruppenNr)
+        Exec("delete from quadalin.Device_GpZuordnung where GruppenNr=?", TestGruppenNr)
+        Exec("delete from quadalin.Gruppen where GruppenNr=?", TestGruppenNr)
+        Exec("delete from quadalin.Device_Zuordnung where HandheldNr=?", TestAreaNr)
+        Exec("delete from quadalin.Devices where DeviceNr in (?, ?)", TestAreaNr, TestDeviceNr)
+        Exec("delete from quadalin.Stamms where StammNr=?", TestStammNr)
+        Exec("delete from quadalin.Zeitzonen where ZeitzonenNr=? and Beschreibung='Walkzone'", TestZoneNr)
+    End Sub
+
+    <Fact>
+    Public Sub AreaAssignedToAGroupGivesItsMembersRightsOnTheAreasDevices()
+        Login()
+        CleanGroup()
+        Exec("insert into quadalin.Zeitzonen (ZeitzonenNr, Beschreibung, LetzteAenderung_von, MandantNr) values (?, 'Walkzone', 'DBA', 0) on conflict do nothing", TestZoneNr)
+        Exec("insert into quadalin.Devices (DeviceNr, DeviceTyp, DeviceSerienNr, TCP_HostPort, Beschreibung, LineNr, Max_Transponder, FTagKalenderNr, Status, ZE_Buchung, LetzteAenderung_von, MandantNr) values (?, 'FF', '00004146', '0', 'Walkbereich', 0, 0, 1, 1, 0, 'DBA', 0)", TestAreaNr)
+        Exec("insert into quadalin.Devices (DeviceNr, DeviceTyp, DeviceSerienNr, TCP_HostPort, Beschreibung, LineNr, Max_Transponder, FTagKalenderNr, Status, ZE_Buchung, LetzteAenderung_von, MandantNr) values (?, '32', '0000B946', '0', 'Walktür', 0, 1000, 1, 1, 0, 'DBA', 0)", TestDeviceNr)
+        Exec("insert into quadalin.Device_Zuordnung (HandheldNr, DeviceNr, LetzteAenderung_von) values (?, ?, 'DBA')", TestAreaNr, TestDeviceNr)
+        Exec("insert into quadalin.Stamms (StammNr, StammTyp, TransponderTyp, TransponderSNr, KartenNr, Name, Vorname, Gueltig_von, Gueltig_bis, MandantNr, LetzteAenderung_von) values (?, '01', '01', '7E994146', '4146', 'Walker', 'Wilma', ?, ?, 0, 'DBA')",
+             TestStammNr, Now.AddDays(-1), Now.AddYears(1))
+        Exec("insert into quadalin.Gruppen (GruppenNr, Beschreibung, LetzteAenderung_von, MandantNr) values (?, 'Walkgruppe', 'DBA', 1)", TestGruppenNr)
+        Exec("insert into quadalin.Gruppen_Zuordnung (StammNr, GruppenNr, LetzteAenderung_von, MandantNr) values (?, ?, 'DBA', 1)", TestStammNr, TestGruppenNr)
+        Dim DbError As Boolean, zone As String, moved, done As Boolean
+        Try
+            RunOnSta(Sub()
+                         Dim m As els4F = Global.els4.My.MyProject.Forms.els4F
+                         ELS_4.els4F_loaded = False                 ' this thread's window is a new one
+                         m.Show()
+                         Application.DoEvents()
+                         ' Konfiguration > Gruppen, the group clicked in the list, Bearbeiten > Ändern
+                         m.tv1.NodeSelect(m.tv1.FindNode("tvlv-gruppe"))
+                         m.tv1.DoClick()
+                         For Each it As ListViewItem In m.lv1.ListItems
+                             If it.Text = "Walkgruppe" Then it.Selected = True : it.Focused = True
+                         Next
+                         m.lv1.DoClick()
+                         Dim f As gruppeF = Global.els4.My.MyProject.Forms.gruppeF
+                         ELS_4.gruppeF_loaded = False                ' this thread's dialog is a new one
+                         ' the area and a time zone chosen, Zuordnen, OK
+                         AddHandler f.Shown, Sub() f.BeginInvoke(Sub()
+                                                                    For Each it As ListViewItem In f.lvGpDevices(0).Items
+                                                                        If it.Text = "Walkbereich" Then it.Selected = True : moved = True
+                                                                    Next
+                                                                    For Each it As ListViewItem In f.lvZeitzonen.Items
+                                                                        If it.SubItems(1).Text = CStr(TestZoneNr) Then it.Selected = True
+                                                                    Next
+                                                                    f.cmdDevZuo(0).PerformClick()
+                                                                    f.cmdOk.PerformClick()
+                                                                    done = True
+                                                                End Sub)
+                         m.mEdit_EditMode_Edit.PerformClick()
+                         Dim until As Date = Now.AddSeconds(20)
+                         Do While Not done AndAlso Now < until
+                             Application.DoEvents()
+                             Thread.Sleep(20)
+                         Loop
+                         f.Dispose()
+                     End Sub)
+            zone = ELS_4.Get_Field("quadalin.Device_Rechte", "ZeitzonenNr", "where StammNr=" & TestStammNr & " and DeviceNr=" & TestDeviceNr, DbError)
+        Finally
+            CleanGroup()
+        End Try
+        Assert.True(moved, "no area in the group dialog: " & LastMessage())
+        ' the member may pass the area's door in the group's time zone
+        Assert.Equal(CStr(TestZoneNr), zone)
+    End Sub
+
+    <Fact>
+    Public Sub JournalListsTheEntriesOfTheOperatorChosen()
+        Login()
+        Exec("insert into quadalin.Journal (Datum, SQL_Aktion, Vorgang, Bediener, MandantNr) values (?, 'U', 'Walktest', 'WALKTEST', 0)", Now)
+        Dim title As String = "", others As Integer = -1
+        Try
+            RunOnSta(Sub()
+                         Dim m As els4F = Global.els4.My.MyProject.Forms.els4F
+                         ELS_4.els4F_loaded = False                 ' this thread's window is a new one
+                         m.Show()
+                         Application.DoEvents()
+                         Dim s As search1F = Global.els4.My.MyProject.Forms.search1F
+                         Dim j As journalF = Global.els4.My.MyProject.Forms.journalF
+                         ELS_4.search1F_loaded = False              ' this thread's dialogs are new ones
+                         ELS_4.journalF_loaded = False
+                         ' Journal > Anzeigen: in its search dialog the operator DBA chosen, OK
+                         AddHandler s.Shown, Sub() s.BeginInvoke(Sub()
+                                                                    For i As Integer = 0 To s.cbBediener.ListCount - 1
+                                                                        If s.cbBediener.List(i) = "DBA" Then s.cbBediener.ListIndex = i
+                                                                    Next
+                                                                    s.cmdOk.PerformClick()
+                                                                End Sub)
+                         m.mJournal_Anzeigen.PerformClick()
+                         Dim until As Date = Now.AddSeconds(20)
+                         Do While j.lvJournal.ListItems.Count = 0 AndAlso Now < until
+                             Application.DoEvents()
+                             Thread.Sleep(20)
+                         Loop
+                         title = j.lblTitle.Text
+                         others = 0
+                         For Each it As ListViewItem In j.lvJournal.ListItems
+                             If it.SubItems(2).Text <> "DBA" Then others += 1
+                         Next
+                         j.Unload()
+                         s.Unload()
+                     End Sub)
+        Finally
+            Exec("delete from quadalin.Journal where Bediener='WALKTEST'")
+        End Try
+        Assert.Contains(":DBA", title)
+        Assert.Equal(0, others)
+    End Sub
+End Class
