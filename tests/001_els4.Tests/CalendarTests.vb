@@ -79,17 +79,8 @@ Public Class CalendarTests
         Dim listed, ran As Boolean
         Try
             RunOnSta(Sub()
-                         Dim m As els4F = Global.els4.My.MyProject.Forms.els4F
-                         ELS_4.els4F_loaded = False                 ' this thread's window is a new one
-                         m.Show()
-                         Application.DoEvents()
                          ' Konfiguration > Feiertage, the calendar clicked in the list, Bearbeiten > Ändern
-                         m.tv1.NodeSelect(m.tv1.FindNode("tvlv-ftagkl"))
-                         m.tv1.DoClick()
-                         For Each it As ListViewItem In m.lv1.ListItems
-                             If it.Text = "Löschtage" Then it.Selected = True : it.Focused = True
-                         Next
-                         m.lv1.DoClick()
+                         Dim m As els4F = ShowMainList("tvlv-ftagkl", "Löschtage")
                          Dim f As ftagkalenderF = Global.els4.My.MyProject.Forms.ftagkalenderF
                          AddHandler f.Shown, Sub() f.BeginInvoke(Sub()
                                                                     ' the one-off day selected, Löschen, the question answered Yes
@@ -104,11 +95,7 @@ Public Class CalendarTests
                          ELS_4.AUTO_DB_BACKUP = False
                          ELS_4.IsRemoteApplication = True : ELS_4.DO_SILENTMODE = True
                          m.mEdit_EditMode_Edit.PerformClick()
-                         Dim until As Date = Now.AddSeconds(20)
-                         Do While Not ran AndAlso Now < until
-                             Application.DoEvents()
-                             Thread.Sleep(20)
-                         Loop
+                         PumpUntil(Function() ran, 20)
                      End Sub)
             Assert.True(listed, "the day is not in the dialog: " & LastMessage())
             Assert.Equal(0, StoredHolidays("Probetag"))

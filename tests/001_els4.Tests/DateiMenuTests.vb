@@ -19,10 +19,7 @@ Public Class DateiMenuTests
         LoginAsDba(fx)
         Dim dlg As languageF = Nothing
         RunOnSta(Sub()
-                     Dim m As els4F = Global.els4.My.MyProject.Forms.els4F
-                     ELS_4.els4F_loaded = False                  ' this thread's window is a new one
-                     m.Show()
-                     Application.DoEvents()
+                     Dim m As els4F = MainWindow()
                      dlg = Global.els4.My.MyProject.Forms.languageF
                      AddHandler dlg.Shown, Sub() dlg.BeginInvoke(Sub() dlg.cmdEsc.PerformClick())
                      m.mFile_Language.PerformClick()

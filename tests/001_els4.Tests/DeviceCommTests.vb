@@ -151,9 +151,7 @@ Public Class DeviceCommTests
             Next
             RunOnSta(DialogResult.OK, Sub()
                                           ' Konfiguration > Geräte in the main window, whose lists OK updates
-                                          Dim m As els4F = Global.els4.My.MyProject.Forms.els4F
-                                          ELS_4.els4F_loaded = False
-                                          m.Show()
+                                          Dim m As els4F = MainWindow()
                                           m.Select_tv1("tvlv-geraet_X1", False, False)
                                           Application.DoEvents()
                                           For Each n As Integer In devs

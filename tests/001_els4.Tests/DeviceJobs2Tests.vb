@@ -209,31 +209,19 @@ Public Class DeviceJobs2Tests
                                           AddHandler p.Shown, Sub() p.BeginInvoke(Sub() p.cmdOk.PerformClick())
                                           MODEM1.Connect_Modem(modem)
                                           Dim m As modemconnectF = Global.els4.My.MyProject.Forms.modemconnectF
-                                          Dim until As Date = Now.AddSeconds(30)
-                                          Do While Not DC.ModemProgIsActive AndAlso m.Visible AndAlso Now < until
-                                              Application.DoEvents()
-                                              Thread.Sleep(20)
-                                          Loop
+                                          PumpUntil(Function() DC.ModemProgIsActive OrElse Not m.Visible, 30)
                                           devices = m.lvDevices.ListItems.Count
                                           If devices = 0 Then m.Unload() : Return
                                           m.lvDevices.ListItems(0).Selected = True
                                           m.cmdAction(1).PerformClick()       ' Programmieren
                                           m.cmdAction(2).PerformClick()       ' Lesen
-                                          until = Now.AddSeconds(30)
-                                          Do While Not HISTORY1.historyFX_loaded(1) AndAlso Now < until
-                                              Application.DoEvents()
-                                              Thread.Sleep(20)
-                                          Loop
+                                          PumpUntil(Function() HISTORY1.historyFX_loaded(1), 30)
                                           If HISTORY1.historyFX_loaded(1) Then
                                               HISTORY1.historyFX(1).Dispose()
                                               HISTORY1.historyFX_loaded(1) = False
                                           End If
                                           m.cmdAction(6).PerformClick()       ' Schliessen: hang up
-                                          until = Now.AddSeconds(30)
-                                          Do While m.Visible AndAlso Now < until
-                                              Application.DoEvents()
-                                              Thread.Sleep(20)
-                                          Loop
+                                          PumpUntil(Function() Not m.Visible, 30)
                                       End Sub)
             kept = Show(sim)
         Finally

@@ -42,11 +42,7 @@ Public Class DeviceWalkTests
                                                                  End Sub)
                          f.Tag = CStr(DevNr)
                          f.Show()
-                         Dim until As Date = Now.AddSeconds(60)
-                         Do While Not done AndAlso Now < until
-                             Application.DoEvents()
-                             Thread.Sleep(20)
-                         Loop
+                         PumpUntil(Function() done, 60)
                      End Sub)
         Finally
             Exec("delete from quadalin.Devices where DeviceNr=?", DevNr)

@@ -35,18 +35,6 @@ Public Class DialogTests
     End Sub
 
     ''' <summary>
-    ''' The main window as loginF shows it after the login (on the job's thread): its Shown reads
-    ''' the list sizes and the other settings of the jobs.
-    ''' </summary>
-    Private Shared Function MainWindow() As els4F
-        Dim m As els4F = Global.els4.My.MyProject.Forms.els4F
-        ELS_4.els4F_loaded = False                      ' this thread's window is a new one
-        m.Show()
-        Application.DoEvents()
-        Return m
-    End Function
-
-    ''' <summary>
     ''' Runs a job that shows forms on an STA thread of its own; an exception in one of their
     ''' handlers ends the thread's forms and fails the test.
     ''' </summary>
@@ -110,11 +98,7 @@ Public Class DialogTests
             RunOnSta(Sub()
                          MainWindow()
                          DEVICE1.Read_Events(CStr(nr))
-                         Dim until As Date = Now.AddSeconds(30)
-                         Do While Not HISTORY1.historyFX_loaded(1) AndAlso Now < until
-                             Application.DoEvents()
-                             Thread.Sleep(20)
-                         Loop
+                         PumpUntil(Function() HISTORY1.historyFX_loaded(1), 30)
                          If HISTORY1.historyFX_loaded(1) Then
                              For Each it As ListViewItem In HISTORY1.historyFX(1).lvHistory.ListItems
                                  For Each si As ListViewItem.ListViewSubItem In it.SubItems

@@ -46,9 +46,7 @@ Public Class KonfigMenuTests
             ' Konfiguration > Geräte, the device opened with Ändern, its name changed, OK
             RunOnSta(Sub()
                          ' the main window, in whose lists OK shows the changed device
-                         Dim m As els4F = Global.els4.My.MyProject.Forms.els4F
-                         ELS_4.els4F_loaded = False                 ' this thread's window is a new one
-                         m.Show()
+                         Dim m As els4F = MainWindow()
                          m.Select_tv1("tvlv-geraet_X1", False, False)
                          Application.DoEvents()
                          Dim f As deviceF = Global.els4.My.MyProject.Forms.deviceF
@@ -84,17 +82,8 @@ Public Class KonfigMenuTests
         Dim opened As String = Nothing
         Try
             RunOnSta(Sub()
-                         Dim m As els4F = Global.els4.My.MyProject.Forms.els4F
-                         ELS_4.els4F_loaded = False                 ' this thread's window is a new one
-                         m.Show()
-                         Application.DoEvents()
                          ' Konfiguration > Gruppen, the group clicked in the list, Bearbeiten > Ändern
-                         m.tv1.NodeSelect(m.tv1.FindNode("tvlv-gruppe"))
-                         m.tv1.DoClick()
-                         For Each it As ListViewItem In m.lv1.ListItems
-                             If it.Text = "Listgruppe" Then it.Selected = True : it.Focused = True
-                         Next
-                         m.lv1.DoClick()
+                         Dim m As els4F = ShowMainList("tvlv-gruppe", "Listgruppe")
                          Dim f As gruppeF = Global.els4.My.MyProject.Forms.gruppeF
                          ELS_4.gruppeF_loaded = False                ' this thread's dialog is a new one
                          AddHandler f.Shown, Sub() f.BeginInvoke(Sub()
@@ -102,11 +91,7 @@ Public Class KonfigMenuTests
                                                                     f.Unload()
                                                                 End Sub)
                          m.mEdit_EditMode_Edit.PerformClick()
-                         Dim until As Date = Now.AddSeconds(20)
-                         Do While opened Is Nothing AndAlso Now < until
-                             Application.DoEvents()
-                             Thread.Sleep(20)
-                         Loop
+                         PumpUntil(Function() opened IsNot Nothing, 20)
                      End Sub)
         Finally
             Exec("delete from quadalin.Gruppen where GruppenNr=?", TestGruppenNr)
@@ -122,25 +107,14 @@ Public Class KonfigMenuTests
         Dim asked As String = "", before As Integer = LastMessage().Length
         Try
             RunOnSta(Sub()
-                         Dim m As els4F = Global.els4.My.MyProject.Forms.els4F
-                         ELS_4.els4F_loaded = False                 ' this thread's window is a new one
-                         m.Show()
-                         Application.DoEvents()
                          ' Konfiguration > Feiertage, the calendar clicked in the list, Bearbeiten > Löschen
-                         m.tv1.NodeSelect(m.tv1.FindNode("tvlv-ftagkl"))
-                         m.tv1.DoClick()
-                         For Each it As ListViewItem In m.lv1.ListItems
-                             If it.Text = "Löschprobe" Then it.Selected = True : it.Focused = True
-                         Next
-                         m.lv1.DoClick()
+                         Dim m As els4F = ShowMainList("tvlv-ftagkl", "Löschprobe")
                          m.mEdit_EditMode_Delete.PerformClick()
                          ' the question goes to els4.err in the unattended mode, which answers it Ok (not Yes)
-                         Dim until As Date = Now.AddSeconds(20)
-                         Do While Not asked.Contains("Löschprobe") AndAlso Now < until
-                             Application.DoEvents()
-                             Thread.Sleep(20)
-                             asked = LastMessage().Substring(before)
-                         Loop
+                         PumpUntil(Function()
+                                       asked = LastMessage().Substring(before)
+                                       Return asked.Contains("Löschprobe")
+                                   End Function, 20)
                      End Sub)
         Finally
             Exec("delete from quadalin.FTagKalender where FTagKalenderNr=?", TestKalenderNr)

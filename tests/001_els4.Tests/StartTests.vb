@@ -56,12 +56,30 @@ Public Module Els4Test
         If ex IsNot Nothing Then Throw New Exception("job failed", ex)
     End Sub
 
-    ''' <summary>The main window opened on this thread (a new one) and Personen > Person clicked.</summary>
-    Friend Function ShowPersonList() As els4F
+    ''' <summary>The main window opened on this thread (a new one), as loginF shows it after the login.</summary>
+    Friend Function MainWindow() As els4F
         Dim m As els4F = Global.els4.My.MyProject.Forms.els4F
         ELS_4.els4F_loaded = False
         m.Show()
         Application.DoEvents()
+        Return m
+    End Function
+
+    ''' <summary>The main window (MainWindow), the tree's node clicked and the row of rowText clicked in its first list.</summary>
+    Friend Function ShowMainList(ByVal node As String, ByVal rowText As String) As els4F
+        Dim m As els4F = MainWindow()
+        m.tv1.NodeSelect(m.tv1.FindNode(node))
+        m.tv1.DoClick()
+        For Each it As ListViewItem In m.lv1.ListItems
+            If it.Text = rowText Then it.Selected = True : it.Focused = True
+        Next
+        m.lv1.DoClick()
+        Return m
+    End Function
+
+    ''' <summary>The main window (MainWindow) and Personen > Person clicked.</summary>
+    Friend Function ShowPersonList() As els4F
+        Dim m As els4F = MainWindow()
         m.tv1.FindNode("tvlv-trspndr").Expand()
         m.tv1.NodeSelect(m.tv1.FindNode("tvlv-trspndr_01"))
         m.tv1.DoClick()

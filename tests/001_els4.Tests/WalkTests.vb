@@ -49,17 +49,8 @@ Public Class WalkTests
         Dim DbError As Boolean, zone As String, moved, done As Boolean
         Try
             RunOnSta(Sub()
-                         Dim m As els4F = Global.els4.My.MyProject.Forms.els4F
-                         ELS_4.els4F_loaded = False                 ' this thread's window is a new one
-                         m.Show()
-                         Application.DoEvents()
                          ' Konfiguration > Gruppen, the group clicked in the list, Bearbeiten > Ändern
-                         m.tv1.NodeSelect(m.tv1.FindNode("tvlv-gruppe"))
-                         m.tv1.DoClick()
-                         For Each it As ListViewItem In m.lv1.ListItems
-                             If it.Text = "Walkgruppe" Then it.Selected = True : it.Focused = True
-                         Next
-                         m.lv1.DoClick()
+                         Dim m As els4F = ShowMainList("tvlv-gruppe", "Walkgruppe")
                          Dim f As gruppeF = Global.els4.My.MyProject.Forms.gruppeF
                          ELS_4.gruppeF_loaded = False                ' this thread's dialog is a new one
                          ' the area and a time zone chosen, Zuordnen, OK
@@ -75,11 +66,7 @@ Public Class WalkTests
                                                                     done = True
                                                                 End Sub)
                          m.mEdit_EditMode_Edit.PerformClick()
-                         Dim until As Date = Now.AddSeconds(20)
-                         Do While Not done AndAlso Now < until
-                             Application.DoEvents()
-                             Thread.Sleep(20)
-                         Loop
+                         PumpUntil(Function() done, 20)
                          f.Dispose()
                      End Sub)
             zone = ELS_4.Get_Field("quadalin.Device_Rechte", "ZeitzonenNr", "where StammNr=" & TestStammNr & " and DeviceNr=" & TestDeviceNr, DbError)
@@ -98,10 +85,7 @@ Public Class WalkTests
         Dim title As String = "", others As Integer = -1
         Try
             RunOnSta(Sub()
-                         Dim m As els4F = Global.els4.My.MyProject.Forms.els4F
-                         ELS_4.els4F_loaded = False                 ' this thread's window is a new one
-                         m.Show()
-                         Application.DoEvents()
+                         Dim m As els4F = MainWindow()
                          Dim s As search1F = Global.els4.My.MyProject.Forms.search1F
                          Dim j As journalF = Global.els4.My.MyProject.Forms.journalF
                          ELS_4.search1F_loaded = False              ' this thread's dialogs are new ones
@@ -114,11 +98,7 @@ Public Class WalkTests
                                                                     s.cmdOk.PerformClick()
                                                                 End Sub)
                          m.mJournal_Anzeigen.PerformClick()
-                         Dim until As Date = Now.AddSeconds(20)
-                         Do While j.lvJournal.ListItems.Count = 0 AndAlso Now < until
-                             Application.DoEvents()
-                             Thread.Sleep(20)
-                         Loop
+                         PumpUntil(Function() j.lvJournal.ListItems.Count > 0, 20)
                          title = j.lblTitle.Text
                          others = 0
                          For Each it As ListViewItem In j.lvJournal.ListItems
