@@ -46,13 +46,14 @@ Public Class WalkTests
              TestStammNr, Now.AddDays(-1), Now.AddYears(1))
         Exec("insert into quadalin.Gruppen (GruppenNr, Beschreibung, LetzteAenderung_von, MandantNr) values (?, 'Walkgruppe', 'DBA', 1)", TestGruppenNr)
         Exec("insert into quadalin.Gruppen_Zuordnung (StammNr, GruppenNr, LetzteAenderung_von, MandantNr) values (?, ?, 'DBA', 1)", TestStammNr, TestGruppenNr)
-        Dim DbError As Boolean, zone As String, moved, done As Boolean
+        Dim DbError As Boolean, zone As String, moved, done As Boolean, shown As String = ""
         Try
             RunOnSta(Sub()
                          ' Konfiguration > Gruppen, the group clicked in the list, Bearbeiten > Ändern
                          Dim m As els4F = ShowMainList("tvlv-gruppe", "Walkgruppe")
                          Dim f As gruppeF = Global.els4.My.MyProject.Forms.gruppeF
                          ELS_4.gruppeF_loaded = False                ' this thread's dialog is a new one
+                         ELS_4.stammF_loaded = False                 ' and so is the person dialog whose lists gruppeF_Load copies
                          ' the area and a time zone chosen, Zuordnen, OK
                          AddHandler f.Shown, Sub() f.BeginInvoke(Sub()
                                                                     For Each it As ListViewItem In f.lvGpDevices(0).Items
@@ -62,6 +63,7 @@ Public Class WalkTests
                                                                         If it.SubItems(1).Text = CStr(TestZoneNr) Then it.Selected = True
                                                                     Next
                                                                     f.cmdDevZuo(0).PerformClick()
+                                                                    shown = f.lvZeitzonen.Items.Count & " time zones, " & f.lvGpDevices(1).Items.Count & " assigned"
                                                                     f.cmdOk.PerformClick()
                                                                     done = True
                                                                 End Sub)
@@ -75,7 +77,7 @@ Public Class WalkTests
         End Try
         Assert.True(moved, "no area in the group dialog: " & LastMessage())
         ' the member may pass the area's door in the group's time zone
-        Assert.Equal(CStr(TestZoneNr), zone)
+        Assert.True(CStr(TestZoneNr) = zone, "zone '" & zone & "', the dialog showed " & shown & vbLf & LastMessage())
     End Sub
 
     <Fact>
