@@ -83,7 +83,10 @@ Public Class WalkTests
     <Fact>
     Public Sub JournalListsTheEntriesOfTheOperatorChosen()
         Login()
-        Exec("insert into quadalin.Journal (Datum, SQL_Aktion, Vorgang, Bediener, MandantNr) values (?, 'U', 'Walktest', 'WALKTEST', 0)", Now)
+        ' an entry of DBA and one of another operator (other tests may have emptied the journal)
+        For Each op As String In {"DBA", "WALKTEST"}
+            Exec("insert into quadalin.Journal (Datum, SQL_Aktion, Vorgang, Bediener, MandantNr) values (?, 'U', 'Walktest', ?, 0)", Now, op)
+        Next
         Dim title As String = "", others As Integer = -1
         Try
             RunOnSta(Sub()
@@ -110,7 +113,7 @@ Public Class WalkTests
                          s.Unload()
                      End Sub)
         Finally
-            Exec("delete from quadalin.Journal where Bediener='WALKTEST'")
+            Exec("delete from quadalin.Journal where Vorgang='Walktest'")
         End Try
         Assert.Contains(":DBA", title)
         Assert.Equal(0, others)
