@@ -8,13 +8,14 @@ create view quadalin.VUsers as
   from quadalin.Users u left join quadalin.Mandanten m on m.MandantNr = u.MandantNr;
 
 -- VStamms in the column order stammF reads it with "*" (ar(1..39)): the type's text third, the
--- transponder type's text sixth
+-- transponder type's text sixth, the transponder mode ST_S1 26th, the index ST_S2 27th, DADZ
+-- ST_I1 28th, the programming time ST_T1 32nd and its validity ST_T2 33rd
 create view quadalin.VStamms as
   select s.StammNr, s.StammTyp, st.Beschreibung as ST_Beschreibung, s.TransponderTyp,
          s.TransponderSNr, tt.Beschreibung as TT_Beschreibung, s.KartenNr, s.Name, s.Vorname,
          s.Feld1, s.Feld2, s.Feld3, s.AreaDeviceNr, s.Erstellt_am, s.ST_X1, s.ST_X2, s.ST_X3,
          s.ST_X4, s.ST_X5, s.ST_X6, s.gesperrt, s.Gueltig_von, s.Gueltig_bis, s.gu_von_aktivieren,
-         s.ZE_Buchung_ok, s.ST_S2, s.ST_T2, s.ST_S1, s.ST_T1, s.ST_I1, s.ST_I2, s.ST_C1, s.ST_C2,
+         s.ZE_Buchung_ok, s.ST_S1, s.ST_S2, s.ST_I1, s.ST_I2, s.ST_C1, s.ST_C2, s.ST_T1, s.ST_T2,
          s.ST_C3, s.ST_C4, s.Bemerkung, s.LetzteAenderung_am, s.LetzteAenderung_von, s.MandantNr
   from quadalin.Stamms s
   left join quadalin.Transponder_Typen tt on tt.TransponderTyp = s.TransponderTyp

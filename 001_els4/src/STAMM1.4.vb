@@ -411,7 +411,9 @@ Get_Stamms_OK:
         Msg = "quadalin.Stamms"
         WhereStatement = WhereStammNr(StammNr)
 
-        ST_datetime = Convert_DateTime(STT1)
+        ' "now(*)" (the programming time the Hitag-S programming passes) goes in unquoted as an
+        ' expression, as in UpdateX_StammFeldX; a quoted one stored the text now(*).
+        If STT1 = "now(*)" Then ST_datetime = STT1 Else ST_datetime = Convert_DateTime(STT1)
         tmp1 = "ST_T1=" & ST_datetime & ","
         ST_datetime = Convert_DateTime(STT2)
         tmp1 = tmp1 & "ST_T2=" & ST_datetime
