@@ -239,7 +239,7 @@ Public Class DeviceJobs2Tests
     ''' <summary>
     ''' Hitag-S programming (device dialog of a programming reader, type 35, on UDP at 127.0.0.1) of
     ''' the tag in the reader's field for the person who holds it, then the transponder programming
-    ''' check (trsprogcheckF) listing it. Both run only with a licence option that sets the
+    ''' check (trsprogcheckF) listing it, and the person dialog showing when it was programmed. Both run only with a licence option that sets the
     ''' intelligent transponder mode (OPTIONEN 8192, as Get_ELS_Config sets PRO_TRSMODE_INTELLIGENT):
     ''' tried behind that check, with the mode set as the option sets it.
     ''' </summary>
@@ -252,7 +252,7 @@ Public Class DeviceJobs2Tests
         u.Close()
         Dim sim As Process = StartSim("/dev=35000012D1 /tcp=0 /thk=0 /udp=" & port, Nothing)
         Dim kept As List(Of String)
-        Dim report As String = ""
+        Dim report As String = "", programmed As String = Nothing
         Dim started As Date = Now
         Try
             Dim nr As Integer = DeviceRow("35", "000012D1", "Programmierleser")
@@ -279,6 +279,14 @@ Public Class DeviceJobs2Tests
                                                                                       If c.DialogResult = DialogResult.None Then c.cmdEsc.PerformClick()
                                                                                   End Sub)
                                           c.ShowDialog()
+                                          ' then the person, as Bearbeiten > Ändern opens it
+                                          Dim f As stammF = Global.els4.My.MyProject.Forms.stammF
+                                          ELS_4.stammF_loaded = False
+                                          AddHandler f.Shown, Sub() f.BeginInvoke(Sub()
+                                                                                      programmed = f.lblEdit(18).Text
+                                                                                      f.Close()
+                                                                                  End Sub)
+                                          STAMM1.Edit_Stamm(StammNr, "01", False)
                                       End Sub)
             kept = Show(sim)
             If File.Exists(rep) Then report = File.ReadAllText(rep)
@@ -301,6 +309,8 @@ Public Class DeviceJobs2Tests
         Assert.True(Messages.Any(Function(m) m.StartsWith(Split(ELS_4.LG(1405), "#")(0))), info)
         ' the check lists the person
         Assert.Contains("Hitagtest", report)
+        ' the person dialog gives the tag's programming time (not the text now(*))
+        Assert.Matches("^\[@\] : \d\d\.\d\d\.\d{4} \d\d:\d\d$", programmed)
     End Sub
 
 End Class
