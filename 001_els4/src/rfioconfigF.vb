@@ -1023,7 +1023,6 @@ Err_Renamed: Return False
 
 
             .MaxDropDownItems = .ListCount
-            .ListIndex = 0
         End With
         chkE1Text = Using1I(LG(1487), 2)
         chkEingang1.Text = chkE1Text
@@ -1042,6 +1041,7 @@ Err_Renamed: Return False
             .MaxDropDownItems = .ListCount
             .ListIndex = 0
         End With
+        cbEingang1.ListIndex = 0
         lblEingang2.Text = Using1I(LG(1476), 2)
         With cbEingang2
             For i8 = 0 To 12
@@ -1055,7 +1055,6 @@ Err_Renamed: Return False
                 cbEingang1.ItemData(i8) = i8
             Next i8
             .MaxDropDownItems = .ListCount
-            .ListIndex = 0
         End With
         chkE2Text = Using1I(LG(1487), 1)
         chkEingang2.Text = chkE2Text
@@ -1068,6 +1067,7 @@ Err_Renamed: Return False
             .MaxDropDownItems = .ListCount
             .ListIndex = 0
         End With
+        cbEingang2.ListIndex = 0
         lblAusgang.Text = LG(1493)
         With cbAusgang
             .AddItem(LG(1474), 0)
@@ -1090,7 +1090,6 @@ Err_Renamed: Return False
                 .ItemData(i8) = i8
             Next i8
             .MaxDropDownItems = .ListCount
-            .ListIndex = 0
         End With
         ' ItemData 0 and &H80 are the stored bytes. ShowIOConfig maps them back to positions 0 and
         ' 1.
@@ -1102,6 +1101,7 @@ Err_Renamed: Return False
             .MaxDropDownItems = .ListCount
             .ListIndex = 0
         End With
+        cbAusgang.ListIndex = 0
         lblZeitA.Text = Format2(LG(1501), LG(225)) & " :"
         lblZeitB.Text = Format2(LG(1502), LG(225)) & " :"
         txtZeitA.Text = "0"
