@@ -21,12 +21,7 @@ Public Class ConfigWalkTests
     ''' </summary>
     <Fact>
     Public Sub RFNetManagerOpensItsIODialog()
-        LoginAsDba(fx)
-        Assert.True(ELS_4.Get_ELS_Config(), "Get_ELS_Config" & vbLf & LastMessage())
-        ELS_4.xLG_DB = 1                                ' S4 of ELS_VarConfig, seeded 1
-        Assert.True(HISTORY1.Read_EventDesc(), "Read_EventDesc" & vbLf & LastMessage())
-        Assert.True(DEVICE1.Get_Device_Typen(), "Get_Device_Typen" & vbLf & LastMessage())
-        If DC.dalbevio Is Nothing Then Assert.True(DC.Create_DalbeVio())
+        LoginForJobs(fx)
         Exec("delete from quadalin.Devices where DeviceNr=?", DevNr)
         Exec("insert into quadalin.Devices values(?,'4B','0000E2A5',null,'127.0.0.1','1','Walk RF',0,1000,1,0,0,0,null,null,-256,0,0,null,null,null,null,null,null,null,null,null,1,0,'1111111111111111',repeat('1',256),now(),'DBA',0)", DevNr)
         Dim shown As String = ""

@@ -23,15 +23,8 @@ Public Class DialogTests
 
     ''' <summary>Login and what els4F_Shown reads after its licence checks.</summary>
     Private Sub Login()
-        LoginAsDba(fx)
-        Assert.True(ELS_4.Get_ELS_Config(), "Get_ELS_Config" & vbLf & LastMessage())
+        LoginForJobs(fx)
         Assert.True(ELS_4.DEMO_VERSION)
-        ELS_4.xLG_DB = 1                                ' S4 of ELS_VarConfig, seeded 1
-        Assert.True(HISTORY1.Read_EventDesc(), "Read_EventDesc" & vbLf & LastMessage())
-        Assert.True(DEVICE1.Get_Device_Typen(), "Get_Device_Typen" & vbLf & LastMessage())
-        If DC.dalbevio Is Nothing Then Assert.True(DC.Create_DalbeVio())
-        DC.dalbevio.CommObject = DC.xComm1
-        DC.dalbevio.SockObject = DC.xSock1
     End Sub
 
     ''' <summary>

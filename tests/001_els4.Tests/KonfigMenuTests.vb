@@ -19,20 +19,7 @@ Public Class KonfigMenuTests
 
     ''' <summary>Login and what els4F_Shown reads after its licence checks.</summary>
     Private Sub Login()
-        LoginAsDba(fx)
-        Assert.True(ELS_4.Get_ELS_Config(), "Get_ELS_Config" & vbLf & LastMessage())
-        ELS_4.xLG_DB = 1
-        Assert.True(HISTORY1.Read_EventDesc(), "Read_EventDesc" & vbLf & LastMessage())
-        Assert.True(DEVICE1.Get_Device_Typen(), "Get_Device_Typen" & vbLf & LastMessage())
-    End Sub
-
-    ''' <summary>Runs a job that shows forms on an STA thread of its own.</summary>
-    Private Shared Sub RunOnSta(ByVal job As ThreadStart)
-        Dim t As New Thread(job)
-        t.SetApartmentState(ApartmentState.STA)
-        t.IsBackground = True
-        t.Start()
-        Assert.True(t.Join(60000), "the dialog hangs" & vbLf & LastMessage())
+        LoginForJobs(fx)
     End Sub
 
     <Fact>

@@ -90,6 +90,9 @@ Public Class SeedTests
             Assert.True(DEVICE1.Update_DeviceFeldX(DevTyp, nr, "ZE_Buchung", "1", "ZE", "DBA", True), LastMessage())
             Assert.True(HISTORY1.Write_DeviceHistory_X(nr, "DBA", True), LastMessage())
             Exec("insert into quadalin.Stamms (StammNr, StammTyp, TransponderTyp, TransponderSNr, KartenNr, Name, Vorname, ZE_Buchung_Ok, MandantNr, LetzteAenderung_von) values (?, '01', '0C', '11223344', '4711', 'Seedtest', 'Berta', 1, 0, 'DBA')", TestStammNr)
+            ' Get_StammInfo takes the history row at or before the event's minute and :59, without
+            ' its fraction: not in a minute's last seconds, so that the card read finds it
+            PumpUntil(Function() Now.Second < 58, 3)
             Assert.True(HISTORY1.Write_StammHistory_X(TestStammNr, "DBA", True), LastMessage())
 
             sim.StandardInput.WriteLine("card 0C11223344")

@@ -39,6 +39,21 @@ Public Module Els4Test
         Assert.True(DATABASE.ConnectAsUser("DBA", "SQL", 0, locked), "ConnectAsUser " & DATABASE.LastSqlError & vbLf & LastMessage())
     End Sub
 
+    ''' <summary>
+    ''' LoginAsDba and what els4F_Shown reads after its licence checks: the licence row, the event
+    ''' texts, the device types and the device communication's driver.
+    ''' </summary>
+    Friend Sub LoginForJobs(ByVal fx As StartFixture)
+        LoginAsDba(fx)
+        Assert.True(ELS_4.Get_ELS_Config(), "Get_ELS_Config" & vbLf & LastMessage())
+        ELS_4.xLG_DB = 1                                ' S4 of ELS_VarConfig, seeded 1
+        Assert.True(HISTORY1.Read_EventDesc(), "Read_EventDesc" & vbLf & LastMessage())
+        Assert.True(DEVICE1.Get_Device_Typen(), "Get_Device_Typen" & vbLf & LastMessage())
+        If DC.dalbevio Is Nothing Then Assert.True(DC.Create_DalbeVio())
+        DC.dalbevio.CommObject = DC.xComm1
+        DC.dalbevio.SockObject = DC.xSock1
+    End Sub
+
     ''' <summary>Runs a job that shows (modal) forms on an STA thread of its own.</summary>
     Public Sub RunOnSta(ByVal job As ThreadStart)
         Dim ex As Exception = Nothing
