@@ -66,8 +66,7 @@ Public Class CalendarTests
 
     <Fact>
     Public Sub HolidayDeletedInItsCalendarLeavesTheTable()
-        LoginAsDba(fx)
-        Assert.True(ELS_4.Get_ELS_Config(), "Get_ELS_Config" & vbLf & LastMessage())
+        LoginWithConfig(fx)
         Exec("delete from quadalin.Feiertage where FTagKalenderNr=?", TestKalenderNr)
         Exec("delete from quadalin.FTagKalender where FTagKalenderNr=?", TestKalenderNr)
         ' a calendar with New Year's Day, stored as the dialog stores it, and a one-off day next year

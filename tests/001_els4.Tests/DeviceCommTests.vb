@@ -40,8 +40,7 @@ Public Class DeviceCommTests
 
     ''' <summary>Login, els4F's start jobs, then the device row with its IP address and port.</summary>
     Private Function PrepareDevice() As Integer
-        LoginAsDba(fx)
-        Assert.True(ELS_4.Get_ELS_Config(), "Get_ELS_Config" & vbLf & LastMessage())
+        LoginWithConfig(fx)
         Assert.True(ELS_4.DEMO_VERSION)
         ELS_4.xLG_DB = 1
         Assert.True(HISTORY1.Read_EventDesc(), "Read_EventDesc" & vbLf & LastMessage())

@@ -55,8 +55,7 @@ Public Class DeviceJobTests
     ''' (Insert_Device_Dummy: type and serial) with its IP address and port.
     ''' </summary>
     Private Function PrepareDevice() As Integer
-        LoginAsDba(fx)
-        Assert.True(ELS_4.Get_ELS_Config(), "Get_ELS_Config" & vbLf & LastMessage())
+        LoginWithConfig(fx)
         Assert.True(ELS_4.DEMO_VERSION)
         ' els4F_Shown after its licence checks: event texts, device types, dalbevio and its ports
         ELS_4.xLG_DB = 1                                ' S4 of ELS_VarConfig, seeded 1

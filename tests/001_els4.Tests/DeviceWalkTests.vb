@@ -4,11 +4,13 @@ Imports els4
 
 ' Device jobs of els4 walked as a user sees them, behind the demo licence: the direct connection
 ' dialog (directconnectF, Bearbeiten index 13 on a selected device once the licence's line
-' option is on) opened for a device row of its own, as the menu's code opens it.
+' option is on) opened for a device row of its own, as the menu's code opens it; a device's
+' sub-dialog opened from the device dialog (Edit_Device, as a double click on the row opens it).
 Public Class DeviceWalkTests
     Implements IClassFixture(Of StartFixture)
 
     Private Const DevNr As Integer = 10985
+    Private Const RfDevNr As Integer = 10980
     Private ReadOnly fx As StartFixture
 
     Public Sub New(ByVal f As StartFixture)
@@ -46,6 +48,49 @@ Public Class DeviceWalkTests
         End Try
         Assert.Equal({SystemColors.Control, SystemColors.Control, SystemColors.Control}, frames)
         Assert.Equal(ELS_4.RemoveShortCut(ELS_4.LG(46)), caption)
+    End Sub
+
+    ''' <summary>
+    ''' The RF I/O button of an RF NetManager (type 4B) opens its I/O dialog: the dialog's load
+    ''' chose the first entry of an input or output list while that list's extra-code list was
+    ''' still empty, and the selection's handler set the empty list's index (out of range), so the
+    ''' dialog never opened.
+    ''' </summary>
+    <Fact>
+    Public Sub RFNetManagerOpensItsIODialog()
+        LoginForJobs(fx)
+        Exec("delete from quadalin.Devices where DeviceNr=?", RfDevNr)
+        Exec("insert into quadalin.Devices values(?,'4B','0000E2A5',null,'127.0.0.1','1','Walk RF',0,1000,1,0,0,0,null,null,-256,0,0,null,null,null,null,null,null,null,null,null,1,0,'1111111111111111',repeat('1',256),now(),'DBA',0)", RfDevNr)
+        Dim shown As String = ""
+        Dim failed As Exception = Nothing
+        Try
+            RunOnSta(Sub()
+                         Dim f As deviceF = Global.els4.My.MyProject.Forms.deviceF
+                         ELS_4.deviceF_loaded = False
+                         AddHandler f.Shown, Sub() f.BeginInvoke(Sub()
+                                                                     ' the I/O dialog is closed as soon as it shows
+                                                                     Dim t As New System.Windows.Forms.Timer With {.Interval = 200}
+                                                                     AddHandler t.Tick, Sub()
+                                                                                            For Each o As Form In Application.OpenForms
+                                                                                                If TypeOf o Is rfioconfigF AndAlso o.Visible Then shown = o.Text : o.Close() : Exit For
+                                                                                            Next
+                                                                                        End Sub
+                                                                     t.Start()
+                                                                     Try
+                                                                         GetType(deviceF).GetMethod("cmdRFIO_Click", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(f, {f.cmdRFIO, EventArgs.Empty})
+                                                                     Catch ex As Exception
+                                                                         failed = ex
+                                                                     End Try
+                                                                     t.Stop()
+                                                                     f.Unload()
+                                                                 End Sub)
+                         DEVICE1.Edit_Device(RfDevNr)
+                     End Sub)
+        Finally
+            Exec("delete from quadalin.Devices where DeviceNr=?", RfDevNr)
+        End Try
+        Assert.Null(failed)
+        Assert.Contains("RF NetManager", shown)
     End Sub
 
 End Class

@@ -15,8 +15,7 @@ Public Class HiddenListTests
 
     <Fact>
     Public Sub PersonOpensWithEditWhileTheSecondListIsHidden()
-        LoginAsDba(fx)
-        Assert.True(ELS_4.Get_ELS_Config(), "Get_ELS_Config" & vbLf & LastMessage())
+        LoginWithConfig(fx)
         Exec("delete from quadalin.Stamms where StammNr=?", TestStammNr)
         Exec("insert into quadalin.Stamms (StammNr, StammTyp, TransponderTyp, TransponderSNr, Name, Vorname, MandantNr, LetzteAenderung_von) values (?, '01', '01', ?, ?, ?, 0, 'DBA')",
              TestStammNr, "7E992901", "Listtest", "Hanna")
@@ -25,7 +24,7 @@ Public Class HiddenListTests
         SaveSetting(ELS_4.AppTitle, "Settings", "els4F_lv2_Ok", "0")
         Dim hidden As Boolean, opened As String = Nothing
         Try
-            Dim t As New Thread(
+            RunOnSta(
                 Sub()
                     ' Personen > Person, the person selected in the first list
                     Dim m As els4F = EditPersonFromMainList(TestStammNr, Sub(f)
@@ -34,10 +33,6 @@ Public Class HiddenListTests
                                                                          End Sub)
                     hidden = Not m.mView_lv2Visible.Checked
                 End Sub)
-            t.SetApartmentState(ApartmentState.STA)
-            t.IsBackground = True
-            t.Start()
-            Assert.True(t.Join(60000), "els4F hangs" & vbLf & LastMessage())
         Finally
             If was = "?" Then DeleteSetting(ELS_4.AppTitle, "Settings", "els4F_lv2_Ok") Else SaveSetting(ELS_4.AppTitle, "Settings", "els4F_lv2_Ok", was)
             Exec("delete from quadalin.Stamms where StammNr=?", TestStammNr)

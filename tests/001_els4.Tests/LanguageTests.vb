@@ -41,26 +41,16 @@ Public Class LanguageTests
 
     ''' <summary>Shows languageF as Datei > Sprache does and confirms it with program language lg.</summary>
     Private Shared Sub ChooseLanguage(ByVal lg As Integer)
-        Dim ex As Exception = Nothing
-        Dim t As New Thread(Sub()
-                                Try
-                                    Dim f As languageF = Global.els4.My.MyProject.Forms.languageF
-                                    ' choosing the program language preselects the same database language
-                                    AddHandler f.Shown, Sub() f.BeginInvoke(Sub()
-                                                                                f.optLgPG(lg - 1).Checked = True
-                                                                                f.cmdOk.PerformClick()
-                                                                            End Sub)
-                                    f.ShowDialog()
-                                    f.Unload()
-                                Catch e As Exception
-                                    ex = e
-                                End Try
-                            End Sub)
-        t.SetApartmentState(ApartmentState.STA)
-        t.IsBackground = True
-        t.Start()
-        Assert.True(t.Join(120000), "languageF hangs" & vbLf & LastMessage())
-        If ex IsNot Nothing Then Throw New Exception("languageF failed", ex)
+        RunOnSta(Sub()
+                     Dim f As languageF = Global.els4.My.MyProject.Forms.languageF
+                     ' choosing the program language preselects the same database language
+                     AddHandler f.Shown, Sub() f.BeginInvoke(Sub()
+                                                                 f.optLgPG(lg - 1).Checked = True
+                                                                 f.cmdOk.PerformClick()
+                                                             End Sub)
+                     f.ShowDialog()
+                     f.Unload()
+                 End Sub)
     End Sub
 
     <Fact>

@@ -15,14 +15,13 @@ Public Class PersonEditTests
 
     <Fact>
     Public Sub EditedNameShowsInTheMainList()
-        LoginAsDba(fx)
-        Assert.True(ELS_4.Get_ELS_Config(), "Get_ELS_Config" & vbLf & LastMessage())
+        LoginWithConfig(fx)
         Exec("delete from quadalin.Stamms where StammNr=?", TestStammNr)
         Exec("insert into quadalin.Stamms (StammNr, StammTyp, TransponderTyp, TransponderSNr, Name, Vorname, MandantNr, Gueltig_von, Gueltig_bis, LetzteAenderung_von) values (?, '01', '01', ?, ?, ?, 0, ?, ?, 'DBA')",
              TestStammNr, "7E993101", "Editprobe", "Hanna", New Date(2020, 1, 1), New Date(2099, 12, 31, 23, 59, 0))
         Dim saved As String = Nothing, listed As String = Nothing
         Try
-            Dim t As New Thread(
+            RunOnSta(
                 Sub()
                     Dim m As els4F = EditPersonFromMainList(TestStammNr, Sub(f)
                                                                              f.txtEdit(1).Text = "Neuname"
@@ -35,10 +34,6 @@ Public Class PersonEditTests
                         If it.Name.EndsWith("_" & TestStammNr) Then listed = it.Text
                     Next
                 End Sub)
-            t.SetApartmentState(ApartmentState.STA)
-            t.IsBackground = True
-            t.Start()
-            Assert.True(t.Join(60000), "els4F hangs" & vbLf & LastMessage())
         Finally
             Exec("delete from quadalin.Stamms where StammNr=?", TestStammNr)
         End Try

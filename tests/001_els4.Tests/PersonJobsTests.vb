@@ -14,11 +14,6 @@ Public Class PersonJobsTests
         fx = f
     End Sub
 
-    Private Sub Login()
-        LoginAsDba(fx)
-        Assert.True(ELS_4.Get_ELS_Config(), "Get_ELS_Config" & vbLf & LastMessage())
-    End Sub
-
     Private Shared Sub AddPerson(ByVal StammNr As Integer, ByVal Name As String)
         Exec("delete from quadalin.Stamms where StammNr=?", StammNr)
         Exec("insert into quadalin.Stamms (StammNr, StammTyp, TransponderTyp, TransponderSNr, Name, Vorname, MandantNr, Gueltig_von, Gueltig_bis, LetzteAenderung_von, ST_S1, gesperrt) values (?, '01', '01', ?, ?, 'Berta', 0, ?, ?, 'DBA', 1, 0)",
@@ -29,7 +24,7 @@ Public Class PersonJobsTests
     <Fact>
     Public Sub LargePhotoIsStoredAsShown()
         Const StammNr As Integer = 9964
-        Login()
+        LoginWithConfig(fx)
         AddPerson(StammNr, "Fotoprobe")
         ' a photo file over the 32 KB that the person's picture row takes, as the file dialog picks it
         Dim photo As String = Path.Combine(Path.GetTempPath(), "wc-fotoprobe.png")
@@ -77,7 +72,7 @@ Public Class PersonJobsTests
     <Fact>
     Public Sub NewHitagSPersonIsMadeInTheNewPersonDialog()
         Const Snr As String = "5A5A0C39"
-        Login()
+        LoginWithConfig(fx)
         Dim offered As New List(Of String), DbError, done As Boolean
         Dim clean As Action = Sub()
                                   Exec("delete from quadalin.Journal where Vorgang like ?", "%Hitagneu%")

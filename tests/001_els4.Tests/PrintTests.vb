@@ -23,8 +23,7 @@ Public Class PrintTests
 
 
     Private Sub Login()
-        LoginAsDba(fx)
-        Assert.True(ELS_4.Get_ELS_Config(), "Get_ELS_Config" & vbLf & LastMessage())
+        LoginWithConfig(fx)
         Assert.True(ELS_4.DEMO_VERSION)
     End Sub
 

@@ -23,8 +23,7 @@ Public Class SeedTests
 
 
     Private Sub Login()
-        LoginAsDba(fx)
-        Assert.True(ELS_4.Get_ELS_Config(), "Get_ELS_Config" & vbLf & LastMessage())
+        LoginWithConfig(fx)
         ELS_4.xLG_DB = 1                                ' S4 of ELS_VarConfig, seeded 1
     End Sub
 

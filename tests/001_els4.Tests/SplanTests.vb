@@ -29,8 +29,7 @@ Public Class SplanTests
 
     <Fact>
     Public Sub PlanIsShownAndAnEditedRightIsWrittenToDeviceRechte()
-        LoginAsDba(fx)
-        Assert.True(ELS_4.Get_ELS_Config())
+        LoginWithConfig(fx)
         Assert.True(ELS_4.DEMO_VERSION)
         ' els4F_Shown creates the device library, which the person inserts use for the dates.
         If DC.dalbevio Is Nothing Then Assert.True(DC.Create_DalbeVio())

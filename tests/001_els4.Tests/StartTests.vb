@@ -39,13 +39,18 @@ Public Module Els4Test
         Assert.True(DATABASE.ConnectAsUser("DBA", "SQL", 0, locked), "ConnectAsUser " & DATABASE.LastSqlError & vbLf & LastMessage())
     End Sub
 
-    ''' <summary>
-    ''' LoginAsDba and what els4F_Shown reads after its licence checks: the licence row, the event
-    ''' texts, the device types and the device communication's driver.
-    ''' </summary>
-    Friend Sub LoginForJobs(ByVal fx As StartFixture)
+    ''' <summary>LoginAsDba and the licence row read (Get_ELS_Config), as els4F_Shown reads it.</summary>
+    Friend Sub LoginWithConfig(ByVal fx As StartFixture)
         LoginAsDba(fx)
         Assert.True(ELS_4.Get_ELS_Config(), "Get_ELS_Config" & vbLf & LastMessage())
+    End Sub
+
+    ''' <summary>
+    ''' LoginWithConfig and what els4F_Shown reads after its licence checks: the event texts, the
+    ''' device types and the device communication's driver.
+    ''' </summary>
+    Friend Sub LoginForJobs(ByVal fx As StartFixture)
+        LoginWithConfig(fx)
         ELS_4.xLG_DB = 1                                ' S4 of ELS_VarConfig, seeded 1
         Assert.True(HISTORY1.Read_EventDesc(), "Read_EventDesc" & vbLf & LastMessage())
         Assert.True(DEVICE1.Get_Device_Typen(), "Get_Device_Typen" & vbLf & LastMessage())

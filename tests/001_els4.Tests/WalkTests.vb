@@ -18,11 +18,6 @@ Public Class WalkTests
         fx = f
     End Sub
 
-    Private Sub Login()
-        LoginAsDba(fx)
-        Assert.True(ELS_4.Get_ELS_Config(), "Get_ELS_Config" & vbLf & LastMessage())
-    End Sub
-
     Private Shared Sub CleanGroup()
         Exec("delete from quadalin.Device_Rechte where StammNr=?", TestStammNr)
         Exec("delete from quadalin.Gruppen_Zuordnung where GruppenNr=?", TestGruppenNr)
@@ -36,7 +31,7 @@ Public Class WalkTests
 
     <Fact>
     Public Sub AreaAssignedToAGroupGivesItsMembersRightsOnTheAreasDevices()
-        Login()
+        LoginWithConfig(fx)
         CleanGroup()
         Exec("insert into quadalin.Zeitzonen (ZeitzonenNr, Beschreibung, LetzteAenderung_von, MandantNr) values (?, 'Walkzone', 'DBA', 0) on conflict do nothing", TestZoneNr)
         Exec("insert into quadalin.Devices (DeviceNr, DeviceTyp, DeviceSerienNr, TCP_HostPort, Beschreibung, LineNr, Max_Transponder, FTagKalenderNr, Status, ZE_Buchung, LetzteAenderung_von, MandantNr) values (?, 'FF', '00004146', '0', 'Walkbereich', 0, 0, 1, 1, 0, 'DBA', 0)", TestAreaNr)
@@ -82,7 +77,7 @@ Public Class WalkTests
 
     <Fact>
     Public Sub JournalListsTheEntriesOfTheOperatorChosen()
-        Login()
+        LoginWithConfig(fx)
         ' an entry of DBA and one of another operator (other tests may have emptied the journal)
         For Each op As String In {"DBA", "WALKTEST"}
             Exec("insert into quadalin.Journal (Datum, SQL_Aktion, Vorgang, Bediener, MandantNr) values (?, 'U', 'Walktest', ?, 0)", Now, op)
