@@ -15,24 +15,10 @@ Public Class LineServerTests
 
     <Fact>
     Public Sub TimeZoneCommandIsTakenFromTheQueueAndWorked()
-        Dim dir As String = Path.Combine(Path.GetTempPath(), "elbemex-test-" & Guid.NewGuid().ToString("N"))
-        Directory.CreateDirectory(dir)
-        For Each n As String In New String() {"elbemex.ini", "elbemex.lg", "OEMANSI.DAT"}
-            File.Copy(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, n), Path.Combine(dir, n))
-        Next
-        ' els4.ini: the database is reached through ODBC as a client (nothing to start)
-        File.WriteAllText(Path.Combine(dir, "els4.ini"), "[Settings]" & vbCrLf & "SQLservername=els4db" & vbCrLf & "[els4db]" & vbCrLf & "SQLstart=$(ODBC) $(CLIENT)" & vbCrLf)
-
-        ' MainInit, before the licence check
-        ONLINE1.AppDir = dir & "\"
-        ONLINE1.ELS4_Inifile = ONLINE1.AppDir & "els4.ini"
-        ONLINE1.LINE_Inifile = ONLINE1.AppDir & "elbemex.ini"
+        ' MainInit, before the licence check, for a line of its own, so other tests' queue rows stay apart
+        Dim dir As String = LineFolder(7)
         ONLINE1.OnlineLogXFile = ""                 ' the line log goes beside this AppDir
-        ONLINE1.xLineNr = 7                     ' a line of its own, so other tests' queue rows stay apart
-        ONLINE1.AppTitle = "ELS4 LINE7"
         ONLINE1.DebugOn = True                  ' DoMainLoop hands errors to its caller instead of End
-        ' the texts are loaded once a process (a second load reports each one as doubled)
-        If ONLINE1.lg(1) = "" Then Assert.True(LoadTextFile(ONLINE1.AppDir & "elbemex.lg", "GR", ONLINE1.MAX_SZ), "LoadTextFile")
         ONLINE1.DB_SERV = "els4db"
         ONLINE1.DB_START = "els4db:els4"
         ONLINE1.TBL_KOMMANDO = ONLINE1.lg(21)

@@ -15,20 +15,9 @@ Public Class LineWalkTests
     <Fact>
     Public Sub AreaConfigurationFramesShowTheControlColour()
         Const LineNr As Integer = 12
-        Dim dir As String = Path.Combine(Path.GetTempPath(), "elbemex-test-" & Guid.NewGuid().ToString("N"))
-        Directory.CreateDirectory(dir)
-        For Each n As String In New String() {"elbemex.ini", "elbemex.lg", "OEMANSI.DAT"}
-            File.Copy(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, n), Path.Combine(dir, n))
-        Next
-        File.WriteAllText(Path.Combine(dir, "els4.ini"), "[Settings]" & vbCrLf & "SQLservername=els4db" & vbCrLf & "[els4db]" & vbCrLf & "SQLstart=$(ODBC) $(CLIENT)" & vbCrLf)
         ' MainInit with /AREACONFIG /LINE:12
-        ONLINE1.AppDir = dir & "\"
-        ONLINE1.ELS4_Inifile = ONLINE1.AppDir & "els4.ini"
-        ONLINE1.LINE_Inifile = ONLINE1.AppDir & "elbemex.ini"
-        ONLINE1.xLineNr = LineNr
-        ONLINE1.AppTitle = "ELS4 LINE" & LineNr
+        Dim dir As String = LineFolder(LineNr)
         ONLINE1.DoAreaConfig = True
-        If ONLINE1.lg(1) = "" Then Assert.True(LoadTextFile(ONLINE1.AppDir & "elbemex.lg", "GR", ONLINE1.MAX_SZ), "LoadTextFile")
         ONLINE1.DB_SERV = "els4db"
         ONLINE1.DB_START = "els4db:els4"
         Dim d As String = "", r As Integer

@@ -15,21 +15,9 @@ Public Class SeedTests
     ''' <summary>MainInit and InitProgram of line LineNr as DevicePollTests runs them, in a folder
     ''' of its own that gets elbemex.ini with the lines of ini.</summary>
     Private Shared Function StartLine(ByVal LineNr As Integer, ByVal ini As String) As String
-        Dim dir As String = Path.Combine(Path.GetTempPath(), "elbemex-test-" & Guid.NewGuid().ToString("N"))
-        Directory.CreateDirectory(dir)
-        For Each n As String In New String() {"elbemex.ini", "elbemex.lg", "OEMANSI.DAT"}
-            File.Copy(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, n), Path.Combine(dir, n))
-        Next
-        File.AppendAllText(Path.Combine(dir, "elbemex.ini"), vbCrLf & ini)
-        File.WriteAllText(Path.Combine(dir, "els4.ini"), "[Settings]" & vbCrLf & "SQLservername=els4db" & vbCrLf & "[els4db]" & vbCrLf & "SQLstart=$(ODBC) $(CLIENT)" & vbCrLf)
-        ONLINE1.AppDir = dir & "\"
-        ONLINE1.ELS4_Inifile = ONLINE1.AppDir & "els4.ini"
-        ONLINE1.LINE_Inifile = ONLINE1.AppDir & "elbemex.ini"
+        Dim dir As String = LineFolder(LineNr, ini)
         ONLINE1.OnlineLogXFile = ""
-        ONLINE1.xLineNr = LineNr
-        ONLINE1.AppTitle = "ELS4 LINE" & LineNr
         ONLINE1.DebugOn = True
-        If ONLINE1.lg(1) = "" Then Assert.True(LoadTextFile(ONLINE1.AppDir & "elbemex.lg", "GR", ONLINE1.MAX_SZ), "LoadTextFile")
         ONLINE1.DB_SERV = "els4db"
         ONLINE1.DB_START = "els4db:els4"
         ONLINE1.TBL_KOMMANDO = ONLINE1.lg(21)
