@@ -77,6 +77,7 @@ Public Class DeviceJobTests
         Dim nr As Integer = PrepareDevice()
         Dim shown As String = Nothing
         RunOnSta(Sub()
+                     ELS_4.deviceF_loaded = False               ' this thread's dialog is a new one
                      Dim f As deviceF = Global.els4.My.MyProject.Forms.deviceF
                      AddHandler f.Shown, Sub()
                                              f.BeginInvoke(Sub()
@@ -90,6 +91,7 @@ Public Class DeviceJobTests
                      DEVICE1.Edit_Device(nr)
                  End Sub)
         ' the E reply as the dialog shows it: weekday, date and time of the device
+        Assert.True(shown IsNot Nothing, "the dialog ended before its clock was read" & vbLf & LastMessage())
         Assert.Matches("^ \S+ +\d{1,2}\.\d\d\.\d{4} +\d{1,2}:\d\d:\d\d", shown)
         Assert.Contains("." & Now.ToString("MM.yyyy") & " ", shown)
     End Sub
