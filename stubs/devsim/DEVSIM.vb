@@ -343,7 +343,14 @@ Module DEVSIM
             Case "K"
                 d.Holidays = p
             Case "F"
-                d.Cards.Add(p)
+                ' each card (21 bytes, behind a handheld's 5 bytes of the device it carries them
+                ' to) is held once: a card written again (type, serial) takes its former place
+                Dim pre As Integer = p.Length Mod 21
+                For i As Integer = pre To p.Length - 21 Step 21
+                    Dim c() As Byte = p.Take(pre).Concat(p.Skip(i).Take(21)).ToArray()
+                    Dim at As Integer = d.Cards.FindIndex(Function(x) x.Take(pre + 5).SequenceEqual(c.Take(pre + 5)))
+                    If at < 0 Then d.Cards.Add(c) Else d.Cards(at) = c
+                Next
             Case "H"
                 d.Cards.Clear()
             Case "T"
@@ -359,10 +366,11 @@ Module DEVSIM
                 ' a block (number, data) written to the transponder in the field
                 If d.Tag IsNot Nothing AndAlso p.Length > 1 Then d.TagBlocks(p(0)) = p.Skip(1).ToArray()
             Case "1"
-                ' all blocks at once, 16 bytes each from block 1
+                ' all blocks at once, 16 bytes each: the header (block 1), then the blocks from 3
+                ' on (block 2 holds the parameters 9-11 that "Z" writes)
                 If d.Tag IsNot Nothing Then
                     For i As Integer = 0 To p.Length \ 16 - 1
-                        d.TagBlocks(i + 1) = p.Skip(i * 16).Take(16).ToArray()
+                        d.TagBlocks(If(i = 0, 1, i + 2)) = p.Skip(i * 16).Take(16).ToArray()
                     Next
                 End If
             Case "Q"

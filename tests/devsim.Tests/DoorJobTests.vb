@@ -75,6 +75,36 @@ Public Class DoorJobTests
         Assert.Equal("", retinfo)
     End Sub
 
+    ''' <summary>
+    ''' A card written again (as the line server sends a changed person's card) is held once, with
+    ''' what was written last: 001's card read takes a card listed twice for an error.
+    ''' </summary>
+    <Fact>
+    Public Sub CardWrittenAgain_IsReadBackOnce()
+        Dim d As dalvobex.dalbevio = Connect()
+        Dim retinfo As String = ""
+        d.DeviceCount = 1
+        d.KeyCount = 2
+        d.KeyDevice = 1
+        d.Set_DevKeyCntBuf(1, 2)
+        For k As Integer = 1 To 2
+            d.Set_KeyBuf(1, k, &HA, &H1000 + k, 1)
+            d.Set_KeyBuf_OEM(1, k, 0, Today.ToOADate(), Today.AddYears(1).ToOADate(), 0, 0)
+        Next
+        Assert.Equal(-4, Send(d, "F", 1, retinfo))
+        ' the first card again, valid a year longer
+        d.Set_DevKeyCntBuf(1, 1)
+        d.Set_KeyBuf_OEM(1, 1, 0, Today.ToOADate(), Today.AddYears(2).ToOADate(), 0, 0)
+        Assert.Equal(-4, Send(d, "F", 1, retinfo))
+
+        Assert.Equal(0, Send(d, "T", 0, retinfo))
+        Assert.Equal(2 * 21, Len(retinfo))
+        Assert.Equal(Chr(&HA) & Chr(0) & Chr(0) & Chr(&H10) & Chr(1), Left(retinfo, 5))
+        Assert.Equal(Chr(&HA) & Chr(0) & Chr(0) & Chr(&H10) & Chr(2), Mid(retinfo, 22, 5))
+        ' the first card's end as written the second time, the second card's as written before
+        Assert.NotEqual(Mid(retinfo, 12, 5), Mid(retinfo, 33, 5))
+    End Sub
+
     <Fact>
     Public Sub Version_IsShownAsVersionAndDate()
         Dim retinfo As String = ""
@@ -116,6 +146,30 @@ Public Class DoorJobTests
         Loop
         Assert.Contains("tag block 1 00112233445566778899AABBCCDDEEFF", kept)
         Assert.Contains("tag block 11 0000ABCD", kept)
+    End Sub
+
+    ''' <summary>
+    ''' All blocks at once ("1", as 001's HitagSTrsProg writes them in bulk: the header and the
+    ''' blocks it numbers from 3): each lands on the block the single-block writes ("Z8") give it.
+    ''' </summary>
+    <Fact>
+    Public Sub HitagS_BlocksWrittenAtOnce_LandWhereSingleBlocksDo()
+        Dim d As dalvobex.dalbevio = Connect()
+        Dim retinfo As String = ""
+        Sim.StandardInput.WriteLine("tag 0C12345678")
+        Assert.Equal("ok", Sim.StandardOutput.ReadLine())
+        d.Set_EpromAddr(48, -1)
+        d.Set_EpromHexBuf(New String("1"c, 32) & New String("3"c, 32) & New String("4"c, 32))
+        Assert.Equal(-4, d.Send_Command(&H33, &H12AC, "1", -1, 500, 2000, 0, False, True, False, True, False, retinfo))
+
+        Sim.StandardInput.WriteLine("show")
+        Dim kept As New List(Of String)
+        Do
+            Dim s As String = Sim.StandardOutput.ReadLine()
+            If s Is Nothing OrElse s = "ok" Then Exit Do
+            If s.StartsWith("tag block ") Then kept.Add(s)
+        Loop
+        Assert.Equal({"tag block 1 " & New String("1"c, 32), "tag block 3 " & New String("3"c, 32), "tag block 4 " & New String("4"c, 32)}, kept)
     End Sub
 
 End Class
