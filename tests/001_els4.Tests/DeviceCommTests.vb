@@ -86,18 +86,30 @@ Public Class DeviceCommTests
         If ex IsNot Nothing Then Throw New Exception("job failed", ex)
     End Sub
 
+    ''' <summary>
+    ''' Karten lesen of two cards whose persons are known (the demo licence's person limit refuses
+    ''' new ones): each card is listed, its time zone becomes the person's right on the device and
+    ''' its validity the person's, without the question of a failed take-over (LG(563)).
+    ''' </summary>
     <Fact>
     Public Sub ReadCardsListsTheCardsWrittenBefore()
         Dim nr As Integer = PrepareDevice()
-        ' two cards written as the data transfer writes them ("F", block 1)
+        ' the cards' holders (Hitag1), valid from yesterday on
+        For k As Integer = 1 To 2
+            Exec("delete from quadalin.Device_Rechte where StammNr=?", 9950 + k)
+            Exec("delete from quadalin.Stamms where StammNr=?", 9950 + k)
+            Exec("insert into quadalin.Stamms (StammNr, StammTyp, TransponderTyp, TransponderSNr, KartenNr, Name, Vorname, gesperrt, Gueltig_von, Gueltig_bis, ST_S1, ST_I1, ST_I2, MandantNr, LetzteAenderung_von) values (?, '01', '01', ?, ?, 'Lesetest', 'Lea', 0, ?, ?, 0, 0, 0, 0, 'DBA')",
+                 9950 + k, (&H12345670 + k).ToString("X8"), CStr(9950 + k), Today.AddDays(-1), Today.AddYears(1))
+        Next
+        ' two cards written as the data transfer writes them ("F", block 1), validity as ddMMyyHHmm
         With DC.dalbevio
             .DeviceCount = 1
             .KeyCount = 2
             .KeyDevice = 1
             .Set_DevKeyCntBuf(1, 2)
             For k As Integer = 1 To 2
-                .Set_KeyBuf(1, k, &HA, &H12345670 + k, 1)
-                .Set_KeyBuf_OEM(1, k, 0, Today.ToOADate(), Today.AddYears(1).ToOADate(), 0, 0)
+                .Set_KeyBuf(1, k, 1, &H12345670 + k, 1)
+                .Set_KeyBuf_OEM(1, k, 0, DATE_CHK.ShortDateTimeDbToDouble(Today.ToString("yyyy-MM-dd HH:mm")), DATE_CHK.ShortDateTimeDbToDouble(Today.AddYears(1).ToString("yyyy-MM-dd HH:mm")), 0, 0)
             Next
         End With
         Dim ret As String = ""
@@ -106,6 +118,8 @@ Public Class DeviceCommTests
         ' Datenübertragung > Karten lesen after the device selection; its question answered Yes
         ' (the start fixture's unattended mode would answer it Ok, which reads nothing)
         Dim shown As New List(Of String)
+        Dim taken As New List(Of String)
+        Dim DbError As Boolean
         ELS_4.AUTO_DB_BACKUP = False
         Try
             RunOnSta(DialogResult.Yes, Sub()
@@ -120,9 +134,21 @@ Public Class DeviceCommTests
         Finally
             ELS_4.AUTO_DB_BACKUP = True
         End Try
+        ' each person's right on the device and validity
+        For k As Integer = 1 To 2
+            Dim w As String = "where StammNr=" & (9950 + k) & " and DeviceNr=" & nr
+            taken.Add(ELS_4.Get_Field("quadalin.VDevice_Rechte", "ZeitzonenNr", w, DbError) & " " & Left(ELS_4.Get_Field("quadalin.VDevice_Rechte", "Gueltig_von", w, DbError), 10))
+        Next
+        Exec("delete from quadalin.Device_Rechte where StammNr in (9951, 9952)")
+        Exec("delete from quadalin.Stamms where StammNr in (9951, 9952)")
+        Dim info As String = String.Join(vbLf, shown.Concat(taken).Concat(Messages))
         ' each card listed under its key: type.serial.device
-        Assert.True(shown.Contains("T-0A.12345671." & nr), String.Join(vbLf, shown.Concat(Messages)))
-        Assert.True(shown.Contains("T-0A.12345672." & nr), String.Join(vbLf, shown.Concat(Messages)))
+        Assert.True(shown.Contains("T-01.12345671." & nr), info)
+        Assert.True(shown.Contains("T-01.12345672." & nr), info)
+        ' taken over without the question of a failed block
+        Assert.False(Messages.Any(Function(m) m.Contains(ELS_4.LG(563))), info)
+        Dim d As String = Today.ToString("yyyy-MM-dd")
+        Assert.Equal({"1 " & d, "1 " & d}, taken)
     End Sub
 
     ''' <summary>
