@@ -295,8 +295,8 @@ Friend Class areaconfigF
     End Function
 
     ''' <summary>
-    ''' Minuten is valI of the saved TimeDuration text, which holds the hhmm digits: "01:30" is
-    ''' saved as "0130" and arrives as 130. It is -2 when there is no limit. Rows holding 0 or a
+    ''' Minuten is the limit in minutes, as the line server keeps it in STOD_I2: "01:30" (saved
+    ''' as "0130") arrives as 90. It is -2 when there is no limit. Rows holding 0 or a
     ''' negative STOD_I2 keep their value. After a full read, an area without readers holds "''",
     ''' which passes the empty check.
     ''' </summary>
@@ -1138,8 +1138,8 @@ Err_del:
         If xIniX <> xIniY Then
             GotChanges = True
             WriteIniString(LINE_Inifile, xSect, xkey, xIniX)
-            ' UpdateMinuten receives the number behind that text: 130 for "0130".
-            UpdateMinuten(ix, valI(xIniX))
+            ' UpdateMinuten receives the hhmm digits as minutes: 90 for "0130", -2 stays -2.
+            UpdateMinuten(ix, (valI(xIniX) \ 100) * 60 + (valI(xIniX) Mod 100))
         End If
         xkey = "TriggerPersons"
         If txtCount.Text = "" Then

@@ -633,7 +633,7 @@ Err_Renamed:
 	
 	''' <summary>
 	''' Delete without Shift starts a remove through Timer1. Esc is only recorded here, so KeyUp
-	''' hides the form only for an Esc that was pressed while this form had focus.
+	''' closes the form only for an Esc that was pressed while this form had focus.
 	''' </summary>
 	Private Sub aufenthaltF_KeyDown(ByVal eventSender As System.Object, ByVal eventArgs As System.Windows.Forms.KeyEventArgs) Handles Me.KeyDown
         Dim KeyCode As Integer = eventArgs.KeyCode
@@ -658,7 +658,7 @@ Err_Renamed:
 			Select Case KeyCode
 				Case System.Windows.Forms.Keys.Escape
 					If EscKeyDown Then
-						Me.Hide()
+						Me.Close()
 						Exit Sub
 					End If
 			End Select
@@ -823,7 +823,7 @@ Err_Renamed:
 		Timer1.Enabled = False
 		Select Case Timer1Action
 			Case 2
-				Me.Hide()
+				Me.Close()
 			Case 3
 				Call DeleteFromOtherData()
 			Case 4
