@@ -77,6 +77,10 @@ create function sa.sa_like(citext, citext) returns boolean language sql immutabl
 create function sa.sa_notlike(citext, citext) returns boolean language sql immutable as $$ select not sa.sa_like($1::text, $2::text) $$;
 create operator sa.~~ (leftarg = citext, rightarg = citext, function = sa.sa_like, negator = operator(sa.!~~));
 create operator sa.!~~ (leftarg = citext, rightarg = citext, function = sa.sa_notlike, negator = operator(sa.~~));
+create function sa.sa_like(integer, text) returns boolean language sql immutable as $$ select sa.sa_like($1::text, $2) $$;
+create function sa.sa_notlike(integer, text) returns boolean language sql immutable as $$ select not sa.sa_like($1::text, $2) $$;
+create operator sa.~~ (leftarg = integer, rightarg = text, function = sa.sa_like, negator = operator(sa.!~~));
+create operator sa.!~~ (leftarg = integer, rightarg = text, function = sa.sa_notlike, negator = operator(sa.~~));
 
 -- text compared with a number, as SQL Anywhere converts the text: RIGHT(DeviceSerienNr,2)=18
 create function sa.text_eq_int(text, integer) returns boolean language sql immutable

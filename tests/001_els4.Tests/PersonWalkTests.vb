@@ -1,0 +1,50 @@
+Imports System.IO
+Imports System.Threading
+Imports els4
+
+' The person jobs walked from the main window: Personen > Suchen.
+Public Class PersonWalkTests
+    Implements IClassFixture(Of StartFixture)
+
+    Private ReadOnly fx As StartFixture
+
+    Public Sub New(ByVal f As StartFixture)
+        fx = f
+    End Sub
+
+    ''' <summary>
+    ''' Personen > Suchen, "Suchen in: Personalnummer" and a number with a wildcard (998%): the
+    ''' search dialog lists the person, as SQL Anywhere takes LIKE on the integer StammNr, instead
+    ''' of the database's error on "StammNr like '998%'".
+    ''' </summary>
+    <Fact>
+    Public Sub PersonnelNumberWithWildcardIsFound()
+        Const StammNr As Integer = 9983
+        LoginWithConfig(fx)
+        Exec("delete from quadalin.Stamms where StammNr=?", StammNr)
+        Exec("insert into quadalin.Stamms (StammNr, StammTyp, TransponderTyp, TransponderSNr, Name, Vorname, MandantNr, Gueltig_von, Gueltig_bis, LetzteAenderung_von, ST_S1, gesperrt) values (?, '01', '01', ?, 'Suchprobe', 'Ida', 0, ?, ?, 'DBA', 1, 0)",
+             StammNr, "7E99" & StammNr, New Date(2020, 1, 1), New Date(2099, 12, 31, 23, 59, 0))
+        Dim found As New List(Of String)
+        Try
+            File.Delete(ELS_4.AppDir & "els4.err")
+            RunOnSta(Sub()
+                         Dim m As els4F = ShowPersonList()
+                         ELS_4.searchstammF_loaded = False
+                         Dim s As searchstammF = Global.els4.My.MyProject.Forms.searchstammF
+                         AddHandler s.Shown, Sub() s.BeginInvoke(Sub()
+                                                                     s.cb1.ListIndex = 2        ' Personalnummer
+                                                                     s.txt1(0).Text = "998%"
+                                                                     s.cmdOk.PerformClick()
+                                                                     For Each it As Object In s.lstFound.Items
+                                                                         found.Add(it.ToString())
+                                                                     Next
+                                                                     s.cmdEsc.PerformClick()
+                                                                 End Sub)
+                         m.mStamm_Search.PerformClick()
+                     End Sub)
+        Finally
+            Exec("delete from quadalin.Stamms where StammNr=?", StammNr)
+        End Try
+        Assert.True(found.Contains(StammNr & " - Suchprobe, Ida"), String.Join(vbLf, found) & vbLf & LastMessage())
+    End Sub
+End Class
