@@ -1,0 +1,130 @@
+Imports System.IO
+Imports els4
+
+' Texts of els4.lg as the user reads them in Konfiguration > Linien (the lines' list, the refusals
+' of a new line, the question before the line server's files are copied to a line's folder) and
+' in Konfiguration > Upgrade (the field the serial number is typed into).
+Public Class ProgramTests
+    Implements IClassFixture(Of StartFixture)
+
+    Private ReadOnly fx As StartFixture
+    Private Const TestLineNr As Integer = 97
+    Private Const TestFolder As String = "/tmp/els4-linie97"
+
+    Public Sub New(ByVal f As StartFixture)
+        fx = f
+    End Sub
+
+    ''' <summary>
+    ''' A line of another PC whose line server is not running, then Konfiguration > Linien as the
+    ''' tree's node shows it (Get_Lines_lv12): the line's row in the second list, each cell with
+    ''' its column's heading.
+    ''' </summary>
+    Private Function LineRow() As Dictionary(Of String, String)
+        LoginForJobs(fx)
+        Exec("delete from quadalin.Lines where LineNr=?", TestLineNr)
+        Exec("insert into quadalin.Lines (LineNr, PC_Name, Beschreibung, LX_C1, LetzteAenderung_von, MandantNr) values (?, 'W7PC', 'Linientest', ?, 'DBA', 0)", TestLineNr, TestFolder)
+        Dim row As New Dictionary(Of String, String)
+        Try
+            RunOnSta(Sub()
+                         Dim m As els4F = MainWindow()
+                         Assert.True(LINE1.Get_Lines_lv12(m.lv1, m.lv2, -1, False), LastMessage())
+                         For Each it As ListViewItem In m.lv2.ListItems
+                             If it.Text.EndsWith("(Linientest)") Then
+                                 For c As Integer = 0 To it.SubItems.Count - 1
+                                     row(m.lv2.Columns(c).Text) = it.SubItems(c).Text
+                                 Next
+                             End If
+                         Next
+                     End Sub)
+        Finally
+            Exec("delete from quadalin.Lines where LineNr=?", TestLineNr)
+        End Try
+        Return row
+    End Function
+
+    <Fact>
+    Public Sub LineListHeadsTheLineServersFolderAsTheLineDialogNamesIt()
+        Dim row As Dictionary(Of String, String) = LineRow()
+        ' the folder of the line server (LX_C1) under the name lineF gives it, not the description's
+        Assert.Equal(TestFolder, row(ELS_4.LG(1122)))
+        Assert.Equal(ELS_4.LG(1118), row.First(Function(c) c.Value.EndsWith("(Linientest)")).Key)
+    End Sub
+
+    <Fact>
+    Public Sub LineWhoseServerIsNotRunningShowsOffline()
+        Dim row As Dictionary(Of String, String) = LineRow()
+        Assert.Equal("Offline", row(ELS_4.LG(206)))
+    End Sub
+
+    <Fact>
+    Public Sub NewLineRefusalsSayWhoMayCreateALine()
+        LoginWithConfig(fx)
+        Dim before As Integer
+        Dim wasDBA As Boolean = ELS_4.UserIsDBA
+        Try
+            ' Bearbeiten > Neu on the lines' list (Handle_Lines 0) by an operator without DBA
+            ELS_4.UserIsDBA = False
+            before = Len(LastMessage())
+            LINE1.Handle_Lines(Nothing, Nothing, 0)
+            Assert.Contains("DBA", Mid(LastMessage(), before + 1))
+            ' ... and by DBA while a client is selected
+            ELS_4.UserIsDBA = True
+            ELS_4.mandant.MandantSel = True
+            before = Len(LastMessage())
+            LINE1.Handle_Lines(Nothing, Nothing, 0)
+            Assert.Contains("Mandant", Mid(LastMessage(), before + 1))
+        Finally
+            ELS_4.UserIsDBA = wasDBA
+            ELS_4.mandant.MandantSel = False
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub LineServerFilesAreOfferedForCopyingWithAQuestion()
+        Assert.True(fx.Started, "MainInit" & vbLf & LastMessage())
+        ' lineF's OK with a new folder: the line server's files (LINE1.CheckLineServerFiles) are
+        ' missing there; MsgBox1 answers the question with OK (not Yes), so nothing is copied
+        Dim src As String = Path.Combine(Path.GetTempPath(), "els4-linesrc" & Process.GetCurrentProcess().Id)
+        Dim dst As String = Path.Combine(Path.GetTempPath(), "els4-linedst" & Process.GetCurrentProcess().Id)
+        Directory.CreateDirectory(src)
+        For Each n As String In {"vbntsvc.dll", "elbemex.exe", "elbemex.lg", "oemansi.dat", "capt4line.exe", "ralvavel.exe", "ralvavel.lg", "capt4psrv.exe", "rtdsk50.exe", "dbstop.exe", "wsqlcalt.dll", "dbl50t.dll", "dbtl50t.dll", "wl50ent.dll", "wtr50t.dll", "skctrl4.dll", "hli2odbc4.dll", "dalvobex.dll", "skwsock4.dll", "skwcomm4.dll"}
+            File.WriteAllText(Path.Combine(src, n), n)
+        Next
+        Try
+            Dim before As Integer = Len(LastMessage())
+            Assert.False(LINE1.CheckLineServerFiles(src, dst, 2))
+            Dim msg As String = Mid(LastMessage(), before + 1)
+            Assert.Contains(dst, msg)
+            Assert.Contains("?", msg)
+            Assert.False(File.Exists(Path.Combine(dst, "elbemex.exe")))
+        Finally
+            Directory.Delete(src, True)
+            If Directory.Exists(dst) Then Directory.Delete(dst, True)
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub UpgradeNamesItsEntryFieldAsTheSerialCheckNamesIt()
+        LoginWithConfig(fx)
+        Dim label As String = Nothing
+        Dim before As Integer = Len(LastMessage())
+        ' Konfiguration > Upgrade under the demo licence, No (by hand): a serial that is none
+        RunOnSta(Sub()
+                     Dim f As New upgradeF
+                     AddHandler f.Shown, Sub() f.BeginInvoke(Sub()
+                                                                 label = f.lblUpg(0).Text
+                                                                 f.txtUpg(0).Text = "12345-ABC-1"
+                                                                 f.txtUpg(1).Text = "Upgradetest"
+                                                                 f.cmdOk.PerformClick()
+                                                                 f.cmdEsc.PerformClick()
+                                                             End Sub)
+                     f.ShowDialog()
+                     f.Dispose()
+                 End Sub)
+        ' the refusal names the value typed in as LG(478) does: "Seriennummer: 12345-ABC-1"
+        Dim msg As String = Mid(LastMessage(), before + 1)
+        Assert.Contains(ELS4_FCT.using1S(ELS_4.LG(478), "12345-ABC-1"), msg)
+        Assert.Equal(Split(ELS_4.LG(478), ":")(0) & " :", label)
+    End Sub
+End Class
