@@ -81,6 +81,27 @@ Public Class ProgramTests
     End Sub
 
     <Fact>
+    Public Sub LineStopWhileAStopWaitsSaysTheLineIsBeingStopped()
+        LoginWithConfig(fx)
+        ' a stop (XX) the line server has not taken yet, on a line no line server runs
+        Exec("insert into quadalin.OnlineCmd (Prioritaet, LineNr, Datum, Kommando, DeviceNr, StammNr) values (0, ?, now(), 'XX', 0, 0)", TestLineNr)
+        Dim before As Integer = Len(LastMessage())
+        Dim wasMulti As Boolean = LINE1.MultiLine
+        Try
+            ' Linie > Stopp of a single line (els4F.8.vb)
+            LINE1.MultiLine = False
+            RunOnSta(Sub()
+                         Dim f As New els4F
+                         GetType(els4F).GetMethod("mLine_Stop_Click", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(f, New Object() {Nothing, EventArgs.Empty})
+                     End Sub)
+        Finally
+            LINE1.MultiLine = wasMulti
+            Exec("delete from quadalin.OnlineCmd where LineNr=? and Kommando='XX'", TestLineNr)
+        End Try
+        Assert.Contains("ELS4 LINE wird bereits beendet.", Mid(LastMessage(), before + 1))
+    End Sub
+
+    <Fact>
     Public Sub LineServerFilesAreOfferedForCopyingWithAQuestion()
         Assert.True(fx.Started, "MainInit" & vbLf & LastMessage())
         ' lineF's OK with a new folder: the line server's files (LINE1.CheckLineServerFiles) are
