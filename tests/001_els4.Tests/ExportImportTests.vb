@@ -1,0 +1,105 @@
+Imports System.Threading
+Imports els4
+
+' Zeitauswertung (zeitauswF, job 27) with the Excel export of 009_exccom4 and the Excel
+' stand-in, and the message that the lock plan (splanF, job 24) and the Zeitauswertung show when
+' Excel is busy, behind the demo licence that hides their menu items. The program's messages go
+' to els4.err (StartFixture).
+Public Class ExportImportTests
+    Implements IClassFixture(Of StartFixture)
+
+    Private ReadOnly fx As StartFixture
+    Private Const StammNr As Integer = 9947
+
+    Public Sub New(ByVal f As StartFixture)
+        fx = f
+    End Sub
+
+    Private Shared Sub Clean()
+        Exec("delete from quadalin.Ereignisse where StammNr=?", StammNr)
+        Exec("delete from quadalin.Ereignis_Infos where StammNr=?", StammNr)
+        Exec("delete from quadalin.Stamms where StammNr=?", StammNr)
+    End Sub
+
+    ''' <summary>A person with time recording and its info row; bookings come from the caller.</summary>
+    Private Shared Sub MakePerson()
+        Clean()
+        Exec("insert into quadalin.Stamms (StammNr, StammTyp, TransponderTyp, TransponderSNr, KartenNr, Name, Vorname, ZE_Buchung_Ok, MandantNr, LetzteAenderung_von) values (?, '01', '01', '7E994701', '9947', 'Exporttest', 'Ella', 1, 0, 'DBA')", StammNr)
+        Exec("insert into quadalin.Ereignis_Infos (EreignisDatum, StammNr, KartenNr, EreignisInfo, MandantNr) values (now(), ?, '9947', 'Exporttest Ella', 0)", StammNr)
+    End Sub
+
+    ''' <summary>
+    ''' Zeitauswertung of the person (zeitauswF with its StammNr as Tag, as the person's menu opens
+    ''' it); job runs on the form once it is shown. Returns the program's messages meanwhile.
+    ''' </summary>
+    Private Function RunZeitauswertung(ByVal job As Action(Of zeitauswF)) As String
+        Dim before As Integer = Len(LastMessage())
+        RunOnSta(Sub()
+                     MainWindow()
+                     Dim f As zeitauswF = Global.els4.My.MyProject.Forms.zeitauswF
+                     ELS_4.zeitauswF_loaded = False
+                     f.Tag = CStr(StammNr)
+                     AddHandler f.Shown, Sub() f.BeginInvoke(Sub()
+                                                                job(f)
+                                                                f.Unload()
+                                                            End Sub)
+                     Application.Run(f)
+                 End Sub)
+        Return Mid(LastMessage(), before + 1)
+    End Function
+
+    <Fact>
+    Public Sub CancelledMonthTotalsTellTheyWereCancelled()
+        LoginForJobs(fx)
+        MakePerson()
+        Exec("insert into quadalin.Ereignisse (SystemDatum, EreignisDatum, EreignisNr, DeviceNr, StammNr, EreignisInfoNr, ZE_Buchung, MandantNr) select now(), ?, 128, 0, ?, max(EreignisInfoNr), 1, 0 from quadalin.Ereignis_Infos where StammNr=?",
+             Now.ToString("yyyy-MM-dd ") & "08:00:00", StammNr, StammNr)
+        Dim msg As String
+        Try
+            ' Alle, and Abbrechen while it reads the bookings
+            msg = RunZeitauswertung(Sub(f)
+                                        f.BeginInvoke(Sub() f.cmdEsc.PerformClick())
+                                        f.cmdAll.PerformClick()
+                                    End Sub)
+        Finally
+            Clean()
+        End Try
+        Assert.Contains("Abgebrochen ...", msg)
+    End Sub
+
+    <Fact>
+    Public Sub DayWithMoreBookingsThanTheListTakesIsToldSo()
+        LoginForJobs(fx)
+        MakePerson()
+        ' 32761 bookings of one day, one more than Show_KomGeh reads of a day
+        Exec("insert into quadalin.Ereignisse (SystemDatum, EreignisDatum, EreignisNr, DeviceNr, StammNr, EreignisInfoNr, ZE_Buchung, MandantNr) select now(), cast(? as timestamp) + g * interval '1 second', 128, 0, ?, (select max(EreignisInfoNr) from quadalin.Ereignis_Infos where StammNr=?), 1 + g % 2, 0 from generate_series(0, 32760) g",
+             Now.ToString("yyyy-MM-dd ") & "08:00:00", StammNr, StammNr)
+        Dim msg As String
+        Try
+            msg = RunZeitauswertung(Sub(f) f.cmdAll.PerformClick())
+        Finally
+            Clean()
+        End Try
+        Assert.Contains(ELS_4.LG(693), msg)
+        Assert.Contains("Zu viele Buchungen am " & Now.ToString("dd.MM.yyyy"), msg)
+    End Sub
+
+    <Fact>
+    Public Sub RefusalTextSaysTheActionIsNotPossible()
+        ' LG(269) is what splanF and zeitauswF show when Excel is busy; an inactive device shows
+        ' it as well (DEVICE1.Display_DeviceInactive), which is the way to see it here.
+        LoginForJobs(fx)
+        Dim d As Integer
+        Assert.True(DEVICE1.Insert_Device_Dummy("11", "7E9947" & Format(Now, "ss"), "Exporttest", 0, "DBA", 0, 1, d, True))
+        Dim before As Integer = Len(LastMessage())
+        Try
+            Exec("update quadalin.Devices set Status=0 where DeviceNr=?", d)
+            Assert.True(DEVICE1.Display_DeviceInactive(CStr(d), "11"))
+        Finally
+            Exec("delete from quadalin.Device_History where DeviceNr=?", d)
+            Exec("delete from quadalin.Devices where DeviceNr=?", d)
+        End Try
+        Assert.Contains("Der Vorgang ist nicht möglich.", Mid(LastMessage(), before + 1))
+    End Sub
+
+End Class
