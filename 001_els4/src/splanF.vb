@@ -718,7 +718,7 @@ SCN9:   Frame1.Enabled = True
 
         'Daten-Group
         chkStammInRows.Text = LG(853) '"Tag_Person kompakt"
-        chkEnableEdit.Text = LG(854) '"Spaltenbreite automatisch anpassen"
+        chkEnableEdit.Text = LG(854) '"Plan bearbeiten erlauben"
         ' Update is allowed only when ZUGRIFFSRECHT(23) equals 15. The result is kept in
         ' cmdUpdate.Tag, which is compared with "1" at 760 and 893.
         cmdUpdate.Enabled = (ZUGRIFFSRECHT(23) = 15)
