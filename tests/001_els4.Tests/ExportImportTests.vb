@@ -143,4 +143,33 @@ Public Class ExportImportTests
         End Try
     End Sub
 
+    <Fact>
+    Public Sub SelectionWithoutTimeRecordingIsToldSo()
+        ' Zeitauswertung from the person list (els4F mZeitausw_Anzeigen, Key_SelItems): the
+        ' person selected has no time recording, then no person is selected.
+        LoginForJobs(fx)
+        MakePerson()
+        Exec("update quadalin.Stamms set ZE_Buchung_Ok=0 where StammNr=?", StammNr)
+        Dim before As Integer = Len(LastMessage())
+        Dim one, none As String
+        Try
+            RunOnSta(Sub()
+                         Dim m As els4F = ShowPersonList()
+                         For Each sel As Boolean In {True, False}
+                             For Each it As ListViewItem In m.lv2.ListItems
+                                 it.Selected = sel AndAlso it.Name.EndsWith("-" & StammNr)
+                             Next
+                             ELS_4.zeitauswF_loaded = False
+                             m.mZeitausw_Anzeigen.PerformClick()
+                             PumpUntil(Function() Not ELS_4.zeitauswF_loaded, 30)
+                         Next
+                     End Sub)
+        Finally
+            Clean()
+        End Try
+        Dim msg As String = Mid(LastMessage(), before + 1)
+        Assert.Contains("Die ausgewählte Person hat keine Zeiterfassung.", msg)
+        Assert.Contains("Keine Auswahl in ", msg)
+    End Sub
+
 End Class
