@@ -2,7 +2,7 @@ Imports System.Threading
 Imports els4
 
 ' Zeitauswertung (zeitauswF, job 27) with the Excel export of 009_exccom4 and the Excel
-' stand-in, and the message that the lock plan (splanF, job 24) and the Zeitauswertung show when
+' stand-in, the lock plan (splanF, job 24) with its edit box, and the message both show when
 ' Excel is busy, behind the demo licence that hides their menu items. The program's messages go
 ' to els4.err (StartFixture).
 Public Class ExportImportTests
