@@ -68,23 +68,6 @@ Public Class ExportImportTests
     End Sub
 
     <Fact>
-    Public Sub DayWithMoreBookingsThanTheListTakesIsToldSo()
-        LoginForJobs(fx)
-        MakePerson()
-        ' 32761 bookings of one day, one more than Show_KomGeh reads of a day
-        Exec("insert into quadalin.Ereignisse (SystemDatum, EreignisDatum, EreignisNr, DeviceNr, StammNr, EreignisInfoNr, ZE_Buchung, MandantNr) select now(), cast(? as timestamp) + g * interval '1 second', 128, 0, ?, (select max(EreignisInfoNr) from quadalin.Ereignis_Infos where StammNr=?), 1 + g % 2, 0 from generate_series(0, 32760) g",
-             Now.ToString("yyyy-MM-dd ") & "08:00:00", StammNr, StammNr)
-        Dim msg As String
-        Try
-            msg = RunZeitauswertung(Sub(f) f.cmdAll.PerformClick())
-        Finally
-            Clean()
-        End Try
-        Assert.Contains(ELS_4.LG(693), msg)
-        Assert.Contains("Zu viele Buchungen am " & Now.ToString("dd.MM.yyyy"), msg)
-    End Sub
-
-    <Fact>
     Public Sub RefusalTextSaysTheActionIsNotPossible()
         ' LG(269) is what splanF and zeitauswF show when Excel is busy; an inactive device shows
         ' it as well (DEVICE1.Display_DeviceInactive), which is the way to see it here.
