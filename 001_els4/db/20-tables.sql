@@ -356,8 +356,8 @@ create trigger Feiertage_autoinc before insert on quadalin.Feiertage for each ro
 create table quadalin.Ferientage (
   FerienNr integer,
   Beschreibung citext,
-  DatumVon timestamp(3),
-  DatumBis timestamp(3),
+  DatumVon date,
+  DatumBis date,
   FTagKalenderNr integer,
   LetzteAenderung_am timestamp(3),
   LetzteAenderung_von citext,
