@@ -1,0 +1,174 @@
+Imports System.Threading
+Imports els4
+
+' Konfiguration > Gruppen and Konfiguration > Bediener as a user reads them: the group dialog's
+' heading over the areas not in the group and what its buttons ask for when nothing is chosen, the
+' question before a group is deleted, the operator dialog's right of the access events and the
+' label of its client list.
+Public Class GroupUserTests
+    Implements IClassFixture(Of StartFixture)
+
+    Private ReadOnly fx As StartFixture
+    Private Const TestGruppenNr As Integer = 9715
+    Private Const TestZoneNr As Integer = 45
+    Private Const AreaA As Integer = 19855, AreaB As Integer = 19856, DoorA As Integer = 19857, DoorB As Integer = 19858
+    Private Const TestStammNr As Integer = 4857
+
+    Public Sub New(ByVal f As StartFixture)
+        fx = f
+    End Sub
+
+    Private Shared Sub Clean()
+        Exec("delete from quadalin.Device_Rechte where StammNr=?", TestStammNr)
+        Exec("delete from quadalin.Gruppen_Zuordnung where GruppenNr=?", TestGruppenNr)
+        Exec("delete from quadalin.Device_GpZuordnung where GruppenNr=?", TestGruppenNr)
+        Exec("delete from quadalin.Gruppen where GruppenNr=?", TestGruppenNr)
+        Exec("delete from quadalin.Device_Zuordnung where HandheldNr in (?, ?)", AreaA, AreaB)
+        Exec("delete from quadalin.Devices where DeviceNr in (?, ?, ?, ?)", AreaA, AreaB, DoorA, DoorB)
+        Exec("delete from quadalin.Stamms where StammNr=?", TestStammNr)
+        Exec("delete from quadalin.Zeitzonen where ZeitzonenNr=? and Beschreibung='Gruppentestzone'", TestZoneNr)
+    End Sub
+
+    ''' <summary>
+    ''' The group Gruppentest holding area A (with doors A and B in it) in the test zone, area B
+    ''' beside it, and the person Gruppentest, Gina as the group's member.
+    ''' </summary>
+    Private Shared Sub MakeGroup()
+        Clean()
+        Exec("insert into quadalin.Zeitzonen (ZeitzonenNr, Beschreibung, LetzteAenderung_von, MandantNr) values (?, 'Gruppentestzone', 'DBA', 0) on conflict do nothing", TestZoneNr)
+        For Each d In {New Object() {AreaA, "FF", "00004855", "Gruppentest A"}, New Object() {AreaB, "FF", "00004856", "Gruppentest B"},
+                       New Object() {DoorA, "32", "0000B857", "Gruppentür A"}, New Object() {DoorB, "32", "0000B858", "Gruppentür B"}}
+            Exec("insert into quadalin.Devices (DeviceNr, DeviceTyp, DeviceSerienNr, LeserNr, TCP_HostPort, Beschreibung, LineNr, Max_Transponder, FTagKalenderNr, Status, ZE_Buchung, LetzteAenderung_von, MandantNr) values (?, ?, ?, '0', '0', ?, 0, 1000, 1, 1, 0, 'DBA', 0)", d(0), d(1), d(2), d(3))
+        Next
+        Exec("insert into quadalin.Device_Zuordnung (HandheldNr, DeviceNr, LetzteAenderung_von) values (?, ?, 'DBA'), (?, ?, 'DBA')", AreaA, DoorA, AreaA, DoorB)
+        Exec("insert into quadalin.Stamms (StammNr, StammTyp, TransponderTyp, TransponderSNr, KartenNr, Name, Vorname, Gueltig_von, Gueltig_bis, MandantNr, LetzteAenderung_von) values (?, '01', '01', '7E994857', '4857', 'Gruppentest', 'Gina', ?, ?, 0, 'DBA')",
+             TestStammNr, Now.AddDays(-1), Now.AddYears(1))
+        Exec("insert into quadalin.Gruppen (GruppenNr, Beschreibung, LetzteAenderung_von, MandantNr) values (?, 'Gruppentest', 'DBA', 1)", TestGruppenNr)
+        Exec("insert into quadalin.Device_GpZuordnung values (?, ?, ?, now(), 'DBA', 1)", TestGruppenNr, AreaA, TestZoneNr)
+        Exec("insert into quadalin.Gruppen_Zuordnung (StammNr, GruppenNr, LetzteAenderung_von, MandantNr) values (?, ?, 'DBA', 1)", TestStammNr, TestGruppenNr)
+    End Sub
+
+    ''' <summary>What the program wrote to els4.err (its messages in the unattended mode) since the length given.</summary>
+    Private Shared Function MessageSince(ByRef before As Integer) As String
+        Dim all As String = LastMessage()
+        MessageSince = Mid(all, before + 1)
+        before = all.Length
+    End Function
+
+    <Fact>
+    Public Sub GroupDialogNamesTheAreasOfferedAndWhatItsButtonsNeedChosen()
+        LoginWithConfig(fx)
+        MakeGroup()
+        Dim heading As String = Nothing, asked As New List(Of String)
+        Try
+            RunOnSta(Sub()
+                         ' Konfiguration > Gruppen, the group clicked in the list, Bearbeiten > Ändern
+                         Dim m As els4F = ShowMainList("tvlv-gruppe", "Gruppentest")
+                         Dim f As gruppeF = Global.els4.My.MyProject.Forms.gruppeF
+                         ELS_4.gruppeF_loaded = False                ' this thread's dialog is a new one
+                         ELS_4.stammF_loaded = False                 ' and so is the person dialog whose lists gruppeF_Load copies
+                         Dim done As Boolean
+                         AddHandler f.Shown, Sub() f.BeginInvoke(Sub()
+                                                                    Dim before As Integer = LastMessage().Length
+                                                                    heading = f.lblEdit(3).Text
+                                                                    For Each lv As ListView In {f.lvGpDevices(0), f.lvGpDevices(1), f.lvZeitzonen}
+                                                                        For Each it As ListViewItem In lv.Items
+                                                                            it.Selected = False
+                                                                        Next
+                                                                    Next
+                                                                    ' Zuordnen with no area chosen, then with area B but no time zone
+                                                                    f.cmdDevZuo(0).PerformClick()
+                                                                    asked.Add(MessageSince(before))
+                                                                    For Each it As ListViewItem In f.lvGpDevices(0).Items
+                                                                        it.Selected = (it.Name = "DXNR-" & AreaB)
+                                                                    Next
+                                                                    f.cmdDevZuo(0).PerformClick()
+                                                                    asked.Add(MessageSince(before))
+                                                                    For Each it As ListViewItem In f.lvGpDevices(0).Items
+                                                                        it.Selected = False
+                                                                    Next
+                                                                    ' Entfernen and the time zone's Zuordnen with no area of the group chosen
+                                                                    f.cmdDevZuo(1).PerformClick()
+                                                                    asked.Add(MessageSince(before))
+                                                                    f.cmdZzoneZuo.PerformClick()
+                                                                    asked.Add(MessageSince(before))
+                                                                    f.cmdEsc.PerformClick()
+                                                                    done = True
+                                                                End Sub)
+                         m.mEdit_EditMode_Edit.PerformClick()
+                         PumpUntil(Function() done, 20)
+                         f.Dispose()
+                     End Sub)
+        Finally
+            Clean()
+        End Try
+        Assert.True(asked.Count = 4, "no group dialog: " & LastMessage())
+        ' the list right of the group's areas holds the areas not in the group
+        Assert.Equal("Verfügbare Bereiche", heading)
+        Assert.Contains("Bitte zuerst auswählen, was zugeordnet werden soll.", asked(0))
+        Assert.Contains("Bitte zuerst eine Zeitzone auswählen.", asked(1))
+        Assert.Contains("Bitte zuerst auswählen, was entfernt werden soll.", asked(2))
+        Assert.Contains("Bitte zuerst einen Bereich der Gruppe auswählen.", asked(3))
+    End Sub
+
+    <Fact>
+    Public Sub GroupDeleteQuestionCountsTheAccessRightsThatGoWithIt()
+        LoginWithConfig(fx)
+        MakeGroup()
+        Dim question As String = Nothing, kept As Boolean
+        Try
+            RunOnSta(Sub()
+                         ' Konfiguration > Gruppen, the group clicked in the list, Bearbeiten > Löschen
+                         Dim m As els4F = ShowMainList("tvlv-gruppe", "Gruppentest")
+                         Dim before As Integer = LastMessage().Length
+                         m.mEdit_EditMode_Delete.PerformClick()
+                         PumpUntil(Function() LastMessage().Length > before, 20)
+                         question = MessageSince(before)
+                     End Sub)
+            ' the question is answered with OK, not Yes: the group stays
+            Dim DbError As Boolean
+            kept = ELS_4.Get_Count("quadalin.Gruppen", "where GruppenNr=" & TestGruppenNr, 0, DbError) = 1
+        Finally
+            Clean()
+        End Try
+        Assert.True(kept, "group deleted")
+        ' one member, whose rights on the two doors of the group's area go with the group
+        Assert.Contains("Gruppe Gruppentest [Gruppe: " & TestGruppenNr & "] wirklich löschen?", question)
+        Assert.Contains("Zutrittsrechte, die mit gelöscht werden: 2", question)
+    End Sub
+
+    <Fact>
+    Public Sub OperatorDialogNamesTheAccessEventsRightAndTheClientList()
+        LoginWithConfig(fx)
+        Dim rightText As String = Nothing, clientLabel As String = Nothing, clientTab As String = Nothing
+        Try
+            RunOnSta(Sub()
+                         ' Konfiguration > Bediener, Bearbeiten > Neu (behind the licence's count of
+                         ' operators, a free number chosen) in the client version
+                         MainWindow()
+                         ELS_4.ShowMandant = True
+                         Dim f As userF = Global.els4.My.MyProject.Forms.userF
+                         ELS_4.userF_loaded = False                  ' this thread's dialog is a new one
+                         AddHandler f.Shown, Sub() f.BeginInvoke(Sub()
+                                                                    rightText = f.chkDevice(6).Text
+                                                                    clientLabel = f.lblEdit(5).Text
+                                                                    clientTab = f._TabX_TabMandant.Text
+                                                                    f.cmdEsc.PerformClick()
+                                                                End Sub)
+                         ELS_4.xxuser.UserNr = 99
+                         ELS_4.xxuser.UserDesc.Value = ""
+                         ELS_4.xxuser.Username.Value = ""
+                         ELS_4.xxuser.UserAccess.Value = New String("@"c, 60)
+                         f.Tag = "insert"
+                         f.ShowDialog()
+                         f.Dispose()
+                     End Sub)
+        Finally
+            ELS_4.ShowMandant = False
+        End Try
+        ' right 26, under Ereignis-Historie, shows the persons' access events there
+        Assert.Equal("Zutrittsereignisse", rightText)
+        ' the label of the client list on the client tab
+        Assert.Equal(clientTab & " :", clientLabel)
+    End Sub
+End Class
