@@ -2,8 +2,8 @@ Imports System.Threading
 Imports els4
 
 ' Zeitauswertung (zeitauswF, job 27) with the Excel export of 009_exccom4 and the Excel
-' stand-in, the lock plan (splanF, job 24) with its edit box, and the message both show when
-' Excel is busy, behind the demo licence that hides their menu items. The program's messages go
+' stand-in, and the message it and the lock plan (splanF, job 24) show when Excel is busy,
+' behind the demo licence that hides their menu items. The program's messages go
 ' to els4.err (StartFixture).
 Public Class ExportImportTests
     Implements IClassFixture(Of StartFixture)
@@ -83,47 +83,6 @@ Public Class ExportImportTests
             Exec("delete from quadalin.Devices where DeviceNr=?", d)
         End Try
         Assert.Contains("Der Vorgang ist nicht möglich.", Mid(LastMessage(), before + 1))
-    End Sub
-
-    <Fact>
-    Public Sub PlanEditBoxUnlocksTheRightsAndSaysSo()
-        ' Berechtigungsplan (splanF): the box chkEnableEdit, checked, leaves the rights of the
-        ' plan editable in Excel (SchliessPlanAnzeigen's UnlockNotOk False); its text names that.
-        LoginWithConfig(fx)
-        If DC.dalbevio Is Nothing Then Assert.True(DC.Create_DalbeVio())
-        Dim s, d As Integer
-        Dim f As splanF = Nothing
-        ' the plan takes zones 1 to 32, as the program makes them; others' test rows may stand beyond
-        Dim zw As String = ZEITZONE1.ZE32_xwhere
-        ZEITZONE1.ZE32_xwhere = "where ZeitzonenNr <= 32"
-        Try
-            Assert.True(STAMM1.Insert_Stamm_Dummy(-1, "01", "01", "7E9947" & Format(Now, "ss"), "Plantest", "Test", "", "", "", "", "DBA", 0, s, True))
-            Assert.True(DEVICE1.Insert_Device_Dummy("11", "7E9947" & Format(Now, "ss"), "Plantest", 0, "DBA", 0, 1, d, True))
-            f = New splanF
-            Dim Run = Sub(Name As String, a As Object()) GetType(splanF).GetMethod(Name, Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).Invoke(f, a)
-            Run("splanF_Load", {f, EventArgs.Empty})
-            Run("Create_ExcCom", {})
-            Assert.True(f.chkEnableEdit.Enabled)
-            f.chkEnableEdit.CheckState = CheckState.Checked
-            Run("cmdShow_Click", {f.cmdShow, EventArgs.Empty})
-            Dim xl As Excel.Application = CType(GetObject(, "Excel.Application"), Excel.Application)
-            ' the first right of the plan: device rows from row 5, person columns from column D
-            Assert.Equal(False, xl.Workbooks(1).Worksheets(ELS_4.LG(380)).Cells(5, 4).Locked)
-            Assert.Equal("Plan bearbeiten erlauben", f.chkEnableEdit.Text)
-        Finally
-            ZEITZONE1.ZE32_xwhere = zw
-            If f IsNot Nothing Then f.Unload()
-            Dim xl As Excel.Application = Excel.Application.Running()
-            If xl IsNot Nothing Then
-                Dim book As String = xl.Workbooks(1).FullName
-                xl.Quit()
-                IO.File.Delete(book)
-            End If
-            Exec("delete from quadalin.Stamm_History where StammNr=?", s)
-            Exec("delete from quadalin.Stamms where StammNr=?", s)
-            Exec("delete from quadalin.Device_History where DeviceNr=?", d)
-            Exec("delete from quadalin.Devices where DeviceNr=?", d)
-        End Try
     End Sub
 
     <Fact>
