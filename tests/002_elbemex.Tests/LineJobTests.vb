@@ -1,0 +1,83 @@
+Imports System.IO
+Imports elbemex
+
+' The line server's OnlineCmd queue behind its licence check, as LineServerTests runs it: rows as
+' 001 writes them for a device that is not on this line's device list, worked by the main loop,
+' and what the log window shows for them.
+Public Class LineJobTests
+
+    Private Const LineNr As Integer = 31, DevNr As Integer = 10931
+
+    ''' <summary>MainInit and InitProgram of the line, after the licence check, with the device row
+    ''' of an ACM door device on no line, then the command rows queued and the main loop run.
+    ''' Returns the log window's text.</summary>
+    Private Shared Function WorkQueue(ByVal ParamArray rows() As String) As String
+        Dim dir As String = LineFolder(LineNr)
+        ONLINE1.OnlineLogXFile = ""
+        ONLINE1.DebugOn = True
+        ONLINE1.DB_SERV = "els4db"
+        ONLINE1.DB_START = "els4db:els4"
+        ONLINE1.TBL_KOMMANDO = ONLINE1.lg(21)
+        ONLINE1.TBL_ONLINE_CMD = ONLINE1.lg(21)
+        Dim d As String = "", r As Integer
+        Assert.True(ONLINE1.InitOemAndAnsi(d, r), "ONLINE1.InitOemAndAnsi")
+        Assert.True(ONLINE1.Start_els4db(), "ONLINE1.Start_els4db")
+        Assert.True(WSQLLINE.ConnectAsELSline("LineCon" & LineNr), "WSQLLINE.ConnectAsELSline")
+        Dim f As onlineF = elbemex.My.MyProject.Forms.onlineF
+        Dim clean() As String = {"delete from quadalin.OnlineCmd where LineNr=" & LineNr,
+                                 "delete from quadalin.OnlineCmd_Failed where DeviceNr=" & DevNr,
+                                 "delete from quadalin.Devices where DeviceNr=" & DevNr}
+        Try
+            For Each q As String In clean
+                WSQLLINE.SQL_ExecSqlStatement(q, 100, False, True)
+            Next
+            Dim err1 As Boolean
+            Assert.True(WSQLLINE.Get_DB_I8_VERSION(err1), "WSQLLINE.Get_DB_I8_VERSION")
+            ONLINE1.xLG_DB = 1
+            Assert.True(HISTORY.Read_EventDesc(), "HISTORY.Read_EventDesc")
+            Assert.True(ONLINE1.Create_DalbeVio(), "ONLINE1.Create_DalbeVio")
+            Assert.True(DEVICE1.Execute_OnlineCmd("", "", "RD", 0, 0, ""), "RD" & vbLf & f.txt1.Text)
+            Assert.True(WSQLLINE.SQL_ExecSqlStatement("insert into quadalin.Devices values(" & DevNr & ",'32','000031AC',null,'127.0.0.1','1','w31dev',null,1000,1,0,0,null,null,null,-256,0,0,null,null,null,null,null,null,null,null,null,1,0,'" & New String("1"c, 16) & "','" & New String("1"c, 256) & "',now(*),'DBA',0)", 0, False, True), "insert " & WSQLLINE.LastSqlError)
+            For Each v As String In rows
+                Assert.True(WSQLLINE.SQL_ExecSqlStatement("insert into quadalin.OnlineCmd values(null,3," & LineNr & ",now(*)," & v & ")", 0, False, True), "insert " & WSQLLINE.LastSqlError)
+            Next
+            f.txt1.Clear()
+            ONLINE1.Counter5 = True
+            For i As Integer = 1 To 5
+                ONLINE1.DoMainLoop()
+            Next
+            Return f.txt1.Text
+        Finally
+            For Each q As String In clean
+                WSQLLINE.SQL_ExecSqlStatement(q, 100, False, True)
+            Next
+            WSQLLINE.DisconnectELSline("LineCon" & LineNr)
+            Try
+                Directory.Delete(dir, True)
+            Catch ex As IOException
+            End Try
+        End Try
+    End Function
+
+    ''' <summary>
+    ''' PR (program a device's parameters, 001's device list) for a device the line does not hold
+    ''' logs lg(110) before "Keine Verbindung zu"; the program marks a device it holds with
+    ''' lg(111). The texts were the other way round: the failure read "wird gesendet".
+    ''' </summary>
+    <Fact>
+    Public Sub DeviceProgrammingOfADeviceNotOnTheLineIsLoggedAsFailed()
+        Dim log As String = WorkQueue("'PR'," & DevNr & ",0,null")
+        Assert.Contains("Kommando an <w31dev> [Leser-Nr.: " & DevNr & "] ist fehlgeschlagen", log)
+    End Sub
+
+    ''' <summary>
+    ''' SZ (summer time, 001's calendar) names the device it goes to with lg(99)/lg(100); the texts
+    ''' read "Anzeige" / "Anzeige erweitert", without the device.
+    ''' </summary>
+    <Fact>
+    Public Sub SummerTimeForADeviceIsLoggedWithTheDevice()
+        Dim log As String = WorkQueue("'SZ'," & DevNr & ",0,null")
+        Assert.Contains("Sommerzeit (erweitert): <w31dev> [Leser-Nr.: " & DevNr & "]", log)
+    End Sub
+
+End Class
