@@ -80,4 +80,14 @@ Public Class LineJobTests
         Assert.Contains("Sommerzeit (erweitert): <w31dev> [Leser-Nr.: " & DevNr & "]", log)
     End Sub
 
+    ''' <summary>
+    ''' CT (transponder-type configuration, 001's device dialog) for a device the line does not hold
+    ''' names the device with lg(105) before "Keine Verbindung zu"; the text had no place for it.
+    ''' </summary>
+    <Fact>
+    Public Sub TransponderTypeConfigurationNamesTheDevice()
+        Dim log As String = WorkQueue("'CT'," & DevNr & ",0,null")
+        Assert.Contains("Transpondertypen werden konfiguriert: <w31dev> [Leser-Nr.: " & DevNr & "]", log)
+    End Sub
+
 End Class
