@@ -559,7 +559,7 @@ Fin:
             End If
         End If
 
-        stb1.Items(0).Text = "PC: " & LclIpEntry.HostName
+        stb1.Items(0).Text = "PC: " & System.Net.Dns.GetHostName()     'GetHostEntry("").HostName stays empty under Mono
         stb1.Items(1).Text = "IP: " & Hostname
         LstSock = New System.Net.Sockets.TcpListener(LocalAddr, xPortNr)
         LstSock.Start()

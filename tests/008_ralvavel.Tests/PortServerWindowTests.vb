@@ -10,18 +10,19 @@ Imports System.Threading
 Public Class PortServerWindowTests
 
     ''' <summary>
-    ''' The status panel that shows the program's version ("V n.n") names it as the version of
-    ''' the port server (lg 6); it read "Status von".
+    ''' Runs the window as the program starts it (the texts loaded, the title of line 99, a folder, no log
+    ''' file) and hands the loaded form to look on its own thread.
     ''' </summary>
-    <Fact>
-    Public Sub VersionPanelIsNamedAsTheVersion()
+    Private Shared Sub RunWindow(ByVal look As Action(Of Form))
         Dim asm As Assembly = Assembly.Load("ralvavel")
-        Assert.True(CBool(asm.GetType("ralvavel.LOAD_LG").GetMethod("LoadTextFile").Invoke(Nothing, New Object() {Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "ralvavel.lg"), "GR", 45})))
         Dim m As Type = asm.GetType("ralvavel.PSRVTCP1")
+        ' once a process: a second load reports each text as doubled
+        If CStr(CType(m.GetField("lg").GetValue(Nothing), Array).GetValue(1)) = "" Then
+            Assert.True(CBool(asm.GetType("ralvavel.LOAD_LG").GetMethod("LoadTextFile").Invoke(Nothing, New Object() {Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "ralvavel.lg"), "GR", 45})))
+        End If
         m.GetField("AppTitle").SetValue(Nothing, "ELS4 PSRV99")     ' the title of line 99, whose settings go afterwards
         m.GetField("AppDir").SetValue(Nothing, Path.GetTempPath())
         m.GetField("DisableLogFile").SetValue(Nothing, True)
-        Dim txt As String = Nothing, tip As String = Nothing
         Dim ex As Exception = Nothing
         Dim t As New Thread(Sub()
                                 Try
@@ -29,9 +30,11 @@ Public Class PortServerWindowTests
                                     Dim tm As New System.Windows.Forms.Timer With {.Interval = 200}
                                     AddHandler tm.Tick, Sub()
                                                             tm.Stop()
-                                                            Dim stb1 As StatusStrip = CType(f.Controls.Find("stb1", True)(0), StatusStrip)
-                                                            txt = stb1.Items(3).Text
-                                                            tip = stb1.Items(3).ToolTipText
+                                                            Try
+                                                                look(f)
+                                                            Catch e As Exception
+                                                                ex = e
+                                                            End Try
                                                             Application.ExitThread()
                                                         End Sub
                                     tm.Start()
@@ -50,8 +53,51 @@ Public Class PortServerWindowTests
         End Try
         Assert.True(ended, "pservtcpF hangs")
         If ex IsNot Nothing Then Throw New Exception("pservtcpF failed", ex)
+    End Sub
+
+    Private Shared Function StatusPanel(ByVal f As Form, ByVal i As Integer) As ToolStripItem
+        Return CType(f.Controls.Find("stb1", True)(0), StatusStrip).Items(i)
+    End Function
+
+    ''' <summary>
+    ''' The status panel that shows the program's version ("V n.n") names it as the version of
+    ''' the port server (lg 6); it read "Status von".
+    ''' </summary>
+    <Fact>
+    Public Sub VersionPanelIsNamedAsTheVersion()
+        Dim txt As String = Nothing, tip As String = Nothing
+        RunWindow(Sub(f)
+                      txt = StatusPanel(f, 3).Text
+                      tip = StatusPanel(f, 3).ToolTipText
+                  End Sub)
         Assert.StartsWith("V ", txt)
         Assert.Equal("Version von ELS4 PSRV99", tip)
+    End Sub
+
+    ''' <summary>
+    ''' The listener's start shows this computer's name in the first status panel. Mono's
+    ''' Dns.GetHostEntry("") gives no host name, so the panel read "PC: " alone.
+    ''' </summary>
+    <Fact>
+    Public Sub ListenerStartShowsTheComputersName()
+        Dim txt As String = Nothing
+        RunWindow(Sub(f)
+                      ' InitProgram's listener on a free port of the machine's first address, then
+                      ' stopped as Timer1 stops it
+                      Assembly.Load("ralvavel").GetType("ralvavel.PSRVTCP1").GetField("xPortNr").SetValue(Nothing, 0)
+                      Dim running As FieldInfo = f.GetType().GetField("ListenerRunning", BindingFlags.NonPublic Or BindingFlags.Instance)
+                      Dim started As Object = f.GetType().GetMethod("StartListener", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(f, Nothing)
+                      Assert.True(CBool(started), "StartListener")
+                      Do
+                          Thread.Sleep(50)
+                      Loop Until CBool(running.GetValue(f))
+                      f.GetType().GetField("StopListenerRequest", BindingFlags.NonPublic Or BindingFlags.Instance).SetValue(f, True)
+                      Do While CBool(running.GetValue(f))
+                          Thread.Sleep(50)
+                      Loop
+                      txt = StatusPanel(f, 0).Text
+                  End Sub)
+        Assert.Equal("PC: " & Net.Dns.GetHostName(), txt)
     End Sub
 
 End Class
