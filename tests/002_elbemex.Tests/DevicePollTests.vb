@@ -26,19 +26,8 @@ Public Class DevicePollTests
         Dim sim As Process = Process.Start(psi)
         Assert.Equal("ready", sim.StandardOutput.ReadLine())
 
-        ' MainInit, before the licence check
-        Dim dir As String = LineFolder(LineNr)
-        ONLINE1.OnlineLogXFile = ""                 ' the line log goes beside this AppDir
-        ONLINE1.DebugOn = True
-        ONLINE1.DB_SERV = "els4db"
-        ONLINE1.DB_START = "els4db:els4"
-        ONLINE1.TBL_KOMMANDO = ONLINE1.lg(21)
-        ONLINE1.TBL_ONLINE_CMD = ONLINE1.lg(21)
-        Dim d As String = "", r As Integer
-        Assert.True(ONLINE1.InitOemAndAnsi(d, r), "ONLINE1.InitOemAndAnsi")
-        Assert.True(ONLINE1.Start_els4db(), "ONLINE1.Start_els4db")
-        Dim con As String = "LineCon" & LineNr
-        Assert.True(WSQLLINE.ConnectAsELSline(con), "WSQLLINE.ConnectAsELSline")
+        ' MainInit, before the licence check, and InitProgram's login
+        Dim dir As String = OpenLine(LineNr)
         Dim f As onlineF = elbemex.My.MyProject.Forms.onlineF
         Try
             ' the device row as 001 writes it (Insert_Device_Dummy) with line, address and port
@@ -77,13 +66,9 @@ Public Class DevicePollTests
         Finally
             WSQLLINE.SQL_ExecSqlStatement("delete from quadalin.Devices where DeviceNr=9008", 100, False, True)
             DEVICE1.Execute_OnlineCmd("", "", "RD", 0, 0, "")
-            WSQLLINE.DisconnectELSline(con)
+            CloseLine(LineNr, dir)
             sim.StandardInput.WriteLine("quit")
             If Not sim.WaitForExit(5000) Then sim.Kill()
-            Try
-                Directory.Delete(dir, True)
-            Catch ex As IOException
-            End Try
         End Try
     End Sub
 

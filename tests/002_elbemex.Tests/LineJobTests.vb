@@ -1,4 +1,3 @@
-Imports System.IO
 Imports elbemex
 
 ' The line server's OnlineCmd queue behind its licence check, as LineServerTests runs it: rows as
@@ -12,17 +11,7 @@ Public Class LineJobTests
     ''' of an ACM door device on no line, then the command rows queued and the main loop run.
     ''' Returns the log window's text.</summary>
     Private Shared Function WorkQueue(ByVal ParamArray rows() As String) As String
-        Dim dir As String = LineFolder(LineNr)
-        ONLINE1.OnlineLogXFile = ""
-        ONLINE1.DebugOn = True
-        ONLINE1.DB_SERV = "els4db"
-        ONLINE1.DB_START = "els4db:els4"
-        ONLINE1.TBL_KOMMANDO = ONLINE1.lg(21)
-        ONLINE1.TBL_ONLINE_CMD = ONLINE1.lg(21)
-        Dim d As String = "", r As Integer
-        Assert.True(ONLINE1.InitOemAndAnsi(d, r), "ONLINE1.InitOemAndAnsi")
-        Assert.True(ONLINE1.Start_els4db(), "ONLINE1.Start_els4db")
-        Assert.True(WSQLLINE.ConnectAsELSline("LineCon" & LineNr), "WSQLLINE.ConnectAsELSline")
+        Dim dir As String = OpenLine(LineNr)
         Dim f As onlineF = elbemex.My.MyProject.Forms.onlineF
         Dim clean() As String = {"delete from quadalin.OnlineCmd where LineNr=" & LineNr,
                                  "delete from quadalin.OnlineCmd_Failed where DeviceNr=" & DevNr,
@@ -51,11 +40,7 @@ Public Class LineJobTests
             For Each q As String In clean
                 WSQLLINE.SQL_ExecSqlStatement(q, 100, False, True)
             Next
-            WSQLLINE.DisconnectELSline("LineCon" & LineNr)
-            Try
-                Directory.Delete(dir, True)
-            Catch ex As IOException
-            End Try
+            CloseLine(LineNr, dir)
         End Try
     End Function
 

@@ -1,4 +1,3 @@
-Imports System.IO
 Imports elbemex
 
 ' The line server's jobs behind its licence check (the demo licence makes the program stop in
@@ -15,19 +14,9 @@ Public Class LineServerTests
 
     <Fact>
     Public Sub TimeZoneCommandIsTakenFromTheQueueAndWorked()
-        ' MainInit, before the licence check, for a line of its own, so other tests' queue rows stay apart
-        Dim dir As String = LineFolder(7)
-        ONLINE1.OnlineLogXFile = ""                 ' the line log goes beside this AppDir
-        ONLINE1.DebugOn = True                  ' DoMainLoop hands errors to its caller instead of End
-        ONLINE1.DB_SERV = "els4db"
-        ONLINE1.DB_START = "els4db:els4"
-        ONLINE1.TBL_KOMMANDO = ONLINE1.lg(21)
-        ONLINE1.TBL_ONLINE_CMD = ONLINE1.lg(21)
-        Dim d As String = "", r As Integer
-        Assert.True(ONLINE1.InitOemAndAnsi(d, r), "ONLINE1.InitOemAndAnsi")
-        Assert.True(ONLINE1.Start_els4db(), "ONLINE1.Start_els4db")
-        ' InitProgram: login as the line server's user, then what follows the licence check
-        Assert.True(WSQLLINE.ConnectAsELSline("LineCon7"), "WSQLLINE.ConnectAsELSline")
+        ' MainInit, before the licence check, and InitProgram's login as the line server's user, for
+        ' a line of its own, so other tests' queue rows stay apart; then what follows the licence check
+        Dim dir As String = OpenLine(7)
         Try
             Dim err1 As Boolean
             Assert.True(WSQLLINE.Get_DB_I8_VERSION(err1), "WSQLLINE.Get_DB_I8_VERSION")
@@ -49,11 +38,7 @@ Public Class LineServerTests
             Assert.Equal(0, Rows("quadalin.OnlineCmd", "where LineNr=7"))
             Assert.Equal(0, Rows("quadalin.OnlineCmd_Failed", "where Kommando='ZE' and Parameter='5'"))
         Finally
-            WSQLLINE.DisconnectELSline("LineCon7")
-            Try
-                Directory.Delete(dir, True)
-            Catch ex As IOException
-            End Try
+            CloseLine(7, dir)
         End Try
     End Sub
 

@@ -1,4 +1,5 @@
 Imports System.IO
+Imports System.Threading
 Imports elbemex
 
 ' The line server's folder for the tests, as a line's start finds it.
@@ -26,4 +27,94 @@ Friend Module LineTest
         If ONLINE1.lg(1) = "" Then Assert.True(LoadTextFile(ONLINE1.AppDir & "elbemex.lg", "GR", ONLINE1.MAX_SZ), "LoadTextFile")
         Return dir
     End Function
+
+    ''' <summary>
+    ''' MainInit of line LineNr in a LineFolder(LineNr, ini), before the licence check: the line
+    ''' log beside its AppDir, DebugOn (DoMainLoop hands errors to its caller instead of End), the
+    ''' database and the command tables; then InitProgram's login as the line server's user on the
+    ''' connection "LineCon" &amp; LineNr. Returns the folder for CloseLine.
+    ''' </summary>
+    Function OpenLine(ByVal LineNr As Integer, Optional ByVal ini As String = "") As String
+        Dim dir As String = LineFolder(LineNr, ini)
+        ONLINE1.OnlineLogXFile = ""
+        ONLINE1.DebugOn = True
+        ONLINE1.DB_SERV = "els4db"
+        ONLINE1.DB_START = "els4db:els4"
+        ONLINE1.TBL_KOMMANDO = ONLINE1.lg(21)
+        ONLINE1.TBL_ONLINE_CMD = ONLINE1.lg(21)
+        Dim d As String = "", r As Integer
+        Assert.True(ONLINE1.InitOemAndAnsi(d, r), "ONLINE1.InitOemAndAnsi")
+        Assert.True(ONLINE1.Start_els4db(), "ONLINE1.Start_els4db")
+        Assert.True(WSQLLINE.ConnectAsELSline("LineCon" & LineNr), "WSQLLINE.ConnectAsELSline")
+        Return dir
+    End Function
+
+    ''' <summary>The line server's user logged out of OpenLine's connection and its folder dir removed.</summary>
+    Sub CloseLine(ByVal LineNr As Integer, ByVal dir As String)
+        WSQLLINE.DisconnectELSline("LineCon" & LineNr)
+        Try
+            Directory.Delete(dir, True)
+        Catch ex As IOException
+        End Try
+    End Sub
+
+    ''' <summary>
+    ''' The line server's area configuration, elbemex.exe /AREACONFIG /LINE:LineNr with the lines
+    ''' of ini after elbemex.ini: MainInit, then areaconfigF on a thread of its own. A timer
+    ''' answers the login with the seeded operator and calls loggedIn (if any) when it has; once
+    ''' Load has selected the first area it calls work(f) on each tick. work returns True when it
+    ''' is done with the form, which is closed then.
+    ''' </summary>
+    Sub RunAreaConfig(ByVal LineNr As Integer, ByVal ini As String, ByVal loggedIn As Action, ByVal work As Func(Of areaconfigF, Boolean))
+        Dim dir As String = LineFolder(LineNr, ini)
+        ONLINE1.DoAreaConfig = True
+        ' MainInit's caption for /AREACONFIG (the line window's would be "ELS4 LINE" & LineNr)
+        ONLINE1.AppTitle = FUNCTIONS.Format2(ONLINE1.lg(180), ONLINE1.lg(198)) & " - LINE" & LineNr
+        ONLINE1.DB_SERV = "els4db"
+        ONLINE1.DB_START = "els4db:els4"
+        Dim d As String = "", r As Integer
+        Assert.True(ONLINE1.InitOemAndAnsi(d, r), "ONLINE1.InitOemAndAnsi")
+        Assert.True(ONLINE1.Start_els4db(), "ONLINE1.Start_els4db")
+        Dim ex As Exception = Nothing
+        Dim t As New Thread(Sub()
+                                Try
+                                    Dim f As New areaconfigF
+                                    Dim tm As New System.Windows.Forms.Timer With {.Interval = 200}
+                                    AddHandler tm.Tick, Sub()
+                                                            For Each w As Form In Application.OpenForms.Cast(Of Form)().ToList()
+                                                                If w.GetType().Name <> "loginF" Then Continue For
+                                                                ' user, password, Anmelden
+                                                                w.Controls.OfType(Of TextBox)()(0).Text = "DBA"
+                                                                w.Controls.OfType(Of TextBox)()(1).Text = "SQL"
+                                                                w.Controls.OfType(Of Button)()(0).PerformClick()
+                                                                If loggedIn IsNot Nothing Then loggedIn()
+                                                            Next
+                                                            If Not f.Visible OrElse f.cbArea.SelectedIndex <> 0 Then Exit Sub
+                                                            If work(f) Then
+                                                                tm.Stop()
+                                                                f.Close()
+                                                            End If
+                                                        End Sub
+                                    tm.Start()
+                                    ' the program's main form under /AREACONFIG
+                                    Application.Run(f)
+                                    tm.Stop()
+                                Catch e As Exception
+                                    ex = e
+                                End Try
+                            End Sub)
+        t.SetApartmentState(ApartmentState.STA)
+        t.IsBackground = True
+        Try
+            t.Start()
+            Assert.True(t.Join(120000), "areaconfigF hangs")
+        Finally
+            ONLINE1.DoAreaConfig = False
+            Try
+                Directory.Delete(dir, True)
+            Catch e As IOException
+            End Try
+        End Try
+        If ex IsNot Nothing Then Throw New Exception("areaconfigF failed", ex)
+    End Sub
 End Module

@@ -15,17 +15,7 @@ Public Class SeedTests
     ''' <summary>MainInit and InitProgram of line LineNr as DevicePollTests runs them, in a folder
     ''' of its own that gets elbemex.ini with the lines of ini.</summary>
     Private Shared Function StartLine(ByVal LineNr As Integer, ByVal ini As String) As String
-        Dim dir As String = LineFolder(LineNr, ini)
-        ONLINE1.OnlineLogXFile = ""
-        ONLINE1.DebugOn = True
-        ONLINE1.DB_SERV = "els4db"
-        ONLINE1.DB_START = "els4db:els4"
-        ONLINE1.TBL_KOMMANDO = ONLINE1.lg(21)
-        ONLINE1.TBL_ONLINE_CMD = ONLINE1.lg(21)
-        Dim d As String = "", r As Integer
-        Assert.True(ONLINE1.InitOemAndAnsi(d, r), "ONLINE1.InitOemAndAnsi")
-        Assert.True(ONLINE1.Start_els4db(), "ONLINE1.Start_els4db")
-        Assert.True(WSQLLINE.ConnectAsELSline("LineCon" & LineNr), "WSQLLINE.ConnectAsELSline")
+        Dim dir As String = OpenLine(LineNr, ini)
         Dim err1 As Boolean
         Assert.True(WSQLLINE.Get_DB_I8_VERSION(err1), "WSQLLINE.Get_DB_I8_VERSION")
         ONLINE1.xLG_DB = 1
@@ -43,11 +33,7 @@ Public Class SeedTests
 
     Private Shared Sub StopLine(ByVal LineNr As Integer, ByVal dir As String)
         DEVICE1.Execute_OnlineCmd("", "", "RD", 0, 0, "")
-        WSQLLINE.DisconnectELSline("LineCon" & LineNr)
-        Try
-            Directory.Delete(dir, True)
-        Catch ex As IOException
-        End Try
+        CloseLine(LineNr, dir)
     End Sub
 
     Private Shared Sub Exec(ByVal q As String)
