@@ -15,11 +15,7 @@ Public Class BackupTests
 
     <Fact>
     Public Sub UnattendedBackupWritesTheDatabaseIntoTheDaysFolderAndJournalsIt()
-        Assert.True(fx.Started, "MainInit" & vbLf & LastMessage())
-        Dim locked As Boolean
-        DATABASE.DisconnectUser()
-        DATABASE.UserConnName = DATABASE.ConnectionName()
-        Assert.True(DATABASE.ConnectAsUser("DBA", "SQL", 0, locked), "ConnectAsUser " & DATABASE.LastSqlError)
+        LoginAsDba(fx)
         Dim dir As String = Path.Combine(Path.GetTempPath(), "els4bak" & Process.GetCurrentProcess().Id)
         Dim day As Integer = Weekday(Now, FirstDayOfWeek.Monday)
         Dim log As String = ELS_4.AppDir & "els-bkup" & day & ".log"

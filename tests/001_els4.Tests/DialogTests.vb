@@ -192,28 +192,11 @@ Public Class DialogTests
         Login()
         Dim stillOpen, deleteShown As Boolean
         ' Journal > Ereignis-Historie (els4F.6.vb); Abbrechen in its search leaves a DBA the delete
-        RunOnSta(Sub()
-                     MainWindow()
-                     HISTORY1.historyFX(0) = New historyF()
-                     Dim h As historyF = HISTORY1.historyFX(0)
-                     Dim s As searchF = Global.els4.My.MyProject.Forms.searchF
-                     ELS_4.searchF_loaded = False                ' this thread's search is a new one
-                     AddHandler s.Shown, Sub() s.BeginInvoke(Sub() s.cmdEsc.PerformClick())
-                     Dim w As New System.Windows.Forms.Timer With {.Interval = 1000}
-                     AddHandler w.Tick, Sub()
-                                            w.Stop()
-                                            stillOpen = HISTORY1.historyFX_loaded(0) AndAlso h.Visible
-                                            deleteShown = h.mFile_Delete.Available
-                                            h.Unload()
-                                        End Sub
-                     AddHandler h.Shown, Sub() w.Start()
-                     HISTORY1.xLfdNr = -1
-                     h.Tag = "0"
-                     Application.Run(h)
-                 End Sub)
-        ' the window of this test's thread is gone with it, whatever its Unload left
-        HISTORY1.historyFX_loaded(0) = False
-        HISTORY1.historyFX(0) = Nothing
+        RunOnSta(Sub() RunHistory(Sub(s) s.cmdEsc.PerformClick(),
+                                  Sub(h)
+                                      stillOpen = HISTORY1.historyFX_loaded(0) AndAlso h.Visible
+                                      deleteShown = h.mFile_Delete.Available
+                                  End Sub))
         Assert.True(stillOpen, "the history closed with the search dialog")
         Assert.True(deleteShown)
     End Sub

@@ -19,14 +19,7 @@ Public Class GroupUserTests
     End Sub
 
     Private Shared Sub Clean()
-        Exec("delete from quadalin.Device_Rechte where StammNr=?", TestStammNr)
-        Exec("delete from quadalin.Gruppen_Zuordnung where GruppenNr=?", TestGruppenNr)
-        Exec("delete from quadalin.Device_GpZuordnung where GruppenNr=?", TestGruppenNr)
-        Exec("delete from quadalin.Gruppen where GruppenNr=?", TestGruppenNr)
-        Exec("delete from quadalin.Device_Zuordnung where HandheldNr in (?, ?)", AreaA, AreaB)
-        Exec("delete from quadalin.Devices where DeviceNr in (?, ?, ?, ?)", AreaA, AreaB, DoorA, DoorB)
-        Exec("delete from quadalin.Stamms where StammNr=?", TestStammNr)
-        Exec("delete from quadalin.Zeitzonen where ZeitzonenNr=? and Beschreibung='Gruppentestzone'", TestZoneNr)
+        DeleteTestGroup(TestGruppenNr, TestStammNr, TestZoneNr, "Gruppentestzone", {AreaA, AreaB}, DoorA, DoorB)
     End Sub
 
     ''' <summary>
@@ -63,41 +56,32 @@ Public Class GroupUserTests
         Try
             RunOnSta(Sub()
                          ' Konfiguration > Gruppen, the group clicked in the list, Bearbeiten > Ändern
-                         Dim m As els4F = ShowMainList("tvlv-gruppe", "Gruppentest")
-                         Dim f As gruppeF = Global.els4.My.MyProject.Forms.gruppeF
-                         ELS_4.gruppeF_loaded = False                ' this thread's dialog is a new one
-                         ELS_4.stammF_loaded = False                 ' and so is the person dialog whose lists gruppeF_Load copies
-                         Dim done As Boolean
-                         AddHandler f.Shown, Sub() f.BeginInvoke(Sub()
-                                                                    Dim before As Integer = LastMessage().Length
-                                                                    heading = f.lblEdit(3).Text
-                                                                    For Each lv As ListView In {f.lvGpDevices(0), f.lvGpDevices(1), f.lvZeitzonen}
-                                                                        For Each it As ListViewItem In lv.Items
-                                                                            it.Selected = False
-                                                                        Next
-                                                                    Next
-                                                                    ' Zuordnen with no area chosen, then with area B but no time zone
-                                                                    f.cmdDevZuo(0).PerformClick()
-                                                                    asked.Add(MessageSince(before))
-                                                                    For Each it As ListViewItem In f.lvGpDevices(0).Items
-                                                                        it.Selected = (it.Name = "DXNR-" & AreaB)
-                                                                    Next
-                                                                    f.cmdDevZuo(0).PerformClick()
-                                                                    asked.Add(MessageSince(before))
-                                                                    For Each it As ListViewItem In f.lvGpDevices(0).Items
-                                                                        it.Selected = False
-                                                                    Next
-                                                                    ' Entfernen and the time zone's Zuordnen with no area of the group chosen
-                                                                    f.cmdDevZuo(1).PerformClick()
-                                                                    asked.Add(MessageSince(before))
-                                                                    f.cmdZzoneZuo.PerformClick()
-                                                                    asked.Add(MessageSince(before))
-                                                                    f.cmdEsc.PerformClick()
-                                                                    done = True
-                                                                End Sub)
-                         m.mEdit_EditMode_Edit.PerformClick()
-                         PumpUntil(Function() done, 20)
-                         f.Dispose()
+                         EditGroupFromMainList("Gruppentest", Sub(f)
+                                                                  Dim before As Integer = LastMessage().Length
+                                                                  heading = f.lblEdit(3).Text
+                                                                  For Each lv As ListView In {f.lvGpDevices(0), f.lvGpDevices(1), f.lvZeitzonen}
+                                                                      For Each it As ListViewItem In lv.Items
+                                                                          it.Selected = False
+                                                                      Next
+                                                                  Next
+                                                                  ' Zuordnen with no area chosen, then with area B but no time zone
+                                                                  f.cmdDevZuo(0).PerformClick()
+                                                                  asked.Add(MessageSince(before))
+                                                                  For Each it As ListViewItem In f.lvGpDevices(0).Items
+                                                                      it.Selected = (it.Name = "DXNR-" & AreaB)
+                                                                  Next
+                                                                  f.cmdDevZuo(0).PerformClick()
+                                                                  asked.Add(MessageSince(before))
+                                                                  For Each it As ListViewItem In f.lvGpDevices(0).Items
+                                                                      it.Selected = False
+                                                                  Next
+                                                                  ' Entfernen and the time zone's Zuordnen with no area of the group chosen
+                                                                  f.cmdDevZuo(1).PerformClick()
+                                                                  asked.Add(MessageSince(before))
+                                                                  f.cmdZzoneZuo.PerformClick()
+                                                                  asked.Add(MessageSince(before))
+                                                                  f.cmdEsc.PerformClick()
+                                                              End Sub)
                      End Sub)
         Finally
             Clean()

@@ -70,15 +70,10 @@ Public Class KonfigMenuTests
         Try
             RunOnSta(Sub()
                          ' Konfiguration > Gruppen, the group clicked in the list, Bearbeiten > Ändern
-                         Dim m As els4F = ShowMainList("tvlv-gruppe", "Listgruppe")
-                         Dim f As gruppeF = Global.els4.My.MyProject.Forms.gruppeF
-                         ELS_4.gruppeF_loaded = False                ' this thread's dialog is a new one
-                         AddHandler f.Shown, Sub() f.BeginInvoke(Sub()
-                                                                    opened = f.txtEdit(1).Text
-                                                                    f.Unload()
-                                                                End Sub)
-                         m.mEdit_EditMode_Edit.PerformClick()
-                         PumpUntil(Function() opened IsNot Nothing, 20)
+                         EditGroupFromMainList("Listgruppe", Sub(f)
+                                                                 opened = f.txtEdit(1).Text
+                                                                 f.Unload()
+                                                             End Sub)
                      End Sub)
         Finally
             Exec("delete from quadalin.Gruppen where GruppenNr=?", TestGruppenNr)

@@ -221,17 +221,7 @@ Public Class PrintTests
         Assert.Equal(File.ReadAllText(ELS_4.AppDir & "Lizenz.txt").Replace(vbCrLf, vbLf), shown.Replace(vbCrLf, vbLf))
         ' then upgradeF with a serial that is none
         Dim before As Integer = Len(LastMessage())
-        RunOnSta(Sub()
-                     Dim upgradeF As upgradeF = Global.els4.My.MyProject.Forms.upgradeF
-                     AddHandler upgradeF.Shown, Sub() upgradeF.BeginInvoke(Sub()
-                                                                               upgradeF.txtUpg(0).Text = "12345"
-                                                                               upgradeF.txtUpg(1).Text = "Drucktest"
-                                                                               upgradeF.cmdOk.PerformClick()
-                                                                               upgradeF.cmdEsc.PerformClick()
-                                                                           End Sub)
-                     upgradeF.ShowDialog()
-                     upgradeF.Unload()
-                 End Sub)
+        TryUpgrade("12345", "Drucktest")
         Assert.Contains(Split(ELS_4.LG(479), "#")(0), Mid(LastMessage(), before + 1))
     End Sub
 

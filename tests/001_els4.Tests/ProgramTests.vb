@@ -128,21 +128,9 @@ Public Class ProgramTests
     <Fact>
     Public Sub UpgradeNamesItsEntryFieldAsTheSerialCheckNamesIt()
         LoginWithConfig(fx)
-        Dim label As String = Nothing
         Dim before As Integer = Len(LastMessage())
         ' Konfiguration > Upgrade under the demo licence, No (by hand): a serial that is none
-        RunOnSta(Sub()
-                     Dim f As New upgradeF
-                     AddHandler f.Shown, Sub() f.BeginInvoke(Sub()
-                                                                 label = f.lblUpg(0).Text
-                                                                 f.txtUpg(0).Text = "12345-ABC-1"
-                                                                 f.txtUpg(1).Text = "Upgradetest"
-                                                                 f.cmdOk.PerformClick()
-                                                                 f.cmdEsc.PerformClick()
-                                                             End Sub)
-                     f.ShowDialog()
-                     f.Dispose()
-                 End Sub)
+        Dim label As String = TryUpgrade("12345-ABC-1", "Upgradetest")
         ' the refusal names the value typed in as LG(478) does: "Seriennummer: 12345-ABC-1"
         Dim msg As String = Mid(LastMessage(), before + 1)
         Assert.Contains(ELS4_FCT.using1S(ELS_4.LG(478), "12345-ABC-1"), msg)

@@ -9,7 +9,8 @@ Imports els4
 ' (DSN els4db-els4, operator DBA with password SQL).
 ' What the tests of els4 share: the program's last message (els4.err, where MsgBox1 writes
 ' while AUTO_DB_BACKUP is set), a statement run as DBA on the database of scripts/els-db.sh, the
-' login as DBA, a job run on an STA thread of its own and a person opened from the main list.
+' login as DBA, a job run on an STA thread of its own, a person or a group opened from the main list,
+' a test group deleted, the event history run and the upgrade dialog tried.
 Public Module Els4Test
     Public Function LastMessage() As String
         Dim f As String = ELS_4.AppDir & "els4.err"
@@ -119,14 +120,105 @@ Public Module Els4Test
         m.lv1.DoClick()
         Dim f As stammF = Global.els4.My.MyProject.Forms.stammF
         ELS_4.stammF_loaded = False
+        EditInMainWindow(m, f, onShown, 30)
+        Return m
+    End Function
+
+    ''' <summary>
+    ''' Bearbeiten > Ändern in the main window m; onShown runs in the dialog f as it shows, and this
+    ''' returns after it ran (or the seconds).
+    ''' </summary>
+    Private Sub EditInMainWindow(Of T As Form)(ByVal m As els4F, ByVal f As T, ByVal onShown As Action(Of T), ByVal seconds As Integer)
         Dim ran As Boolean
         AddHandler f.Shown, Sub() f.BeginInvoke(Sub()
                                                     onShown(f)
                                                     ran = True
                                                 End Sub)
         m.mEdit_EditMode_Edit.PerformClick()
-        PumpUntil(Function() ran, 30)
-        Return m
+        PumpUntil(Function() ran, seconds)
+    End Sub
+
+    ''' <summary>
+    ''' The group groupName clicked in Konfiguration > Gruppen (ShowMainList) and Bearbeiten > Ändern;
+    ''' onShown runs in the group dialog as it shows, and the dialog is gone after it ran (or 20 s).
+    ''' </summary>
+    Friend Sub EditGroupFromMainList(ByVal groupName As String, ByVal onShown As Action(Of gruppeF))
+        Dim m As els4F = ShowMainList("tvlv-gruppe", groupName)
+        Dim f As gruppeF = Global.els4.My.MyProject.Forms.gruppeF
+        ELS_4.gruppeF_loaded = False                ' this thread's dialog is a new one
+        ELS_4.stammF_loaded = False                 ' and so is the person dialog whose lists gruppeF_Load copies
+        EditInMainWindow(m, f, onShown, 20)
+        f.Dispose()
+    End Sub
+
+    ''' <summary>
+    ''' Deletes a test group with its member's rights, its areas with the doors in them, its member
+    ''' and its time zone (of the zone's text).
+    ''' </summary>
+    Friend Sub DeleteTestGroup(ByVal GruppenNr As Integer, ByVal StammNr As Integer, ByVal ZoneNr As Integer, ByVal zoneText As String,
+                               ByVal areas() As Integer, ByVal ParamArray doors() As Integer)
+        Exec("delete from quadalin.Device_Rechte where StammNr=?", StammNr)
+        Exec("delete from quadalin.Gruppen_Zuordnung where GruppenNr=?", GruppenNr)
+        Exec("delete from quadalin.Device_GpZuordnung where GruppenNr=?", GruppenNr)
+        Exec("delete from quadalin.Gruppen where GruppenNr=?", GruppenNr)
+        For Each a As Integer In areas
+            Exec("delete from quadalin.Device_Zuordnung where HandheldNr=?", a)
+        Next
+        For Each d As Integer In areas.Concat(doors)
+            Exec("delete from quadalin.Devices where DeviceNr=?", d)
+        Next
+        Exec("delete from quadalin.Stamms where StammNr=?", StammNr)
+        Exec("delete from quadalin.Zeitzonen where ZeitzonenNr=? and Beschreibung=?", ZoneNr, zoneText)
+    End Sub
+
+    ''' <summary>
+    ''' Journal > Ereignis-Historie (els4F.6.vb) over a new main window (MainWindow): onSearch runs in
+    ''' its search dialog as it shows, onShown in the history a second after it shows; then the
+    ''' history unloads, and this thread's window is gone with it, whatever its Unload left.
+    ''' </summary>
+    Friend Sub RunHistory(ByVal onSearch As Action(Of searchF), ByVal onShown As Action(Of historyF))
+        Try
+            MainWindow()
+            HISTORY1.historyFX(0) = New historyF()
+            Dim h As historyF = HISTORY1.historyFX(0)
+            Dim s As searchF = Global.els4.My.MyProject.Forms.searchF
+            ELS_4.searchF_loaded = False                ' this thread's search is a new one
+            AddHandler s.Shown, Sub() s.BeginInvoke(Sub() onSearch(s))
+            Dim w As New System.Windows.Forms.Timer With {.Interval = 1000}
+            AddHandler w.Tick, Sub()
+                                   w.Stop()
+                                   onShown(h)
+                                   h.Unload()
+                               End Sub
+            AddHandler h.Shown, Sub() w.Start()
+            HISTORY1.xLfdNr = -1
+            h.Tag = "0"
+            Application.Run(h)
+        Finally
+            HISTORY1.historyFX_loaded(0) = False
+            HISTORY1.historyFX(0) = Nothing
+        End Try
+    End Sub
+
+    ''' <summary>
+    ''' Konfiguration > Upgrade (upgradeF) with a serial and a name typed in, OK, then Abbrechen; the
+    ''' label of the serial's field is returned.
+    ''' </summary>
+    Friend Function TryUpgrade(ByVal serial As String, ByVal name As String) As String
+        Dim label As String = Nothing
+        RunOnSta(Sub()
+                     Dim f As New upgradeF
+                     AddHandler f.Shown, Sub() f.BeginInvoke(Sub()
+                                                                 label = f.lblUpg(0).Text
+                                                                 f.txtUpg(0).Text = serial
+                                                                 f.txtUpg(1).Text = name
+                                                                 f.cmdOk.PerformClick()
+                                                                 f.cmdEsc.PerformClick()
+                                                             End Sub)
+                     f.ShowDialog()
+                     f.Dispose()
+                 End Sub)
+        Return label
     End Function
 
     ''' <summary>Runs this thread's messages until done() or the seconds have passed.</summary>

@@ -44,30 +44,12 @@ Public Class TextTests
         Dim lfdNr As String = ELS_4.Get_Field("quadalin.VEreignisse", "LfdNr", "where EreignisInfo='" & Info & "'", DbError, False)
         Dim sr As List(Of String()) = Nothing, hr As List(Of String()) = Nothing
         Try
-            RunOnSta(Sub()
-                         MainWindow()
-                         HISTORY1.historyFX(0) = New historyF()
-                         Dim h As historyF = HISTORY1.historyFX(0)
-                         Dim s As searchF = Global.els4.My.MyProject.Forms.searchF
-                         ELS_4.searchF_loaded = False                ' this thread's search is a new one
-                         AddHandler s.Shown, Sub() s.BeginInvoke(Sub()
-                                                                     sr = RowByHeading(s.lvEreignisInfo, Info)
-                                                                     s.cmdOk.PerformClick()
-                                                                 End Sub)
-                         Dim w As New System.Windows.Forms.Timer With {.Interval = 1000}
-                         AddHandler w.Tick, Sub()
-                                                w.Stop()
-                                                hr = RowByHeading(h.lvHistory, Info)
-                                                h.Unload()
-                                            End Sub
-                         AddHandler h.Shown, Sub() w.Start()
-                         HISTORY1.xLfdNr = -1
-                         h.Tag = "0"
-                         Application.Run(h)
-                     End Sub)
+            RunOnSta(Sub() RunHistory(Sub(s)
+                                          sr = RowByHeading(s.lvEreignisInfo, Info)
+                                          s.cmdOk.PerformClick()
+                                      End Sub,
+                                      Sub(h) hr = RowByHeading(h.lvHistory, Info)))
         Finally
-            HISTORY1.historyFX_loaded(0) = False
-            HISTORY1.historyFX(0) = Nothing
             Exec("delete from quadalin.Ereignisse where EreignisInfoNr in (select EreignisInfoNr from quadalin.Ereignis_Infos where EreignisInfo=?)", Info)
             Exec("delete from quadalin.Ereignis_Infos where EreignisInfo=?", Info)
         End Try

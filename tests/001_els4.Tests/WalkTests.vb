@@ -19,14 +19,7 @@ Public Class WalkTests
     End Sub
 
     Private Shared Sub CleanGroup()
-        Exec("delete from quadalin.Device_Rechte where StammNr=?", TestStammNr)
-        Exec("delete from quadalin.Gruppen_Zuordnung where GruppenNr=?", TestGruppenNr)
-        Exec("delete from quadalin.Device_GpZuordnung where GruppenNr=?", TestGruppenNr)
-        Exec("delete from quadalin.Gruppen where GruppenNr=?", TestGruppenNr)
-        Exec("delete from quadalin.Device_Zuordnung where HandheldNr=?", TestAreaNr)
-        Exec("delete from quadalin.Devices where DeviceNr in (?, ?)", TestAreaNr, TestDeviceNr)
-        Exec("delete from quadalin.Stamms where StammNr=?", TestStammNr)
-        Exec("delete from quadalin.Zeitzonen where ZeitzonenNr=? and Beschreibung='Walkzone'", TestZoneNr)
+        DeleteTestGroup(TestGruppenNr, TestStammNr, TestZoneNr, "Walkzone", {TestAreaNr}, TestDeviceNr)
     End Sub
 
     <Fact>
@@ -41,30 +34,22 @@ Public Class WalkTests
              TestStammNr, Now.AddDays(-1), Now.AddYears(1))
         Exec("insert into quadalin.Gruppen (GruppenNr, Beschreibung, LetzteAenderung_von, MandantNr) values (?, 'Walkgruppe', 'DBA', 1)", TestGruppenNr)
         Exec("insert into quadalin.Gruppen_Zuordnung (StammNr, GruppenNr, LetzteAenderung_von, MandantNr) values (?, ?, 'DBA', 1)", TestStammNr, TestGruppenNr)
-        Dim DbError As Boolean, zone As String, moved, done As Boolean, shown As String = ""
+        Dim DbError As Boolean, zone As String, moved As Boolean, shown As String = ""
         Try
             RunOnSta(Sub()
-                         ' Konfiguration > Gruppen, the group clicked in the list, Bearbeiten > Ändern
-                         Dim m As els4F = ShowMainList("tvlv-gruppe", "Walkgruppe")
-                         Dim f As gruppeF = Global.els4.My.MyProject.Forms.gruppeF
-                         ELS_4.gruppeF_loaded = False                ' this thread's dialog is a new one
-                         ELS_4.stammF_loaded = False                 ' and so is the person dialog whose lists gruppeF_Load copies
+                         ' Konfiguration > Gruppen, the group clicked in the list, Bearbeiten > Ändern;
                          ' the area and a time zone chosen, Zuordnen, OK
-                         AddHandler f.Shown, Sub() f.BeginInvoke(Sub()
-                                                                    For Each it As ListViewItem In f.lvGpDevices(0).Items
-                                                                        If it.Text = "Walkbereich" Then it.Selected = True : moved = True
-                                                                    Next
-                                                                    For Each it As ListViewItem In f.lvZeitzonen.Items
-                                                                        If it.SubItems(1).Text = CStr(TestZoneNr) Then it.Selected = True
-                                                                    Next
-                                                                    f.cmdDevZuo(0).PerformClick()
-                                                                    shown = f.lvZeitzonen.Items.Count & " time zones, " & f.lvGpDevices(1).Items.Count & " assigned"
-                                                                    f.cmdOk.PerformClick()
-                                                                    done = True
-                                                                End Sub)
-                         m.mEdit_EditMode_Edit.PerformClick()
-                         PumpUntil(Function() done, 20)
-                         f.Dispose()
+                         EditGroupFromMainList("Walkgruppe", Sub(f)
+                                                                 For Each it As ListViewItem In f.lvGpDevices(0).Items
+                                                                     If it.Text = "Walkbereich" Then it.Selected = True : moved = True
+                                                                 Next
+                                                                 For Each it As ListViewItem In f.lvZeitzonen.Items
+                                                                     If it.SubItems(1).Text = CStr(TestZoneNr) Then it.Selected = True
+                                                                 Next
+                                                                 f.cmdDevZuo(0).PerformClick()
+                                                                 shown = f.lvZeitzonen.Items.Count & " time zones, " & f.lvGpDevices(1).Items.Count & " assigned"
+                                                                 f.cmdOk.PerformClick()
+                                                             End Sub)
                      End Sub)
             zone = ELS_4.Get_Field("quadalin.Device_Rechte", "ZeitzonenNr", "where StammNr=" & TestStammNr & " and DeviceNr=" & TestDeviceNr, DbError)
         Finally
