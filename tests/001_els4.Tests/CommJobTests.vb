@@ -1,7 +1,8 @@
 Imports els4
 
 ' Geräte-Kommunikation behind the demo licence (which disables its menus): Daten schreiben for
-' the devices chosen in its selection, run as the menu item runs it after the check.
+' the devices chosen in its selection and the event history's delete, run as the menu items run
+' them after the check.
 Public Class CommJobTests
     Implements IClassFixture(Of StartFixture)
 
@@ -49,5 +50,51 @@ Public Class CommJobTests
         Assert.Contains("Onlinetest", asked)
         Assert.DoesNotContain("Mandant", asked)
         Assert.EndsWith("?", asked)
+    End Sub
+
+    ''' <summary>
+    ''' Ereignis-Historie (RunHistory), Abbrechen in its search, then Datei > Löschen with an event of
+    ''' three years ago in the database: the first question (answered Yes) asks whether to delete
+    ''' the events before the cut-off date, the second (answered No, so nothing is deleted) asks
+    ''' again. Both are read as a user reads them.
+    ''' </summary>
+    <Fact>
+    Public Sub HistoryDeleteAsksToDeleteTheOldEvents()
+        LoginForJobs(fx)
+        Const Info As String = "Loeschtest 9952"
+        Exec("delete from quadalin.Ereignisse where EreignisInfoNr in (select EreignisInfoNr from quadalin.Ereignis_Infos where EreignisInfo=?)", Info)
+        Exec("delete from quadalin.Ereignis_Infos where EreignisInfo=?", Info)
+        Exec("insert into quadalin.Ereignis_Infos (EreignisDatum, StammNr, KartenNr, EreignisInfo, MandantNr) values (now() - interval '3 years', 0, '', ?, 0)", Info)
+        Exec("insert into quadalin.Ereignisse (SystemDatum, EreignisDatum, EreignisNr, EreignisLogNr, DeviceNr, DeviceDesc, StammNr, EreignisInfoNr, ZE_Buchung, MandantNr) select now(), now() - interval '3 years', 128, 1, 0, 'Loeschtest', 0, max(EreignisInfoNr), 0, 0 from quadalin.Ereignis_Infos where EreignisInfo=?", Info)
+        Dim asked As New List(Of String)
+        Dim DbError As Boolean
+        Dim kept As Integer
+        Try
+            ELS_4.AUTO_DB_BACKUP = False                ' the questions are shown and answered
+            Dim delete As Action(Of historyF) = Sub(h)
+                                                    Dim tm As New System.Windows.Forms.Timer With {.Interval = 300}
+                                                    AddHandler tm.Tick, Sub()
+                                                                            For Each w As Form In Application.OpenForms.Cast(Of Form)().ToList()
+                                                                                If w.GetType().Name <> "MessageBoxForm" Then Continue For
+                                                                                asked.Add(CStr(w.GetType().GetField("msgbox_text", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(w)))
+                                                                                w.DialogResult = If(asked.Count = 1, DialogResult.Yes, DialogResult.No)
+                                                                            Next
+                                                                        End Sub
+                                                    tm.Start()
+                                                    h.mFile_Delete_Click(h.mFile_Delete, EventArgs.Empty)
+                                                    tm.Stop()
+                                                End Sub
+            RunOnSta(Sub() RunHistory(Sub(s) s.cmdEsc.PerformClick(), delete))
+        Finally
+            ELS_4.AUTO_DB_BACKUP = True
+            kept = ELS_4.Get_Count("quadalin.VEreignisse", "where EreignisInfo='" & Info & "'", 0, DbError)
+            Exec("delete from quadalin.Ereignisse where EreignisInfoNr in (select EreignisInfoNr from quadalin.Ereignis_Infos where EreignisInfo=?)", Info)
+            Exec("delete from quadalin.Ereignis_Infos where EreignisInfo=?", Info)
+        End Try
+        Assert.Equal(1, kept)
+        Assert.True(asked.Count = 2, String.Join(vbLf, asked))
+        Dim cutoff As String = Mid(asked(0), InStr(asked(0), "1."), 10)
+        ' the delete of the events before the first of a month, and the question before it is done
+        Assert.True(asked(0).EndsWith("?") AndAlso asked(1).EndsWith("?") AndAlso asked(1).Contains(cutoff), String.Join(vbLf, asked))
     End Sub
 End Class
