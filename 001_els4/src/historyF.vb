@@ -420,7 +420,8 @@ Friend Class historyF
 		' The key starts at the third character of the item name.
 		KeyFld_Value = Mid(lvHistory.SelectedItem.Name, 3)
 		If Not Get_StammFromEvent(KeyFld_Value, StammTyp, KeyFld_Name) Then
-			' A type of 0 gets a different message from a known type whose record was not found.
+			' StammTyp receives the event's person number: 0 (no person) gets a different message from
+			' a person whose record was not found.
 			If StammTyp = 0 Then
 				s1 = LG(642)
 			Else

@@ -97,4 +97,42 @@ Public Class CommJobTests
         ' the delete of the events before the first of a month, and the question before it is done
         Assert.True(asked(0).EndsWith("?") AndAlso asked(1).EndsWith("?") AndAlso asked(1).Contains(cutoff), String.Join(vbLf, asked))
     End Sub
+
+    ''' <summary>
+    ''' Ereignis-Historie (RunHistory), OK in its search, then a double-click on the event of a
+    ''' person whose transponder is no longer the person's: the message names the person's number.
+    ''' </summary>
+    <Fact>
+    Public Sub HistoryDoubleClickNamesThePersonNotFound()
+        LoginForJobs(fx)
+        Const Info As String = "Personentest 9953"
+        Exec("delete from quadalin.Ereignisse where EreignisInfoNr in (select EreignisInfoNr from quadalin.Ereignis_Infos where EreignisInfo=?)", Info)
+        Exec("delete from quadalin.Ereignis_Infos where EreignisInfo=?", Info)
+        Exec("insert into quadalin.Ereignis_Infos (EreignisDatum, StammNr, KartenNr, EreignisInfo, MandantNr) values (now(), 9953, '9953', ?, 0)", Info)
+        Exec("insert into quadalin.Ereignisse (SystemDatum, EreignisDatum, EreignisNr, EreignisLogNr, DeviceNr, DeviceDesc, StammNr, TransponderTyp, TransponderSNr, EreignisInfoNr, ZE_Buchung, MandantNr) select now(), now(), 128, 1, 0, 'Personentest', 9953, '01', '7E995300', max(EreignisInfoNr), 0, 0 from quadalin.Ereignis_Infos where EreignisInfo=?", Info)
+        Dim before As Integer = Len(LastMessage())
+        Dim clicked As Boolean
+        Try
+            RunOnSta(Sub() RunHistory(Sub(s) s.cmdOk.PerformClick(),
+                                      Sub(h)
+                                          For Each it As ListViewItem In h.lvHistory.Items
+                                              If it.SubItems.Cast(Of ListViewItem.ListViewSubItem).Any(Function(si) si.Text = Info) Then
+                                                  it.Selected = True : it.Focused = True
+                                                  GetType(historyF).GetMethod("lvHistory_DblClick", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(h, Nothing)
+                                                  clicked = True
+                                                  Exit For
+                                              End If
+                                          Next
+                                      End Sub))
+        Finally
+            Exec("delete from quadalin.Ereignisse where EreignisInfoNr in (select EreignisInfoNr from quadalin.Ereignis_Infos where EreignisInfo=?)", Info)
+            Exec("delete from quadalin.Ereignis_Infos where EreignisInfo=?", Info)
+        End Try
+        Assert.True(clicked)
+        ' the message between els4.err's dated line and its closing line
+        Dim said() As String = Mid(LastMessage(), before + 1).Split({vbCrLf, vbLf}, StringSplitOptions.RemoveEmptyEntries)
+        Assert.True(said.Length > 2, String.Join(vbLf, said))
+        Assert.Equal(ELS_4.LG(643), said(1))
+        Assert.Equal("Person 9953", said(2))
+    End Sub
 End Class
