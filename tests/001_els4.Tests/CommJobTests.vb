@@ -135,4 +135,39 @@ Public Class CommJobTests
         Assert.Equal(ELS_4.LG(643), said(1))
         Assert.Equal("Person 9953", said(2))
     End Sub
+
+    ''' <summary>
+    ''' Ereignis-Historie's search without the device families that hide its second sort option (as
+    ''' the licence and els4.ini leave them): one device chosen, the second option lists the
+    ''' device's system events (numbers below 128), the third its person events, each by number.
+    ''' </summary>
+    <Fact>
+    Public Sub HistorySortOptionsNameTheEventsTheyList()
+        LoginForJobs(fx)
+        Dim flags() As Boolean = {ELS_4.XXX_V10_DEVICES, ELS_4.XXX_OEM_DEVICES, ELS_4.XXX_BUT_DEVICES, ELS_4.XXX_PTG_DEVICES, ELS_4.XXX_ACM_DEVICES, ELS_4.XXX_PRO_DEVICES}
+        Dim texts(2) As String
+        Dim noFamilies As EventHandler = Sub()
+                                             ELS_4.XXX_V10_DEVICES = False : ELS_4.XXX_OEM_DEVICES = False : ELS_4.XXX_BUT_DEVICES = False
+                                             ELS_4.XXX_PTG_DEVICES = False : ELS_4.XXX_ACM_DEVICES = False : ELS_4.XXX_PRO_DEVICES = False
+                                         End Sub
+        Try
+            ' the main window's Shown reads the licence's families; they are cleared after it
+            RunOnSta(Sub()
+                         AddHandler Global.els4.My.MyProject.Forms.els4F.Shown, noFamilies
+                         RunHistory(Sub(s)
+                                        For i As Integer = 0 To 2
+                                            texts(i) = s.optSort(i).Text
+                                        Next
+                                        s.cmdEsc.PerformClick()
+                                    End Sub,
+                                    Sub(h)
+                                    End Sub)
+                     End Sub)
+        Finally
+            ELS_4.XXX_V10_DEVICES = flags(0) : ELS_4.XXX_OEM_DEVICES = flags(1) : ELS_4.XXX_BUT_DEVICES = flags(2)
+            ELS_4.XXX_PTG_DEVICES = flags(3) : ELS_4.XXX_ACM_DEVICES = flags(4) : ELS_4.XXX_PRO_DEVICES = flags(5)
+        End Try
+        Assert.Equal(ELS_4.LG(641) & " - Systemereignisse", texts(1))
+        Assert.Equal(ELS_4.LG(641) & " - Personenereignisse", texts(2))
+    End Sub
 End Class
