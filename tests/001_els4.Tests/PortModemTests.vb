@@ -1,0 +1,39 @@
+Imports System.IO
+Imports els4
+
+' Geräte-Kommunikation's modem dial-in (Connect_Modem, as Bearbeiten > Verbinden runs it on a
+' modem row), tried behind the demo licence.
+Public Class PortModemTests
+    Implements IClassFixture(Of StartFixture)
+
+    Private ReadOnly fx As StartFixture
+
+    Public Sub New(ByVal f As StartFixture)
+        fx = f
+    End Sub
+
+    ''' <summary>
+    ''' A modem without a telephone number is not dialled: the message says the number is missing
+    ''' (els4.lg 0837, also dalbevio's -20, a dial without a number), not to check the modem and
+    ''' the line.
+    ''' </summary>
+    <Fact>
+    Public Sub ModemWithoutNumberSaysSo()
+        LoginForJobs(fx)
+        Dim nr As Integer
+        Assert.True(DEVICE1.Insert_Device_Dummy("0A", "00000097", "Modem ohne Nummer", 1, "DBA", 0, 0, nr, True), "Insert_Device_Dummy" & vbLf & LastMessage())
+        Dim msg As String
+        Dim was As Boolean = ELS_4.AUTO_DB_BACKUP
+        Try
+            File.Delete(ELS_4.AppDir & "els4.err")
+            ELS_4.AUTO_DB_BACKUP = True
+            MODEM1.Connect_Modem(nr)
+            msg = LastMessage()
+        Finally
+            ELS_4.AUTO_DB_BACKUP = was
+            Exec("delete from quadalin.Device_History where DeviceTypSNr='0A00000097'")
+            Exec("delete from quadalin.Devices where DeviceNr=?", nr)
+        End Try
+        Assert.Contains("Modem ohne Nummer" & vbCrLf & " -> Keine Telefonnummer angegeben.", msg)
+    End Sub
+End Class
