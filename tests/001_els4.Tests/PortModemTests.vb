@@ -20,8 +20,9 @@ Public Class PortModemTests
     <Fact>
     Public Sub ModemWithoutNumberSaysSo()
         LoginForJobs(fx)
-        Dim nr As Integer
-        Assert.True(DEVICE1.Insert_Device_Dummy("0A", "00000097", "Modem ohne Nummer", 1, "DBA", 0, 0, nr, True), "Insert_Device_Dummy" & vbLf & LastMessage())
+        Const nr As Integer = 10972
+        Exec("delete from quadalin.Devices where DeviceNr=?", nr)
+        Exec("insert into quadalin.Devices values(?,'0A','00000097',null,null,null,'Modem ohne Nummer',0,0,1,0,0,0,null,null,0,0,0,null,null,null,null,null,null,null,null,null,1,0,'1111111111111111',repeat('1',256),now(),'DBA',0)", nr)
         Dim msg As String
         Dim was As Boolean = ELS_4.AUTO_DB_BACKUP
         Try
@@ -31,7 +32,6 @@ Public Class PortModemTests
             msg = LastMessage()
         Finally
             ELS_4.AUTO_DB_BACKUP = was
-            Exec("delete from quadalin.Device_History where DeviceTypSNr='0A00000097'")
             Exec("delete from quadalin.Devices where DeviceNr=?", nr)
         End Try
         Assert.Contains("Modem ohne Nummer" & vbCrLf & " -> Keine Telefonnummer angegeben.", msg)
@@ -49,8 +49,9 @@ Public Class PortModemTests
         psi.UseShellExecute = False
         psi.RedirectStandardOutput = True
         Dim line As Process = Process.Start(psi)
-        Dim nr As Integer
-        Assert.True(DEVICE1.Insert_Device_Dummy("0A", "00000098", "Modem stumm", 1, "DBA", 0, 0, nr, True), "Insert_Device_Dummy" & vbLf & LastMessage())
+        Const nr As Integer = 10973
+        Exec("delete from quadalin.Devices where DeviceNr=?", nr)
+        Exec("insert into quadalin.Devices values(?,'0A','00000098',null,null,null,'Modem stumm',0,0,1,0,0,0,null,null,0,0,0,null,null,null,null,null,null,null,null,null,1,0,'1111111111111111',repeat('1',256),now(),'DBA',0)", nr)
         Dim msg As String, info As String = ""
         Dim was As Boolean = ELS_4.AUTO_DB_BACKUP
         Try
@@ -68,7 +69,6 @@ Public Class PortModemTests
             ELS_4.AUTO_DB_BACKUP = was
             ELS_4.WriteIniString(ELS_4.ELS4_Inifile, "Settings", "COM7", "")
             line.Kill()
-            Exec("delete from quadalin.Device_History where DeviceTypSNr='0A00000098'")
             Exec("delete from quadalin.Devices where DeviceNr=?", nr)
         End Try
         Assert.Equal("Das Modem legt nicht auf.", info)
