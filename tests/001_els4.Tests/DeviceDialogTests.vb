@@ -1,0 +1,41 @@
+Imports els4
+
+' The device dialog (Konfiguration > Geräte / Aktive Geräte, a double click on a device row runs
+' Edit_Device) walked as a user reads it, behind the demo licence.
+Public Class DeviceDialogTests
+    Implements IClassFixture(Of StartFixture)
+
+    Private ReadOnly fx As StartFixture
+
+    Public Sub New(ByVal f As StartFixture)
+        fx = f
+    End Sub
+
+    ''' <summary>
+    ''' The heading of a device opened for editing tells so (els4.lg 200, as 998 does for an area
+    ''' or a modem); it read "… wird geschrieben …" while nothing was written.
+    ''' </summary>
+    <Fact>
+    Public Sub EditedDeviceIsHeadedAsEdited()
+        LoginForJobs(fx)
+        Dim nr As Integer
+        Assert.True(DEVICE1.Insert_Device_Dummy("32", "0000B013", "W13 Dialog", 1, "DBA", 0, 0, nr, True), "Insert_Device_Dummy" & vbLf & LastMessage())
+        Dim heading As String = Nothing
+        Try
+            RunOnSta(Sub()
+                         ELS_4.deviceF_loaded = False
+                         Dim f As deviceF = Global.els4.My.MyProject.Forms.deviceF
+                         AddHandler f.Shown, Sub() f.BeginInvoke(Sub()
+                                                                     heading = f.lblAction.Text
+                                                                     f.Unload()
+                                                                 End Sub)
+                         DEVICE1.Edit_Device(nr)
+                     End Sub)
+        Finally
+            Exec("delete from quadalin.Devices where DeviceNr=?", nr)
+            Exec("delete from quadalin.Device_History where DeviceNr=?", nr)
+        End Try
+        Assert.Equal("W13 Dialog bearbeiten", heading)
+    End Sub
+
+End Class
