@@ -74,6 +74,9 @@ Public Class DialogTests
             Assert.Equal("ready", sim.StandardOutput.ReadLine())
             ' the device (its events keep it in the database from one run to the next)
             Dim DbError As Boolean
+            ' Get_DeviceInfo takes the device's history row at or before the event's minute and
+            ' :59, without its fraction: the rows are not written in a minute's last seconds
+            PumpUntil(Function() Now.Second < 55, 6)
             Dim nr As Integer = CInt(Val(ELS_4.Get_Field("quadalin.Devices", "DeviceNr", "where DeviceTyp='32' and DeviceSerienNr='0000D121'", DbError)))
             If nr = 0 Then Assert.True(DEVICE1.Insert_Device_Dummy("32", "0000D121", "Dialogtest", 1, "DBA", 0, 0, nr, True), LastMessage())
             Assert.True(DEVICE1.Update_DeviceFeldX("32", nr, "TCP_HostAdresse", "127.0.0.1", "IP", "DBA", True), LastMessage())
