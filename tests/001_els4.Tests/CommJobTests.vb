@@ -72,15 +72,10 @@ Public Class CommJobTests
         Try
             ELS_4.AUTO_DB_BACKUP = False                ' the questions are shown and answered
             Dim delete As Action(Of historyF) = Sub(h)
-                                                    Dim tm As New System.Windows.Forms.Timer With {.Interval = 300}
-                                                    AddHandler tm.Tick, Sub()
-                                                                            For Each w As Form In Application.OpenForms.Cast(Of Form)().ToList()
-                                                                                If w.GetType().Name <> "MessageBoxForm" Then Continue For
-                                                                                asked.Add(CStr(w.GetType().GetField("msgbox_text", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(w)))
-                                                                                w.DialogResult = If(asked.Count = 1, DialogResult.Yes, DialogResult.No)
-                                                                            Next
-                                                                        End Sub
-                                                    tm.Start()
+                                                    Dim tm As System.Windows.Forms.Timer = AnswerMessageBoxes(Function(text)
+                                                                                                                  asked.Add(text)
+                                                                                                                  Return If(asked.Count = 1, DialogResult.Yes, DialogResult.No)
+                                                                                                              End Function)
                                                     h.mFile_Delete_Click(h.mFile_Delete, EventArgs.Empty)
                                                     tm.Stop()
                                                 End Sub

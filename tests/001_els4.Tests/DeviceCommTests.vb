@@ -61,29 +61,17 @@ Public Class DeviceCommTests
     ''' is read into Messages and answered with answer.
     ''' </summary>
     Private Sub RunOnSta(ByVal answer As DialogResult, ByVal job As ThreadStart)
-        Dim ex As Exception = Nothing
-        Dim t As New Thread(Sub()
-                                Dim tm As New System.Windows.Forms.Timer With {.Interval = 300}
-                                AddHandler tm.Tick, Sub()
-                                                        For Each w As Form In Application.OpenForms.Cast(Of Form)().ToList()
-                                                            If w.GetType().Name <> "MessageBoxForm" Then Continue For
-                                                            Messages.Add(CStr(w.GetType().GetField("msgbox_text", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(w)))
-                                                            w.DialogResult = answer
-                                                        Next
-                                                    End Sub
-                                tm.Start()
-                                Try
-                                    job()
-                                Catch e As Exception
-                                    ex = e
-                                End Try
-                                tm.Stop()
-                            End Sub)
-        t.SetApartmentState(ApartmentState.STA)
-        t.IsBackground = True
-        t.Start()
-        Assert.True(t.Join(120000), "job hangs" & vbLf & LastMessage())
-        If ex IsNot Nothing Then Throw New Exception("job failed", ex)
+        Els4Test.RunOnSta(Sub()
+                              Dim tm As System.Windows.Forms.Timer = AnswerMessageBoxes(Function(text)
+                                                                                            Messages.Add(text)
+                                                                                            Return answer
+                                                                                        End Function)
+                              Try
+                                  job()
+                              Finally
+                                  tm.Stop()
+                              End Try
+                          End Sub)
     End Sub
 
     ''' <summary>

@@ -73,32 +73,24 @@ Public Class DeviceJobs2Tests
     Private Sub RunOnSta(ByVal answer As DialogResult, ByVal job As ThreadStart)
         Dim ex As Exception = Nothing
         Dim t As New Thread(Sub()
-                                Dim tm As New System.Windows.Forms.Timer With {.Interval = 300}
-                                AddHandler tm.Tick, Sub()
-                                                        For Each w As Form In Application.OpenForms.Cast(Of Form)().ToList()
-                                                            If TypeOf w Is handheldF AndAlso CStr(w.Tag) = "done" Then
-                                                                ' the transfer's list of the devices done, closed with Fertig
-                                                                Messages.Add(w.Text)
-                                                                CType(w, handheldF).cmdEsc.PerformClick()
-                                                                Continue For
-                                                            End If
-                                                            If TypeOf w Is gueltigx4F Then
-                                                                ' the validity's end, as offered
-                                                                CType(w, gueltigx4F).cmdOk.PerformClick()
-                                                                Continue For
-                                                            End If
-                                                            If TypeOf w Is lvselF Then
-                                                                ' a device choice: all devices offered
-                                                                Dim l As lvselF = CType(w, lvselF)
-                                                                l.cmdSetAll.PerformClick() : l.cmdOk.PerformClick()
-                                                                Continue For
-                                                            End If
-                                                            If w.GetType().Name <> "MessageBoxForm" Then Continue For
-                                                            Messages.Add(CStr(w.GetType().GetField("msgbox_text", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(w)))
-                                                            w.DialogResult = answer
-                                                        Next
-                                                    End Sub
-                                tm.Start()
+                                Dim tm As System.Windows.Forms.Timer = AnswerMessageBoxes(Function(text)
+                                                                                              Messages.Add(text)
+                                                                                              Return answer
+                                                                                          End Function,
+                                                                                          Sub(w)
+                                                                                              If TypeOf w Is handheldF AndAlso CStr(w.Tag) = "done" Then
+                                                                                                  ' the transfer's list of the devices done, closed with Fertig
+                                                                                                  Messages.Add(w.Text)
+                                                                                                  CType(w, handheldF).cmdEsc.PerformClick()
+                                                                                              ElseIf TypeOf w Is gueltigx4F Then
+                                                                                                  ' the validity's end, as offered
+                                                                                                  CType(w, gueltigx4F).cmdOk.PerformClick()
+                                                                                              ElseIf TypeOf w Is lvselF Then
+                                                                                                  ' a device choice: all devices offered
+                                                                                                  Dim l As lvselF = CType(w, lvselF)
+                                                                                                  l.cmdSetAll.PerformClick() : l.cmdOk.PerformClick()
+                                                                                              End If
+                                                                                          End Sub)
                                 Try
                                     job()
                                 Catch e As Exception

@@ -1,4 +1,3 @@
-Imports System.IO
 Imports els4
 
 ' Geräte-Kommunikation's modem dial-in (Connect_Modem, as Bearbeiten > Verbinden runs it on a
@@ -23,17 +22,12 @@ Public Class PortModemTests
         Const nr As Integer = 10972
         Exec("delete from quadalin.Devices where DeviceNr=?", nr)
         Exec("insert into quadalin.Devices values(?,'0A','00000097',null,null,null,'Modem ohne Nummer',0,0,1,0,0,0,null,null,0,0,0,null,null,null,null,null,null,null,null,null,1,0,'1111111111111111',repeat('1',256),now(),'DBA',0)", nr)
-        Dim msg As String
-        Dim was As Boolean = ELS_4.AUTO_DB_BACKUP
+        Dim before As Integer = LastMessage().Length
         Try
-            File.Delete(ELS_4.AppDir & "els4.err")
-            ELS_4.AUTO_DB_BACKUP = True
             MODEM1.Connect_Modem(nr)
-            msg = LastMessage()
         Finally
-            ELS_4.AUTO_DB_BACKUP = was
             Exec("delete from quadalin.Devices where DeviceNr=?", nr)
         End Try
-        Assert.Contains("Modem ohne Nummer" & vbCrLf & " -> Keine Telefonnummer angegeben.", msg)
+        Assert.Contains("Modem ohne Nummer" & vbCrLf & " -> Keine Telefonnummer angegeben.", Mid(LastMessage(), before + 1))
     End Sub
 End Class

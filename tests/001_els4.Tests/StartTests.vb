@@ -221,6 +221,25 @@ Public Module Els4Test
         Return label
     End Function
 
+    ''' <summary>
+    ''' Starts a timer of this thread that answers each message box shown (Mono's MessageBoxForm)
+    ''' with answer of its text, every 300 ms; each other open form goes to other.
+    ''' </summary>
+    Friend Function AnswerMessageBoxes(ByVal answer As Func(Of String, DialogResult), Optional ByVal other As Action(Of Form) = Nothing) As System.Windows.Forms.Timer
+        Dim tm As New System.Windows.Forms.Timer With {.Interval = 300}
+        AddHandler tm.Tick, Sub()
+                                For Each w As Form In Application.OpenForms.Cast(Of Form)().ToList()
+                                    If w.GetType().Name = "MessageBoxForm" Then
+                                        w.DialogResult = answer(CStr(w.GetType().GetField("msgbox_text", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(w)))
+                                    ElseIf other IsNot Nothing Then
+                                        other(w)
+                                    End If
+                                Next
+                            End Sub
+        tm.Start()
+        Return tm
+    End Function
+
     ''' <summary>Runs this thread's messages until done() or the seconds have passed.</summary>
     Friend Sub PumpUntil(ByVal done As Func(Of Boolean), ByVal seconds As Integer)
         Dim until As Date = Now.AddSeconds(seconds)
