@@ -27,7 +27,7 @@ Public Class AreaConfigTests
                                    For Each n As Integer In {91501, 91502}
                                        made = made And WSQLLINE.SQL_ExecSqlStatement("insert into quadalin.Devices values(" & n & ",'32','00" & n & "0',null,'127.0.0.1','1','Tuer " & n & "'," & LineNr & ",1000,0,0,0,null,null,null,-256,0,0,null,null,null,null,null,null,null,null,null,1,0,'" & New String("1"c, 16) & "','" & New String("1"c, 256) & "',now(*),'DBA',0)", 0, False, True)
                                    Next
-                                   made = made And WSQLLINE.SQL_ExecSqlStatement("insert into quadalin.Stamm_OtherData values(991501,1,60,'91501',null,now(*),now(*),'DBA',0)", 0, False, True)
+                                   made = made And WSQLLINE.SQL_ExecSqlStatement("insert into quadalin.Stamm_OtherData values(991501,1,60,null,now(*),'91501',null,now(*),'DBA',0)", 0, False, True)
                                End Sub,
                                Function(f)
                                    If Not work(f) Then Return False
