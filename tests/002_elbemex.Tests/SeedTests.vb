@@ -5,7 +5,8 @@ Imports elbemex
 
 ' What the seed rows of the database (001_els4/db/50-seed.sql) let the line server do, behind its
 ' licence check as in LineServerTests: a card presented at the device stand-in (stubs/devsim, an ACM
-' door device polled over TCP) stored as a person's access and booking; a device numbered as 001
+' door device polled over TCP) stored as a person's access and booking, and at an area's entry
+' reader as the person's entry (quadalin.Stamm_OtherData); a device numbered as 001
 ' numbers new devices kept in an area of elbemex.ini (areaconfigF's InDeviceID) when the line
 ' reloads its devices.
 Public Class SeedTests
@@ -95,6 +96,60 @@ Public Class SeedTests
             Assert.Equal("Transponder --> OK Relais 1", HISTORY.xEventDesc(128))
         Finally
             CleanPoll(DevNr)
+            StopLine(LineNr, dir)
+            sim.StandardInput.WriteLine("quit")
+            If Not sim.WaitForExit(5000) Then sim.Kill()
+        End Try
+    End Sub
+
+    ''' <summary>
+    ''' A card polled at the entry reader of area 1 (01:00) is the person's first entry, stored by
+    ''' the line (InsertOrUpdateAreaControl) with area, minutes, time and reader. Its ten values
+    ''' met a table of nine: SQL error, no row, and the line dropped its connection.
+    ''' </summary>
+    <Fact>
+    Public Sub CardAtAnAreasEntryReaderIsStoredAsFirstEntry()
+        Const LineNr As Integer = 43, DevNr As Integer = 10943, StammNr As Integer = 9943
+        Dim l As New TcpListener(IPAddress.Loopback, 0)
+        l.Start()
+        Dim port As Integer = CType(l.LocalEndpoint, IPEndPoint).Port
+        l.Stop()
+        Dim psi As New ProcessStartInfo("mono", """" & Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "devsim.exe") & """ /dev=32000043AC /tcp=" & port & " /thk=0 /udp=0")
+        psi.UseShellExecute = False
+        psi.RedirectStandardInput = True
+        psi.RedirectStandardOutput = True
+        Dim sim As Process = Process.Start(psi)
+        Assert.Equal("ready", sim.StandardOutput.ReadLine())
+        ' area 1 with the device as its entry reader, as areaconfigF saves it
+        Dim dir As String = StartLine(LineNr, "[AREA_XX]" & vbCrLf & "AreaControlMainDescription=""Haus""" & vbCrLf & "[AREA_01]" & vbCrLf &
+                                      "AreaDescription=""Lager""" & vbCrLf & "InDeviceID=" & DevNr & vbCrLf & "OutDeviceID=10944" & vbCrLf & "TimeDuration=0100" & vbCrLf)
+        Dim f As onlineF = elbemex.My.MyProject.Forms.onlineF
+        Dim clean() As String = {"delete from quadalin.Stamm_OtherData where StammNr=" & StammNr, "delete from quadalin.Aufenthalt where StammNr=" & StammNr,
+                                 "delete from quadalin.Ereignisse where DeviceNr=" & DevNr, "delete from quadalin.Ereignis_Info_Devices where DeviceNr=" & DevNr,
+                                 "delete from quadalin.Ereignis_Infos where StammNr=" & StammNr, "delete from quadalin.Stamms where StammNr=" & StammNr,
+                                 "delete from quadalin.Devices where DeviceNr=" & DevNr, "delete from quadalin.OnlineStat where DeviceNr=" & DevNr}
+        Try
+            For Each q As String In clean
+                WSQLLINE.SQL_ExecSqlStatement(q, 100, False, True)
+            Next
+            Exec("insert into quadalin.Devices values(" & DevNr & ",'32','000043AC',null,'127.0.0.1','" & port & "','areain'," & LineNr & ",1000,0,0,0,null,null,null,-256,0,0,null,null,null,null,null,null,null,null,null,1,0,'" & New String("1"c, 16) & "','" & New String("1"c, 256) & "',now(*),'DBA',0)")
+            Exec("insert into quadalin.Stamms (StammNr, StammTyp, TransponderTyp, TransponderSNr, KartenNr, Name, Vorname, MandantNr, LetzteAenderung_von) values (" & StammNr & ", '01', '0C', '43434343', '4743', 'Bereich', 'Erna', 0, 'DBA')")
+            Assert.True(DEVICE1.Execute_OnlineCmd("", "", "RD", 0, 0, ""), "RD" & vbLf & f.txt1.Text)
+
+            sim.StandardInput.WriteLine("card 0C43434343")
+            Assert.Equal("ok", sim.StandardOutput.ReadLine())
+            ' the main loop alone reads the event and stores the entry
+            Dim t As Date = Now
+            Do While (Now - t).TotalSeconds < 15 AndAlso Field("quadalin.Ereignisse", "count(*)", "where DeviceNr=" & DevNr) = "0"
+                ONLINE1.DoMainLoop()
+                Threading.Thread.Sleep(100)
+            Loop
+            Dim evt As String = Field("quadalin.Ereignisse", "Ereignisdatum", "where DeviceNr=" & DevNr)
+            Assert.Equal("1|60|" & evt & "|" & DevNr, Field("quadalin.Stamm_OtherData", "STOD_I1||'|'||STOD_I2||'|'||STOD_T1||'|'||STOD_C1", "where StammNr=" & StammNr))
+        Finally
+            For Each q As String In clean
+                WSQLLINE.SQL_ExecSqlStatement(q, 100, False, True)
+            Next
             StopLine(LineNr, dir)
             sim.StandardInput.WriteLine("quit")
             If Not sim.WaitForExit(5000) Then sim.Kill()
