@@ -343,11 +343,15 @@ Module DEVSIM
             Case "K"
                 d.Holidays = p
             Case "F"
-                ' each card (21 bytes, behind a handheld's 5 bytes of the device it carries them
-                ' to) is held once: a card written again (type, serial) takes its former place
-                Dim pre As Integer = p.Length Mod 21
-                For i As Integer = pre To p.Length - 21 Step 21
-                    Dim c() As Byte = p.Take(pre).Concat(p.Skip(i).Take(21)).ToArray()
+                ' each card (behind a handheld's 5 bytes of the device it carries them to: type
+                ' first) is held once: a card written again (type, serial) takes its former place.
+                ' Cards of OEM and ACM (and all that handhelds 8 and 9 carry) are 21 bytes, the
+                ' others' 6 (type, serial, zone)
+                Dim pre As Integer = If(d.Typ >= 4 AndAlso d.Typ <= 9, 5, 0)
+                Dim t As Byte = If(pre > 0, p.FirstOrDefault(), d.Typ)
+                Dim size As Integer = If(d.Typ = 8 OrElse d.Typ = 9 OrElse t = 21 OrElse t >= 49 AndAlso t <= 63, 21, 6)
+                For i As Integer = pre To p.Length - size Step size
+                    Dim c() As Byte = p.Take(pre).Concat(p.Skip(i).Take(size)).ToArray()
                     Dim at As Integer = d.Cards.FindIndex(Function(x) x.Take(pre + 5).SequenceEqual(c.Take(pre + 5)))
                     If at < 0 Then d.Cards.Add(c) Else d.Cards(at) = c
                 Next

@@ -39,6 +39,9 @@ Public Class HandheldTests
             Assert.StartsWith("V4.4 - ", retinfo)
             ' as DC.Send_DalbeVioX sends with DataRequest 0 on a serial port
             Assert.Equal(-4, d.Send_Command(&H32, &H12AB, "F", 1, 500, 2000, 0, True, True, True, False, False, retinfo))
+            ' a card for a door of type 12 as handheldF sends it: transponder and zone, 6 bytes
+            d.Set_KeyBuf(1, 1, 1, &H4D000101, 2)
+            Assert.Equal(-4, d.Send_Command(&H12, &H4D0000B3, "F", 1, 500, 2000, 0, True, True, True, False, False, retinfo))
 
             sim.StandardInput.WriteLine("show")
             Dim kept As New List(Of String)
@@ -49,6 +52,7 @@ Public Class HandheldTests
             Loop
             ' the handheld holds the card for the device it is to carry it to
             Assert.Contains(kept, Function(s) s.StartsWith("cards 32000012AB0A12345678"))
+            Assert.Contains("cards 124D0000B3014D00010102", kept)
             comm.PortOpen = False
         Finally
             sim.StandardInput.WriteLine("quit")
