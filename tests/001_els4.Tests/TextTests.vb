@@ -3,7 +3,8 @@ Imports els4
 
 ' Texts of els4.lg as the user reads them where they stand: the headings of the event history
 ' (Journal > Ereignis-Historie) and of its search dialog over the data each column holds, and the
-' question before a Hitag-S transponder is put on the blacklist (Sperrliste).
+' question before a Hitag-S transponder is put on the blacklist (Sperrliste), the journal line of
+' a Hitag-S tag's transponder mode.
 Public Class TextTests
     Implements IClassFixture(Of StartFixture)
 
@@ -106,5 +107,26 @@ Public Class TextTests
         End Try
         ' the question (Yes/No/Cancel) goes to els4.err in the unattended mode
         Assert.Contains("Soll der Transponder auf die Sperrliste gesetzt werden?", Mid(LastMessage(), before + 1))
+    End Sub
+
+    ''' <summary>
+    ''' A Hitag-S tag read at a reader and taken in as a new person in the intelligent transponder
+    ''' mode (Insert_Stamm_Dummy, as the device dialog's tag read calls it) journals the mode it
+    ''' records with lg(1376), which read "Transponder gesperrt".
+    ''' </summary>
+    <Fact>
+    Public Sub NewHitagSTagJournalsItsTransponderMode()
+        LoginForJobs(fx)
+        Dim snr As String = "5A5A9935", nr As Integer, DbError As Boolean
+        Try
+            ELS_4.PRO_TRSMODE_INTELLIGENT = True
+            Assert.True(STAMM1.Insert_Stamm_Dummy(1, "01", "0C", snr, "Modustest", "Mia", "", "", "", "", "DBA", 0, nr, True), LastMessage())
+            Assert.EndsWith("] : Transpondermodus eingetragen", ELS_4.Get_Field("quadalin.Journal", "Vorgang", "where SQL_Aktion='U' and Vorgang like '%Modustest%'", DbError))
+        Finally
+            ELS_4.PRO_TRSMODE_INTELLIGENT = False
+            Exec("delete from quadalin.Journal where Vorgang like ?", "%Modustest%")
+            Exec("delete from quadalin.Stamm_History where TransponderTypSNr=?", "0C5A5A9935")
+            Exec("delete from quadalin.Stamms where TransponderTyp='0C' and TransponderSNr='5A5A9935'")
+        End Try
     End Sub
 End Class

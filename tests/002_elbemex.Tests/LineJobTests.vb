@@ -2,7 +2,8 @@ Imports elbemex
 
 ' The line server's OnlineCmd queue behind its licence check, as LineServerTests runs it: rows as
 ' 001 writes them for a device that is not on this line's device list, worked by the main loop,
-' and what the log window shows for them.
+' and what the log window shows for them; what it shows at the port server's start and the line's
+' end.
 Public Class LineJobTests
 
     Private Const LineNr As Integer = 31, DevNr As Integer = 10931
@@ -63,6 +64,29 @@ Public Class LineJobTests
     Public Sub SummerTimeForADeviceIsLoggedWithTheDevice()
         Dim log As String = WorkQueue("'SZ'," & DevNr & ",0,null")
         Assert.Contains("Sommerzeit (erweitert): <w31dev> [Leser-Nr.: " & DevNr & "]", log)
+    End Sub
+
+    ''' <summary>
+    ''' A line with a UDP2 device (RD counts it in Udp2DeviceCnt) starts the port server beside it
+    ''' (Start_RALVAVEL); without ralvavel.exe there the log reads lg(250), which read "wird
+    ''' gesendet". At the line's end (DisconnectELSline) it reads lg(126), which read "wieder
+    ''' hergestellt".
+    ''' </summary>
+    <Fact>
+    Public Sub MissingPortServerAndTheLinesEndAreLoggedAsWhatHappened()
+        Dim dir As String = OpenLine(LineNr)
+        Dim f As onlineF = elbemex.My.MyProject.Forms.onlineF
+        f.txt1.Clear()
+        Try
+            THEKLA1.Udp2DeviceCnt = 1
+            THEKLA1.Start_RALVAVEL()
+        Finally
+            THEKLA1.Udp2DeviceCnt = 0
+            PSRVTCP.PServStartSek = 0
+            CloseLine(LineNr, dir)
+        End Try
+        Assert.Contains("Datei " & IO.Path.Combine(dir, "ralvavel.exe") & " wurde nicht gefunden", f.txt1.Text)
+        Assert.EndsWith("Datenbankverbindung wird getrennt ...", f.txt1.Text.TrimEnd())
     End Sub
 
     ''' <summary>
