@@ -61,18 +61,20 @@ Public Class AreaConfigTests
     ''' The stay list (Aufenthalt ...) opens modally; its Datei > Schließen (and Esc) give the area
     ''' configuration back. It only hid itself, which ends a modal dialog under Windows but not
     ''' under Mono: cmdShow never returned and the configuration stayed disabled ("areaconfigF
-    ''' hangs").
+    ''' hangs"). Its headings name the card number and the entry time that stand below them.
     ''' </summary>
     <Fact>
     Public Sub StayListClosesBackToTheAreaConfiguration()
-        Dim stay As Form = Nothing, back As Boolean
+        Dim stay As Form = Nothing, back As Boolean, headings As String = Nothing
         RunAreaConfig(Function(f)
                           ' a timer of its own works the stay list while cmdShow waits for it
                           Dim closer As New System.Windows.Forms.Timer With {.Interval = 200}
                           AddHandler closer.Tick, Sub()
                                                       If stay IsNot Nothing Then Exit Sub
                                                       stay = Application.OpenForms.Cast(Of Form)().FirstOrDefault(Function(w) w.GetType().Name = "aufenthaltF" AndAlso w.Visible)
-                                                      If stay IsNot Nothing Then CType(stay, aufenthaltF).mFile_Exit.PerformClick()
+                                                      If stay Is Nothing Then Exit Sub
+                                                      headings = String.Join("|", CType(stay, aufenthaltF).lvStamms.Columns.Cast(Of ColumnHeader)().Select(Function(c) c.Text.Trim()))
+                                                      CType(stay, aufenthaltF).mFile_Exit.PerformClick()
                                                   End Sub
                           closer.Start()
                           f.cmdShow.PerformClick()
@@ -81,6 +83,7 @@ Public Class AreaConfigTests
                           Return True
                       End Function)
         Assert.True(back)
+        Assert.Equal({"Nummer", "Eintritt"}, {headings.Split("|"c)(2), headings.Split("|"c)(4)})
     End Sub
 
 End Class
