@@ -156,6 +156,50 @@ Public Class DeviceJobs2Tests
     End Sub
 
     ''' <summary>
+    ''' The same transfer for a PDA handheld (type 08), which carries the doors of the newer
+    ''' families: for an ACM door (type 32, offline, in an area) DC.Send_DalbeVio sends the
+    ''' handheld's "F" as "D8", which carries one person's card into the handheld.
+    ''' </summary>
+    <Fact>
+    Public Sub PdaTransferCarriesTheCardOfAnAcmDoor()
+        Login()
+        Dim pty As String = ""
+        Dim sim As Process = StartSim("/dev=08000000AC /tcp=0 /thk=0 /udp=0 /pty", pty)
+        Dim s As Integer
+        Try
+            ELS_4.WriteIniString(ELS_4.ELS4_Inifile, "Settings", "COM7", pty)
+            DC.xxCOM(1) = 7
+            Dim DbError, ins, upd As Boolean
+            Dim nr As Integer = DeviceRow("08", "000000AC", "PDA")
+            Dim area As Integer = DeviceRow("FF", "000000B2", "Bereich PDA")
+            Dim door As Integer = DeviceRow("32", "000000B4", "Tür PDA", 0)
+            Assert.True(DEVICE1.Insert_Device_Zuordnung(area, door, "DBA", 0, True, 0, 0), "Insert_Device_Zuordnung" & vbLf & LastMessage())
+            If ELS_4.Get_Count("quadalin.Zeitzonen", "where ZeitzonenNr=1", 0, DbError) = 0 Then
+                Assert.True(ZEITZONE1.Insert_Zeitzone_Dummy(1, "DBA", True), "Insert_Zeitzone_Dummy" & vbLf & LastMessage())
+            End If
+            Assert.True(STAMM1.Insert_Stamm_Dummy(-1, "01", "01", "7D8000B4", "Handheld", "Hanna", "", "", "", "", "DBA", 0, s, True), LastMessage())
+            Assert.True(STAMM1.Insert_Device_Rechte(s, door, 1, "DBA", 0, False, True, False, True, ins, upd), LastMessage())
+            RunOnSta(DialogResult.OK, Sub()
+                                          Dim p As progselF = Global.els4.My.MyProject.Forms.progselF
+                                          AddHandler p.Shown, Sub() p.BeginInvoke(Sub() p.cmdOk.PerformClick())
+                                          DEVICE1.Execute_Progdev(CStr(nr), "08", "PDA")
+                                      End Sub)
+            Dim kept As List(Of String) = Show(sim)
+            ' the card for the door (type, serial), in time zone 1
+            Assert.True(kept.Any(Function(c) c.StartsWith("cards 32000000B4017D8000B401")), String.Join(vbLf, kept.Concat(Messages)) & vbLf & LastMessage())
+        Finally
+            StopSim(sim)
+            DC.CloseComm(DC.xComm1)
+            Exec("delete from quadalin.Device_Rechte where StammNr=?", s)
+            Exec("delete from quadalin.Stamm_History where StammNr=?", s)
+            Exec("delete from quadalin.Stamms where StammNr=?", s)
+            Exec("delete from quadalin.Device_Zuordnung where HandheldNr in (select DeviceNr from quadalin.Devices where DeviceTyp='FF' and DeviceSerienNr='000000B2')")
+            Exec("delete from quadalin.Device_History where DeviceTypSNr in ('FF000000B2', '32000000B4', '08000000AC')")
+            Exec("delete from quadalin.Devices where DeviceTyp='FF' and DeviceSerienNr='000000B2' or DeviceTyp='32' and DeviceSerienNr='000000B4' or DeviceTyp='08' and DeviceSerienNr='000000AC'")
+        End Try
+    End Sub
+
+    ''' <summary>
     ''' Geräte-Kommunikation > Modem verbinden (Connect_Modem) for a modem row (type 0A) with an ACM
     ''' door device behind it, the modem on its port Mod_ISDN_ComPort, COM6 of els4.ini: the dial-in
     ''' lists the device, Programmieren writes its data, Lesen reads its events, Schliessen hangs up.
