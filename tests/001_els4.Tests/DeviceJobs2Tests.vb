@@ -231,7 +231,7 @@ Public Class DeviceJobs2Tests
     <Fact>
     Public Sub HitagSTagIsProgrammedAndChecked()
         Login()
-        Const StammNr As Integer = 9922
+        Dim StammNr As Integer
         Dim u As New UdpClient(New IPEndPoint(IPAddress.Loopback, 0))
         Dim port As Integer = CType(u.Client.LocalEndPoint, IPEndPoint).Port
         u.Close()
@@ -243,15 +243,15 @@ Public Class DeviceJobs2Tests
             Dim nr As Integer = DeviceRow("35", "000012D1", "Programmierleser")
             Assert.True(DEVICE1.Update_DeviceFeldX("35", nr, "TCP_HostAdresse", "127.0.0.1", "IP", "DBA", True), LastMessage())
             Assert.True(DEVICE1.Update_DeviceFeldX("35", nr, "TCP_HostPort", CStr(port), "Port", "DBA", True), LastMessage())
-            ' the person who holds the Hitag-S tag (type 0C), valid from yesterday for a year
-            Exec("delete from quadalin.Stamms where StammNr=?", StammNr)
-            Exec("insert into quadalin.Stamms (StammNr, StammTyp, TransponderTyp, TransponderSNr, KartenNr, Name, Vorname, gesperrt, Gueltig_von, Gueltig_bis, ST_S1, ST_I1, ST_I2, MandantNr, LetzteAenderung_von) values (?, '01', '0C', '5A5A12D1', '9922', 'Hitagtest', 'Hanna', 0, ?, ?, 1, 0, 0, 0, 'DBA')",
-                 StammNr, Today.AddDays(-1), Today.AddYears(1))
+            ' the person who holds the Hitag-S tag (type 0C), made as the program makes a person of
+            ' a card (Insert_Stamm_Dummy: in the intelligent mode with mode 1 and index -1)
+            Exec("delete from quadalin.Stamms where TransponderTyp='0C' and TransponderSNr='5A5A12D1'")
+            ELS_4.PRO_TRSMODE_INTELLIGENT = True
+            Assert.True(STAMM1.Insert_Stamm_Dummy(1, "01", "0C", "5A5A12D1", "Hitagtest", "Hanna", "", "", "", "9922", "DBA", 0, StammNr, True), LastMessage())
             sim.StandardInput.WriteLine("tag 0C5A5A12D1")
             Assert.Equal("ok", sim.StandardOutput.ReadLine())
             Dim rep As String = Path.GetFullPath(ELS_4.TS_SESSION_ID & "HitagSTrsProgCheck.txt")
             If File.Exists(rep) Then File.Delete(rep)
-            ELS_4.PRO_TRSMODE_INTELLIGENT = True
             RunOnSta(DialogResult.OK, Sub()
                                           ' the device dialog's Hitag-S button
                                           DEVICE2.HitagSTrsProg(nr)
@@ -279,6 +279,8 @@ Public Class DeviceJobs2Tests
             ELS_4.PRO_TRSMODE_INTELLIGENT = False
             StopSim(sim)
             Exec("delete from quadalin.Stamms where StammNr=?", StammNr)
+            Exec("delete from quadalin.Stamm_History where TransponderTypSNr='0C5A5A12D1'")
+            Exec("delete from quadalin.Journal where Vorgang like '%Hitagtest, Hanna%'")
             ' the report's editor (stubs/notepad) started by the check
             For Each p As Process In Process.GetProcesses()
                 Try

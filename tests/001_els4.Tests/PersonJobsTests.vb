@@ -66,8 +66,9 @@ Public Class PersonJobsTests
     ''' Personen > Person, Bearbeiten > Neu: the new-person dialog offers the transponder types of
     ''' quadalin.Transponder_Typen that the licence allows (the demo licence allows Hitag S, 0C);
     ''' Hitag S chosen, its serial entered and a name given in the person dialog, OK stores the
-    ''' person with type 0C. The demo licence row allows no person (its Max_Personen 0): tried behind
-    ''' that check with a licence's count of persons, as Get_ELS_Config sets MAX_PERSON from the row.
+    ''' person with type 0C, its transponder mode in ST_S1 and its index in ST_S2. The demo licence
+    ''' row allows no person (its Max_Personen 0) and no transponder mode: tried behind that check
+    ''' with a licence's count of persons and the intelligent mode, as Get_ELS_Config sets them.
     ''' </summary>
     <Fact>
     Public Sub NewHitagSPersonIsMadeInTheNewPersonDialog()
@@ -84,6 +85,7 @@ Public Class PersonJobsTests
             RunOnSta(Sub()
                          Dim m As els4F = ShowPersonList()
                          ELS_4.MAX_PERSON = 1000                ' after the main window's start read the licence row
+                         ELS_4.PRO_TRSMODE_INTELLIGENT = True
                          Dim s As selectF = Global.els4.My.MyProject.Forms.selectF
                          AddHandler s.Shown, Sub() s.BeginInvoke(Sub()
                                                                      For Each it As ListViewItem In s.lvSelect.ListItems
@@ -111,8 +113,13 @@ Public Class PersonJobsTests
                      End Sub)
             Assert.True(ELS_4.Get_Count("quadalin.Stamms", "where TransponderTyp='0C' and TransponderSNr='" & Snr & "' and Name='Hitagneu'", 0, DbError) = 1,
                         String.Join(vbLf, offered) & vbLf & LastMessage())
+            ' the mode (1, intelligent) and the index (-1) where the program reads them
+            Dim row As String = "where TransponderTyp='0C' and TransponderSNr='" & Snr & "'"
+            Assert.Equal("1", ELS_4.Get_Field("quadalin.Stamms", "ST_S1", row, DbError, False))
+            Assert.Equal("-1", ELS_4.Get_Field("quadalin.Stamms", "ST_S2", row, DbError, False))
         Finally
             ELS_4.MAX_PERSON = 0
+            ELS_4.PRO_TRSMODE_INTELLIGENT = False
             clean()
         End Try
     End Sub
