@@ -297,7 +297,9 @@ Public Class DeviceJobs2Tests
             Dim rep As String = Path.GetFullPath(ELS_4.TS_SESSION_ID & "HitagSTrsProgCheck.txt")
             If File.Exists(rep) Then File.Delete(rep)
             RunOnSta(DialogResult.OK, Sub()
-                                          ' the device dialog's Hitag-S button
+                                          ' the device dialog's Hitag-S button; the dialog of an ACM reader
+                                          ' first clears the handheld an earlier transfer left set (deviceF)
+                                          DC.dalbevio.Set_HandheldDevice(0, 0)
                                           DEVICE2.HitagSTrsProg(nr)
                                           ' Personen > Transponder-Programmierung prüfen, all listed
                                           Dim c As trsprogcheckF = Global.els4.My.MyProject.Forms.trsprogcheckF

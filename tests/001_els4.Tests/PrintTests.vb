@@ -65,7 +65,7 @@ Public Class PrintTests
     Public Sub JournalPrintGivesAPdfWithTheListsRows()
         Login()
         ' more rows than a page holds, the newest (the list's last) longer than its column
-        For n As Integer = 1 To 120
+        For n As Integer = 1 To 160
             Assert.True(DATABASE.Write_Journal("O", "PrintTests", "", "Drucktext " & n, "DBA", 0, True), LastMessage())
         Next
         Assert.True(DATABASE.Write_Journal("O", "PrintTests", "", "Drucktext " & StrDup(210, "l"), "DBA", 0, True), LastMessage())
