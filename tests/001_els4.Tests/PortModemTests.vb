@@ -1,7 +1,7 @@
 Imports els4
 
 ' Geräte-Kommunikation's modem dial-in (Connect_Modem, as Bearbeiten > Verbinden runs it on a
-' modem row), tried behind the demo licence.
+' modem row) and a modem's settings from its device dialog, tried behind the demo licence.
 Public Class PortModemTests
     Implements IClassFixture(Of StartFixture)
 
@@ -29,5 +29,45 @@ Public Class PortModemTests
             Exec("delete from quadalin.Devices where DeviceNr=?", nr)
         End Try
         Assert.Contains("Modem ohne Nummer" & vbCrLf & " -> Keine Telefonnummer angegeben.", Mid(LastMessage(), before + 1))
+    End Sub
+
+    ''' <summary>
+    ''' The device dialog of a modem offers its settings (els4.lg 0819) on the button that opens
+    ''' them, and they name the dial prefix and the telephone number stored for it (0824, 0825:
+    ''' DX_C1, DX_C2) as such.
+    ''' </summary>
+    <Fact>
+    Public Sub ModemSettingsNameThePrefixAndTheNumber()
+        LoginForJobs(fx)
+        Const nr As Integer = 10973
+        Exec("delete from quadalin.Devices where DeviceNr=?", nr)
+        Exec("insert into quadalin.Devices values(?,'0A','00000098',null,null,null,'Modem mit Nummer',0,0,1,0,0,0,null,null,0,0,0,null,null,null,null,null,null,null,null,null,1,0,'1111111111111111',repeat('1',256),now(),'DBA',0)", nr)
+        Exec("update quadalin.Devices set DX_C1='at x3 dt 0,,,', DX_C2='0301234567' where DeviceNr=?", nr)
+        Dim button As String = Nothing, fields As String = Nothing
+        Try
+            RunOnSta(Sub()
+                         ELS_4.deviceF_loaded = False
+                         Dim f As deviceF = Global.els4.My.MyProject.Forms.deviceF
+                         Dim m As modemparaF = Global.els4.My.MyProject.Forms.modemparaF
+                         AddHandler m.Shown, Sub() m.BeginInvoke(Sub()
+                                                                     fields = m.lblPara(0).Text & " " & m.txtPara(0).Text & " | " & m.lblPara(1).Text & " " & m.txtPara(1).Text
+                                                                     m.cmdEsc.PerformClick()
+                                                                 End Sub)
+                         AddHandler f.Shown, Sub() f.BeginInvoke(Sub()
+                                                                     button = f.cmdGetVersion.Text
+                                                                     ' what the button runs for a modem (deviceF.cmdGetVersion_Click)
+                                                                     m.Tag = CStr(nr)
+                                                                     m.ShowDialog()
+                                                                     m.Unload()
+                                                                     f.Unload()
+                                                                 End Sub)
+                         DEVICE1.Edit_Device(nr)
+                     End Sub)
+        Finally
+            Exec("delete from quadalin.Devices where DeviceNr=?", nr)
+            Exec("delete from quadalin.Device_History where DeviceNr=?", nr)
+        End Try
+        Assert.Equal("&Modem-Einstellungen", button)
+        Assert.Equal("Wählpräfix : at x3 dt 0,,, | Telefonnummer : 0301234567", fields)
     End Sub
 End Class
