@@ -93,6 +93,9 @@ Partial Class trsprogcheckF
         Me.AutoScaleDimensions = New System.Drawing.SizeF(6.0!, 13.0!)
         Me.AutoScaleMode = System.Windows.Forms.AutoScaleMode.Font
         Me.CancelButton = Me.cmdEsc
+        ' Text before ClientSize: Mono frames a form without control box and text as one without caption
+        ' and keeps that size when the caption comes, taking it from the client area (Start and Fertig were cut off)
+        Me.Text = "trsprogcheckF"
         Me.ClientSize = New System.Drawing.Size(389, 152)
         Me.ControlBox = False
         Me.Controls.Add(Me.cmdEsc)
@@ -106,7 +109,6 @@ Partial Class trsprogcheckF
         Me.ShowIcon = False
         Me.ShowInTaskbar = False
         Me.StartPosition = System.Windows.Forms.FormStartPosition.CenterParent
-        Me.Text = "trsprogcheckF"
         Me.frm1.ResumeLayout(False)
         Me.ResumeLayout(False)
 

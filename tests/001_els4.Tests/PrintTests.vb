@@ -233,10 +233,12 @@ Public Class PrintTests
         ELS_4.PRO_TRSMODE_INTELLIGENT = True
         Dim running As New HashSet(Of Integer)(Process.GetProcesses().Select(Function(p) p.Id))
         File.Delete(ELS_4.TS_SESSION_ID & "HitagSTrsProgCheck.txt")
+        Dim inside As Boolean
         Try
             RunOnSta(Sub()
                          Dim f As New trsprogcheckF
                          AddHandler f.Shown, Sub() f.BeginInvoke(Sub()
+                                                                     inside = f.ClientRectangle.Contains(f.cmdStart.Bounds) AndAlso f.ClientRectangle.Contains(f.cmdEsc.Bounds)
                                                                      f.chkListAll.Checked = True
                                                                      f.cmdStart.PerformClick()
                                                                      f.cmdEsc.PerformClick()
@@ -244,6 +246,8 @@ Public Class PrintTests
                          f.ShowDialog()
                          f.Dispose()
                      End Sub)
+            ' Start and Fertig within the dialog's client area (not cut off at its bottom)
+            Assert.True(inside)
             Assert.Contains(CStr(TestStammNr), File.ReadAllText(ELS_4.TS_SESSION_ID & "HitagSTrsProgCheck.txt"))
             ' the editor stand-in, started by its name beside els4.exe, shows the report
             Dim editor As Process = Nothing
