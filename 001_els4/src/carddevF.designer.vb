@@ -118,6 +118,9 @@ Partial Class carddevF
         Me.AutoScaleMode = System.Windows.Forms.AutoScaleMode.Font
         Me.BackColor = System.Drawing.SystemColors.Control
         Me.CancelButton = Me.cmdEsc
+        ' Text before ClientSize: Mono frames a form without control box and text as one without caption
+        ' and keeps that size when the caption comes, taking it from the client area (Abbrechen was cut off)
+        Me.Text = "carddevF"
         Me.ClientSize = New System.Drawing.Size(411, 152)
         Me.ControlBox = False
         Me.Controls.Add(Me.lblPercent)
@@ -139,7 +142,6 @@ Partial Class carddevF
         Me.RightToLeft = System.Windows.Forms.RightToLeft.No
         Me.ShowInTaskbar = False
         Me.StartPosition = System.Windows.Forms.FormStartPosition.Manual
-        Me.Text = "carddevF"
         CType(Me.Picture1, System.ComponentModel.ISupportInitialize).EndInit()
         Me.ResumeLayout(False)
 

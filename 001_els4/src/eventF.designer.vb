@@ -113,6 +113,9 @@ Partial Class eventF
         Me.AutoScaleMode = System.Windows.Forms.AutoScaleMode.Font
         Me.BackColor = System.Drawing.SystemColors.Control
         Me.CancelButton = Me.cmdEsc
+        ' Text before ClientSize: Mono frames a form without control box and text as one without caption
+        ' and keeps that size when the caption comes, taking it from the client area (Abbrechen was cut off)
+        Me.Text = "eventF"
         Me.ClientSize = New System.Drawing.Size(411, 152)
         Me.ControlBox = False
         Me.Controls.Add(Me._pbEvents_0)
@@ -133,7 +136,6 @@ Partial Class eventF
         Me.RightToLeft = System.Windows.Forms.RightToLeft.No
         Me.ShowInTaskbar = False
         Me.StartPosition = System.Windows.Forms.FormStartPosition.Manual
-        Me.Text = "eventF"
         CType(Me.Picture1, System.ComponentModel.ISupportInitialize).EndInit()
         CType(Me.pbEvents, System.ComponentModel.ISupportInitialize).EndInit()
         Me.ResumeLayout(False)

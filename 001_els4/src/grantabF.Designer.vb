@@ -114,6 +114,9 @@ Partial Class grantabF
         Me.AutoScaleMode = System.Windows.Forms.AutoScaleMode.Font
         Me.BackColor = System.Drawing.SystemColors.Control
         Me.CancelButton = Me.cmdEsc
+        ' Text before ClientSize: Mono frames a form without control box and text as one without caption
+        ' and keeps that size when the caption comes, taking it from the client area (OK and Abbrechen were cut off)
+        Me.Text = "grantabF"
         Me.ClientSize = New System.Drawing.Size(378, 92)
         Me.ControlBox = False
         Me.Controls.Add(Me.frmAB)
@@ -131,7 +134,6 @@ Partial Class grantabF
         Me.RightToLeft = System.Windows.Forms.RightToLeft.No
         Me.ShowInTaskbar = False
         Me.StartPosition = System.Windows.Forms.FormStartPosition.Manual
-        Me.Text = "grantabF"
         Me.frmAB.ResumeLayout(False)
         CType(Me.chkSBits, System.ComponentModel.ISupportInitialize).EndInit()
         CType(Me.lblSBits, System.ComponentModel.ISupportInitialize).EndInit()

@@ -108,6 +108,9 @@ Partial Class progdevF
         Me.AutoScaleMode = System.Windows.Forms.AutoScaleMode.Font
         Me.BackColor = System.Drawing.SystemColors.Control
         Me.CancelButton = Me.cmdEsc
+        ' Text before ClientSize: Mono frames a form without control box and text as one without caption
+        ' and keeps that size when the caption comes, taking it from the client area (Abbrechen was cut off)
+        Me.Text = "progdevF"
         Me.ClientSize = New System.Drawing.Size(411, 152)
         Me.ControlBox = False
         Me.Controls.Add(Me.Picture1)
@@ -128,7 +131,6 @@ Partial Class progdevF
         Me.RightToLeft = System.Windows.Forms.RightToLeft.No
         Me.ShowInTaskbar = False
         Me.StartPosition = System.Windows.Forms.FormStartPosition.Manual
-        Me.Text = "progdevF"
         CType(Me.Picture1, System.ComponentModel.ISupportInitialize).EndInit()
         Me.ResumeLayout(False)
 
