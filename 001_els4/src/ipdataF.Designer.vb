@@ -193,9 +193,6 @@ Partial Class ipdataF
         Me.AutoScaleMode = System.Windows.Forms.AutoScaleMode.Font
         Me.BackColor = System.Drawing.SystemColors.Control
         Me.CancelButton = Me.cmdEsc
-        ' Text before ClientSize: Mono frames a form without control box and text as one without caption
-        ' and keeps that size when the caption comes, taking it from the client area (OK and Abbrechen were cut off)
-        Me.Text = "ipdataF"
         Me.ClientSize = New System.Drawing.Size(306, 145)
         Me.ControlBox = False
         Me.Controls.Add(Me.frmIP)
@@ -212,6 +209,7 @@ Partial Class ipdataF
         Me.RightToLeft = System.Windows.Forms.RightToLeft.No
         Me.ShowInTaskbar = False
         Me.StartPosition = System.Windows.Forms.FormStartPosition.Manual
+        Me.Text = "ipdataF"
         Me.frmIP.ResumeLayout(False)
         Me.frmIP.PerformLayout()
         Me.ResumeLayout(False)

@@ -160,9 +160,6 @@ Partial Class netmdataF
         Me.AutoScaleMode = System.Windows.Forms.AutoScaleMode.Font
         Me.BackColor = System.Drawing.SystemColors.Control
         Me.CancelButton = Me.cmdEsc
-        ' Text before ClientSize: Mono frames a form without control box and text as one without caption
-        ' and keeps that size when the caption comes, taking it from the client area (OK and Abbrechen were cut off)
-        Me.Text = "netmdataF"
         Me.ClientSize = New System.Drawing.Size(326, 137)
         Me.ControlBox = False
         Me.Controls.Add(Me.frmSolnoRio)
@@ -179,6 +176,7 @@ Partial Class netmdataF
         Me.RightToLeft = System.Windows.Forms.RightToLeft.No
         Me.ShowInTaskbar = False
         Me.StartPosition = System.Windows.Forms.FormStartPosition.Manual
+        Me.Text = "netmdataF"
         Me.frmSolnoRio.ResumeLayout(False)
         Me.frmSolnoRio.PerformLayout()
         Me.ResumeLayout(False)
