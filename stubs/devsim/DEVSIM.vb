@@ -5,7 +5,7 @@
 '   the type/serial scramble): handhelds (4-9), OEM (21) and ACM (49-63) answer each command with
 '   a data reply (4 and 5 first answer a lone "A" with "a");
 '   the other types first with the 12-byte acknowledge and then with the data reply to the data
-'   request ("Z"). Each device keeps what it is written (clock "D", time zones "L", holidays "K",
+'   request ("Z"), but the status ("R") at once. Each device keeps what it is written (clock "D", time zones "L", holidays "K",
 '   cards "F" and a handheld's "D8", "H" clears them) and gives back the clock ("E"), its status ("R", the message bit
 '   set while it holds events), the events ("V", "W", "I", "J"),
 '   the cards ("T") and its version ("Q", 1.6; handhelds 4.4); a programming reader gives the transponder in its field
@@ -304,7 +304,8 @@ Module DEVSIM
             If b(n) <> 13 OrElse b(n - 1) <> Sum(b, 2, n - 2) Then Return Nothing
             Dim cmd As Byte = b(7)
             Dim payload() As Byte = b.Skip(9).Take(b(8)).ToArray()
-            If IsDirect(d.Typ) Then Return DoorReply(d, CByte((cmd + 32) And &HFF), b(n - 1), DoorCommand(d, cmd, payload))
+            ' the status: dalbevio asks every type with "R" itself, not "Z", and reads its data reply at once
+            If IsDirect(d.Typ) OrElse cmd = Asc("R") Then Return DoorReply(d, CByte((cmd + 32) And &HFF), b(n - 1), DoorCommand(d, cmd, payload))
             If cmd = &H5A Then
                 ' the data request: the reply to the command acknowledged before
                 Dim data() As Byte = If(d.PendingData, New Byte() {})

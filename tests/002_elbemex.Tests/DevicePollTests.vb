@@ -6,12 +6,21 @@ Imports elbemex
 ' The line server's modules are shared by every test of this assembly.
 <Assembly: CollectionBehavior(DisableTestParallelization:=True)>
 
-' The line server's poll of a line device, behind its licence check as in LineServerTests: a door
-' device (ACM, type 32) on a line of its own, reached over TCP at the device stand-in
-' (stubs/devsim) started here on a free port of 127.0.0.1.
+' The line server's poll of line devices, behind its licence check as in LineServerTests: door
+' devices (ACM, type 32, and an older one of type 12) on a line of their own, reached over TCP at
+' the device stand-in (stubs/devsim) started here on a free port of 127.0.0.1.
 Public Class DevicePollTests
 
     Private Const LineNr As Integer = 8
+
+    ''' <summary>The rows of the devices and of the card's event (its unknown transponder's info).</summary>
+    Private Shared Sub Clean()
+        For Each q As String In {"delete from quadalin.Ereignisse where DeviceNr in (9008,9009)", "delete from quadalin.Ereignis_Info_Devices where DeviceNr in (9008,9009)",
+                                 "delete from quadalin.Ereignis_Infos where EreignisInfo like '0C.55667799%'", "delete from quadalin.OnlineStat where DeviceNr in (9008,9009)",
+                                 "delete from quadalin.Devices where DeviceNr in (9008,9009) or DeviceTyp||DeviceSerienNr in ('32000012AC','12000012B0')"}
+            WSQLLINE.SQL_ExecSqlStatement(q, 100, False, True)
+        Next
+    End Sub
 
     <Fact>
     Public Sub PolledLineDeviceIsShownOnline()
@@ -19,7 +28,7 @@ Public Class DevicePollTests
         l.Start()
         Dim port As Integer = CType(l.LocalEndpoint, IPEndPoint).Port
         l.Stop()
-        Dim psi As New ProcessStartInfo("mono", """" & Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "devsim.exe") & """ /dev=32000012AC /tcp=" & port & " /thk=0 /udp=0")
+        Dim psi As New ProcessStartInfo("mono", """" & Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "devsim.exe") & """ /dev=32000012AC /dev=12000012B0 /tcp=" & port & " /thk=0 /udp=0")
         psi.UseShellExecute = False
         psi.RedirectStandardInput = True
         psi.RedirectStandardOutput = True
@@ -31,8 +40,10 @@ Public Class DevicePollTests
         Dim f As onlineF = elbemex.My.MyProject.Forms.onlineF
         Try
             ' the device row as 001 writes it (Insert_Device_Dummy) with line, address and port
-            WSQLLINE.SQL_ExecSqlStatement("delete from quadalin.Devices where DeviceTyp='32' and DeviceSerienNr='000012AC'", 100, False, True)
-            Assert.True(WSQLLINE.SQL_ExecSqlStatement("insert into quadalin.Devices values(9008,'32','000012AC',null,'127.0.0.1','" & port & "','devsim'," & LineNr & ",1000,0,0,0,null,null,null,-256,0,0,null,null,null,null,null,null,null,null,null,1,0,'" & New String("1"c, 16) & "','" & New String("1"c, 256) & "',now(*),'DBA',0)", 0, False, True), "insert " & WSQLLINE.LastSqlError)
+            Clean()
+            For Each d As String() In {New String() {"9008", "32", "000012AC"}, New String() {"9009", "12", "000012B0"}}
+                Assert.True(WSQLLINE.SQL_ExecSqlStatement("insert into quadalin.Devices values(" & d(0) & ",'" & d(1) & "','" & d(2) & "',null,'127.0.0.1','" & port & "','devsim'," & LineNr & ",1000,0,0,0,null,null,null,-256,0,0,null,null,null,null,null,null,null,null,null,1,0,'" & New String("1"c, 16) & "','" & New String("1"c, 256) & "',now(*),'DBA',0)", 0, False, True), "insert " & WSQLLINE.LastSqlError)
+            Next
 
             ' InitProgram after the licence check: database settings, dalbevio and its ports,
             ' event texts, then the line's devices (RD)
@@ -49,7 +60,7 @@ Public Class DevicePollTests
             Assert.True(ONLINE1.Create_DalbeVio(), "ONLINE1.Create_DalbeVio")
             Assert.True(HISTORY.Read_EventDesc(), "HISTORY.Read_EventDesc")
             Assert.True(DEVICE1.Execute_OnlineCmd("", "", "RD", 0, 0, ""), "RD" & vbLf & f.txt1.Text)
-            Assert.True(DEVICE1.ActiveDevices = 1, "ActiveDevices " & DEVICE1.ActiveDevices & vbLf & f.txt1.Text)
+            Assert.True(DEVICE1.ActiveDevices = 2, "ActiveDevices " & DEVICE1.ActiveDevices & vbLf & f.txt1.Text)
 
             ' the main loop polls the device ("R") at most once a second; the fourth failed poll in
             ' a row would mark it offline (SetNoConnection: "Timeoutfehler bei ...")
@@ -60,11 +71,24 @@ Public Class DevicePollTests
             Loop
             ' onlineF's timer counts the devices online into its status line
             GetType(onlineF).GetMethod("Timer2_Tick", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(f, {f.Timer2, EventArgs.Empty})
-            Assert.Equal(USINGX.using2I(ONLINE1.lg(12), 1, 1), f.stb2.Items(0).Text)
-            Assert.DoesNotContain(USINGX.using1S(ONLINE1.lg(96), DEVICE1.LeserNameX(DEVICE1.xDevice(1))), f.txt1.Text)
-            Assert.Equal(-1, DEVICE1.xDevice(1).OnlineStatus)
+            Assert.Equal(USINGX.using2I(ONLINE1.lg(12), 2, 2), f.stb2.Items(0).Text)
+            For i As Integer = 1 To 2
+                Assert.DoesNotContain(USINGX.using1S(ONLINE1.lg(96), DEVICE1.LeserNameX(DEVICE1.xDevice(i))), f.txt1.Text)
+                Assert.Equal(-1, DEVICE1.xDevice(i).OnlineStatus)
+            Next
+
+            ' a card at the doors: the type-12 door's status shows the message bit, its event is read
+            ' and stored
+            sim.StandardInput.WriteLine("card 0C55667799")
+            Assert.Equal("ok", sim.StandardOutput.ReadLine())
+            t = Now
+            Do While (Now - t).TotalSeconds < 15 AndAlso ONLINE1.Get_Field("quadalin.Ereignisse", "count(*)", "where DeviceNr=9009", err1) = "0"
+                ONLINE1.DoMainLoop()
+                Threading.Thread.Sleep(100)
+            Loop
+            Assert.Equal("128|0C|55667799", ONLINE1.Get_Field("quadalin.Ereignisse", "EreignisNr||'|'||TransponderTyp||'|'||TransponderSNr", "where DeviceNr=9009", err1))
         Finally
-            WSQLLINE.SQL_ExecSqlStatement("delete from quadalin.Devices where DeviceNr=9008", 100, False, True)
+            Clean()
             DEVICE1.Execute_OnlineCmd("", "", "RD", 0, 0, "")
             CloseLine(LineNr, dir)
             sim.StandardInput.WriteLine("quit")
