@@ -1,6 +1,4 @@
 Imports System.IO
-Imports System.Net
-Imports System.Net.Sockets
 Imports elbemex
 
 ' The line server's modules are shared by every test of this assembly.
@@ -24,16 +22,8 @@ Public Class DevicePollTests
 
     <Fact>
     Public Sub PolledLineDeviceIsShownOnline()
-        Dim l As New TcpListener(IPAddress.Loopback, 0)
-        l.Start()
-        Dim port As Integer = CType(l.LocalEndpoint, IPEndPoint).Port
-        l.Stop()
-        Dim psi As New ProcessStartInfo("mono", """" & Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "devsim.exe") & """ /dev=32000012AC /dev=12000012B0 /tcp=" & port & " /thk=0 /udp=0")
-        psi.UseShellExecute = False
-        psi.RedirectStandardInput = True
-        psi.RedirectStandardOutput = True
-        Dim sim As Process = Process.Start(psi)
-        Assert.Equal("ready", sim.StandardOutput.ReadLine())
+        Dim port As Integer
+        Dim sim As Process = StartSim("/dev=32000012AC /dev=12000012B0", port)
 
         ' MainInit, before the licence check, and InitProgram's login
         Dim dir As String = OpenLine(LineNr)

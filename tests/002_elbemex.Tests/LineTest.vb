@@ -1,4 +1,6 @@
 Imports System.IO
+Imports System.Net
+Imports System.Net.Sockets
 Imports System.Threading
 Imports elbemex
 
@@ -26,6 +28,22 @@ Friend Module LineTest
         ONLINE1.AppTitle = "ELS4 LINE" & LineNr
         If ONLINE1.lg(1) = "" Then Assert.True(LoadTextFile(ONLINE1.AppDir & "elbemex.lg", "GR", ONLINE1.MAX_SZ), "LoadTextFile")
         Return dir
+    End Function
+
+    ''' <summary>The device stand-in (devsim.exe beside the tests) with the devices of devs (/dev=...),
+    ''' ready on a free TCP port of 127.0.0.1, which it gives in port.</summary>
+    Function StartSim(ByVal devs As String, ByRef port As Integer) As Process
+        Dim l As New TcpListener(IPAddress.Loopback, 0)
+        l.Start()
+        port = CType(l.LocalEndpoint, IPEndPoint).Port
+        l.Stop()
+        Dim psi As New ProcessStartInfo("mono", """" & Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "devsim.exe") & """ " & devs & " /tcp=" & port & " /thk=0 /udp=0")
+        psi.UseShellExecute = False
+        psi.RedirectStandardInput = True
+        psi.RedirectStandardOutput = True
+        Dim sim As Process = Process.Start(psi)
+        Assert.Equal("ready", sim.StandardOutput.ReadLine())
+        Return sim
     End Function
 
     ''' <summary>

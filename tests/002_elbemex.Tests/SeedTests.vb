@@ -1,6 +1,4 @@
 Imports System.IO
-Imports System.Net
-Imports System.Net.Sockets
 Imports elbemex
 
 ' What the seed rows of the database (001_els4/db/50-seed.sql) let the line server do, behind its
@@ -62,16 +60,8 @@ Public Class SeedTests
     <Fact>
     Public Sub PolledCardIsStoredAsAPersonsAccessAndBooking()
         Const LineNr As Integer = 9, DevNr As Integer = 10909
-        Dim l As New TcpListener(IPAddress.Loopback, 0)
-        l.Start()
-        Dim port As Integer = CType(l.LocalEndpoint, IPEndPoint).Port
-        l.Stop()
-        Dim psi As New ProcessStartInfo("mono", """" & Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "devsim.exe") & """ /dev=32000020AC /tcp=" & port & " /thk=0 /udp=0")
-        psi.UseShellExecute = False
-        psi.RedirectStandardInput = True
-        psi.RedirectStandardOutput = True
-        Dim sim As Process = Process.Start(psi)
-        Assert.Equal("ready", sim.StandardOutput.ReadLine())
+        Dim port As Integer
+        Dim sim As Process = StartSim("/dev=32000020AC", port)
         Dim dir As String = StartLine(LineNr, "")
         Dim f As onlineF = elbemex.My.MyProject.Forms.onlineF
         Try
@@ -110,16 +100,8 @@ Public Class SeedTests
     <Fact>
     Public Sub CardAtAnAreasEntryReaderIsStoredAsFirstEntry()
         Const LineNr As Integer = 43, DevNr As Integer = 10943, StammNr As Integer = 9943
-        Dim l As New TcpListener(IPAddress.Loopback, 0)
-        l.Start()
-        Dim port As Integer = CType(l.LocalEndpoint, IPEndPoint).Port
-        l.Stop()
-        Dim psi As New ProcessStartInfo("mono", """" & Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "devsim.exe") & """ /dev=32000043AC /tcp=" & port & " /thk=0 /udp=0")
-        psi.UseShellExecute = False
-        psi.RedirectStandardInput = True
-        psi.RedirectStandardOutput = True
-        Dim sim As Process = Process.Start(psi)
-        Assert.Equal("ready", sim.StandardOutput.ReadLine())
+        Dim port As Integer
+        Dim sim As Process = StartSim("/dev=32000043AC", port)
         ' area 1 with the device as its entry reader, as areaconfigF saves it
         Dim dir As String = StartLine(LineNr, "[AREA_XX]" & vbCrLf & "AreaControlMainDescription=""Haus""" & vbCrLf & "[AREA_01]" & vbCrLf &
                                       "AreaDescription=""Lager""" & vbCrLf & "InDeviceID=" & DevNr & vbCrLf & "OutDeviceID=10944" & vbCrLf & "TimeDuration=0100" & vbCrLf)
