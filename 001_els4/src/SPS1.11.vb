@@ -2,13 +2,14 @@ Option Strict Off
 Option Explicit On
 
 ' Loads the SPS page of deviceF for a chosen configuration (MFS, OEM, ACM), as
-' Get_PTG_IO_Config_deviceF does for PTG: the input/output names of the configuration and the
-' device's parameters from its SPS assignment.
+' Get_PTG_IO_Config_deviceF does for PTG: the input/output names of the configuration, the data
+' cmdConfigSPS writes (lblSPS Tags) from the configuration's row and the device's parameters from
+' its SPS assignment.
 Partial Module SPS1
 
     Public Sub Get_SPS_Config_deviceF(ByVal DeviceTyp As String, ByVal newid As Integer, ByRef SPS_ConfigNr As Integer, ByVal DeviceNr As Integer)
         Dim zx, n, found As Integer
-        Dim t, tbl As String
+        Dim t, tbl, src, w As String
         Dim DbError, more As Boolean
         Dim rec(,) As String
         Dim ACM As Boolean
@@ -31,11 +32,38 @@ Partial Module SPS1
                 .lblSPS(zx).Tag = ""
             Next zx
 
-            If ACM Then
-                ReDim rec(1, 1)
-                If Not ReadXRowsXFields(tbl, "Z66", "where DeviceNr=" & DeviceNr, "", 1, 1, rec, 100, found, more, 0, 0) Then Exit Sub
-                If found > 0 Then .lblSPS(1).Tag = rec(1, 1)
-            Else
+            ' The Tags cmdConfigSPS writes from, out of the chosen configuration's row as
+            ' Config_SPS_OEM_ACM and Config_SPS_MFS read it. ACM: 0 HexData, 1 Z66, 2 Z1_Edit..Z4_Edit,
+            ' 3 ExternalReaders (the additional readers the module needs, checked against S8X), 4 the
+            ' description as Q8 sends it (32 characters). OEM: 0 HexData, 3 and 7 ZM_Eingaenge and
+            ' ZM_Ausgaenge (the inputs and outputs it needs of the access module). MFS: 0 TAB_VZ,
+            ' 1 "00" TAB_UND TAB_UNDINV, 2 "01" TAB_ODER TAB_ODERINV.
+            Select Case n
+                Case 3 : src = "quadalin.SPS_Config_ACM" : t = "Z66,Z1_Edit,Z2_Edit,Z3_Edit,Z4_Edit,ExternalReaders,Beschreibung" : w = "where SPS_ConfigNr_ACM=" & newid
+                Case 4 : src = "quadalin.SPS_Config_OEM" : t = "ZM_Eingaenge,ZM_Ausgaenge" : w = "where SPS_ConfigNr_OEM=" & newid
+                Case Else : src = "quadalin.SPS_Config" : t = "TAB_VZ,TAB_UND,TAB_UNDINV,TAB_ODER,TAB_ODERINV" : w = "where SPS_ConfigNr=" & newid
+            End Select
+            ReDim rec(1, 7)
+            If Not ReadXRowsXFields(src, t, w, "", UBound(Split(t, ",")) + 1, 1, rec, 100, found, more, 0, 0) Then Exit Sub
+            If found > 0 Then
+                Select Case n
+                    Case 3
+                        .lblSPS(1).Tag = rec(1, 1)
+                        .lblSPS(2).Tag = rec(1, 2) & rec(1, 3) & rec(1, 4) & rec(1, 5)
+                        .lblSPS(3).Tag = rec(1, 6)
+                        .lblSPS(4).Tag = Left(rec(1, 7) & Space(MAX_SPS_OEM_ACM), MAX_SPS_OEM_ACM)
+                    Case 4
+                        .lblSPS(3).Tag = rec(1, 1)
+                        .lblSPS(7).Tag = rec(1, 2)
+                    Case Else
+                        .lblSPS(0).Tag = rec(1, 1)
+                        .lblSPS(1).Tag = "00" & rec(1, 2) & rec(1, 3)
+                        .lblSPS(2).Tag = "01" & rec(1, 4) & rec(1, 5)
+                End Select
+                If n <> 8 AndAlso Read_BinData(src, "HexData", w, t, 4096, 0, more) Then .lblSPS(0).Tag = Remove0(t)
+            End If
+
+            If Not ACM Then
                 ReDim rec(1, 5)
                 If Not ReadXRowsXFields(tbl, "Z1,Z2,Z3,Z4,ZeitzonenNr", "where DeviceNr=" & DeviceNr, "", 5, 1, rec, 100, found, more, 0, 0) Then Exit Sub
                 For zx = 0 To 4
