@@ -9,7 +9,9 @@
 '   cards "F" and a handheld's "D8", "H" clears them) and gives back the clock ("E"), its status ("R", the message bit
 '   set while it holds events), the events ("V", "W", "I", "J"),
 '   the cards ("T") and its version ("Q", 1.6; handhelds 4.4); a programming reader gives the transponder in its field
-'   ("S") and writes blocks to it ("Z", "Z" with bit 7, all at once "1");
+'   ("S") and writes blocks to it ("Z", "Z" with bit 7, all at once "1"); the SPS module a door is
+'   written ("F8": OEM and ACM into its memory at the address given, the others their TAB_VZ;
+'   "G8" the others' logic tables, "T8" the ACM parameters, "Q8" the ACM module's name) is kept too;
 ' - NetManagers (STX, length, AES blocks, CRC-16, ETX; TCP and UDP broadcast): every command is
 '   echoed with its data, what is set with S/T/Q/L (device, address, server, push data) is read
 '   back with G/H/R/J, Alive ("A") reports status 0, a key set with "K" holds after the saving
@@ -50,6 +52,10 @@ Module DEVSIM
         ''' written to it.</summary>
         Public Tag() As Byte
         Public TagBlocks As New SortedDictionary(Of Integer, Byte())
+        ''' <summary>The SPS module written: OEM's and ACM's memory ("F8"), the blocks of "F8" (other
+        ''' types), "G8" and "T8" by their first byte, and "Q8".</summary>
+        Public SpsMemory As New List(Of Byte)
+        Public Sps As New SortedDictionary(Of String, Byte())
     End Class
 
     Private Class NetManager
@@ -155,6 +161,10 @@ Module DEVSIM
                             If d.Tag IsNot Nothing Then Console.WriteLine("tag " & Hex2(d.Tag))
                             For Each b As KeyValuePair(Of Integer, Byte()) In d.TagBlocks
                                 Console.WriteLine("tag block " & b.Key & " " & Hex2(b.Value))
+                            Next
+                            If d.SpsMemory.Count > 0 Then Console.WriteLine("sps memory " & Hex2(d.SpsMemory.ToArray()))
+                            For Each b As KeyValuePair(Of String, Byte()) In d.Sps
+                                Console.WriteLine("sps " & b.Key & " " & Hex2(b.Value))
                             Next
                         Next
                         Console.WriteLine("netmanager " & Hex2({NM.Typ}) & Hex2(NM.SNr))
@@ -379,6 +389,29 @@ Module DEVSIM
                         d.TagBlocks(If(i = 0, 1, i + 2)) = p.Skip(i * 16).Take(16).ToArray()
                     Next
                 End If
+            Case Chr(&HC6)
+                ' "F8": OEM and ACM write a count of bytes at an address (low byte first) into the
+                ' SPS module's memory (its byte 0 "60" opens and "61" locks it); the others get
+                ' their TAB_VZ (times, time zone) whole
+                If d.Typ = 21 OrElse d.Typ >= 49 AndAlso d.Typ <= 63 Then
+                    If p.Length < 3 Then Exit Select
+                    Dim a As Integer = p(1) + p(2) * 256
+                    Do While d.SpsMemory.Count < a + p(0)
+                        d.SpsMemory.Add(0)
+                    Loop
+                    For i As Integer = 0 To Math.Min(p(0), p.Length - 3) - 1
+                        d.SpsMemory(a + i) = p(3 + i)
+                    Next
+                Else
+                    d.Sps("F8") = p
+                End If
+            Case Chr(&HC7), Chr(&HD4)
+                ' "G8" a logic table ("00" AND, "01" OR), "T8" an ACM parameter (number, value),
+                ' each kept by its first byte
+                If p.Length > 0 Then d.Sps(If(cmd = &HC7, "G8 ", "T8 ") & Hex2({p(0)})) = p
+            Case Chr(&HD1)
+                ' "Q8": the name of the ACM module
+                d.Sps("Q8") = p
             Case "Q"
                 ' firmware date (day, month, year as BCD digits) and version (major, minor nibbles):
                 ' 1.6, and 4.4 for the handhelds, the newest handheld layout dalbevio knows (44)
