@@ -1,0 +1,135 @@
+Imports System.IO
+Imports System.Net
+Imports System.Net.Sockets
+Imports System.Text
+Imports System.Threading
+Imports els4
+
+' The SPS page of the device dialog behind the demo licence (which disables its buttons): a module
+' file loaded with Laden (its file dialog answered as a user answers it) and written into the
+' door with Steuerung konfigurieren, as the buttons run after the licence check, against the
+' device stand-in (stubs/devsim) playing an ACM door device (type 32) on a free UDP port of
+' 127.0.0.1; the device row is written by the program's own routines and points there.
+Public Class SpsConfigTests
+    Implements IClassFixture(Of StartFixture)
+
+    Private Const DevTyp As String = "32"
+    Private Const DevSNr As String = "000012E1"
+    Private Const Desc As String = "SPS-Test Tuer 12E1"
+    Private ReadOnly fx As StartFixture
+
+    Public Sub New(ByVal f As StartFixture)
+        fx = f
+    End Sub
+
+
+    ''' <summary>
+    ''' A module file of an ACM door (.sp3, 5472 bytes as Load_SPS_Config_deviceF reads it):
+    ''' description, contact and timer texts, the timers' edit flags, the module's memory (hex,
+    ''' NUL padded), Z66, no additional readers, group 0 (type 32), the rest empty.
+    ''' </summary>
+    Private Shared Function ModuleFile(ByVal eep As String, ByVal z66 As String) As String
+        Dim b As New List(Of Byte)
+        Dim txt As Func(Of String, Integer, Char, Byte()) = Function(s, n, pad) Encoding.ASCII.GetBytes(s.PadRight(n, pad))
+        b.AddRange(txt(Desc, 80, " "c))
+        For i As Integer = 1 To 7
+            b.AddRange(txt("", 80, " "c))
+        Next
+        b.AddRange(txt("1010", 4, " "c))
+        b.AddRange(txt(eep, 4096, Chr(0)))
+        b.AddRange(txt(z66, 66, " "c))
+        b.AddRange(txt("00" & "0000" & "0000" & "00000000" & "00000000", 26, " "c))
+        b.AddRange(txt("", 640, " "c))
+        Dim f As String = Path.Combine(Path.GetTempPath(), "de_spstest.sp3")
+        File.WriteAllBytes(f, b.ToArray())
+        Return f
+    End Function
+
+    ''' <summary>
+    ''' Laden of a module file, chosen, then Steuerung konfigurieren: the settings saved, the door
+    ''' written with the module's memory (opened with "60", locked with "61" at its byte 0), its
+    ''' five parameters and its name.
+    ''' </summary>
+    <Fact>
+    Public Sub ConfigureWritesTheLoadedModuleIntoAnAcmDoor()
+        LoginForJobs(fx)
+        Assert.True(ELS_4.DEMO_VERSION)
+        DC.xSock1.ConnectTimeout = 10
+        Dim u As New UdpClient(New IPEndPoint(IPAddress.Loopback, 0))
+        Dim port As Integer = CType(u.Client.LocalEndPoint, IPEndPoint).Port
+        u.Close()
+        Dim psi As New ProcessStartInfo("mono", """" & Path.Combine(Path.GetDirectoryName(New Uri(GetType(SpsConfigTests).Assembly.CodeBase).LocalPath), "devsim.exe") & """ /dev=" & DevTyp & DevSNr & " /tcp=0 /thk=0 /udp=" & port)
+        psi.UseShellExecute = False
+        psi.RedirectStandardInput = True
+        psi.RedirectStandardOutput = True
+        Dim sim As Process = Process.Start(psi)
+        Dim eep As String = "6020" & String.Concat(Enumerable.Range(2, 198).Select(Function(i) i.ToString("X2")))
+        Dim file As String = ModuleFile(eep, "0A001E00320064000500" & New String("0"c, 46))
+        Dim nr As Integer
+        Dim chosen As String = Nothing
+        Dim kept As New List(Of String)
+        Dim before As Integer = Len(LastMessage())
+        Try
+            Assert.Equal("ready", sim.StandardOutput.ReadLine())
+            Exec("delete from quadalin.SPS_Config_ACM where Beschreibung=?", Desc)
+            Assert.True(DEVICE1.Insert_Device_Dummy(DevTyp, DevSNr, "SPS-Tür 12E1", 1, "DBA", 0, 0, nr, True), "Insert_Device_Dummy" & vbLf & LastMessage())
+            Assert.True(DEVICE1.Update_DeviceFeldX(DevTyp, nr, "TCP_HostAdresse", "127.0.0.1", "IP", "DBA", True), LastMessage())
+            Assert.True(DEVICE1.Update_DeviceFeldX(DevTyp, nr, "TCP_HostPort", CStr(port), "Port", "DBA", True), LastMessage())
+            RunOnSta(Sub()
+                         ' the file dialog of Laden: the module file typed in and opened
+                         Dim f As deviceF = Global.els4.My.MyProject.Forms.deviceF
+                         Dim tm As System.Windows.Forms.Timer = AnswerMessageBoxes(Function(text) DialogResult.OK,
+                                                                                    Sub(w)
+                                                                                        If w.GetType().Name <> "DialogForm" Then Return
+                                                                                        Dim d As Object = f.cDlg1Open
+                                                                                        Dim bf As Reflection.BindingFlags = Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance
+                                                                                        CType(GetType(FileDialog).GetField("fileNameComboBox", bf).GetValue(d), ComboBox).Text = file
+                                                                                        CType(GetType(FileDialog).GetField("openSaveButton", bf).GetValue(d), Button).PerformClick()
+                                                                                    End Sub)
+                         ELS_4.deviceF_loaded = False               ' this thread's dialog is a new one
+                         AddHandler f.Shown, Sub()
+                                                 f.BeginInvoke(Sub()
+                                                                   ' the demo licence keeps the SPS page's buttons disabled
+                                                                   ' (Buttons_Enable): run what each button runs
+                                                                   Dim bf As Reflection.BindingFlags = Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance
+                                                                   GetType(deviceF).GetMethod("cmdLoadSPS_Click", bf).Invoke(f, {f.cmdLoadSPS, EventArgs.Empty})
+                                                                   chosen = f.cbSPSConfig.Text
+                                                                   GetType(deviceF).GetMethod("cmdConfigSPS_Click", bf).Invoke(f, {f.cmdConfigSPS, EventArgs.Empty})
+                                                                   f.Unload()
+                                                               End Sub)
+                                             End Sub
+                         Try
+                             DEVICE1.Edit_Device(nr)
+                         Finally
+                             tm.Stop()
+                         End Try
+                     End Sub)
+            sim.StandardInput.WriteLine("show")
+            Do
+                Dim s As String = sim.StandardOutput.ReadLine()
+                If s Is Nothing OrElse s = "ok" Then Exit Do
+                kept.Add(s)
+            Loop
+        Finally
+            sim.StandardInput.WriteLine("quit")
+            If Not sim.WaitForExit(5000) Then sim.Kill()
+            Exec("delete from quadalin.ACM_SPS_Zuordnung where DeviceNr=?", nr)
+            Exec("delete from quadalin.SPS_Config_ACM where Beschreibung=?", Desc)
+            Exec("delete from quadalin.Journal where Vorgang like '%12E1%'")
+            Exec("delete from quadalin.Device_History where DeviceNr=?", nr)
+            Exec("delete from quadalin.Devices where DeviceNr=?", nr)
+            IO.File.Delete(file)
+        End Try
+        Dim shown As String = Mid(LastMessage(), before + 1)
+        Dim info As String = chosen & vbLf & String.Join(vbLf, kept) & vbLf & shown
+        ' the module loaded and chosen, the settings saved, not refused as invalid
+        Assert.True(chosen IsNot Nothing AndAlso chosen.Contains(Desc), info)
+        Assert.DoesNotContain(ELS_4.LG(162), shown)
+        Assert.Contains(ELS_4.LG(163), shown)
+        ' the door keeps the module's memory, locked, and its name as Q8 sends it (32 characters)
+        Assert.Contains("sps memory 61" & Mid(eep, 3), kept)
+        Assert.Contains("sps Q8 " & String.Concat(Encoding.ASCII.GetBytes(Desc.PadRight(32)).Select(Function(c) c.ToString("X2"))), kept)
+        Assert.Equal(5, kept.Where(Function(s) s.StartsWith("sps T8 ")).Count())
+    End Sub
+
+End Class
