@@ -430,6 +430,7 @@ create table quadalin.SPS_Config_OEM (
   SPS_I2 citext,
   LetzteAenderung_am timestamp(3),
   LetzteAenderung_von citext,
+  HexData citext,
   primary key (SPS_ConfigNr_OEM)
 );
 

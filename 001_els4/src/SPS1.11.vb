@@ -63,21 +63,29 @@ Partial Module SPS1
                 If n <> 8 AndAlso Read_BinData(src, "HexData", w, t, 4096, 0, more) Then .lblSPS(0).Tag = Remove0(t)
             End If
 
-            If Not ACM Then
-                ReDim rec(1, 5)
-                If Not ReadXRowsXFields(tbl, "Z1,Z2,Z3,Z4,ZeitzonenNr", "where DeviceNr=" & DeviceNr, "", 5, 1, rec, 100, found, more, 0, 0) Then Exit Sub
-                For zx = 0 To 4
-                    If found > 0 Then
-                        t = rec(1, zx + 1)
-                        ' Z1..Z4 are stored times 10 (Check_SPS_Config_deviceF)
-                        If zx < 4 Then t = CStr(valI(t) \ 10)
-                    Else
-                        t = ""
-                    End If
-                    .txtEdit(8 + zx).Text = t
-                    .txtEdit(8 + zx).Tag = t
-                Next zx
-            End If
+            ReDim rec(1, 5)
+            If Not ReadXRowsXFields(tbl, If(ACM, "Z66", "Z1,Z2,Z3,Z4,ZeitzonenNr"), "where DeviceNr=" & DeviceNr, "", If(ACM, 1, 5), 1, rec, 100, found, more, 0, 0) Then Exit Sub
+            ' ACM keeps them in Z66 as Insert_SPS_Config_Zuo writes it (hex at 1, 3, 7, 11, the time
+            ' zone at SPS_ZZ_OFS_ACM; a time flagged "1" in Tag 2 as entered), the configuration's Z66
+            ' until the device has one
+            If ACM Then w = If(found > 0, rec(1, 1), CStr(.lblSPS(1).Tag))
+            For zx = 0 To 4
+                If ACM Then
+                    t = CStr(valHexStrI(Mid(w, Choose(zx + 1, 1, 3, 7, 11, SPS_ZZ_OFS_ACM), If(zx = 0, 2, 4))))
+                    If zx < 4 AndAlso Mid(CStr(.lblSPS(2).Tag), zx + 1, 1) <> "1" Then t = CStr(valI(t) \ 10)
+                ElseIf found > 0 Then
+                    t = rec(1, zx + 1)
+                    ' Z1..Z4 are stored times 10 (Check_SPS_Config_deviceF)
+                    If zx < 4 Then t = CStr(valI(t) \ 10)
+                Else
+                    t = ""
+                End If
+                .txtEdit(8 + zx).Text = t
+                .txtEdit(8 + zx).Tag = t
+                ' deviceF_Load locks them; open as Get_PTG_IO_Config_deviceF opens its own
+                .txtEdit(8 + zx).Enabled = ZUGRIFFSRECHT(2) <> 1
+                .txtEdit(8 + zx).BackColor = System.Drawing.ColorTranslator.FromOle(If(.txtEdit(8 + zx).Enabled, &HF0FFFF, &HC0FFFF))
+            Next zx
         End With
 
         SPS_ConfigNr = Get_SPS_ConfigNr(DeviceTyp, DeviceNr, DbError)

@@ -129,7 +129,8 @@ Public Class SpsConfigTests
         ' the door keeps the module's memory, locked, and its name as Q8 sends it (32 characters)
         Assert.Contains("sps memory 61" & Mid(eep, 3), kept)
         Assert.Contains("sps Q8 " & String.Concat(Encoding.ASCII.GetBytes(Desc.PadRight(32)).Select(Function(c) c.ToString("X2"))), kept)
-        Assert.Equal(5, kept.Where(Function(s) s.StartsWith("sps T8 ")).Count())
+        ' its five parameters as the page shows them from the module's Z66 (times flagged "0" in tenths)
+        Assert.Equal({"sps T8 00 00000A", "sps T8 01 01001E", "sps T8 02 020032", "sps T8 03 030064", "sps T8 04 040005"}, kept.Where(Function(s) s.StartsWith("sps T8 ")))
     End Sub
 
 End Class
