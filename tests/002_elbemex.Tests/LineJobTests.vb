@@ -99,4 +99,62 @@ Public Class LineJobTests
         Assert.Contains("Transpondertypen werden konfiguriert: <w31dev> [Leser-Nr.: " & DevNr & "]", log)
     End Sub
 
+    ''' <summary>
+    ''' RD (the line reloads its devices) with three doors on the line, one of them a port
+    ''' server's door (DX_S0 2) without its AES key, which the line forces offline: the log gives
+    ''' the doors first and the active ones second with lg(12), which read "Aktive Leser: 3 von 2".
+    ''' </summary>
+    <Fact>
+    Public Sub DeviceReloadLogsTheDoorsThenTheActiveOnes()
+        Dim dir As String = OpenLine(LineNr)
+        Dim f As onlineF = elbemex.My.MyProject.Forms.onlineF
+        Dim clean() As String = {"delete from quadalin.OnlineStat where DeviceNr between 10932 and 10934",
+                                 "delete from quadalin.Devices where DeviceNr between 10932 and 10934"}
+        Try
+            For Each q As String In clean
+                WSQLLINE.SQL_ExecSqlStatement(q, 100, False, True)
+            Next
+            For i As Integer = 2 To 4
+                Assert.True(WSQLLINE.SQL_ExecSqlStatement("insert into quadalin.Devices values(1093" & i & ",'32','0000313" & i & "',null,'127.0.0.1','1','w31door" & i & "'," & LineNr & ",1000,0," & If(i = 4, 2, 0) & ",0,null,null,null,-256,0,0,null,null,null,null,null,null,null,null,null,1,0,'" & New String("1"c, 16) & "','" & New String("1"c, 256) & "',now(*),'DBA',0)", 0, False, True), "insert " & WSQLLINE.LastSqlError)
+            Next
+            Dim err1 As Boolean
+            Assert.True(WSQLLINE.Get_DB_I8_VERSION(err1), "WSQLLINE.Get_DB_I8_VERSION")
+            ONLINE1.xLG_DB = 1
+            ' Get_ELS_Config: the demo licence row's device count (0) + 25
+            ONLINE1.MAX_LESER = 25
+            Assert.True(HISTORY.Read_EventDesc(), "HISTORY.Read_EventDesc")
+            Assert.True(ONLINE1.Create_DalbeVio(), "ONLINE1.Create_DalbeVio")
+            f.txt1.Clear()
+            Assert.True(DEVICE1.Execute_OnlineCmd("", "", "RD", 0, 0, ""), "RD" & vbLf & f.txt1.Text)
+            Assert.Contains("Leser:   3, davon aktiv:   2", f.txt1.Text)
+        Finally
+            For Each q As String In clean
+                WSQLLINE.SQL_ExecSqlStatement(q, 100, False, True)
+            Next
+            DEVICE1.Execute_OnlineCmd("", "", "RD", 0, 0, "")
+            CloseLine(LineNr, dir)
+        End Try
+    End Sub
+
+    ''' <summary>
+    ''' InitProgram's licence check (Get_ELS_Config) refuses the line of the demo licence (no
+    ''' option bit 2) with lg(38), which ended in ".!"; run as a service without a desktop, the
+    ''' refusal goes to the log only.
+    ''' </summary>
+    <Fact>
+    Public Sub LicenceRefusalEndsInOneMark()
+        Dim dir As String = OpenLine(LineNr)
+        Dim f As onlineF = elbemex.My.MyProject.Forms.onlineF
+        f.txt1.Clear()
+        Try
+            SERVICE1.RUN_SERVICE = True
+            ONLINE1.DesktopOk = False
+            Assert.False(ONLINE1.Get_ELS_Config())
+        Finally
+            SERVICE1.RUN_SERVICE = False
+            CloseLine(LineNr, dir)
+        End Try
+        Assert.Matches("Keine Lizenz für den Online-Betrieb der Linie\.\r?\n", f.txt1.Text)
+    End Sub
+
 End Class
