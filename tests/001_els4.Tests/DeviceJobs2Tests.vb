@@ -346,4 +346,55 @@ Public Class DeviceJobs2Tests
         Assert.Matches("^\[@\] : \d\d\.\d\d\.\d{4} \d\d:\d\d$", programmed)
     End Sub
 
+    ''' <summary>
+    ''' The Hitag-S programming of a person whose one right does not fit on the tag (a door in
+    ''' no area, and no single entries in the transponder config I of the demo licence): the message
+    ''' gives the rights written with lg(1399)/lg(1400) before the failed one; it read "0
+    ''' Gruppen-IDs konnten nicht geschrieben werden.".
+    ''' </summary>
+    <Fact>
+    Public Sub HitagSTagWithAFailedRightNamesTheRightsWritten()
+        Login()
+        Dim StammNr As Integer
+        Dim u As New UdpClient(New IPEndPoint(IPAddress.Loopback, 0))
+        Dim port As Integer = CType(u.Client.LocalEndPoint, IPEndPoint).Port
+        u.Close()
+        Dim sim As Process = StartSim("/dev=35000012D5 /tcp=0 /thk=0 /udp=" & port, Nothing)
+        Dim DbError, ins, upd, zone As Boolean
+        Try
+            Dim nr As Integer = DeviceRow("35", "000012D5", "Leser 12D5")
+            Assert.True(DEVICE1.Update_DeviceFeldX("35", nr, "TCP_HostAdresse", "127.0.0.1", "IP", "DBA", True), LastMessage())
+            Assert.True(DEVICE1.Update_DeviceFeldX("35", nr, "TCP_HostPort", CStr(port), "Port", "DBA", True), LastMessage())
+            Dim door As Integer = DeviceRow("36", "000012D6", "Tür 12D6")
+            zone = ELS_4.Get_Count("quadalin.Zeitzonen", "where ZeitzonenNr=1", 0, DbError) = 0
+            If zone Then
+                Assert.True(ZEITZONE1.Insert_Zeitzone_Dummy(1, "DBA", True), "Insert_Zeitzone_Dummy" & vbLf & LastMessage())
+            End If
+            Exec("delete from quadalin.Stamms where TransponderTyp='0C' and TransponderSNr='5A5A12D5'")
+            ELS_4.PRO_TRSMODE_INTELLIGENT = True
+            Assert.True(STAMM1.Insert_Stamm_Dummy(1, "01", "0C", "5A5A12D5", "Hitagrecht", "Hanna", "", "", "", "9925", "DBA", 0, StammNr, True), LastMessage())
+            Assert.True(STAMM1.Insert_Device_Rechte(StammNr, door, 1, "DBA", 0, False, True, False, True, ins, upd), LastMessage())
+            sim.StandardInput.WriteLine("tag 0C5A5A12D5")
+            Assert.Equal("ok", sim.StandardOutput.ReadLine())
+            RunOnSta(DialogResult.OK, Sub()
+                                          DC.dalbevio.Set_HandheldDevice(0, 0)
+                                          DEVICE2.HitagSTrsProg(nr)
+                                      End Sub)
+        Finally
+            ELS_4.PRO_TRSMODE_INTELLIGENT = False
+            StopSim(sim)
+            Exec("delete from quadalin.Device_Rechte where StammNr=?", StammNr)
+            Exec("delete from quadalin.Stamms where StammNr=?", StammNr)
+            Exec("delete from quadalin.Stamm_History where TransponderTypSNr='0C5A5A12D5'")
+            Exec("delete from quadalin.Journal where Vorgang like '%Hitagrecht%' or Vorgang like '%12D5%' or Vorgang like '%12D6%'")
+            Exec("delete from quadalin.Device_History where DeviceTypSNr in ('35000012D5', '36000012D6')")
+            Exec("delete from quadalin.Devices where DeviceTyp='35' and DeviceSerienNr='000012D5' or DeviceTyp='36' and DeviceSerienNr='000012D6'")
+            If zone Then
+                Exec("delete from quadalin.Journal where Vorgang like 'Eingefügt (Zeitzone) : 1 %'")
+                Exec("delete from quadalin.Zeitzonen where ZeitzonenNr=1")
+            End If
+        End Try
+        Assert.Contains(Messages, Function(m) m.StartsWith("0 Gruppen-IDs wurden geschrieben." & vbCrLf))
+    End Sub
+
 End Class
