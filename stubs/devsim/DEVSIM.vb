@@ -10,12 +10,18 @@
 '   set while it holds events), the events ("V", "W", "I", "J"),
 '   the cards ("T") and its version ("Q", 1.6; handhelds 4.4); a programming reader gives the transponder in its field
 '   ("S") and writes blocks to it ("Z", "Z" with bit 7, all at once "1");
+' - a handheld (4-9) answers for the doors it carries cards for: "B8" lists these doors, "O8" those it
+'   holds events for; "T", "I", "J" through it give a door's cards and events in the layout 001
+'   reads for that door through that handheld; "C8" with flag 4 clears the events of the doors
+'   it names; "S" descriptions are kept, and a PDA (8, 9) gives those of transponders back with
+'   "E8" and takes from them the mode, validity and first status byte of a card written by "D8";
 ' - NetManagers (STX, length, AES blocks, CRC-16, ETX; TCP and UDP broadcast): every command is
 '   echoed with its data, what is set with S/T/Q/L (device, address, server, push data) is read
 '   back with G/H/R/J, Alive ("A") reports status 0, a key set with "K" holds after the saving
 '   logout, broadcasts "D"/"V" name the module and "P" sets and confirms its address.
 ' Console: "card TTSSSSSSSS [code]" presents a card (transponder type and serial) at every door
-' device and records an access event (code 128 unless given); "tag TTSSSSSSSS" puts a Hitag-S
+' device and records an access event (code 128 unless given), a handheld one for each door it
+' carries cards for, as if collected there, until "C8" clears it; "tag TTSSSSSSSS" puts a Hitag-S
 ' transponder into the field of every device ("tag" alone takes it out); "show" prints what the
 ' devices and the NetManager keep; "quit" ends. Settings (arguments): /dev=TTSSSSSSSS per door
 ' device (type and serial in hex), /nm=TTSSSSSSSS the NetManager, /tcp=port (door devices and
@@ -50,6 +56,9 @@ Module DEVSIM
         ''' written to it.</summary>
         Public Tag() As Byte
         Public TagBlocks As New SortedDictionary(Of Integer, Byte())
+        ''' <summary>What a handheld is written with "S" (type, serial, two texts, for a PDA
+        ''' also the transponder's data), once for each type and serial.</summary>
+        Public Descs As New List(Of Byte())
     End Class
 
     Private Class NetManager
@@ -125,7 +134,11 @@ Module DEVSIM
                         Dim t As Byte, s(3) As Byte
                         If w.Length > 1 AndAlso ParseDevice(w(1), t, s) Then
                             For Each d As Door In Doors
-                                d.Events.Add(CardEvent(d, If(w.Length > 2, CByte(w(2)), EVT_CARD), t, s))
+                                If d.Typ >= 4 AndAlso d.Typ <= 9 Then
+                                    HandheldCard(d, If(w.Length > 2, CByte(w(2)), EVT_CARD), t, s)
+                                Else
+                                    d.Events.Add(CardEvent(d, If(w.Length > 2, CByte(w(2)), EVT_CARD), t, s))
+                                End If
                             Next
                             Console.WriteLine("ok")
                         Else
@@ -327,6 +340,10 @@ Module DEVSIM
 
     ''' <summary>Does what the command asks and returns the data of its reply.</summary>
     Private Function DoorCommand(ByVal d As Door, ByVal cmd As Byte, ByVal p() As Byte) As Byte()
+        If d.Typ >= 4 AndAlso d.Typ <= 9 Then
+            Dim r() As Byte = HandheldCommand(d, cmd, p)
+            If r IsNot Nothing Then Return r
+        End If
         Select Case Chr(cmd)
             Case "D"
                 If p.Length >= 8 Then
@@ -435,6 +452,104 @@ Module DEVSIM
                 Array.Copy(tsnr, 0, e, 4, 4)
                 Return e
         End Select
+    End Function
+
+    '---------------------------------------------------------------- handhelds
+
+    ''' <summary>The transponder types whose descriptions a PDA gives back with "E8" (those carddevF takes).</summary>
+    Private ReadOnly TransponderTypes() As Byte = {0, 1, 2, 3, &HA, &HC, &H2A, &H2B}
+
+    ''' <summary>The doors (type, serial) in front of what a handheld keeps, each once, in the order first kept.</summary>
+    Private Function Carried(ByVal kept As List(Of Byte())) As List(Of Byte())
+        Return kept.Select(Function(x) x.Take(5).ToArray()).GroupBy(Function(x) Hex2(x)).Select(Function(g) g.First()).ToList()
+    End Function
+
+    ''' <summary>A card presented at a handheld: an event at each door it carries cards for, in the
+    ''' door type's layout, kept behind the door's five bytes as if collected there.</summary>
+    Private Sub HandheldCard(ByVal d As Door, ByVal code As Byte, ByVal ttyp As Byte, ByVal tsnr() As Byte)
+        For Each door As Byte() In Carried(d.Cards)
+            d.Events.Add(door.Concat(CardEvent(New Door With {.Typ = door(0), .ClockOffset = d.ClockOffset}, code, ttyp, tsnr)).ToArray())
+        Next
+    End Sub
+
+    ''' <summary>
+    ''' A card of a door as a handheld gives it back with "T": 6 bytes (type, serial, zone) or 21
+    ''' (type, serial, mode, valid from and to, zone, four status bytes). A card written with "D8"
+    ''' lacks mode, validity and the first status byte: a PDA takes them from the transponder's
+    ''' description ("S"), else they are 255 (undefined).
+    ''' </summary>
+    Private Function CardRecord(ByVal d As Door, ByVal c() As Byte, ByVal wide As Boolean) As Byte()
+        If Not wide Then Return c.Take(5).Concat({c(If(c.Length = 21, 16, 5))}).ToArray()
+        If c.Length = 21 Then Return c
+        Dim t() As Byte = d.Descs.Find(Function(x) x.Length >= 65 AndAlso x.Take(5).SequenceEqual(c.Take(5)))
+        Dim r As New List(Of Byte)(c.Take(5))
+        r.Add(If(t Is Nothing, CByte(255), t(56)))
+        r.AddRange(If(t Is Nothing, Enumerable.Repeat(CByte(255), 10), t.Skip(45).Take(10)))
+        r.Add(c(5))
+        r.Add(If(t Is Nothing, CByte(255), t(55)))
+        r.AddRange(If(c.Length = 9, c.Skip(6), Enumerable.Repeat(CByte(255), 3)))
+        Return r.ToArray()
+    End Function
+
+    ''' <summary>
+    ''' What a handheld (types 4-9) answers for the doors it carries, as 001 reads it (carddevF,
+    ''' eventF, HANDHELD1); Nothing leaves the command to DoorCommand. "B8" and "O8" (block in the
+    ''' first byte) list the doors it holds cards and events for, 5 bytes each, 40 a block; "T",
+    ''' "I", "J" go through it to the door in front of their data (the block after it, two bytes
+    ''' for a PDA, OEM and ACM doors, else one); "C8" (list flags, then doors) with flag 4 clears
+    ''' the events of the doors it names; "S" keeps a description; "E8" (a PDA, block in two
+    ''' bytes) gives the descriptions of transponders, 65 bytes each, three a block.
+    ''' </summary>
+    Private Function HandheldCommand(ByVal d As Door, ByVal cmd As Byte, ByVal p() As Byte) As Byte()
+        Dim pda As Boolean = d.Typ = 8 OrElse d.Typ = 9
+        Select Case cmd
+            Case &HC2, &HCF
+                If p.Length < 1 Then Return New Byte() {}
+                Return Carried(If(cmd = &HC2, d.Cards, d.Events)).Skip(p(0) * 40).Take(40).SelectMany(Function(x) x).ToArray()
+            Case &HC3
+                If p.Length > 0 AndAlso (p(0) And 4) <> 0 Then
+                    For i As Integer = 1 To p.Length - 5 Step 5
+                        Dim door() As Byte = p.Skip(i).Take(5).ToArray()
+                        d.Events.RemoveAll(Function(x) x.Take(5).SequenceEqual(door))
+                    Next
+                End If
+                Return New Byte() {}
+            Case &HC5
+                If Not pda OrElse p.Length < 2 Then Return New Byte() {}
+                Return d.Descs.Where(Function(x) x.Length >= 65 AndAlso TransponderTypes.Contains(x(0))).Skip((p(0) + p(1) * 256) * 3).Take(3).SelectMany(Function(x) x.Take(65)).ToArray()
+            Case Asc("S")
+                If p.Length < 5 Then Return New Byte() {}
+                d.Descs.RemoveAll(Function(x) x.Take(5).SequenceEqual(p.Take(5)))
+                d.Descs.Add(p)
+                Return New Byte() {}
+            Case Asc("T"), Asc("I"), Asc("J")
+                If p.Length < 6 Then Return Nothing
+                Dim door() As Byte = p.Take(5).ToArray()
+                Dim wide As Boolean = pda OrElse door(0) = 21 OrElse door(0) >= 49 AndAlso door(0) <= 63
+                Dim block As Integer = If(wide AndAlso p.Length > 6, p(5) + p(6) * 256, p(5))
+                Dim mine As Func(Of List(Of Byte()), List(Of Byte())) = Function(l) l.Where(Function(x) x.Take(5).SequenceEqual(door)).Select(Function(x) x.Skip(5).ToArray()).ToList()
+                If cmd = Asc("T") Then
+                    ' 5 cards a block of 21 bytes, 12 of 6
+                    Dim per As Integer = If(wide, 5, 12)
+                    Return mine(d.Cards).Select(Function(c) CardRecord(d, c, wide)).Skip(block * per).Take(per).SelectMany(Function(x) x).ToArray()
+                End If
+                Dim ev As List(Of Byte()) = mine(d.Events)
+                ' a PDA: "I", 10 bytes each (an 8-byte event filled up with 255), 8 a block
+                If pda Then Return ev.Select(Function(e) e.Concat({CByte(255), CByte(255)}).Take(10)).Skip(block * 8).Take(8).SelectMany(Function(x) x).ToArray()
+                ' the others: "J" gives the door's event memory, 174 slots of 8 bytes (255 where
+                ' empty) behind a 16-byte header whose bytes 3 and 4 hold the end of the newest
+                ' (low byte first), 64 bytes a block; "I", read after it, finds no event in it;
+                ' no events, no data
+                If ev.Count = 0 Then Return New Byte() {}
+                If cmd = Asc("I") Then ev.Clear()
+                ev = ev.Skip(Math.Max(0, ev.Count - 174)).ToList()
+                Dim mem As New List(Of Byte)({0, 0, CByte((ev.Count * 8) And 255), CByte((ev.Count * 8) >> 8)})
+                mem.AddRange(New Byte(11) {})
+                mem.AddRange(ev.SelectMany(Function(x) x))
+                mem.AddRange(Enumerable.Repeat(CByte(255), 16 + 174 * 8 - mem.Count))
+                Return mem.Skip(block * 64).Take(64).ToArray()
+        End Select
+        Return Nothing
     End Function
 
     '---------------------------------------------------------------- NetManager
