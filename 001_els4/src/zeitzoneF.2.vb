@@ -2,7 +2,8 @@ Option Strict Off
 Option Explicit On
 
 ' The Shown handler that zeitzoneF's constructor attaches: it loads the time zone ZZoneNr
-' (Tag "update") into ar, the description and the 42 interval fields, or starts a new one.
+' (Tag "update") into ar, the description, the 42 interval fields and when and by whom it was
+' last changed, or starts a new one.
 Partial Friend Class zeitzoneF
 
     Private Sub zeitzoneF_Shown(ByVal sender As Object, ByVal e As System.EventArgs)
@@ -13,11 +14,13 @@ Partial Friend Class zeitzoneF
 
         ReDim ar(3)
         ar(1) = CStr(ZeitzonenNr) : ar(2) = "" : ar(3) = ""
+        lblLastChanged.Text = StringS(".", 25) & vbCrLf & StringS(".", 25)
         If CStr(Me.Tag) = "update" Then
-            ReDim rec(1, 3)
-            If Not ReadXRowsXFields(xtable, "ZeitzonenNr,Beschreibung,ZeitenString", "where ZeitzonenNr=" & ZeitzonenNr, "", 3, 1, rec, 100, n, more, 0, 0) Then Me.Unload() : Exit Sub
+            ReDim rec(1, 5)
+            If Not ReadXRowsXFields(xtable, "ZeitzonenNr,Beschreibung,ZeitenString,LetzteAenderung_am,LetzteAenderung_von", "where ZeitzonenNr=" & ZeitzonenNr, "", 5, 1, rec, 100, n, more, 0, 0) Then Me.Unload() : Exit Sub
             If n = 1 Then
                 ar(1) = rec(1, 1) : ar(2) = rec(1, 2) : ar(3) = rec(1, 3)
+                lblLastChanged.Text = DateTimeDbToGr(rec(1, 4)) & vbCrLf & rec(1, 5)
             End If
         End If
         txtEdit(0).Text = ar(1)
