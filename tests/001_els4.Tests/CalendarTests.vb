@@ -2,9 +2,11 @@ Imports System.Data.Odbc
 Imports System.Threading
 Imports els4
 
-' The time zone and holiday dialogs of the Konfiguration menu that gave a wrong result in use: a
-' click into an empty time field took the time of the row above, and a holiday deleted in its
-' calendar stayed in the table for every other connection.
+' The time zone, holiday and summer time dialogs of the Konfiguration menu that gave a wrong
+' result in use: a click into an empty time field took the time of the row above, a holiday
+' deleted in its calendar stayed in the table for every other connection, a time zone opened
+' for editing left its 'Geändert am/von' empty, and the summer time dialog's notes beside the
+' dates were cut off after '(Beginn der' and named a date and time where only a date is typed.
 Public Class CalendarTests
     Implements IClassFixture(Of StartFixture)
 
@@ -105,5 +107,54 @@ Public Class CalendarTests
             Exec("delete from quadalin.Feiertage where FTagKalenderNr=?", TestKalenderNr)
             Exec("delete from quadalin.FTagKalender where FTagKalenderNr=?", TestKalenderNr)
         End Try
+    End Sub
+
+    <Fact>
+    Public Sub EditedTimeZoneShowsWhenAndByWhomItWasChanged()
+        LoginAsDba(fx)
+        Exec("delete from quadalin.Zeitzonen where ZeitzonenNr=?", TestZoneNr)
+        Exec("insert into quadalin.Zeitzonen values (?, 'Änderungsprobe', ?, ?, '2026-03-04 05:06:07', 'Walker', 0)", TestZoneNr, "08001200" & New String("0"c, 160), New String("0"c, 96))
+        Dim shown As String = Nothing
+        Try
+            RunOnSta(Sub()
+                         ' Konfiguration > Zeitzonen, the zone chosen, Bearbeiten > Ändern
+                         Dim f As zeitzoneF = Global.els4.My.MyProject.Forms.zeitzoneF
+                         ELS_4.zeitzoneF_loaded = False
+                         AddHandler f.Shown, Sub() f.BeginInvoke(Sub()
+                                                                    shown = f.lblLastChanged.Text
+                                                                    f.cmdEsc.PerformClick()
+                                                                End Sub)
+                         ZEITZONE1.Edit_Zeitzone(TestZoneNr)
+                         f.Dispose()
+                     End Sub)
+        Finally
+            Exec("delete from quadalin.Zeitzonen where ZeitzonenNr=?", TestZoneNr)
+        End Try
+        Assert.Equal("04.03.2026 05:06" & vbCrLf & "Walker", shown)
+    End Sub
+
+    <Fact>
+    Public Sub SummerTimeDialogNamesTheHoursItStoresInFull()
+        LoginAsDba(fx)
+        Dim notes() As String = Nothing
+        Dim cut As New List(Of String)
+        RunOnSta(Sub()
+                     ' Konfiguration > Sommerzeit, Bearbeiten > Neu, as Handle_Sommerzeit opens it
+                     Dim f As sommerzeitF = Global.els4.My.MyProject.Forms.sommerzeitF
+                     AddHandler f.Shown, Sub() f.BeginInvoke(Sub()
+                                                                notes = New String() {f.lblEdit(3).Text, f.lblEdit(4).Text}
+                                                                For i As Short = 3 To 4
+                                                                    If TextRenderer.MeasureText(f.lblEdit(i).Text, f.lblEdit(i).Font).Width > f.lblEdit(i).Width Then cut.Add(f.lblEdit(i).Text)
+                                                                Next
+                                                                f.cmdEsc.PerformClick()
+                                                            End Sub)
+                     f.Tag = "insert"
+                     f.ShowDialog()
+                     f.Dispose()
+                 End Sub)
+        ' the dialog stores the start at 02:00 and the end at 03:00 of the dates typed
+        Assert.Contains("02:00", notes(0))
+        Assert.Contains("03:00", notes(1))
+        Assert.Empty(cut)
     End Sub
 End Class
