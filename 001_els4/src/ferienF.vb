@@ -156,9 +156,10 @@ Friend Class ferienF
         select_fields = "DatumVon" & vbTab & AddHk(",") & vbTab & "DatumBis"
         where = "where FTagKalenderNr=" & FTagKalenderNr
         ' An existing period of the same calendar clashes when its start or its end lies inside
-        ' the new range, with both bounds included.
+        ' the new range, or the new range starts inside it, with both bounds included.
         where = where & using2S(" and ((DatumVon between '#' and '#')", xstart, xende)
-        where = where & using2S(" or (DatumBis between '#' and '#'))", xstart, xende)
+        where = where & using2S(" or (DatumBis between '#' and '#')", xstart, xende)
+        where = where & using1S(" or ('#' between DatumVon and DatumBis))", xstart)
 
 		kurz_bez = Get_Field(xtable, select_fields, where, ok, False)
 		
