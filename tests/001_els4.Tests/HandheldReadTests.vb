@@ -192,4 +192,40 @@ Public Class HandheldReadTests
         Assert.True(Messages.Contains("lvselF 0"), info)
     End Sub
 
+    ''' <summary>
+    ''' The summary of an event read that gets the card's event of the last read again (the door
+    ''' keeps no seconds, so shown in the same minute it is the same event) and a new one: two
+    ''' events read, one already saved, one new saved.
+    ''' </summary>
+    <Fact>
+    Public Sub EventReadSummaryTellsReadAlreadySavedAndNew()
+        Dim minute As Integer
+        Try
+            Dim hh As Integer = Transfer()
+            ' the handheld's clock, set by the transfer, may lag a second behind
+            Do Until Now.Second >= 5 AndAlso Now.Second <= 30 : Thread.Sleep(500) : Loop
+            minute = Now.Minute
+            Dim read As ThreadStart = Sub()
+                                          DEVICE1.Read_Events(CStr(hh))
+                                          If HISTORY1.historyFX_loaded(1) Then
+                                              HISTORY1.historyFX(1).Dispose()
+                                              HISTORY1.historyFX_loaded(1) = False
+                                          End If
+                                      End Sub
+            Console("card 017D80A249")
+            RunOnSta(read)
+            Console("card 017D80A249")
+            Console("card 017D80A249 129")
+            If Now.Minute <> minute Then minute = -1
+            Messages.Clear()
+            RunOnSta(read)
+        Finally
+            CleanUp()
+        End Try
+        Dim info As String = String.Join(vbLf, Messages) & vbLf & LastMessage()
+        Assert.True(minute >= 0, info)
+        Assert.True(Messages.Contains("2 Ereignisse wurden gelesen." & vbCrLf & "Ein Ereignis war schon gespeichert oder wurde gefiltert." & vbCrLf &
+                                      "Ein neues Ereignis wurde gespeichert."), info)
+    End Sub
+
 End Class
