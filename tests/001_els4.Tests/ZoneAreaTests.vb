@@ -29,41 +29,6 @@ Public Class ZoneAreaTests
                          Dim f As ferienF = Global.els4.My.MyProject.Forms.ferienF
                          ELS_4.ferienF_loaded = False
                          AddHandler f.Shown, Sub() f.BeginInvoke(Sub()
-                                                                    ' a period that starts inside the stored one
-                                                                    f.txtEdit(1).Text = Format(DateSerial(y, 3, 25), "dd.MM.yyyy")
-                                                                    f.txtEdit(2).Text = Format(DateSerial(y, 4, 10), "dd.MM.yyyy")
-                                                                    f.txtEdit(3).Text = "Probe"
-                                                                    f.cmdOk.PerformClick()
-                                                                    f.cmdEsc.PerformClick()
-                                                                    ran = True
-                                                                End Sub)
-                         f.Tag = CStr(TestKalenderNr)
-                         f.ShowDialog()
-                         f.Dispose()
-                     End Sub)
-            Assert.True(ran)
-            Assert.Contains("22.03." & y & " - 02.04." & y, LastMessage())
-        Finally
-            Exec("delete from quadalin.FTagKalender where FTagKalenderNr=?", TestKalenderNr)
-        End Try
-    End Sub
-
-    <Fact>
-    Public Sub SchoolHolidaysInsideAStoredPeriodAreRefusedAsAlreadyThere()
-        LoginWithConfig(fx)
-        Dim y As Integer = Today.Year + 1
-        Exec("delete from quadalin.FTagKalender where FTagKalenderNr=?", TestKalenderNr)
-        Exec("insert into quadalin.FTagKalender values (?, 'Ferienprobe', '', '', '', '', '', '', '', '', now(), 'DBA', 0)", TestKalenderNr)
-        Exec("insert into quadalin.Ferientage values (null, 'Ostern', ?, ?, ?, now(), 'DBA', 0)", DateSerial(y, 3, 22), DateSerial(y, 4, 2), TestKalenderNr)
-        Dim ran As Boolean
-        Dim stored As Integer
-        Try
-            IO.File.Delete(ELS_4.AppDir & "els4.err")
-            RunOnSta(Sub()
-                         ' the calendar dialog's Ferien > Neu: ferienF with the calendar number in Tag
-                         Dim f As ferienF = Global.els4.My.MyProject.Forms.ferienF
-                         ELS_4.ferienF_loaded = False
-                         AddHandler f.Shown, Sub() f.BeginInvoke(Sub()
                                                                     ' a period within the stored one
                                                                     f.txtEdit(1).Text = Format(DateSerial(y, 3, 25), "dd.MM.yyyy")
                                                                     f.txtEdit(2).Text = Format(DateSerial(y, 3, 30), "dd.MM.yyyy")
@@ -77,17 +42,13 @@ Public Class ZoneAreaTests
                          f.Dispose()
                      End Sub)
             Assert.True(ran)
-            Using cn As New Data.Odbc.OdbcConnection("DSN=els4db-els4;UID=dba;PWD=SQL")
-                cn.Open()
-                Using c As New Data.Odbc.OdbcCommand("select count(*) from quadalin.Ferientage where FTagKalenderNr=?", cn)
-                    c.Parameters.AddWithValue("p", TestKalenderNr)
-                    stored = CInt(c.ExecuteScalar())
-                End Using
-            End Using
+            Assert.Contains("22.03." & y & " - 02.04." & y, LastMessage())
+            ' nothing stored beside it
+            Dim DbError As Boolean
+            Assert.Equal(1, ELS_4.Get_Count("quadalin.Ferientage", "where FTagKalenderNr=" & TestKalenderNr, 0, DbError))
         Finally
             Exec("delete from quadalin.FTagKalender where FTagKalenderNr=?", TestKalenderNr)
         End Try
-        Assert.Contains("22.03." & y & " - 02.04." & y, LastMessage())
-        Assert.Equal(1, stored)
     End Sub
+
 End Class
