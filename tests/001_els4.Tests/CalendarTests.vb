@@ -35,8 +35,8 @@ Public Class CalendarTests
         LoginAsDba(fx)
         Exec("delete from quadalin.Zeitzonen where ZeitzonenNr=?", TestZoneNr)
         ' Monday 08:00-12:00, every other field empty
-        Exec("insert into quadalin.Zeitzonen values (?, 'Klickprobe', ?, ?, now(), 'DBA', 0)", TestZoneNr, "08001200" & New String("0"c, 160), New String("0"c, 96))
-        Dim clicked As String = Nothing, tabbed As String = Nothing
+        Exec("insert into quadalin.Zeitzonen values (?, 'Klickprobe', ?, ?, '2026-03-04 05:06:07', 'Walker', 0)", TestZoneNr, "08001200" & New String("0"c, 160), New String("0"c, 96))
+        Dim clicked As String = Nothing, tabbed As String = Nothing, changed As String = Nothing
         Try
             RunOnSta(Sub()
                          Dim f As zeitzoneF = Global.els4.My.MyProject.Forms.zeitzoneF
@@ -54,6 +54,7 @@ Public Class CalendarTests
                                                                     f.intv(8).Focus()
                                                                     Application.DoEvents()
                                                                     tabbed = f.intv(8).Text
+                                                                    changed = f.lblLastChanged.Text
                                                                     f.cmdEsc.PerformClick()
                                                                 End Sub)
                          ZEITZONE1.Edit_Zeitzone(TestZoneNr)
@@ -64,6 +65,8 @@ Public Class CalendarTests
         End Try
         Assert.Equal("", clicked)
         Assert.Equal("1200", tabbed)
+        ' when and by whom the zone was last changed
+        Assert.Equal("04.03.2026 05:06" & vbCrLf & "Walker", changed)
     End Sub
 
     <Fact>
@@ -107,30 +110,6 @@ Public Class CalendarTests
             Exec("delete from quadalin.Feiertage where FTagKalenderNr=?", TestKalenderNr)
             Exec("delete from quadalin.FTagKalender where FTagKalenderNr=?", TestKalenderNr)
         End Try
-    End Sub
-
-    <Fact>
-    Public Sub EditedTimeZoneShowsWhenAndByWhomItWasChanged()
-        LoginAsDba(fx)
-        Exec("delete from quadalin.Zeitzonen where ZeitzonenNr=?", TestZoneNr)
-        Exec("insert into quadalin.Zeitzonen values (?, 'Änderungsprobe', ?, ?, '2026-03-04 05:06:07', 'Walker', 0)", TestZoneNr, "08001200" & New String("0"c, 160), New String("0"c, 96))
-        Dim shown As String = Nothing
-        Try
-            RunOnSta(Sub()
-                         ' Konfiguration > Zeitzonen, the zone chosen, Bearbeiten > Ändern
-                         Dim f As zeitzoneF = Global.els4.My.MyProject.Forms.zeitzoneF
-                         ELS_4.zeitzoneF_loaded = False
-                         AddHandler f.Shown, Sub() f.BeginInvoke(Sub()
-                                                                    shown = f.lblLastChanged.Text
-                                                                    f.cmdEsc.PerformClick()
-                                                                End Sub)
-                         ZEITZONE1.Edit_Zeitzone(TestZoneNr)
-                         f.Dispose()
-                     End Sub)
-        Finally
-            Exec("delete from quadalin.Zeitzonen where ZeitzonenNr=?", TestZoneNr)
-        End Try
-        Assert.Equal("04.03.2026 05:06" & vbCrLf & "Walker", shown)
     End Sub
 
     <Fact>
