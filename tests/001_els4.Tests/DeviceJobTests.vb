@@ -25,29 +25,13 @@ Public Class DeviceJobTests
         Dim u As New UdpClient(New IPEndPoint(IPAddress.Loopback, 0))
         Port = CType(u.Client.LocalEndPoint, IPEndPoint).Port
         u.Close()
-        Dim psi As New ProcessStartInfo("mono", """" & Path.Combine(Path.GetDirectoryName(New Uri(GetType(DeviceJobTests).Assembly.CodeBase).LocalPath), "devsim.exe") & """ /dev=" & DevTyp & DevSNr & " /tcp=0 /thk=0 /udp=" & Port)
-        psi.UseShellExecute = False
-        psi.RedirectStandardInput = True
-        psi.RedirectStandardOutput = True
-        Sim = Process.Start(psi)
-        Assert.Equal("ready", Sim.StandardOutput.ReadLine())
+        Sim = StartSim("/dev=" & DevTyp & DevSNr & " /tcp=0 /thk=0 /udp=" & Port, Nothing)
     End Sub
 
     Public Sub Dispose() Implements IDisposable.Dispose
-        Sim.StandardInput.WriteLine("quit")
-        If Not Sim.WaitForExit(5000) Then Sim.Kill()
+        StopSim(Sim)
     End Sub
 
-    Private Function Show() As List(Of String)
-        Dim r As New List(Of String)
-        Sim.StandardInput.WriteLine("show")
-        Do
-            Dim s As String = Sim.StandardOutput.ReadLine()
-            If s Is Nothing OrElse s = "ok" Then Exit Do
-            r.Add(s)
-        Loop
-        Return r
-    End Function
 
 
     ''' <summary>
@@ -122,7 +106,7 @@ Public Class DeviceJobTests
         For d As Integer = 1 To 7
             zone &= "0000173B" & New String("F"c, 16)
         Next
-        Assert.Contains(zone, Show())
+        Assert.Contains(zone, Show(Sim))
     End Sub
 
 End Class

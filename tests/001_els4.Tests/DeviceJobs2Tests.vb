@@ -21,35 +21,6 @@ Public Class DeviceJobs2Tests
     End Sub
 
 
-    ''' <summary>Starts devsim with args; with a pseudo-terminal its path is returned in pty.</summary>
-    Private Shared Function StartSim(ByVal args As String, ByRef pty As String) As Process
-        Dim psi As New ProcessStartInfo("mono", """" & Path.Combine(Path.GetDirectoryName(New Uri(GetType(DeviceJobs2Tests).Assembly.CodeBase).LocalPath), "devsim.exe") & """ " & args)
-        psi.UseShellExecute = False
-        psi.RedirectStandardInput = True
-        psi.RedirectStandardOutput = True
-        Dim sim As Process = Process.Start(psi)
-        Dim s As String = sim.StandardOutput.ReadLine()
-        If s IsNot Nothing AndAlso s.StartsWith("pty ") Then pty = Mid(s, 5) : s = sim.StandardOutput.ReadLine()
-        Assert.Equal("ready", s)
-        Return sim
-    End Function
-
-    Private Shared Sub StopSim(ByVal sim As Process)
-        sim.StandardInput.WriteLine("quit")
-        If Not sim.WaitForExit(5000) Then sim.Kill()
-    End Sub
-
-    Private Shared Function Show(ByVal sim As Process) As List(Of String)
-        Dim r As New List(Of String)
-        sim.StandardInput.WriteLine("show")
-        Do
-            Dim s As String = sim.StandardOutput.ReadLine()
-            If s Is Nothing OrElse s = "ok" Then Exit Do
-            r.Add(s)
-        Loop
-        Return r
-    End Function
-
     ''' <summary>Login and what els4F_Shown reads after its licence checks.</summary>
     Private Sub Login()
         LoginForJobs(fx)
@@ -58,13 +29,6 @@ Public Class DeviceJobs2Tests
     End Sub
 
 
-    ''' <summary>A device row as the new-device path inserts it, made once and kept.</summary>
-    Private Shared Function DeviceRow(ByVal typ As String, ByVal snr As String, ByVal desc As String, Optional ByVal status As Integer = 1) As Integer
-        Dim DbError As Boolean
-        Dim nr As Integer = CInt(Val(ELS_4.Get_Field("quadalin.Devices", "DeviceNr", "where DeviceTyp='" & typ & "' and DeviceSerienNr='" & snr & "'", DbError)))
-        If nr = 0 Then Assert.True(DEVICE1.Insert_Device_Dummy(typ, snr, desc, status, "DBA", 0, 0, nr, True), "Insert_Device_Dummy" & vbLf & LastMessage())
-        Return nr
-    End Function
 
     ''' <summary>
     ''' Runs a job that shows modal forms on an STA thread of its own; each message box it shows

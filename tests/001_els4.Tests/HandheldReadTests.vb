@@ -20,23 +20,6 @@ Public Class HandheldReadTests
         fx = f
     End Sub
 
-    Private Function Console(ByVal line As String) As List(Of String)
-        Dim r As New List(Of String)
-        Sim.StandardInput.WriteLine(line)
-        Do
-            Dim s As String = Sim.StandardOutput.ReadLine()
-            If s Is Nothing OrElse s = "ok" Then Exit Do
-            r.Add(s)
-        Loop
-        Return r
-    End Function
-
-    Private Shared Function DeviceRow(ByVal typ As String, ByVal snr As String, ByVal desc As String, Optional ByVal status As Integer = 1) As Integer
-        Dim nr As Integer
-        Assert.True(DEVICE1.Insert_Device_Dummy(typ, snr, desc, status, "DBA", 0, 0, nr, True), "Insert_Device_Dummy" & vbLf & LastMessage())
-        Return nr
-    End Function
-
     ''' <summary>A job with modal forms on an STA thread; device choices take all devices offered.</summary>
     Private Sub RunOnSta(ByVal job As ThreadStart)
         ELS_4.AUTO_DB_BACKUP = False
@@ -74,13 +57,7 @@ Public Class HandheldReadTests
         LoginForJobs(fx)
         Assert.True(ELS_4.DEMO_VERSION)
         Dim pty As String = ""
-        Dim psi As New ProcessStartInfo("mono", """" & Path.Combine(Path.GetDirectoryName(New Uri(GetType(HandheldReadTests).Assembly.CodeBase).LocalPath), "devsim.exe") & """ /dev=040000A049 /tcp=0 /thk=0 /udp=0 /pty")
-        psi.UseShellExecute = False
-        psi.RedirectStandardInput = True
-        psi.RedirectStandardOutput = True
-        Sim = Process.Start(psi)
-        pty = Mid(Sim.StandardOutput.ReadLine(), 5)
-        Assert.Equal("ready", Sim.StandardOutput.ReadLine())
+        Sim = StartSim("/dev=040000A049 /tcp=0 /thk=0 /udp=0 /pty", pty)
         ELS_4.WriteIniString(ELS_4.ELS4_Inifile, "Settings", "COM7", pty)
         DC.xxCOM(1) = 7
         Dim hh As Integer = DeviceRow("04", "0000A049", "Hhlesen Handheld")
@@ -103,15 +80,14 @@ Public Class HandheldReadTests
                      AddHandler p.Shown, Sub() p.BeginInvoke(Sub() p.cmdOk.PerformClick())
                      DEVICE1.Execute_Progdev(CStr(hh), "04", "Hhlesen Handheld")
                  End Sub)
-        Assert.Contains("cards 120000A249017D80A24901", Console("show"))
+        Assert.Contains("cards 120000A249017D80A24901", Show(Sim))
         Messages.Clear()
         Return hh
     End Function
 
     Private Sub CleanUp()
         If Sim IsNot Nothing Then
-            Sim.StandardInput.WriteLine("quit")
-            If Not Sim.WaitForExit(5000) Then Sim.Kill()
+            StopSim(Sim)
         End If
         DC.CloseComm(DC.xComm1)
         Exec("delete from quadalin.Ereignisse where DeviceTyp='12' and DeviceSerienNr='0000A249'")
@@ -168,7 +144,7 @@ Public Class HandheldReadTests
         Dim offered As String = ""
         Try
             Dim hh As Integer = Transfer()
-            Console("card 017D80A249")
+            Show(Sim, "card 017D80A249")
             Dim DbError As Boolean
             RunOnSta(Sub()
                          DEVICE1.Read_Events(CStr(hh))
@@ -212,10 +188,10 @@ Public Class HandheldReadTests
                                               HISTORY1.historyFX_loaded(1) = False
                                           End If
                                       End Sub
-            Console("card 017D80A249")
+            Show(Sim, "card 017D80A249")
             RunOnSta(read)
-            Console("card 017D80A249")
-            Console("card 017D80A249 129")
+            Show(Sim, "card 017D80A249")
+            Show(Sim, "card 017D80A249 129")
             If Now.Minute <> minute Then minute = -1
             Messages.Clear()
             RunOnSta(read)

@@ -60,6 +60,44 @@ Public Module Els4Test
         DC.dalbevio.SockObject = DC.xSock1
     End Sub
 
+    ''' <summary>Starts devsim with args; with a pseudo-terminal its path is returned in pty.</summary>
+    Public Function StartSim(ByVal args As String, ByRef pty As String) As Process
+        Dim psi As New ProcessStartInfo("mono", """" & Path.Combine(Path.GetDirectoryName(New Uri(GetType(StartFixture).Assembly.CodeBase).LocalPath), "devsim.exe") & """ " & args)
+        psi.UseShellExecute = False
+        psi.RedirectStandardInput = True
+        psi.RedirectStandardOutput = True
+        Dim sim As Process = Process.Start(psi)
+        Dim s As String = sim.StandardOutput.ReadLine()
+        If s IsNot Nothing AndAlso s.StartsWith("pty ") Then pty = Mid(s, 5) : s = sim.StandardOutput.ReadLine()
+        Assert.Equal("ready", s)
+        Return sim
+    End Function
+
+    Public Sub StopSim(ByVal sim As Process)
+        sim.StandardInput.WriteLine("quit")
+        If Not sim.WaitForExit(5000) Then sim.Kill()
+    End Sub
+
+    ''' <summary>A line to devsim's console ("show" unless given) and what it prints up to its "ok".</summary>
+    Public Function Show(ByVal sim As Process, Optional ByVal line As String = "show") As List(Of String)
+        Dim r As New List(Of String)
+        sim.StandardInput.WriteLine(line)
+        Do
+            Dim s As String = sim.StandardOutput.ReadLine()
+            If s Is Nothing OrElse s = "ok" Then Exit Do
+            r.Add(s)
+        Loop
+        Return r
+    End Function
+
+    ''' <summary>A device row as the new-device path inserts it, made once and kept.</summary>
+    Public Function DeviceRow(ByVal typ As String, ByVal snr As String, ByVal desc As String, Optional ByVal status As Integer = 1) As Integer
+        Dim DbError As Boolean
+        Dim nr As Integer = CInt(Val(ELS_4.Get_Field("quadalin.Devices", "DeviceNr", "where DeviceTyp='" & typ & "' and DeviceSerienNr='" & snr & "'", DbError)))
+        If nr = 0 Then Assert.True(DEVICE1.Insert_Device_Dummy(typ, snr, desc, status, "DBA", 0, 0, nr, True), "Insert_Device_Dummy" & vbLf & LastMessage())
+        Return nr
+    End Function
+
     ''' <summary>Runs a job that shows (modal) forms on an STA thread of its own.</summary>
     Public Sub RunOnSta(ByVal job As ThreadStart)
         Dim ex As Exception = Nothing
