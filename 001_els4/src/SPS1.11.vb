@@ -8,10 +8,10 @@ Option Explicit On
 Partial Module SPS1
 
     Public Sub Get_SPS_Config_deviceF(ByVal DeviceTyp As String, ByVal newid As Integer, ByRef SPS_ConfigNr As Integer, ByVal DeviceNr As Integer)
-        Dim zx, n, found As Integer
+        Dim zx, n, found, cfgFound As Integer
         Dim t, tbl, src, w As String
         Dim DbError, more As Boolean
-        Dim rec(,) As String
+        Dim rec(,), cfg(,) As String
         Dim ACM As Boolean
 
         Select Case DeviceTyp
@@ -40,7 +40,7 @@ Partial Module SPS1
             ' 1 "00" TAB_UND TAB_UNDINV, 2 "01" TAB_ODER TAB_ODERINV.
             Select Case n
                 Case 3 : src = "quadalin.SPS_Config_ACM" : t = "Z66,Z1_Edit,Z2_Edit,Z3_Edit,Z4_Edit,ExternalReaders,Beschreibung" : w = "where SPS_ConfigNr_ACM=" & newid
-                Case 4 : src = "quadalin.SPS_Config_OEM" : t = "ZM_Eingaenge,ZM_Ausgaenge" : w = "where SPS_ConfigNr_OEM=" & newid
+                Case 4 : src = "quadalin.SPS_Config_OEM" : t = "Z1,Z2,Z3,Z4,ZeitzonenNr,ZM_Eingaenge,ZM_Ausgaenge" : w = "where SPS_ConfigNr_OEM=" & newid
                 Case Else : src = "quadalin.SPS_Config" : t = "TAB_VZ,TAB_UND,TAB_UNDINV,TAB_ODER,TAB_ODERINV" : w = "where SPS_ConfigNr=" & newid
             End Select
             ReDim rec(1, 7)
@@ -53,8 +53,8 @@ Partial Module SPS1
                         .lblSPS(3).Tag = rec(1, 6)
                         .lblSPS(4).Tag = Left(rec(1, 7) & Space(MAX_SPS_OEM_ACM), MAX_SPS_OEM_ACM)
                     Case 4
-                        .lblSPS(3).Tag = rec(1, 1)
-                        .lblSPS(7).Tag = rec(1, 2)
+                        .lblSPS(3).Tag = rec(1, 6)
+                        .lblSPS(7).Tag = rec(1, 7)
                     Case Else
                         .lblSPS(0).Tag = rec(1, 1)
                         .lblSPS(1).Tag = "00" & rec(1, 2) & rec(1, 3)
@@ -63,12 +63,15 @@ Partial Module SPS1
                 If n <> 8 AndAlso Read_BinData(src, "HexData", w, t, 4096, 0, more) Then .lblSPS(0).Tag = Remove0(t)
             End If
 
+            cfg = rec : cfgFound = found
             ReDim rec(1, 5)
             If Not ReadXRowsXFields(tbl, If(ACM, "Z66", "Z1,Z2,Z3,Z4,ZeitzonenNr"), "where DeviceNr=" & DeviceNr, "", If(ACM, 1, 5), 1, rec, 100, found, more, 0, 0) Then Exit Sub
             ' ACM keeps them in Z66 as Insert_SPS_Config_Zuo writes it (hex at 1, 3, 7, 11, the time
             ' zone at SPS_ZZ_OFS_ACM; a time flagged "1" in Tag 2 as entered), the configuration's Z66
-            ' until the device has one
+            ' until the device has one; OEM the configuration's times and time zone (kept as the
+            ' assignment keeps them) until the device has its own
             If ACM Then w = If(found > 0, rec(1, 1), CStr(.lblSPS(1).Tag))
+            If n = 4 AndAlso found = 0 Then rec = cfg : found = cfgFound
             For zx = 0 To 4
                 If ACM Then
                     t = CStr(valHexStrI(Mid(w, Choose(zx + 1, 1, 3, 7, 11, SPS_ZZ_OFS_ACM), If(zx = 0, 2, 4))))

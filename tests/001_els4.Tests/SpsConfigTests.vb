@@ -46,35 +46,51 @@ Public Class SpsConfigTests
     End Function
 
     ''' <summary>
-    ''' Laden of a module file, chosen, then Steuerung konfigurieren: the settings saved, the door
-    ''' written with the module's memory (opened with "60", locked with "61" at its byte 0), its
-    ''' five parameters and its name.
+    ''' A module file of an OEM door (.sp2, 4840 bytes as Load_SPS_Config_deviceF reads it):
+    ''' description, contact and timer texts, the timers' edit flags, the module's memory (hex,
+    ''' NUL padded), no inputs or outputs of the access module needed, the rest zero.
     ''' </summary>
-    <Fact>
-    Public Sub ConfigureWritesTheLoadedModuleIntoAnAcmDoor()
+    Private Shared Function OemModuleFile(ByVal eep As String) As String
+        Dim b As New List(Of Byte)
+        Dim txt As Func(Of String, Integer, Char, Byte()) = Function(s, n, pad) Encoding.ASCII.GetBytes(s.PadRight(n, pad))
+        b.AddRange(txt(Desc, 80, " "c))
+        For i As Integer = 1 To 8
+            b.AddRange(txt("", 80, " "c))
+        Next
+        b.AddRange(txt("0000", 4, " "c))
+        b.AddRange(txt(eep, 4096, Chr(0)))
+        b.AddRange(txt(New String("0"c, 20), 20, " "c))
+        Dim f As String = Path.Combine(Path.GetTempPath(), "de_spstest.sp2")
+        File.WriteAllBytes(f, b.ToArray())
+        Return f
+    End Function
+
+    ''' <summary>
+    ''' A door (type, serial) on devsim, its row written by the program's own routines (nr), its
+    ''' dialog opened with Edit_Device: Laden of the module file (its file dialog answered), the
+    ''' configuration chosen noted, Steuerung konfigurieren, closed. Gives what the door keeps
+    ''' (devsim show).
+    ''' </summary>
+    Private Function Configure(ByVal typ As String, ByVal file As String, ByRef nr As Integer, ByRef chosen As String) As List(Of String)
         LoginForJobs(fx)
         Assert.True(ELS_4.DEMO_VERSION)
         DC.xSock1.ConnectTimeout = 10
         Dim u As New UdpClient(New IPEndPoint(IPAddress.Loopback, 0))
         Dim port As Integer = CType(u.Client.LocalEndPoint, IPEndPoint).Port
         u.Close()
-        Dim psi As New ProcessStartInfo("mono", """" & Path.Combine(Path.GetDirectoryName(New Uri(GetType(SpsConfigTests).Assembly.CodeBase).LocalPath), "devsim.exe") & """ /dev=" & DevTyp & DevSNr & " /tcp=0 /thk=0 /udp=" & port)
+        Dim psi As New ProcessStartInfo("mono", """" & Path.Combine(Path.GetDirectoryName(New Uri(GetType(SpsConfigTests).Assembly.CodeBase).LocalPath), "devsim.exe") & """ /dev=" & typ & DevSNr & " /tcp=0 /thk=0 /udp=" & port)
         psi.UseShellExecute = False
         psi.RedirectStandardInput = True
         psi.RedirectStandardOutput = True
         Dim sim As Process = Process.Start(psi)
-        Dim eep As String = "6020" & String.Concat(Enumerable.Range(2, 198).Select(Function(i) i.ToString("X2")))
-        Dim file As String = ModuleFile(eep, "0A001E00320064000500" & New String("0"c, 46))
-        Dim nr As Integer
-        Dim chosen As String = Nothing
         Dim kept As New List(Of String)
-        Dim before As Integer = Len(LastMessage())
+        Dim ch As String = Nothing
         Try
             Assert.Equal("ready", sim.StandardOutput.ReadLine())
-            Exec("delete from quadalin.SPS_Config_ACM where Beschreibung=?", Desc)
-            Assert.True(DEVICE1.Insert_Device_Dummy(DevTyp, DevSNr, "SPS-Tür 12E1", 1, "DBA", 0, 0, nr, True), "Insert_Device_Dummy" & vbLf & LastMessage())
-            Assert.True(DEVICE1.Update_DeviceFeldX(DevTyp, nr, "TCP_HostAdresse", "127.0.0.1", "IP", "DBA", True), LastMessage())
-            Assert.True(DEVICE1.Update_DeviceFeldX(DevTyp, nr, "TCP_HostPort", CStr(port), "Port", "DBA", True), LastMessage())
+            Assert.True(DEVICE1.Insert_Device_Dummy(typ, DevSNr, "SPS-Tür 12E1", 1, "DBA", 0, 0, nr, True), "Insert_Device_Dummy" & vbLf & LastMessage())
+            Assert.True(DEVICE1.Update_DeviceFeldX(typ, nr, "TCP_HostAdresse", "127.0.0.1", "IP", "DBA", True), LastMessage())
+            Assert.True(DEVICE1.Update_DeviceFeldX(typ, nr, "TCP_HostPort", CStr(port), "Port", "DBA", True), LastMessage())
+            Dim n As Integer = nr
             RunOnSta(Sub()
                          ' the file dialog of Laden: the module file typed in and opened
                          Dim f As deviceF = Global.els4.My.MyProject.Forms.deviceF
@@ -93,13 +109,13 @@ Public Class SpsConfigTests
                                                                    ' (Buttons_Enable): run what each button runs
                                                                    Dim bf As Reflection.BindingFlags = Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance
                                                                    GetType(deviceF).GetMethod("cmdLoadSPS_Click", bf).Invoke(f, {f.cmdLoadSPS, EventArgs.Empty})
-                                                                   chosen = f.cbSPSConfig.Text
+                                                                   ch = f.cbSPSConfig.Text
                                                                    GetType(deviceF).GetMethod("cmdConfigSPS_Click", bf).Invoke(f, {f.cmdConfigSPS, EventArgs.Empty})
                                                                    f.Unload()
                                                                End Sub)
                                              End Sub
                          Try
-                             DEVICE1.Edit_Device(nr)
+                             DEVICE1.Edit_Device(n)
                          Finally
                              tm.Stop()
                          End Try
@@ -113,6 +129,28 @@ Public Class SpsConfigTests
         Finally
             sim.StandardInput.WriteLine("quit")
             If Not sim.WaitForExit(5000) Then sim.Kill()
+            chosen = ch
+        End Try
+        Return kept
+    End Function
+
+    ''' <summary>
+    ''' Laden of a module file, chosen, then Steuerung konfigurieren: the settings saved, the door
+    ''' written with the module's memory (opened with "60", locked with "61" at its byte 0), its
+    ''' five parameters and its name.
+    ''' </summary>
+    <Fact>
+    Public Sub ConfigureWritesTheLoadedModuleIntoAnAcmDoor()
+        Dim eep As String = "6020" & String.Concat(Enumerable.Range(2, 198).Select(Function(i) i.ToString("X2")))
+        Dim file As String = ModuleFile(eep, "0A001E00320064000500" & New String("0"c, 46))
+        Dim nr As Integer
+        Dim chosen As String = Nothing
+        Dim kept As New List(Of String)
+        Dim before As Integer = Len(LastMessage())
+        Try
+            Exec("delete from quadalin.SPS_Config_ACM where Beschreibung=?", Desc)
+            kept = Configure(DevTyp, file, nr, chosen)
+        Finally
             Exec("delete from quadalin.ACM_SPS_Zuordnung where DeviceNr=?", nr)
             Exec("delete from quadalin.SPS_Config_ACM where Beschreibung=?", Desc)
             Exec("delete from quadalin.Journal where Vorgang like '%12E1%'")
@@ -131,6 +169,43 @@ Public Class SpsConfigTests
         Assert.Contains("sps Q8 " & String.Concat(Encoding.ASCII.GetBytes(Desc.PadRight(32)).Select(Function(c) c.ToString("X2"))), kept)
         ' its five parameters as the page shows them from the module's Z66 (times flagged "0" in tenths)
         Assert.Equal({"sps T8 00 00000A", "sps T8 01 01001E", "sps T8 02 020032", "sps T8 03 030064", "sps T8 04 040005"}, kept.Where(Function(s) s.StartsWith("sps T8 ")))
+    End Sub
+
+    ''' <summary>
+    ''' The same for an OEM door (type 15) new to the module: the page shows the module's four
+    ''' times and time zone, so the door keeps the module's memory as loaded and its assignment the
+    ''' module's times.
+    ''' </summary>
+    <Fact>
+    Public Sub ConfigureWritesTheLoadedModuleIntoAnOemDoor()
+        ' what the loader checks (6020 at 1, 3400 at 9, 20 at 17, 4200..4203 at 23, 31, 39, 47);
+        ' time zone 00 at 11, times 10, 30, 50, 100 low byte first at 27, 35, 43, 51
+        Dim eep As String = "60200000340000002000004200" & "0A00" & "4201" & "1E00" & "4202" & "3200" & "4203" & "6400" & String.Concat(Enumerable.Range(27, 60).Select(Function(i) i.ToString("X2")))
+        Dim file As String = OemModuleFile(eep)
+        Dim nr As Integer
+        Dim chosen As String = Nothing
+        Dim kept As New List(Of String)
+        Dim times As String = Nothing
+        Dim DbError As Boolean
+        Dim before As Integer = Len(LastMessage())
+        Try
+            Exec("delete from quadalin.SPS_Config_OEM where Beschreibung=?", Desc)
+            kept = Configure("15", file, nr, chosen)
+            times = String.Join(" ", {"Z1", "Z2", "Z3", "Z4", "ZeitzonenNr"}.Select(Function(c) ELS_4.Get_Field("quadalin.OEM_SPS_Zuordnung", c, "where DeviceNr=" & nr, DbError)))
+        Finally
+            Exec("delete from quadalin.OEM_SPS_Zuordnung where DeviceNr=?", nr)
+            Exec("delete from quadalin.SPS_Config_OEM where Beschreibung=?", Desc)
+            Exec("delete from quadalin.Journal where Vorgang like '%12E1%'")
+            Exec("delete from quadalin.Device_History where DeviceNr=?", nr)
+            Exec("delete from quadalin.Devices where DeviceNr=?", nr)
+            IO.File.Delete(file)
+        End Try
+        Dim shown As String = Mid(LastMessage(), before + 1)
+        Assert.True(chosen IsNot Nothing AndAlso chosen.Contains(Desc), chosen & vbLf & String.Join(vbLf, kept) & vbLf & shown)
+        Assert.Contains(ELS_4.LG(163), shown)
+        ' the door keeps the module's memory as loaded, locked; the assignment the module's times
+        Assert.Contains("sps memory 61" & Mid(eep, 3), kept)
+        Assert.Equal("10 30 50 100 0", times)
     End Sub
 
 End Class
