@@ -69,9 +69,14 @@ Partial Module SPS1
             ' ACM keeps them in Z66 as Insert_SPS_Config_Zuo writes it (hex at 1, 3, 7, 11, the time
             ' zone at SPS_ZZ_OFS_ACM; a time flagged "1" in Tag 2 as entered), the configuration's Z66
             ' until the device has one; OEM the configuration's times and time zone (kept as the
-            ' assignment keeps them) until the device has its own
+            ' assignment keeps them), MFS those in its TAB_VZ (times low byte first, the time zone
+            ' at 17), until the device has its own
             If ACM Then w = If(found > 0, rec(1, 1), CStr(.lblSPS(1).Tag))
             If n = 4 AndAlso found = 0 Then rec = cfg : found = cfgFound
+            If n = 8 AndAlso found = 0 AndAlso cfgFound > 0 Then
+                w = CStr(.lblSPS(0).Tag) : found = 1
+                For zx = 0 To 4 : rec(1, zx + 1) = CStr(valHexStrI(If(zx < 4, Mid(w, zx * 4 + 3, 2) & Mid(w, zx * 4 + 1, 2), Mid(w, 17, 2)))) : Next zx
+            End If
             For zx = 0 To 4
                 If ACM Then
                     t = CStr(valHexStrI(Mid(w, Choose(zx + 1, 1, 3, 7, 11, SPS_ZZ_OFS_ACM), If(zx = 0, 2, 4))))

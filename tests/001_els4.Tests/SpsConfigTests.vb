@@ -208,4 +208,57 @@ Public Class SpsConfigTests
         Assert.Equal("10 30 50 100 0", times)
     End Sub
 
+    ''' <summary>
+    ''' A module file of a type-12 door (.sps, 1374 bytes as Load_SPS_Config_deviceF reads it):
+    ''' description, contact texts, the timers' flags and texts, four more texts (60 characters
+    ''' each), then TAB_VZ (the four times low byte first and the time zone), the AND and OR
+    ''' tables with their inversions.
+    ''' </summary>
+    Private Shared Function MfsModuleFile(ByVal tabVZ As String) As String
+        Dim b As New List(Of Byte)
+        Dim txt As Func(Of String, Integer, Byte()) = Function(s, n) Encoding.ASCII.GetBytes(s.PadRight(n, "0"c))
+        b.AddRange(Encoding.ASCII.GetBytes(Desc.PadRight(60)))
+        b.AddRange(Encoding.ASCII.GetBytes(New String(" "c, 480) & "1111" & New String(" "c, 480)))
+        b.AddRange(txt(tabVZ, 18))
+        b.AddRange(txt("", 160 + 6 + 160 + 6))
+        Dim f As String = Path.Combine(Path.GetTempPath(), "gr_spstest.sps")
+        File.WriteAllBytes(f, b.ToArray())
+        Return f
+    End Function
+
+    ''' <summary>
+    ''' The same for a type-12 door new to the module: the page shows the module's four times and
+    ''' time zone (its TAB_VZ), so the door keeps TAB_VZ as loaded and its assignment the module's
+    ''' times.
+    ''' </summary>
+    <Fact>
+    Public Sub ConfigureWritesTheLoadedModuleIntoAType12Door()
+        ' times 10, 30, 50, 100 (low byte first), time zone 3
+        Dim tabVZ As String = "0A001E003200640003"
+        Dim file As String = MfsModuleFile(tabVZ)
+        Dim nr As Integer
+        Dim chosen As String = Nothing
+        Dim kept As New List(Of String)
+        Dim times As String = Nothing
+        Dim DbError As Boolean
+        Dim before As Integer = Len(LastMessage())
+        Try
+            Exec("delete from quadalin.SPS_Config where Beschreibung=?", Desc)
+            kept = Configure("12", file, nr, chosen)
+            times = String.Join(" ", {"Z1", "Z2", "Z3", "Z4", "ZeitzonenNr"}.Select(Function(c) ELS_4.Get_Field("quadalin.MFS_SPS_Zuordnung", c, "where DeviceNr=" & nr, DbError)))
+        Finally
+            Exec("delete from quadalin.MFS_SPS_Zuordnung where DeviceNr=?", nr)
+            Exec("delete from quadalin.SPS_Config where Beschreibung=?", Desc)
+            Exec("delete from quadalin.Journal where Vorgang like '%12E1%'")
+            Exec("delete from quadalin.Device_History where DeviceNr=?", nr)
+            Exec("delete from quadalin.Devices where DeviceNr=?", nr)
+            IO.File.Delete(file)
+        End Try
+        Dim shown As String = Mid(LastMessage(), before + 1)
+        Assert.True(chosen IsNot Nothing AndAlso chosen.Contains(Desc), chosen & vbLf & String.Join(vbLf, kept) & vbLf & shown)
+        Assert.Contains(ELS_4.LG(163), shown)
+        Assert.Contains("sps F8 " & tabVZ, kept)
+        Assert.Equal("10 30 50 100 3", times)
+    End Sub
+
 End Class
