@@ -66,27 +66,27 @@ Public Class SpsConfigTests
     End Function
 
     ''' <summary>
-    ''' A door (type, serial) on devsim, its row written by the program's own routines (nr), its
+    ''' A door (type, serial) on devsim, its row written by the program's own routines, its
     ''' dialog opened with Edit_Device: Laden of the module file (its file dialog answered), the
     ''' configuration chosen noted, Steuerung konfigurieren, closed. Gives what the door keeps
-    ''' (devsim show).
+    ''' (devsim show), its assignment's times (table zuo) and the messages shown; the rows of the
+    ''' configuration (table cfg), the assignment and the door are deleted.
     ''' </summary>
-    Private Function Configure(ByVal typ As String, ByVal file As String, ByRef nr As Integer, ByRef chosen As String) As List(Of String)
+    Private Function Configure(ByVal typ As String, ByVal file As String, ByVal cfg As String, ByVal zuo As String, ByRef chosen As String, ByRef times As String, ByRef shown As String) As List(Of String)
         LoginForJobs(fx)
+        Dim nr As Integer
+        Dim DbError As Boolean
+        Dim before As Integer = Len(LastMessage())
+        Exec("delete from quadalin." & cfg & " where Beschreibung=?", Desc)
         Assert.True(ELS_4.DEMO_VERSION)
         DC.xSock1.ConnectTimeout = 10
         Dim u As New UdpClient(New IPEndPoint(IPAddress.Loopback, 0))
         Dim port As Integer = CType(u.Client.LocalEndPoint, IPEndPoint).Port
         u.Close()
-        Dim psi As New ProcessStartInfo("mono", """" & Path.Combine(Path.GetDirectoryName(New Uri(GetType(SpsConfigTests).Assembly.CodeBase).LocalPath), "devsim.exe") & """ /dev=" & typ & DevSNr & " /tcp=0 /thk=0 /udp=" & port)
-        psi.UseShellExecute = False
-        psi.RedirectStandardInput = True
-        psi.RedirectStandardOutput = True
-        Dim sim As Process = Process.Start(psi)
+        Dim sim As Process = StartSim("/dev=" & typ & DevSNr & " /tcp=0 /thk=0 /udp=" & port, Nothing)
         Dim kept As New List(Of String)
         Dim ch As String = Nothing
         Try
-            Assert.Equal("ready", sim.StandardOutput.ReadLine())
             Assert.True(DEVICE1.Insert_Device_Dummy(typ, DevSNr, "SPS-Tür 12E1", 1, "DBA", 0, 0, nr, True), "Insert_Device_Dummy" & vbLf & LastMessage())
             Assert.True(DEVICE1.Update_DeviceFeldX(typ, nr, "TCP_HostAdresse", "127.0.0.1", "IP", "DBA", True), LastMessage())
             Assert.True(DEVICE1.Update_DeviceFeldX(typ, nr, "TCP_HostPort", CStr(port), "Port", "DBA", True), LastMessage())
@@ -120,16 +120,19 @@ Public Class SpsConfigTests
                              tm.Stop()
                          End Try
                      End Sub)
-            sim.StandardInput.WriteLine("show")
-            Do
-                Dim s As String = sim.StandardOutput.ReadLine()
-                If s Is Nothing OrElse s = "ok" Then Exit Do
-                kept.Add(s)
-            Loop
+            kept = Show(sim)
+            ' the times and time zone of the door's assignment (Z66 for ACM)
+            If zuo <> "ACM_SPS_Zuordnung" Then times = String.Join(" ", {"Z1", "Z2", "Z3", "Z4", "ZeitzonenNr"}.Select(Function(c) ELS_4.Get_Field("quadalin." & zuo, c, "where DeviceNr=" & nr, DbError)))
         Finally
-            sim.StandardInput.WriteLine("quit")
-            If Not sim.WaitForExit(5000) Then sim.Kill()
+            StopSim(sim)
             chosen = ch
+            Exec("delete from quadalin." & zuo & " where DeviceNr=?", nr)
+            Exec("delete from quadalin." & cfg & " where Beschreibung=?", Desc)
+            Exec("delete from quadalin.Journal where Vorgang like '%12E1%'")
+            Exec("delete from quadalin.Device_History where DeviceNr=?", nr)
+            Exec("delete from quadalin.Devices where DeviceNr=?", nr)
+            IO.File.Delete(file)
+            shown = Mid(LastMessage(), before + 1)
         End Try
         Return kept
     End Function
@@ -143,22 +146,8 @@ Public Class SpsConfigTests
     Public Sub ConfigureWritesTheLoadedModuleIntoAnAcmDoor()
         Dim eep As String = "6020" & String.Concat(Enumerable.Range(2, 198).Select(Function(i) i.ToString("X2")))
         Dim file As String = ModuleFile(eep, "0A001E00320064000500" & New String("0"c, 46))
-        Dim nr As Integer
-        Dim chosen As String = Nothing
-        Dim kept As New List(Of String)
-        Dim before As Integer = Len(LastMessage())
-        Try
-            Exec("delete from quadalin.SPS_Config_ACM where Beschreibung=?", Desc)
-            kept = Configure(DevTyp, file, nr, chosen)
-        Finally
-            Exec("delete from quadalin.ACM_SPS_Zuordnung where DeviceNr=?", nr)
-            Exec("delete from quadalin.SPS_Config_ACM where Beschreibung=?", Desc)
-            Exec("delete from quadalin.Journal where Vorgang like '%12E1%'")
-            Exec("delete from quadalin.Device_History where DeviceNr=?", nr)
-            Exec("delete from quadalin.Devices where DeviceNr=?", nr)
-            IO.File.Delete(file)
-        End Try
-        Dim shown As String = Mid(LastMessage(), before + 1)
+        Dim chosen As String = Nothing, times As String = Nothing, shown As String = Nothing
+        Dim kept As List(Of String) = Configure(DevTyp, file, "SPS_Config_ACM", "ACM_SPS_Zuordnung", chosen, times, shown)
         Dim info As String = chosen & vbLf & String.Join(vbLf, kept) & vbLf & shown
         ' the module loaded and chosen, the settings saved, not refused as invalid
         Assert.True(chosen IsNot Nothing AndAlso chosen.Contains(Desc), info)
@@ -182,25 +171,8 @@ Public Class SpsConfigTests
         ' time zone 00 at 11, times 10, 30, 50, 100 low byte first at 27, 35, 43, 51
         Dim eep As String = "60200000340000002000004200" & "0A00" & "4201" & "1E00" & "4202" & "3200" & "4203" & "6400" & String.Concat(Enumerable.Range(27, 60).Select(Function(i) i.ToString("X2")))
         Dim file As String = OemModuleFile(eep)
-        Dim nr As Integer
-        Dim chosen As String = Nothing
-        Dim kept As New List(Of String)
-        Dim times As String = Nothing
-        Dim DbError As Boolean
-        Dim before As Integer = Len(LastMessage())
-        Try
-            Exec("delete from quadalin.SPS_Config_OEM where Beschreibung=?", Desc)
-            kept = Configure("15", file, nr, chosen)
-            times = String.Join(" ", {"Z1", "Z2", "Z3", "Z4", "ZeitzonenNr"}.Select(Function(c) ELS_4.Get_Field("quadalin.OEM_SPS_Zuordnung", c, "where DeviceNr=" & nr, DbError)))
-        Finally
-            Exec("delete from quadalin.OEM_SPS_Zuordnung where DeviceNr=?", nr)
-            Exec("delete from quadalin.SPS_Config_OEM where Beschreibung=?", Desc)
-            Exec("delete from quadalin.Journal where Vorgang like '%12E1%'")
-            Exec("delete from quadalin.Device_History where DeviceNr=?", nr)
-            Exec("delete from quadalin.Devices where DeviceNr=?", nr)
-            IO.File.Delete(file)
-        End Try
-        Dim shown As String = Mid(LastMessage(), before + 1)
+        Dim chosen As String = Nothing, times As String = Nothing, shown As String = Nothing
+        Dim kept As List(Of String) = Configure("15", file, "SPS_Config_OEM", "OEM_SPS_Zuordnung", chosen, times, shown)
         Assert.True(chosen IsNot Nothing AndAlso chosen.Contains(Desc), chosen & vbLf & String.Join(vbLf, kept) & vbLf & shown)
         Assert.Contains(ELS_4.LG(163), shown)
         ' the door keeps the module's memory as loaded, locked; the assignment the module's times
@@ -236,25 +208,8 @@ Public Class SpsConfigTests
         ' times 10, 30, 50, 100 (low byte first), time zone 3
         Dim tabVZ As String = "0A001E003200640003"
         Dim file As String = MfsModuleFile(tabVZ)
-        Dim nr As Integer
-        Dim chosen As String = Nothing
-        Dim kept As New List(Of String)
-        Dim times As String = Nothing
-        Dim DbError As Boolean
-        Dim before As Integer = Len(LastMessage())
-        Try
-            Exec("delete from quadalin.SPS_Config where Beschreibung=?", Desc)
-            kept = Configure("12", file, nr, chosen)
-            times = String.Join(" ", {"Z1", "Z2", "Z3", "Z4", "ZeitzonenNr"}.Select(Function(c) ELS_4.Get_Field("quadalin.MFS_SPS_Zuordnung", c, "where DeviceNr=" & nr, DbError)))
-        Finally
-            Exec("delete from quadalin.MFS_SPS_Zuordnung where DeviceNr=?", nr)
-            Exec("delete from quadalin.SPS_Config where Beschreibung=?", Desc)
-            Exec("delete from quadalin.Journal where Vorgang like '%12E1%'")
-            Exec("delete from quadalin.Device_History where DeviceNr=?", nr)
-            Exec("delete from quadalin.Devices where DeviceNr=?", nr)
-            IO.File.Delete(file)
-        End Try
-        Dim shown As String = Mid(LastMessage(), before + 1)
+        Dim chosen As String = Nothing, times As String = Nothing, shown As String = Nothing
+        Dim kept As List(Of String) = Configure("12", file, "SPS_Config", "MFS_SPS_Zuordnung", chosen, times, shown)
         Assert.True(chosen IsNot Nothing AndAlso chosen.Contains(Desc), chosen & vbLf & String.Join(vbLf, kept) & vbLf & shown)
         Assert.Contains(ELS_4.LG(163), shown)
         Assert.Contains("sps F8 " & tabVZ, kept)
