@@ -13,7 +13,9 @@ Public Class DeviceDialogTests
 
     ''' <summary>
     ''' The heading of a device opened for editing tells so (els4.lg 200, as 998 does for an area
-    ''' or a modem); it read "… wird geschrieben …" while nothing was written.
+    ''' or a modem); it read "… wird geschrieben …" while nothing was written. The SPS page names
+    ''' the unit of its four times (els4.lg 0225 beside each field, 24 pixels wide) whole; it read
+    ''' "Seku".
     ''' </summary>
     <Fact>
     Public Sub EditedDeviceIsHeadedAsEdited()
@@ -21,38 +23,13 @@ Public Class DeviceDialogTests
         Dim nr As Integer
         Assert.True(DEVICE1.Insert_Device_Dummy("32", "0000B013", "W13 Dialog", 1, "DBA", 0, 0, nr, True), "Insert_Device_Dummy" & vbLf & LastMessage())
         Dim heading As String = Nothing
-        Try
-            RunOnSta(Sub()
-                         ELS_4.deviceF_loaded = False
-                         Dim f As deviceF = Global.els4.My.MyProject.Forms.deviceF
-                         AddHandler f.Shown, Sub() f.BeginInvoke(Sub()
-                                                                     heading = f.lblAction.Text
-                                                                     f.Unload()
-                                                                 End Sub)
-                         DEVICE1.Edit_Device(nr)
-                     End Sub)
-        Finally
-            Exec("delete from quadalin.Devices where DeviceNr=?", nr)
-            Exec("delete from quadalin.Device_History where DeviceNr=?", nr)
-        End Try
-        Assert.Equal("W13 Dialog bearbeiten", heading)
-    End Sub
-
-    ''' <summary>
-    ''' The SPS page names the unit of its four times (els4.lg 0225 beside each field, 24 pixels
-    ''' wide) whole; it read "Seku".
-    ''' </summary>
-    <Fact>
-    Public Sub SpsPageShowsTheUnitOfItsTimesWhole()
-        LoginForJobs(fx)
-        Dim nr As Integer
-        Assert.True(DEVICE1.Insert_Device_Dummy("15", "0000B015", "W13 Einheit", 1, "DBA", 0, 0, nr, True), "Insert_Device_Dummy" & vbLf & LastMessage())
         Dim cut As New List(Of String)
         Try
             RunOnSta(Sub()
                          ELS_4.deviceF_loaded = False
                          Dim f As deviceF = Global.els4.My.MyProject.Forms.deviceF
                          AddHandler f.Shown, Sub() f.BeginInvoke(Sub()
+                                                                     heading = f.lblAction.Text
                                                                      For i As Integer = 25 To 28
                                                                          Dim l As Label = f.lblEdit(i)
                                                                          If l.Text = "" OrElse TextRenderer.MeasureText(l.Text, l.Font, Size.Empty, TextFormatFlags.NoPadding).Width > l.Width Then cut.Add(i & ": " & l.Text)
@@ -65,6 +42,7 @@ Public Class DeviceDialogTests
             Exec("delete from quadalin.Devices where DeviceNr=?", nr)
             Exec("delete from quadalin.Device_History where DeviceNr=?", nr)
         End Try
+        Assert.Equal("W13 Dialog bearbeiten", heading)
         Assert.Empty(cut)
     End Sub
 
