@@ -247,7 +247,7 @@ lstDevice_Delete12_Exit:
                                     ' A failed insert rolls back every item handled so far in this
                                     ' loop and leaves without refreshing the lists.
                                     If DEVICE1.Insert_Device_Zuordnung(device.DeviceNr, DevNr, bediener, MandantNr, False, nz_new, nz_other) Then
-                                        DEVICE1.Insert_Device_lv12(els4F.lv1, els4F.lv2, DevNr, False)
+                                        If IsHheldList = False And IsAreaList = False And IsModemList = False Then DEVICE1.Insert_Device_lv12(els4F.lv1, els4F.lv2, DevNr, False)
                                     Else
                                         DATABASE.Rollback()
                                         MousePointer = 0

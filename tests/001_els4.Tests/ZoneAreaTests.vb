@@ -3,12 +3,15 @@ Imports els4
 ' Konfiguration > Feiertage, a calendar's school holidays (Ferien) as the walk of the time zones,
 ' areas and calendars found them wrong: the clash with a stored period was named in the raw
 ' timestamps of the table, and a period lying inside a stored one was stored beside it while
-' one overlapping the stored one's start was refused as already there.
+' one overlapping the stored one's start was refused as already there. Konfiguration > Bereiche:
+' a door assigned on an area's Geräte tab was added to the list of the areas.
 Public Class ZoneAreaTests
     Implements IClassFixture(Of StartFixture)
 
     Private ReadOnly fx As StartFixture
     Private Const TestKalenderNr As Integer = 95
+    Private Const TestAreaNr As Integer = 19561
+    Private Const TestDoorNr As Integer = 19562
 
     Public Sub New(ByVal f As StartFixture)
         fx = f
@@ -89,5 +92,64 @@ Public Class ZoneAreaTests
         End Try
         Assert.Contains("22.03." & y & " - 02.04." & y, LastMessage())
         Assert.Equal(1, stored)
+    End Sub
+
+    ''' <summary>
+    ''' Konfiguration > Bereiche, an area opened and a door assigned on its Geräte tab (Einfg in its
+    ''' list, the door chosen in the selection, OK, the question answered Yes): the main list still
+    ''' shows the areas only.
+    ''' </summary>
+    <Fact>
+    Public Sub DoorAssignedToAnAreaStaysOutOfTheAreaList()
+        LoginForJobs(fx)
+        Dim clean As Action = Sub()
+                                  Exec("delete from quadalin.Device_Zuordnung where HandheldNr=? or DeviceNr=?", TestAreaNr, TestDoorNr)
+                                  Exec("delete from quadalin.Device_History where DeviceNr in (?, ?)", TestAreaNr, TestDoorNr)
+                                  Exec("delete from quadalin.Devices where DeviceNr in (?, ?)", TestAreaNr, TestDoorNr)
+                              End Sub
+        clean()
+        Exec("insert into quadalin.Devices (DeviceNr, DeviceTyp, DeviceSerienNr, TCP_HostPort, Beschreibung, LineNr, Max_Transponder, FTagKalenderNr, Status, ZE_Buchung, LetzteAenderung_von, MandantNr) values (?, 'FF', '00001956', '0', 'Listbereich', 0, 0, 1, 1, 0, 'DBA', 0)", TestAreaNr)
+        Exec("insert into quadalin.Devices (DeviceNr, DeviceTyp, DeviceSerienNr, TCP_HostPort, Beschreibung, LineNr, Max_Transponder, FTagKalenderNr, Status, ZE_Buchung, LetzteAenderung_von, MandantNr) values (?, '32', '0000B956', '0', 'Listtür', 0, 1000, 1, 1, 0, 'DBA', 0)", TestDoorNr)
+        Dim assigned As String = "", listed As New List(Of String)
+        Try
+            RunOnSta(Sub()
+                         Dim m As els4F = MainWindow()
+                         m.Select_tv1("tvlv-area", False, False)
+                         Dim s As selectF = Global.els4.My.MyProject.Forms.selectF
+                         ELS_4.selectF_loaded = False           ' this thread's dialogs are new ones
+                         AddHandler s.Shown, Sub() s.BeginInvoke(Sub()
+                                                                    For Each it As ListViewItem In s.lvSelect.ListItems
+                                                                        it.Selected = (it.Name = "D-32-" & TestDoorNr)
+                                                                    Next
+                                                                    s.cmdOK.PerformClick()
+                                                                End Sub)
+                         Dim f As deviceF = Global.els4.My.MyProject.Forms.deviceF
+                         ELS_4.deviceF_loaded = False
+                         AddHandler f.Shown, Sub() f.BeginInvoke(Sub()
+                                                                    ' Einfg in the list of the Geräte tab; its question is shown and answered Yes
+                                                                    ELS_4.AUTO_DB_BACKUP = False
+                                                                    Dim tm As System.Windows.Forms.Timer = AnswerMessageBoxes(Function(text) DialogResult.Yes)
+                                                                    GetType(Control).GetMethod("OnKeyDown", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(f.lstDevice, {New KeyEventArgs(Keys.Insert)})
+                                                                    tm.Stop()
+                                                                    ELS_4.AUTO_DB_BACKUP = True
+                                                                    If f.lstDevice.ListCount > 0 Then assigned = f.lstDevice.List(0)
+                                                                    f.cmdEsc.PerformClick()
+                                                                End Sub)
+                         DEVICE1.Edit_Device(TestAreaNr)
+                         For Each lv As skctrl4.ctrl_lv In {m.lv1, m.lv2}         ' the upper and the lower list
+                             For Each it As ListViewItem In lv.ListItems
+                                 listed.Add(lv.Name & " " & it.Text)
+                             Next
+                         Next
+                         f.Dispose()
+                         s.Dispose()
+                     End Sub)
+        Finally
+            ELS_4.AUTO_DB_BACKUP = True
+            clean()
+        End Try
+        Assert.True(assigned.StartsWith("Listtür"), "not assigned: " & assigned & vbLf & LastMessage())
+        Assert.Equal(2, listed.Where(Function(t) t.EndsWith(" Listbereich")).Count())
+        Assert.DoesNotContain(listed, Function(t) t.EndsWith(" Listtür"))
     End Sub
 End Class
