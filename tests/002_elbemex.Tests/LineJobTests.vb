@@ -67,6 +67,16 @@ Public Class LineJobTests
     End Sub
 
     ''' <summary>
+    ''' DS for all doors (001 deletes a person: transponder and name) logs the transponder with
+    ''' lg(71), which read "Gültig bis:".
+    ''' </summary>
+    <Fact>
+    Public Sub DeletedPersonsTransponderIsLoggedAsDeleted()
+        Dim log As String = WorkQueue("'DS',0,0,'0C52520031Walk, Berta'")
+        Assert.Contains("Transponder 0C.52520031 <Walk, Berta> wird gelöscht", log)
+    End Sub
+
+    ''' <summary>
     ''' A line with a UDP2 device (RD counts it in Udp2DeviceCnt) starts the port server beside it
     ''' (Start_RALVAVEL); without ralvavel.exe there the log reads lg(250), which read "wird
     ''' gesendet". At the line's end (DisconnectELSline) it reads lg(126), which read "wieder
