@@ -68,12 +68,14 @@ Public Class LineJobTests
 
     ''' <summary>
     ''' DS for all doors (001 deletes a person: transponder and name) logs the transponder with
-    ''' lg(71), which read "Gültig bis:".
+    ''' lg(71), which read "Gültig bis:"; a ZU still queued for the person (device, time zone)
+    ''' names device and zone with lg(76), which read "Transponder # gelöscht".
     ''' </summary>
     <Fact>
-    Public Sub DeletedPersonsTransponderIsLoggedAsDeleted()
-        Dim log As String = WorkQueue("'DS',0,0,'0C52520031Walk, Berta'")
+    Public Sub DeletedPersonsRowsAreLoggedWithWhatTheyCarry()
+        Dim log As String = WorkQueue("'DS',0,0,'0C52520031Walk, Berta'", "'ZU'," & DevNr & ",99931,'1'")
         Assert.Contains("Transponder 0C.52520031 <Walk, Berta> wird gelöscht", log)
+        Assert.Contains("Stammsatz 99931: Leser-Nr./Zeitzone " & DevNr & "/ 1", log)
     End Sub
 
     ''' <summary>
