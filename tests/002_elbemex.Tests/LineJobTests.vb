@@ -67,6 +67,18 @@ Public Class LineJobTests
     End Sub
 
     ''' <summary>
+    ''' DS for all doors (001 deletes a person: transponder and name) logs the transponder with
+    ''' lg(71), which read "Gültig bis:"; a ZU still queued for the person (device, time zone)
+    ''' names device and zone with lg(76), which read "Transponder # gelöscht".
+    ''' </summary>
+    <Fact>
+    Public Sub DeletedPersonsRowsAreLoggedWithWhatTheyCarry()
+        Dim log As String = WorkQueue("'DS',0,0,'0C52520031Walk, Berta'", "'ZU'," & DevNr & ",99931,'1'")
+        Assert.Contains("Transponder 0C.52520031 <Walk, Berta> wird gelöscht", log)
+        Assert.Contains("Stammsatz 99931: Leser-Nr./Zeitzone " & DevNr & "/ 1", log)
+    End Sub
+
+    ''' <summary>
     ''' A line with a UDP2 device (RD counts it in Udp2DeviceCnt) starts the port server beside it
     ''' (Start_RALVAVEL); without ralvavel.exe there the log reads lg(250), which read "wird
     ''' gesendet". At the line's end (DisconnectELSline) it reads lg(126), which read "wieder
