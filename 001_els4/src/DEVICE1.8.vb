@@ -507,7 +507,7 @@ Hist:
         ' The history window below opens only if the event dialog changed xLfdNr away from -1.
         xLfdNr = -1
         If searchF_loaded Then searchF.Unload()
-        If historyFX_loaded(ANZ_HISTORY_WINDOWS - 1) Then historyFX(ANZ_HISTORY_WINDOWS - 1).Close()
+        If historyFX_loaded(ANZ_HISTORY_WINDOWS - 1) Then historyFX(ANZ_HISTORY_WINDOWS - 1).Unload()
         If DeviceNrX = "" Then
             Call Execute_Event()
         Else
@@ -532,7 +532,7 @@ Hist:
                 If ZUGRIFFSRECHT(His_Ereignisse) = schreibrecht Then
                     ' Window slot 1 (Tag "1") is always closed and replaced by a new window with
                     ' the current device list.
-                    If historyFX_loaded(1) Then historyFX(1).Close()
+                    If historyFX_loaded(1) Then historyFX(1).Unload()
                     historyFX(1) = New historyF
                     historyFX(1).Tag = "1"
                     historyFX(1).HelpContextID = 6210  ' Hilfethema

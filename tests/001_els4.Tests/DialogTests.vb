@@ -70,6 +70,7 @@ Public Class DialogTests
         psi.RedirectStandardOutput = True
         Dim sim As Process = Process.Start(psi)
         Dim listed As New List(Of String)
+        Dim windows As Integer
         Try
             Assert.Equal("ready", sim.StandardOutput.ReadLine())
             ' the device (its events keep it in the database from one run to the next)
@@ -101,7 +102,16 @@ Public Class DialogTests
                                      listed.Add(si.Text)
                                  Next
                              Next
-                             HISTORY1.historyFX(1).Dispose()
+                             ' a second read: its window takes the place of the first one's
+                             Dim first As historyF = HISTORY1.historyFX(1)
+                             sim.StandardInput.WriteLine("card 01D2" & Now.ToString("HHmmss"))
+                             sim.StandardOutput.ReadLine()
+                             DEVICE1.Read_Events(CStr(nr))
+                             PumpUntil(Function() HISTORY1.historyFX(1) IsNot first, 30)
+                             windows = Application.OpenForms.OfType(Of historyF)().Count()
+                             For Each w As historyF In Application.OpenForms.OfType(Of historyF)().ToList()
+                                 w.Dispose()
+                             Next
                              HISTORY1.historyFX_loaded(1) = False
                          End If
                      End Sub)
@@ -110,6 +120,7 @@ Public Class DialogTests
             If Not sim.WaitForExit(5000) Then sim.Kill()
         End Try
         Assert.Contains("Dialogtest", listed)
+        Assert.Equal(1, windows)
     End Sub
 
     <Fact>
