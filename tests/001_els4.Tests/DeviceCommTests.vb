@@ -107,10 +107,15 @@ Public Class DeviceCommTests
         ' (the start fixture's unattended mode would answer it Ok, which reads nothing)
         Dim shown As New List(Of String)
         Dim taken As New List(Of String)
+        Dim labels As New List(Of String)
         Dim DbError As Boolean
         ELS_4.AUTO_DB_BACKUP = False
         Try
             RunOnSta(DialogResult.Yes, Sub()
+                                           ' the dialog's texts as it goes
+                                           With Global.els4.My.MyProject.Forms.carddevF
+                                               AddHandler .lblCardsInfo.TextChanged, Sub(s, e) labels.Add(CType(s, Label).Text)
+                                           End With
                                            DEVICE1.Execute_CarddevX(CStr(nr))
                                            ' the list the read leaves in cardreadF (a default form of this thread)
                                            With Global.els4.My.MyProject.Forms.cardreadF.lvCardread
@@ -137,6 +142,8 @@ Public Class DeviceCommTests
         Assert.False(Messages.Any(Function(m) m.Contains(ELS_4.LG(563))), info)
         Dim d As String = Today.ToString("yyyy-MM-dd")
         Assert.Equal({"1 " & d, "1 " & d}, taken)
+        ' the cards read are stored, not written
+        Assert.Contains("Transponder werden gespeichert .........." & vbCrLf & "Bitte warten ...", labels)
     End Sub
 
     ''' <summary>
