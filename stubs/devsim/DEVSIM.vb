@@ -324,7 +324,7 @@ Module DEVSIM
             Scramble(d.Typ, d.SNr, b)
             If b(2) <> d.Typ OrElse Not b.Skip(3).Take(4).SequenceEqual(d.SNr) Then Continue For
             Dim n As Integer = b(0)
-            If b(n) <> 13 OrElse b(n - 1) <> Sum(b, 2, n - 2) Then Return Nothing
+            If b(n) <> 13 OrElse b(n - 1) <> Sum(b, 2, n - 2) Then Continue For
             Dim cmd As Byte = b(7)
             Dim payload() As Byte = b.Skip(9).Take(b(8)).ToArray()
             ' the status: dalbevio asks every type with "R" itself, not "Z", and reads its data reply at once
