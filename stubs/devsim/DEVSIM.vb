@@ -388,8 +388,10 @@ Module DEVSIM
                 d.Cards.Clear()
             Case "T"
                 ' the cards it holds, 21 bytes each as "F" wrote them, five a block (block number
-                ' low byte first, from 0); past the last card the reply is empty
-                If Not IsDirect(d.Typ) OrElse p.Length < 2 Then Exit Select
+                ' low byte first, from 0), the types with the acknowledge 6 bytes each (type,
+                ' serial, zone), ten a block (its number one byte); past the last card the reply is empty
+                If Not IsDirect(d.Typ) AndAlso p.Length > 0 Then Return d.Cards.SelectMany(Function(c) c).Skip(p(0) * 60).Take(60).ToArray()
+                If p.Length < 2 Then Exit Select
                 Return d.Cards.SelectMany(Function(c) c).Skip((p(0) + p(1) * 256) * 105).Take(105).ToArray()
             Case "S"
                 ' a programming reader: the transponder in its field (two bytes 001 doesn't read,

@@ -24,7 +24,7 @@ Public Class DeviceCommTests
         Dim u As New UdpClient(New IPEndPoint(IPAddress.Loopback, 0))
         Port = CType(u.Client.LocalEndPoint, IPEndPoint).Port
         u.Close()
-        Dim psi As New ProcessStartInfo("mono", """" & Path.Combine(Path.GetDirectoryName(New Uri(GetType(DeviceCommTests).Assembly.CodeBase).LocalPath), "devsim.exe") & """ /dev=" & DevTyp & DevSNr & " /tcp=0 /thk=0 /udp=" & Port)
+        Dim psi As New ProcessStartInfo("mono", """" & Path.Combine(Path.GetDirectoryName(New Uri(GetType(DeviceCommTests).Assembly.CodeBase).LocalPath), "devsim.exe") & """ /dev=" & DevTyp & DevSNr & " /dev=12" & DevSNr & " /tcp=0 /thk=0 /udp=" & Port)
         psi.UseShellExecute = False
         psi.RedirectStandardInput = True
         psi.RedirectStandardOutput = True
@@ -39,7 +39,7 @@ Public Class DeviceCommTests
 
 
     ''' <summary>Login, els4F's start jobs, then the device row with its IP address and port.</summary>
-    Private Function PrepareDevice() As Integer
+    Private Function PrepareDevice(Optional ByVal typ As String = DevTyp) As Integer
         LoginWithConfig(fx)
         Assert.True(ELS_4.DEMO_VERSION)
         ELS_4.xLG_DB = 1
@@ -50,9 +50,9 @@ Public Class DeviceCommTests
         DC.dalbevio.SockObject = DC.xSock1
         DC.xSock1.ConnectTimeout = 10
         Dim nr As Integer
-        Assert.True(DEVICE1.Insert_Device_Dummy(DevTyp, DevSNr, "devsim", 1, "DBA", 0, 0, nr, True), "Insert_Device_Dummy" & vbLf & LastMessage())
-        Assert.True(DEVICE1.Update_DeviceFeldX(DevTyp, nr, "TCP_HostAdresse", "127.0.0.1", "IP", "DBA", True), "TCP_HostAdresse" & vbLf & LastMessage())
-        Assert.True(DEVICE1.Update_DeviceFeldX(DevTyp, nr, "TCP_HostPort", CStr(Port), "Port", "DBA", True), "TCP_HostPort" & vbLf & LastMessage())
+        Assert.True(DEVICE1.Insert_Device_Dummy(typ, DevSNr, "devsim", 1, "DBA", 0, 0, nr, True), "Insert_Device_Dummy" & vbLf & LastMessage())
+        Assert.True(DEVICE1.Update_DeviceFeldX(typ, nr, "TCP_HostAdresse", "127.0.0.1", "IP", "DBA", True), "TCP_HostAdresse" & vbLf & LastMessage())
+        Assert.True(DEVICE1.Update_DeviceFeldX(typ, nr, "TCP_HostPort", CStr(Port), "Port", "DBA", True), "TCP_HostPort" & vbLf & LastMessage())
         Return nr
     End Function
 
@@ -79,9 +79,11 @@ Public Class DeviceCommTests
     ''' new ones): each card is listed, its time zone becomes the person's right on the device and
     ''' its validity the person's, without the question of a failed take-over (LG(563)).
     ''' </summary>
-    <Fact>
-    Public Sub ReadCardsListsTheCardsWrittenBefore()
-        Dim nr As Integer = PrepareDevice()
+    <Theory>
+    <InlineData("32")>
+    <InlineData("12")>
+    Public Sub ReadCardsListsTheCardsWrittenBefore(ByVal typ As String)
+        Dim nr As Integer = PrepareDevice(typ)
         ' the cards' holders (Hitag1), valid from yesterday on
         For k As Integer = 1 To 2
             Exec("delete from quadalin.Device_Rechte where StammNr=?", 9950 + k)
@@ -101,7 +103,7 @@ Public Class DeviceCommTests
             Next
         End With
         Dim ret As String = ""
-        Assert.True(DC.Send_DalbeVio("127.0.0.1", CStr(Port), DevTyp, DevSNr, "devsim", "F", 1, 0, False, ret), ret & vbLf & LastMessage())
+        Assert.True(DC.Send_DalbeVio("127.0.0.1", CStr(Port), typ, DevSNr, "devsim", "F", 1, 0, False, ret), ret & vbLf & LastMessage())
 
         ' Datenübertragung > Karten lesen after the device selection; its question answered Yes
         ' (the start fixture's unattended mode would answer it Ok, which reads nothing)
@@ -140,7 +142,8 @@ Public Class DeviceCommTests
         Assert.True(shown.Contains("T-01.12345672." & nr), info)
         ' taken over without the question of a failed block
         Assert.False(Messages.Any(Function(m) m.Contains(ELS_4.LG(563))), info)
-        Dim d As String = Today.ToString("yyyy-MM-dd")
+        ' (a type-12 card, type, serial and zone, carries no validity: the person's stays)
+        Dim d As String = If(typ = "12", Today.AddDays(-1), Today).ToString("yyyy-MM-dd")
         Assert.Equal({"1 " & d, "1 " & d}, taken)
         ' the cards read are stored, not written
         Assert.Contains("Transponder werden gespeichert .........." & vbCrLf & "Bitte warten ...", labels)
