@@ -2,7 +2,7 @@ Imports System.Threading
 Imports els4
 
 ' A person edited from the main window's list (Bearbeiten > Ändern): after OK the list shows the
-' saved name.
+' saved name. The label between the validity's start and end fits its text (it showed 'Gült').
 Public Class PersonEditTests
     Implements IClassFixture(Of StartFixture)
 
@@ -19,11 +19,13 @@ Public Class PersonEditTests
         Exec("delete from quadalin.Stamms where StammNr=?", TestStammNr)
         Exec("insert into quadalin.Stamms (StammNr, StammTyp, TransponderTyp, TransponderSNr, Name, Vorname, MandantNr, Gueltig_von, Gueltig_bis, LetzteAenderung_von) values (?, '01', '01', ?, ?, ?, 0, ?, ?, 'DBA')",
              TestStammNr, "7E993101", "Editprobe", "Hanna", New Date(2020, 1, 1), New Date(2099, 12, 31, 23, 59, 0))
-        Dim saved As String = Nothing, listed As String = Nothing
+        Dim saved As String = Nothing, listed As String = Nothing, bis As String = Nothing, bisCut As Boolean = True
         Try
             RunOnSta(
                 Sub()
                     Dim m As els4F = EditPersonFromMainList(TestStammNr, Sub(f)
+                                                                             bis = f.lblEdit(8).Text
+                                                                             bisCut = TextRenderer.MeasureText(bis, f.lblEdit(8).Font, Size.Empty, TextFormatFlags.NoPadding).Width > f.lblEdit(8).Width
                                                                              f.txtEdit(1).Text = "Neuname"
                                                                              f.cmdOk.PerformClick()
                                                                              saved = CStr(f.Tag)
@@ -39,5 +41,6 @@ Public Class PersonEditTests
         End Try
         Assert.True(saved = "ok", "not saved" & vbLf & LastMessage())
         Assert.Equal("Neuname, Hanna", listed)
+        Assert.False(bisCut, bis)
     End Sub
 End Class
