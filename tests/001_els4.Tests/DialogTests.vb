@@ -70,7 +70,7 @@ Public Class DialogTests
         psi.RedirectStandardOutput = True
         Dim sim As Process = Process.Start(psi)
         Dim listed As New List(Of String)
-        Dim windows As Integer
+        Dim firstOpen As Boolean = True
         Try
             Assert.Equal("ready", sim.StandardOutput.ReadLine())
             ' the device (its events keep it in the database from one run to the next)
@@ -108,7 +108,7 @@ Public Class DialogTests
                              sim.StandardOutput.ReadLine()
                              DEVICE1.Read_Events(CStr(nr))
                              PumpUntil(Function() HISTORY1.historyFX(1) IsNot first, 30)
-                             windows = Application.OpenForms.OfType(Of historyF)().Count()
+                             firstOpen = Application.OpenForms.OfType(Of historyF)().Contains(first)
                              For Each w As historyF In Application.OpenForms.OfType(Of historyF)().ToList()
                                  w.Dispose()
                              Next
@@ -120,7 +120,7 @@ Public Class DialogTests
             If Not sim.WaitForExit(5000) Then sim.Kill()
         End Try
         Assert.Contains("Dialogtest", listed)
-        Assert.Equal(1, windows)
+        Assert.False(firstOpen)
     End Sub
 
     <Fact>
