@@ -61,17 +61,7 @@ Public Class DeviceCommTests
     ''' is read into Messages and answered with answer.
     ''' </summary>
     Private Sub RunOnSta(ByVal answer As DialogResult, ByVal job As ThreadStart)
-        Els4Test.RunOnSta(Sub()
-                              Dim tm As System.Windows.Forms.Timer = AnswerMessageBoxes(Function(text)
-                                                                                            Messages.Add(text)
-                                                                                            Return answer
-                                                                                        End Function)
-                              Try
-                                  job()
-                              Finally
-                                  tm.Stop()
-                              End Try
-                          End Sub)
+        Els4Test.RunOnSta(Messages, answer, job)
     End Sub
 
     ''' <summary>

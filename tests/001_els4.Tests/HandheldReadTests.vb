@@ -24,26 +24,15 @@ Public Class HandheldReadTests
     Private Sub RunOnSta(ByVal job As ThreadStart)
         ELS_4.AUTO_DB_BACKUP = False
         Try
-            Els4Test.RunOnSta(Sub()
-                                  Dim tm As System.Windows.Forms.Timer = AnswerMessageBoxes(Function(text)
-                                                                                                Messages.Add(text)
-                                                                                                Return DialogResult.Yes
-                                                                                            End Function,
-                                                                                            Sub(w)
-                                                                                                If TypeOf w Is handheldF AndAlso CStr(w.Tag) = "done" Then
-                                                                                                    CType(w, handheldF).cmdEsc.PerformClick()
-                                                                                                ElseIf TypeOf w Is lvselF Then
-                                                                                                    Dim l As lvselF = CType(w, lvselF)
-                                                                                                    Messages.Add("lvselF " & l.lvSelect.ListItems.Count)
-                                                                                                    l.cmdSetAll.PerformClick() : l.cmdOk.PerformClick()
-                                                                                                End If
-                                                                                            End Sub)
-                                  Try
-                                      job()
-                                  Finally
-                                      tm.Stop()
-                                  End Try
-                              End Sub)
+            Els4Test.RunOnSta(Messages, DialogResult.Yes, job, Sub(w)
+                                                                   If TypeOf w Is handheldF AndAlso CStr(w.Tag) = "done" Then
+                                                                       CType(w, handheldF).cmdEsc.PerformClick()
+                                                                   ElseIf TypeOf w Is lvselF Then
+                                                                       Dim l As lvselF = CType(w, lvselF)
+                                                                       Messages.Add("lvselF " & l.lvSelect.ListItems.Count)
+                                                                       l.cmdSetAll.PerformClick() : l.cmdOk.PerformClick()
+                                                                   End If
+                                                               End Sub)
         Finally
             ELS_4.AUTO_DB_BACKUP = True
         End Try

@@ -98,6 +98,24 @@ Public Module Els4Test
         Return nr
     End Function
 
+        ''' <summary>
+    ''' RunOnSta with each message box the job shows read into messages and answered with answer;
+    ''' other forms go to other.
+    ''' </summary>
+    Public Sub RunOnSta(ByVal messages As List(Of String), ByVal answer As DialogResult, ByVal job As ThreadStart, Optional ByVal other As Action(Of Form) = Nothing)
+        RunOnSta(Sub()
+                     Dim tm As System.Windows.Forms.Timer = AnswerMessageBoxes(Function(text)
+                                                                                   messages.Add(text)
+                                                                                   Return answer
+                                                                               End Function, other)
+                     Try
+                         job()
+                     Finally
+                         tm.Stop()
+                     End Try
+                 End Sub)
+    End Sub
+
     ''' <summary>Runs a job that shows (modal) forms on an STA thread of its own.</summary>
     Public Sub RunOnSta(ByVal job As ThreadStart)
         Dim ex As Exception = Nothing
