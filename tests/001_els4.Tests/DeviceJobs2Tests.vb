@@ -256,6 +256,8 @@ Public Class DeviceJobs2Tests
             Exec("delete from quadalin.Stamms where TransponderTyp='0C' and TransponderSNr='5A5A12D1'")
             ELS_4.PRO_TRSMODE_INTELLIGENT = True
             Assert.True(STAMM1.Insert_Stamm_Dummy(1, "01", "0C", "5A5A12D1", "Hitagtest", "Hanna", "", "", "", "9922", "DBA", 0, StammNr, True), LastMessage())
+            ' the tag was on the blacklist (a person deleted before): programming takes it off
+            Exec("insert into quadalin.Stamm_Blacklist (TransponderTypSNr, LetzteAenderung_am) values ('0C5A5A12D1', ?)", Now.AddDays(-1))
             sim.StandardInput.WriteLine("tag 0C5A5A12D1")
             Assert.Equal("ok", sim.StandardOutput.ReadLine())
             Dim rep As String = Path.GetFullPath(ELS_4.TS_SESSION_ID & "HitagSTrsProgCheck.txt")
@@ -290,7 +292,9 @@ Public Class DeviceJobs2Tests
             StopSim(sim)
             Exec("delete from quadalin.Stamms where StammNr=?", StammNr)
             Exec("delete from quadalin.Stamm_History where TransponderTypSNr='0C5A5A12D1'")
-            Exec("delete from quadalin.Journal where Vorgang like '%Hitagtest, Hanna%'")
+            Exec("delete from quadalin.Stamm_Blacklist where TransponderTypSNr='0C5A5A12D1'")
+            Exec("delete from quadalin.OnlineCmd where Kommando='BL' and Parameter like '0C5A5A12D1%'")
+            Exec("delete from quadalin.Journal where Vorgang like '%Hitagtest%'")
             ' the report's editor (stubs/notepad) started by the check
             For Each p As Process In Process.GetProcesses()
                 Try
@@ -304,6 +308,8 @@ Public Class DeviceJobs2Tests
         ' validity
         Assert.True(kept.Any(Function(s) s.StartsWith("tag block 1 ") AndAlso Not s.EndsWith(New String("0"c, 32))), info)
         Assert.True(Messages.Any(Function(m) m.StartsWith(Split(ELS_4.LG(1405), "#")(0))), info)
+        ' then that it was taken off the blacklist
+        Assert.True(Messages.Any(Function(m) m.Contains("Der Transponder stand auf der Sperrliste und wurde daraus entfernt.")), info)
         ' the check lists the person
         Assert.Contains("Hitagtest", report)
         ' the person dialog gives the tag's programming time (not the text now(*))
