@@ -6,7 +6,8 @@
 '   a data reply (4 and 5 first answer a lone "A" with "a");
 '   the other types first with the 12-byte acknowledge and then with the data reply to the data
 '   request ("Z"), but the status ("R") at once. Each device keeps what it is written (clock "D", time zones "L", holidays "K",
-'   cards "F" and a handheld's "D8", "H" clears them) and gives back the clock ("E"), its status ("R", the message bit
+'   cards "F" and a handheld's "D8", "H" clears them, "G" takes off those it names (type, serial))
+'   and gives back the clock ("E"), its status ("R", the message bit
 '   set while it holds events), the events ("V", "W", "I", "J"),
 '   the cards ("T") and its version ("Q", 1.6; handhelds 4.4); a programming reader gives the transponder in its field
 '   ("S") and writes blocks to it ("Z", "Z" with bit 7, all at once "1"); the SPS module a door is
@@ -370,19 +371,24 @@ Module DEVSIM
                 If p.Length > 0 Then d.Zones(p(0)) = p
             Case "K"
                 d.Holidays = p
-            Case "F", Chr(&HC4)
+            Case "F", Chr(&HC4), "G"
                 ' each card (behind a handheld's 5 bytes of the device it carries them to: type
                 ' first) is held once: a card written again (type, serial) takes its former place.
                 ' Cards of OEM and ACM (and all that handhelds 8 and 9 carry) are 21 bytes, the
                 ' others' 6 (type, serial, zone); "D8" (&HC4, a handheld's "F" for the newer
-                ' families) carries 9 (type, serial, zone, three status bytes)
+                ' families) carries 9 (type, serial, zone, three status bytes); "G" takes the cards
+                ' it names off, OEM and ACM 5 bytes each (type, serial), the others 6 as "F"
                 Dim pre As Integer = If(d.Typ >= 4 AndAlso d.Typ <= 9, 5, 0)
                 Dim t As Byte = If(pre > 0, p.FirstOrDefault(), d.Typ)
-                Dim size As Integer = If(cmd = &HC4, 9, If(d.Typ = 8 OrElse d.Typ = 9 OrElse t = 21 OrElse t >= 49 AndAlso t <= 63, 21, 6))
+                Dim size As Integer = If(cmd = &HC4, 9, If(d.Typ = 8 OrElse d.Typ = 9 OrElse t = 21 OrElse t >= 49 AndAlso t <= 63, If(cmd = Asc("G"), 5, 21), 6))
                 For i As Integer = pre To p.Length - size Step size
                     Dim c() As Byte = p.Take(pre).Concat(p.Skip(i).Take(size)).ToArray()
                     Dim at As Integer = d.Cards.FindIndex(Function(x) x.Take(pre + 5).SequenceEqual(c.Take(pre + 5)))
-                    If at < 0 Then d.Cards.Add(c) Else d.Cards(at) = c
+                    If cmd <> Asc("G") Then
+                        If at < 0 Then d.Cards.Add(c) Else d.Cards(at) = c
+                    ElseIf at >= 0 Then
+                        d.Cards.RemoveAt(at)
+                    End If
                 Next
             Case "H"
                 d.Cards.Clear()

@@ -86,4 +86,76 @@ Public Class DevicePollTests
         End Try
     End Sub
 
+    ''' <summary>
+    ''' DS (001 deletes a person) after ZU has written two persons' cards (type 01) to both doors:
+    ''' the line sends the deleted card with "G" (ACM 5 bytes a card, type 12 six), and both doors
+    ''' keep only the other card. devsim had no "G" and kept the deleted card.
+    ''' </summary>
+    <Fact>
+    Public Sub DeletedPersonsCardLeavesTheDoors()
+        Const LineNr As Integer = 53
+        Dim port As Integer
+        Dim sim As Process = StartSim("/dev=32000053AC /dev=12000053B0", port)
+        Dim dir As String = SeedTests.StartLine(LineNr, "")
+        Dim f As onlineF = elbemex.My.MyProject.Forms.onlineF
+        Dim clean() As String = {"delete from quadalin.Device_Rechte where StammNr in (9953,9954)", "delete from quadalin.Stamms where StammNr in (9953,9954)",
+                                 "delete from quadalin.OnlineCmd where LineNr=" & LineNr, "delete from quadalin.OnlineCmd_Failed where DeviceNr in (9053,9054)",
+                                 "delete from quadalin.OnlineStat where DeviceNr in (9053,9054)", "delete from quadalin.Devices where DeviceNr in (9053,9054)"}
+        ' the doors and the cards devsim's show lists (type and serial)
+        Dim cards = Function()
+                        sim.StandardInput.WriteLine("show")
+                        Dim r As New List(Of String)
+                        Dim l As String = sim.StandardOutput.ReadLine()
+                        Do Until l Is Nothing OrElse l = "ok"
+                            If l.StartsWith("device ") OrElse l.StartsWith("cards ") Then r.Add(Left(l, If(l.StartsWith("cards "), 16, 17)))
+                            l = sim.StandardOutput.ReadLine()
+                        Loop
+                        Return String.Join("|", r)
+                    End Function
+        Try
+            For Each q As String In clean
+                WSQLLINE.SQL_ExecSqlStatement(q, 100, False, True)
+            Next
+            For Each d As String() In {New String() {"9053", "32", "000053AC"}, New String() {"9054", "12", "000053B0"}}
+                Assert.True(WSQLLINE.SQL_ExecSqlStatement("insert into quadalin.Devices values(" & d(0) & ",'" & d(1) & "','" & d(2) & "',null,'127.0.0.1','" & port & "','devsim'," & LineNr & ",1000,0,0,0,null,null,null,-256,0,0,null,null,null,null,null,null,null,null,null,1,0,'" & New String("1"c, 16) & "','" & New String("1"c, 256) & "',now(*),'DBA',0)", 0, False, True), "insert " & WSQLLINE.LastSqlError)
+            Next
+            ' two persons with rights at both doors, as 001 saves them
+            For Each n As Integer In {9953, 9954}
+                Assert.True(WSQLLINE.SQL_ExecSqlStatement("insert into quadalin.Stamms (StammNr, StammTyp, TransponderTyp, TransponderSNr, KartenNr, Name, Vorname, MandantNr, LetzteAenderung_von) values (" & n & ", '01', '01', '5353" & n & "', '" & n & "', 'Loesch', 'P" & n & "', 0, 'DBA')", 0, False, True), "insert " & WSQLLINE.LastSqlError)
+                For Each d As Integer In {9053, 9054}
+                    Assert.True(WSQLLINE.SQL_ExecSqlStatement("insert into quadalin.Device_Rechte (StammNr, DeviceNr, ZeitzonenNr) values (" & n & "," & d & ",null)", 0, False, True), "insert " & WSQLLINE.LastSqlError)
+                Next
+            Next
+            Assert.True(DEVICE1.Execute_OnlineCmd("", "", "RD", 0, 0, ""), "RD" & vbLf & f.txt1.Text)
+            ' the rows 001 queues, worked by the main loop (which polls the doors too) until none is left
+            Dim work = Sub(ByVal rows() As String)
+                           For Each v As String In rows
+                               Assert.True(WSQLLINE.SQL_ExecSqlStatement("insert into quadalin.OnlineCmd values(null,3," & LineNr & ",now(*)," & v & ")", 0, False, True), "insert " & WSQLLINE.LastSqlError)
+                           Next
+                           Dim err1 As Boolean, t As Date = Now
+                           Do While (Now - t).TotalSeconds < 20 AndAlso ONLINE1.Get_Field("quadalin.OnlineCmd", "count(*)", "where LineNr=" & LineNr, err1) <> "0"
+                               ONLINE1.Counter5 = True
+                               ONLINE1.DoMainLoop()
+                               Threading.Thread.Sleep(100)
+                           Loop
+                       End Sub
+            ' saving the two persons: their cards to both doors (ZU device, person, zone)
+            work({"'ZU',9053,9953,'1'", "'ZU',9054,9953,'1'", "'ZU',9053,9954,'1'", "'ZU',9054,9954,'1'"})
+            Assert.Equal("device 32000053AC|cards 0153539953|cards 0153539954|device 12000053B0|cards 0153539953|cards 0153539954", cards())
+            ' deleting one: the person's rows gone, DS for all doors with transponder and name
+            WSQLLINE.SQL_ExecSqlStatement("delete from quadalin.Device_Rechte where StammNr=9953", 100, False, True)
+            WSQLLINE.SQL_ExecSqlStatement("delete from quadalin.Stamms where StammNr=9953", 100, False, True)
+            work({"'DS',0,0,'0153539953Loesch, P9953'"})
+            Assert.Contains("Transponder 01.53539953 <Loesch, P9953> wird gelöscht", f.txt1.Text)
+            Assert.Equal("device 32000053AC|cards 0153539954|device 12000053B0|cards 0153539954", cards())
+        Finally
+            For Each q As String In clean
+                WSQLLINE.SQL_ExecSqlStatement(q, 100, False, True)
+            Next
+            SeedTests.StopLine(LineNr, dir)
+            sim.StandardInput.WriteLine("quit")
+            If Not sim.WaitForExit(5000) Then sim.Kill()
+        End Try
+    End Sub
+
 End Class

@@ -13,7 +13,7 @@ Public Class SeedTests
 
     ''' <summary>MainInit and InitProgram of line LineNr as DevicePollTests runs them, in a folder
     ''' of its own that gets elbemex.ini with the lines of ini.</summary>
-    Private Shared Function StartLine(ByVal LineNr As Integer, ByVal ini As String) As String
+    Friend Shared Function StartLine(ByVal LineNr As Integer, ByVal ini As String) As String
         Dim dir As String = OpenLine(LineNr, ini)
         Dim err1 As Boolean
         Assert.True(WSQLLINE.Get_DB_I8_VERSION(err1), "WSQLLINE.Get_DB_I8_VERSION")
@@ -30,7 +30,7 @@ Public Class SeedTests
         Return dir
     End Function
 
-    Private Shared Sub StopLine(ByVal LineNr As Integer, ByVal dir As String)
+    Friend Shared Sub StopLine(ByVal LineNr As Integer, ByVal dir As String)
         DEVICE1.Execute_OnlineCmd("", "", "RD", 0, 0, "")
         CloseLine(LineNr, dir)
     End Sub
