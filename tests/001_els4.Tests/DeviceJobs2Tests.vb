@@ -304,10 +304,10 @@ Public Class DeviceJobs2Tests
             Next
         End Try
         Dim info As String = String.Join(vbLf, kept.Concat(Messages)) & vbLf & LastMessage()
-        ' the header block on the tag (zeros until the other blocks are on it), the message of its
-        ' validity
+        ' the header block on the tag (zeros until the other blocks are on it), the message that its
+        ' validity was written (not 'beendet' whatever the validity dialog chose)
         Assert.True(kept.Any(Function(s) s.StartsWith("tag block 1 ") AndAlso Not s.EndsWith(New String("0"c, 32))), info)
-        Assert.True(Messages.Any(Function(m) m.StartsWith(Split(ELS_4.LG(1405), "#")(0))), info)
+        Assert.True(Messages.Any(Function(m) m.StartsWith("Gültigkeit von Hitagtest, Hanna") AndAlso m.Contains("geschrieben.")), info)
         ' then that it was taken off the blacklist
         Assert.True(Messages.Any(Function(m) m.Contains("Der Transponder stand auf der Sperrliste und wurde daraus entfernt.")), info)
         ' the check lists the person
