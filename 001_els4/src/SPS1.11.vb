@@ -4,7 +4,7 @@ Option Explicit On
 ' Loads the SPS page of deviceF for a chosen configuration (MFS, OEM, ACM), as
 ' Get_PTG_IO_Config_deviceF does for PTG: the input/output names of the configuration, the data
 ' cmdConfigSPS writes (lblSPS Tags) from the configuration's row and the device's parameters from
-' its SPS assignment.
+' its SPS assignment. With none chosen (newid 0) the page is only cleared.
 Partial Module SPS1
 
     Public Sub Get_SPS_Config_deviceF(ByVal DeviceTyp As String, ByVal newid As Integer, ByRef SPS_ConfigNr As Integer, ByVal DeviceNr As Integer)
@@ -22,15 +22,20 @@ Partial Module SPS1
         End Select
 
         With deviceF
+            ' all eight labels (and with newid 0 the five fields) cleared as Get_PTG_IO_Config_deviceF
+            ' clears them, so the page keeps nothing of the door shown before
             For zx = 0 To 7
                 t = ""
-                If zx < n Then
+                If zx < n AndAlso newid <> 0 Then
                     t = Get_SPS_IO_Desc(DeviceTyp, newid, zx + 1, 0)
                     If InStr(t, " -> ") > 0 Then t = Left(t, InStr(t, " -> ") - 1)
                 End If
                 .lblSPS(zx).Text = t
+                .ToolTip1.SetToolTip(.lblSPS(zx), "")
                 .lblSPS(zx).Tag = ""
+                If newid = 0 AndAlso zx < 5 Then .txtEdit(8 + zx).Text = "" : .txtEdit(8 + zx).Tag = ""
             Next zx
+            If newid = 0 Then Exit Sub
 
             ' The Tags cmdConfigSPS writes from, out of the chosen configuration's row as
             ' Config_SPS_OEM_ACM and Config_SPS_MFS read it. ACM: 0 HexData, 1 Z66, 2 Z1_Edit..Z4_Edit,

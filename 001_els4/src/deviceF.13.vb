@@ -66,16 +66,15 @@ Partial Friend Class deviceF
     End Sub
 
     ''' <summary>
-    ''' The stored SPS configurations of this device type in cbSPSConfig, this device's selected.
+    ''' The stored SPS configurations of this device type in cbSPSConfig, this device's selected
+    ''' and its page loaded; with none selected the page is cleared (configuration 0).
     ''' </summary>
     Private Sub Get_SPS_Config()
         Dim DbError As Boolean
         SPS_ConfigNr = SPS1.Get_SPS_ConfigNr(ELS_4.device.DeviceTyp.Value, ELS_4.device.DeviceNr, DbError)
         If DbError Then Exit Sub
         SPS1.Get_SPS_Config_cb(ELS_4.device.DeviceTyp.Value, SPS_ConfigNr, cbSPSConfig)
-        If cbSPSConfig.SelectedIndex >= 0 Then
-            SPS1.Get_SPS_Config_deviceF(ELS_4.device.DeviceTyp.Value, Compatibility.VB6.GetItemData(cbSPSConfig, cbSPSConfig.SelectedIndex), SPS_ConfigNr, ELS_4.device.DeviceNr)
-        End If
+        SPS1.Get_SPS_Config_deviceF(ELS_4.device.DeviceTyp.Value, If(cbSPSConfig.SelectedIndex >= 0, Compatibility.VB6.GetItemData(cbSPSConfig, cbSPSConfig.SelectedIndex), 0), SPS_ConfigNr, ELS_4.device.DeviceNr)
     End Sub
 
     ''' <summary>

@@ -70,11 +70,13 @@ Public Class SpsConfigTests
     ''' dialog opened with Edit_Device: Laden of the module file (its file dialog answered), the
     ''' configuration chosen noted, Steuerung konfigurieren, closed. Gives what the door keeps
     ''' (devsim show), its assignment's times (table zuo) and the messages shown; the rows of the
-    ''' configuration (table cfg), the assignment and the door are deleted.
+    ''' configuration (table cfg), the assignment and the door are deleted. With emptyTyp, a door
+    ''' of that type with no module is opened next in the same dialog: page gives its SPS page
+    ''' (each label's text, Tag and tooltip, the five fields).
     ''' </summary>
-    Private Function Configure(ByVal typ As String, ByVal file As String, ByVal cfg As String, ByVal zuo As String, ByRef chosen As String, ByRef times As String, ByRef shown As String) As List(Of String)
+    Private Function Configure(ByVal typ As String, ByVal file As String, ByVal cfg As String, ByVal zuo As String, ByRef chosen As String, ByRef times As String, ByRef shown As String, Optional ByVal emptyTyp As String = Nothing, Optional ByRef page As String = Nothing) As List(Of String)
         LoginForJobs(fx)
-        Dim nr As Integer
+        Dim nr, nr2 As Integer
         Dim DbError As Boolean
         Dim before As Integer = Len(LastMessage())
         Exec("delete from quadalin." & cfg & " where Beschreibung=?", Desc)
@@ -90,7 +92,9 @@ Public Class SpsConfigTests
             Assert.True(DEVICE1.Insert_Device_Dummy(typ, DevSNr, "SPS-Tür 12E1", 1, "DBA", 0, 0, nr, True), "Insert_Device_Dummy" & vbLf & LastMessage())
             Assert.True(DEVICE1.Update_DeviceFeldX(typ, nr, "TCP_HostAdresse", "127.0.0.1", "IP", "DBA", True), LastMessage())
             Assert.True(DEVICE1.Update_DeviceFeldX(typ, nr, "TCP_HostPort", CStr(port), "Port", "DBA", True), LastMessage())
+            If emptyTyp IsNot Nothing Then Assert.True(DEVICE1.Insert_Device_Dummy(emptyTyp, "000012E2", "SPS-Tür 12E1 leer", 1, "DBA", 0, 0, nr2, True), LastMessage())
             Dim n As Integer = nr
+            Dim pg As String = Nothing
             RunOnSta(Sub()
                          ' the file dialog of Laden: the module file typed in and opened
                          Dim f As deviceF = Global.els4.My.MyProject.Forms.deviceF
@@ -105,22 +109,32 @@ Public Class SpsConfigTests
                          ELS_4.deviceF_loaded = False               ' this thread's dialog is a new one
                          AddHandler f.Shown, Sub()
                                                  f.BeginInvoke(Sub()
+                                                                   If ELS_4.device.DeviceNr = nr2 Then
+                                                                       ' the door with no module: its page as shown
+                                                                       pg = String.Join("|", Enumerable.Range(0, 8).Select(Function(i) f.lblSPS(i).Text & CStr(f.lblSPS(i).Tag) & f.ToolTip1.GetToolTip(f.lblSPS(i)))) & "|" & String.Join("|", Enumerable.Range(8, 5).Select(Function(i) f.txtEdit(i).Text))
+                                                                       f.Unload()
+                                                                       Return
+                                                                   End If
                                                                    ' the demo licence keeps the SPS page's buttons disabled
                                                                    ' (Buttons_Enable): run what each button runs
                                                                    Dim bf As Reflection.BindingFlags = Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance
                                                                    GetType(deviceF).GetMethod("cmdLoadSPS_Click", bf).Invoke(f, {f.cmdLoadSPS, EventArgs.Empty})
                                                                    ch = f.cbSPSConfig.Text
                                                                    GetType(deviceF).GetMethod("cmdConfigSPS_Click", bf).Invoke(f, {f.cmdConfigSPS, EventArgs.Empty})
-                                                                   f.Unload()
+                                                                   ' closed with Abbrechen when the next door follows: the dialog is shown again as it was
+                                                                   If nr2 <> 0 Then GetType(deviceF).GetMethod("cmdEsc_Click", bf).Invoke(f, {f.cmdEsc, EventArgs.Empty}) Else f.Unload()
                                                                End Sub)
                                              End Sub
                          Try
                              DEVICE1.Edit_Device(n)
+                             ' deviceF is one instance, shown again for the next door
+                             If nr2 <> 0 Then DEVICE1.Edit_Device(nr2)
                          Finally
                              tm.Stop()
                          End Try
                      End Sub)
             kept = Show(sim)
+            page = pg
             ' the times and time zone of the door's assignment (Z66 for ACM)
             If zuo <> "ACM_SPS_Zuordnung" Then times = String.Join(" ", {"Z1", "Z2", "Z3", "Z4", "ZeitzonenNr"}.Select(Function(c) ELS_4.Get_Field("quadalin." & zuo, c, "where DeviceNr=" & nr, DbError)))
         Finally
@@ -129,8 +143,8 @@ Public Class SpsConfigTests
             Exec("delete from quadalin." & zuo & " where DeviceNr=?", nr)
             Exec("delete from quadalin." & cfg & " where Beschreibung=?", Desc)
             Exec("delete from quadalin.Journal where Vorgang like '%12E1%'")
-            Exec("delete from quadalin.Device_History where DeviceNr=?", nr)
-            Exec("delete from quadalin.Devices where DeviceNr=?", nr)
+            Exec("delete from quadalin.Device_History where DeviceNr in (?,?)", nr, nr2)
+            Exec("delete from quadalin.Devices where DeviceNr in (?,?)", nr, nr2)
             IO.File.Delete(file)
             shown = Mid(LastMessage(), before + 1)
         End Try
@@ -146,8 +160,8 @@ Public Class SpsConfigTests
     Public Sub ConfigureWritesTheLoadedModuleIntoAnAcmDoor()
         Dim eep As String = "6020" & String.Concat(Enumerable.Range(2, 198).Select(Function(i) i.ToString("X2")))
         Dim file As String = ModuleFile(eep, "0A001E00320064000500" & New String("0"c, 46))
-        Dim chosen As String = Nothing, times As String = Nothing, shown As String = Nothing
-        Dim kept As List(Of String) = Configure(DevTyp, file, "SPS_Config_ACM", "ACM_SPS_Zuordnung", chosen, times, shown)
+        Dim chosen As String = Nothing, times As String = Nothing, shown As String = Nothing, page As String = Nothing
+        Dim kept As List(Of String) = Configure(DevTyp, file, "SPS_Config_ACM", "ACM_SPS_Zuordnung", chosen, times, shown, "12", page)
         Dim info As String = chosen & vbLf & String.Join(vbLf, kept) & vbLf & shown
         ' the module loaded and chosen, the settings saved, not refused as invalid
         Assert.True(chosen IsNot Nothing AndAlso chosen.Contains(Desc), info)
@@ -158,6 +172,8 @@ Public Class SpsConfigTests
         Assert.Contains("sps Q8 " & String.Concat(Encoding.ASCII.GetBytes(Desc.PadRight(32)).Select(Function(c) c.ToString("X2"))), kept)
         ' its five parameters as the page shows them from the module's Z66 (times flagged "0" in tenths)
         Assert.Equal({"sps T8 00 00000A", "sps T8 01 01001E", "sps T8 02 020032", "sps T8 03 030064", "sps T8 04 040005"}, kept.Where(Function(s) s.StartsWith("sps T8 ")))
+        ' a type-12 door with no module opened next in the same dialog keeps none of this one's page
+        Assert.Equal(New String("|"c, 12), page)
     End Sub
 
     ''' <summary>
