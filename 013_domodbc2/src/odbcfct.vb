@@ -153,13 +153,13 @@
 
     Private Declare Function SQLTables Lib "odbc32.dll" ( _
                                        ByVal hstmt As IntPtr, _
-                                       ByVal szTableQualifier As String, _
+                                       <Runtime.InteropServices.MarshalAs(Runtime.InteropServices.UnmanagedType.LPStr)> ByVal szTableQualifier As String, _
                                        ByVal cbTableQualifier As Short, _
-                                       ByVal szTableOwner As String, _
+                                       <Runtime.InteropServices.MarshalAs(Runtime.InteropServices.UnmanagedType.LPStr)> ByVal szTableOwner As String, _
                                        ByVal cbTableOwner As Short, _
-                                       ByVal szTableName As String, _
+                                       <Runtime.InteropServices.MarshalAs(Runtime.InteropServices.UnmanagedType.LPStr)> ByVal szTableName As String, _
                                        ByVal cbTableName As Short, _
-                                       ByVal szTableType As String, _
+                                       <Runtime.InteropServices.MarshalAs(Runtime.InteropServices.UnmanagedType.LPStr)> ByVal szTableType As String, _
                                        ByVal cbTableType As Short) As Short
 
     Private Declare Function SQLAllocEnv Lib "odbc32.dll" (ByRef phenv As IntPtr) As Short

@@ -30,4 +30,25 @@ Public Class OdbcfctTests
         Assert.Equal({"QF Tür", "6"}, {rows(1, 1), rows(1, 2)})
     End Sub
 
+    ''' <summary>
+    ''' GetFromUserTable lists a schema's tables of one type through SQLTables; the catalog is passed as
+    ''' vbNullString, which Mono's marshalling of a Declare's ByVal String could not pass (NullReferenceException).
+    ''' </summary>
+    <Fact>
+    Public Sub GetFromUserTable_ListsTheTablesOfASchema()
+        Dim odbc As New domodbc2.odbcfct
+        Dim rows(100, 5) As String
+        Dim cols As Short
+        Assert.True(odbc.ODBC_Connect("els4db-els4", "dba", "SQL"))
+        Dim found As Integer = odbc.GetFromUserTable("quadalin", "TABLE", 100, 5, rows, cols)
+        odbc.ODBC_Disconnect()
+        Assert.InRange(found, 1, 100)
+        Assert.Equal("TABLE_NAME", rows(0, 3))
+        Dim names As New List(Of String)
+        For i As Integer = 1 To found
+            names.Add(rows(i, 3))
+        Next
+        Assert.Contains("devices", names)
+    End Sub
+
 End Class
