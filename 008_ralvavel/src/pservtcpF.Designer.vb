@@ -164,6 +164,7 @@ Public WithEvents stb1 As System.Windows.Forms.StatusStrip
         Me.stb1.AllowMerge = False
         Me.stb1.BackColor = System.Drawing.SystemColors.Control
         Me.stb1.Dock = System.Windows.Forms.DockStyle.Top
+        Me.stb1.LayoutStyle = System.Windows.Forms.ToolStripLayoutStyle.Table     ' kept as a StatusStrip lays out: Mono made a strip docked at the top HorizontalStackWithOverflow
         Me.stb1.Font = New System.Drawing.Font("Microsoft Sans Serif", 8.25!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
         Me.stb1.Items.AddRange(New System.Windows.Forms.ToolStripItem() {Me._stb1_Panel1, Me._stb1_Panel2, Me._stb1_Panel3, Me._stb1_Panel4})
         Me.stb1.Location = New System.Drawing.Point(0, 0)

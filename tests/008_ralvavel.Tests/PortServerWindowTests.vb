@@ -76,11 +76,14 @@ Public Class PortServerWindowTests
 
     ''' <summary>
     ''' The listener's start shows this computer's name in the first status panel. Mono's
-    ''' Dns.GetHostEntry("") gives no host name, so the panel read "PC: " alone.
+    ''' Dns.GetHostEntry("") gives no host name, so the panel read "PC: " alone. The three panels beside
+    ''' it (IP, port, version) show too; Mono's layout of the strip docked at the top put them into the
+    ''' overflow, out of sight.
     ''' </summary>
     <Fact>
     Public Sub ListenerStartShowsTheComputersName()
         Dim txt As String = Nothing
+        Dim placed As New List(Of String)
         RunWindow(Sub(f)
                       ' InitProgram's listener on a free port of the machine's first address, then
                       ' stopped as Timer1 stops it
@@ -96,8 +99,14 @@ Public Class PortServerWindowTests
                           Thread.Sleep(50)
                       Loop
                       txt = StatusPanel(f, 0).Text
+                      ' the IP, port and version panels beside it in the window of its default width
+                      For i As Integer = 1 To 3
+                          placed.Add(StatusPanel(f, i).Text & " " & StatusPanel(f, i).Placement.ToString())
+                      Next
                   End Sub)
         Assert.Equal("PC: " & Net.Dns.GetHostName(), txt)
+        Assert.All(placed, Sub(p) Assert.EndsWith(" Main", p))
+        Assert.StartsWith("IP: ", placed(0))
     End Sub
 
 End Class
