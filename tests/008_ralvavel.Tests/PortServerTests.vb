@@ -29,15 +29,16 @@ Public Class PortServerTests
     End Function
 
     ' One record of psrv-dx<n>.dat as elbemex writes it: seven 16-byte fields, each encrypted
-    ' with ELS2Key; Nothing gives the all-zero record that ends the list.
-    Private Shared Function DxRecord(ByVal typ As Byte, ByVal snr As Integer, ByVal ip As String) As Byte()
+    ' with ELS2Key (active: AkStatus, portServer: a device sending to the port server, elbemex's
+    ' IsUdp2Device); an empty ip gives the all-zero record that ends the list.
+    Friend Shared Function DxRecord(ByVal typ As Byte, ByVal snr As Integer, ByVal ip As String, Optional ByVal active As Byte = 1, Optional ByVal portServer As Byte = 1) As Byte()
         Dim aes As New AES128
         Dim f(6)() As Byte
         For i As Integer = 0 To 6
             f(i) = New Byte(15) {}
         Next
         If ip <> "" Then
-            f(0) = New Byte() {1, typ, CByte((snr >> 24) And 255), CByte((snr >> 16) And 255), CByte((snr >> 8) And 255), CByte(snr And 255), 1, 1, 0, 0, 0, 0, 0, 0, 0, 0}
+            f(0) = New Byte() {1, typ, CByte((snr >> 24) And 255), CByte((snr >> 16) And 255), CByte((snr >> 8) And 255), CByte(snr And 255), active, portServer, 0, 0, 0, 0, 0, 0, 0, 0}
             f(1) = Field(2, ip)
             f(2) = Field(3, "Tuer Test")
             f(3) = Field(4, "")

@@ -61,17 +61,22 @@ Public Class PortServerWindowTests
 
     ''' <summary>
     ''' The status panel that shows the program's version ("V n.n") names it as the version of
-    ''' the port server (lg 6); it read "Status von".
+    ''' the port server (lg 6); it read "Status von". The tooltip of the total of stored events (lg 10)
+    ''' names that total.
     ''' </summary>
     <Fact>
     Public Sub VersionPanelIsNamedAsTheVersion()
-        Dim txt As String = Nothing, tip As String = Nothing
+        Dim txt As String = Nothing, tip As String = Nothing, stored As String = Nothing
         RunWindow(Sub(f)
                       txt = StatusPanel(f, 3).Text
                       tip = StatusPanel(f, 3).ToolTipText
+                      stored = CType(f.Controls.Find("stb2", True)(0), StatusStrip).Items(3).ToolTipText
                   End Sub)
         Assert.StartsWith("V ", txt)
         Assert.Equal("Version von ELS4 PSRV99", tip)
+        ' the lower strip's fourth panel counts every event stored (TcpEvent1Ptr.count), not those
+        ' waiting in the buffer (the sixth panel's); its tooltip read "Events im Puffer"
+        Assert.Equal("Gespeicherte Events seit Anlage des Eventpuffers", stored)
     End Sub
 
     ''' <summary>
@@ -107,6 +112,42 @@ Public Class PortServerWindowTests
         Assert.Equal("PC: " & Net.Dns.GetHostName(), txt)
         Assert.All(placed, Sub(p) Assert.EndsWith(" Main", p))
         Assert.StartsWith("IP: ", placed(0))
+    End Sub
+
+    ''' <summary>
+    ''' The device list read at the start (CheckPSrvFileDat) names its counts in the lower status
+    ''' strip as it counts them: the devices that send to the port server and, of those, the active
+    ''' ones (lg 18); it read "Geräte: 2 - davon mit Portserver: 1" for a line of three devices, two
+    ''' of them with the port server.
+    ''' </summary>
+    <Fact>
+    Public Sub DeviceListNamesThePortServerDevicesAndTheActiveOnes()
+        Dim dir As String = IO.Path.Combine(Path.GetTempPath(), "ralvavel-dx-" & Guid.NewGuid().ToString("N"))
+        Directory.CreateDirectory(dir)
+        Dim dx As New List(Of Byte)
+        dx.AddRange(PortServerTests.DxRecord(&H32, &H1234, "127.0.0.5"))
+        dx.AddRange(PortServerTests.DxRecord(&H34, &H1235, "127.0.0.6", active:=0))
+        dx.AddRange(PortServerTests.DxRecord(&H32, &H1236, "127.0.0.7", portServer:=0))
+        dx.AddRange(PortServerTests.DxRecord(0, 0, ""))
+        File.WriteAllBytes(Path.Combine(dir, "psrv-dx99.dat"), dx.ToArray())
+        Dim txt As String = Nothing
+        Try
+            RunWindow(Sub(f)
+                          Dim asm As Assembly = f.GetType().Assembly
+                          Dim m As Type = asm.GetType("ralvavel.PSRVTCP1")
+                          m.GetField("AppDir").SetValue(Nothing, dir & Path.DirectorySeparatorChar)
+                          m.GetField("xLineNr").SetValue(Nothing, 99)
+                          Assert.True(CBool(m.GetMethod("CheckPSrvFileDat").Invoke(Nothing, Nothing)))
+                          ' the module writes into the program's form, My.Forms' pservtcpF of this thread
+                          Dim forms As Object = asm.GetType("ralvavel.My.MyProject").GetProperty("Forms", BindingFlags.NonPublic Or BindingFlags.Static).GetValue(Nothing)
+                          Dim main As Form = CType(forms.GetType().GetProperty("pservtcpF").GetValue(forms), Form)
+                          txt = CType(main.Controls.Find("stb2", True)(0), StatusStrip).Items(4).Text
+                          main.Dispose()
+                      End Sub)
+        Finally
+            Directory.Delete(dir, True)
+        End Try
+        Assert.Equal("Geräte mit Portserver: 2 - davon aktiv: 1", txt)
     End Sub
 
 End Class
