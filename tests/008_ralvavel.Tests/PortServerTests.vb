@@ -86,6 +86,8 @@ Public Class PortServerTests
             Dim n As String = Path.GetFileName(f)
             If n.EndsWith(".dll") OrElse n.StartsWith("ralvavel.") OrElse n = "elbemex.ini" Then File.Copy(f, Path.Combine(dir, n))
         Next
+        ' with its log file, where the window's lines go too
+        File.WriteAllText(Path.Combine(dir, "elbemex.ini"), File.ReadAllText(Path.Combine(dir, "elbemex.ini")).Replace("WriteLogFile=0", "WriteLogFile=1"))
         Dim ip As String = ListenerIP()
         Dim dx As New List(Of Byte)
         dx.AddRange(DxRecord(&H32, &H1234, ip))
@@ -135,6 +137,13 @@ Public Class PortServerTests
             ' a device that is not in the list (other serial) is refused: 104 Invalid Device SNr
             Threading.Thread.Sleep(1000)
             Assert.Equal(104, SendTelegram(ip, Telegram(&H32, &H9999, &H12, &H35)))
+            ' another device type from the listed address: 102, logged as an invalid type
+            Threading.Thread.Sleep(1000)
+            Assert.Equal(102, SendTelegram(ip, Telegram(&H34, &H1234, &H12, &H36)))
+            Dim d As String = DateString
+            Dim log As String = File.ReadAllText(Path.Combine(dir, "AlviVia-Log-" & Mid(d, 7, 4), Mid(d, 1, 2), Mid(d, 4, 2) & ".TXT"))
+            Assert.Contains("(Fehler: Ungültige Geräte-Seriennummer: 32.00009999)", log)
+            Assert.Contains("(Fehler: Ungültiger Gerätetyp: 34.00001234)", log)
         Finally
             If Not p.HasExited Then p.Kill()
             p.WaitForExit(5000)
