@@ -1132,7 +1132,7 @@ L2:     If DALBEVIO1.IsRS232IPConfig = False Then DALBEVIO1.CloseSock(DALBEVIO1.
         End With
         If res <> Windows.Forms.DialogResult.OK Then Exit Sub
 
-        ' The dialog only confirms; notepad always opens the day's file.
+        s2 = fd.FileName
         s1 = "notepad.exe " & Chr(34) & s2 & Chr(34)     'SHELL
         Try : Shell(s1, AppWinStyle.NormalFocus, False, -1)
         Catch ex As Exception : s2 = ex.Message()
