@@ -29,15 +29,16 @@ Public Class PortServerTests
     End Function
 
     ' One record of psrv-dx<n>.dat as elbemex writes it: seven 16-byte fields, each encrypted
-    ' with ELS2Key; Nothing gives the all-zero record that ends the list.
-    Private Shared Function DxRecord(ByVal typ As Byte, ByVal snr As Integer, ByVal ip As String) As Byte()
+    ' with ELS2Key (active: AkStatus, portServer: a device sending to the port server, elbemex's
+    ' IsUdp2Device); an empty ip gives the all-zero record that ends the list.
+    Friend Shared Function DxRecord(ByVal typ As Byte, ByVal snr As Integer, ByVal ip As String, Optional ByVal active As Byte = 1, Optional ByVal portServer As Byte = 1) As Byte()
         Dim aes As New AES128
         Dim f(6)() As Byte
         For i As Integer = 0 To 6
             f(i) = New Byte(15) {}
         Next
         If ip <> "" Then
-            f(0) = New Byte() {1, typ, CByte((snr >> 24) And 255), CByte((snr >> 16) And 255), CByte((snr >> 8) And 255), CByte(snr And 255), 1, 1, 0, 0, 0, 0, 0, 0, 0, 0}
+            f(0) = New Byte() {1, typ, CByte((snr >> 24) And 255), CByte((snr >> 16) And 255), CByte((snr >> 8) And 255), CByte(snr And 255), active, portServer, 0, 0, 0, 0, 0, 0, 0, 0}
             f(1) = Field(2, ip)
             f(2) = Field(3, "Tuer Test")
             f(3) = Field(4, "")
@@ -85,6 +86,8 @@ Public Class PortServerTests
             Dim n As String = Path.GetFileName(f)
             If n.EndsWith(".dll") OrElse n.StartsWith("ralvavel.") OrElse n = "elbemex.ini" Then File.Copy(f, Path.Combine(dir, n))
         Next
+        ' with its log file, where the window's lines go too
+        File.WriteAllText(Path.Combine(dir, "elbemex.ini"), File.ReadAllText(Path.Combine(dir, "elbemex.ini")).Replace("WriteLogFile=0", "WriteLogFile=1"))
         Dim ip As String = ListenerIP()
         Dim dx As New List(Of Byte)
         dx.AddRange(DxRecord(&H32, &H1234, ip))
@@ -134,6 +137,13 @@ Public Class PortServerTests
             ' a device that is not in the list (other serial) is refused: 104 Invalid Device SNr
             Threading.Thread.Sleep(1000)
             Assert.Equal(104, SendTelegram(ip, Telegram(&H32, &H9999, &H12, &H35)))
+            ' another device type from the listed address: 102, logged as an invalid type
+            Threading.Thread.Sleep(1000)
+            Assert.Equal(102, SendTelegram(ip, Telegram(&H34, &H1234, &H12, &H36)))
+            Dim d As String = DateString
+            Dim log As String = File.ReadAllText(Path.Combine(dir, "AlviVia-Log-" & Mid(d, 7, 4), Mid(d, 1, 2), Mid(d, 4, 2) & ".TXT"))
+            Assert.Contains("(Fehler: Ungültige Geräte-Seriennummer: 32.00009999)", log)
+            Assert.Contains("(Fehler: Ungültiger Gerätetyp: 34.00001234)", log)
         Finally
             If Not p.HasExited Then p.Kill()
             p.WaitForExit(5000)

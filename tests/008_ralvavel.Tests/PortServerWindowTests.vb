@@ -61,26 +61,34 @@ Public Class PortServerWindowTests
 
     ''' <summary>
     ''' The status panel that shows the program's version ("V n.n") names it as the version of
-    ''' the port server (lg 6); it read "Status von".
+    ''' the port server (lg 6); it read "Status von". The tooltip of the total of stored events (lg 10)
+    ''' names that total.
     ''' </summary>
     <Fact>
     Public Sub VersionPanelIsNamedAsTheVersion()
-        Dim txt As String = Nothing, tip As String = Nothing
+        Dim txt As String = Nothing, tip As String = Nothing, stored As String = Nothing
         RunWindow(Sub(f)
                       txt = StatusPanel(f, 3).Text
                       tip = StatusPanel(f, 3).ToolTipText
+                      stored = CType(f.Controls.Find("stb2", True)(0), StatusStrip).Items(3).ToolTipText
                   End Sub)
         Assert.StartsWith("V ", txt)
         Assert.Equal("Version von ELS4 PSRV99", tip)
+        ' the lower strip's fourth panel counts every event stored (TcpEvent1Ptr.count), not those
+        ' waiting in the buffer (the sixth panel's); its tooltip read "Events im Puffer"
+        Assert.Equal("Gespeicherte Events seit Anlage des Eventpuffers", stored)
     End Sub
 
     ''' <summary>
     ''' The listener's start shows this computer's name in the first status panel. Mono's
-    ''' Dns.GetHostEntry("") gives no host name, so the panel read "PC: " alone.
+    ''' Dns.GetHostEntry("") gives no host name, so the panel read "PC: " alone. The three panels beside
+    ''' it (IP, port, version) show too; Mono's layout of the strip docked at the top put them into the
+    ''' overflow, out of sight.
     ''' </summary>
     <Fact>
     Public Sub ListenerStartShowsTheComputersName()
         Dim txt As String = Nothing
+        Dim placed As New List(Of String)
         RunWindow(Sub(f)
                       ' InitProgram's listener on a free port of the machine's first address, then
                       ' stopped as Timer1 stops it
@@ -96,8 +104,50 @@ Public Class PortServerWindowTests
                           Thread.Sleep(50)
                       Loop
                       txt = StatusPanel(f, 0).Text
+                      ' the IP, port and version panels beside it in the window of its default width
+                      For i As Integer = 1 To 3
+                          placed.Add(StatusPanel(f, i).Text & " " & StatusPanel(f, i).Placement.ToString())
+                      Next
                   End Sub)
         Assert.Equal("PC: " & Net.Dns.GetHostName(), txt)
+        Assert.All(placed, Sub(p) Assert.EndsWith(" Main", p))
+        Assert.StartsWith("IP: ", placed(0))
+    End Sub
+
+    ''' <summary>
+    ''' The device list read at the start (CheckPSrvFileDat) names its counts in the lower status
+    ''' strip as it counts them: the devices that send to the port server and, of those, the active
+    ''' ones (lg 18); it read "Geräte: 2 - davon mit Portserver: 1" for a line of three devices, two
+    ''' of them with the port server.
+    ''' </summary>
+    <Fact>
+    Public Sub DeviceListNamesThePortServerDevicesAndTheActiveOnes()
+        Dim dir As String = IO.Path.Combine(Path.GetTempPath(), "ralvavel-dx-" & Guid.NewGuid().ToString("N"))
+        Directory.CreateDirectory(dir)
+        Dim dx As New List(Of Byte)
+        dx.AddRange(PortServerTests.DxRecord(&H32, &H1234, "127.0.0.5"))
+        dx.AddRange(PortServerTests.DxRecord(&H34, &H1235, "127.0.0.6", active:=0))
+        dx.AddRange(PortServerTests.DxRecord(&H32, &H1236, "127.0.0.7", portServer:=0))
+        dx.AddRange(PortServerTests.DxRecord(0, 0, ""))
+        File.WriteAllBytes(Path.Combine(dir, "psrv-dx99.dat"), dx.ToArray())
+        Dim txt As String = Nothing
+        Try
+            RunWindow(Sub(f)
+                          Dim asm As Assembly = f.GetType().Assembly
+                          Dim m As Type = asm.GetType("ralvavel.PSRVTCP1")
+                          m.GetField("AppDir").SetValue(Nothing, dir & Path.DirectorySeparatorChar)
+                          m.GetField("xLineNr").SetValue(Nothing, 99)
+                          Assert.True(CBool(m.GetMethod("CheckPSrvFileDat").Invoke(Nothing, Nothing)))
+                          ' the module writes into the program's form, My.Forms' pservtcpF of this thread
+                          Dim forms As Object = asm.GetType("ralvavel.My.MyProject").GetProperty("Forms", BindingFlags.NonPublic Or BindingFlags.Static).GetValue(Nothing)
+                          Dim main As Form = CType(forms.GetType().GetProperty("pservtcpF").GetValue(forms), Form)
+                          txt = CType(main.Controls.Find("stb2", True)(0), StatusStrip).Items(4).Text
+                          main.Dispose()
+                      End Sub)
+        Finally
+            Directory.Delete(dir, True)
+        End Try
+        Assert.Equal("Geräte mit Portserver: 2 - davon aktiv: 1", txt)
     End Sub
 
 End Class
