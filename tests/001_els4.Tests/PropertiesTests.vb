@@ -14,7 +14,8 @@ Public Class PropertiesTests
     ' The master-card boxes (bits 1, 2, 4 of VarConfig S3: a right the master card added, deleted
     ' or all deleted at a device is added or deleted in the database, HISTORY1 events 180/179/178)
     ' read as writing the master card into new devices, new persons and data; the box of the
-    ' handheld family (types 08/09, S5 bits 1024/2048) read "Alle Geräte".
+    ' handheld family (types 08/09, S5 bits 1024/2048) read "Alle Geräte". Both dialogs' titles
+    ' (LG 84 with " (1)" and " (2)") read "Ausgänge" (outputs) for the settings they hold.
     <Fact>
     Public Sub MoreDialogNamesWhatItsBoxesSwitch()
         LoginForJobs(fx)
@@ -25,7 +26,7 @@ Public Class PropertiesTests
                      AddHandler p.Shown, Sub() p.BeginInvoke(Sub()
                                                                  Dim q As properties1F = Global.els4.My.MyProject.Forms.properties1F
                                                                  AddHandler q.Shown, Sub() q.BeginInvoke(Sub()
-                                                                                                             texts = {q.chkAutoData(0).Text, q.chkAutoData(1).Text, q.chkAutoData(2).Text, q.chkDevices(1).Text}
+                                                                                                             texts = {q.chkAutoData(0).Text, q.chkAutoData(1).Text, q.chkAutoData(2).Text, q.chkDevices(1).Text, p.Text, q.Text}
                                                                                                              q.cmdEsc.PerformClick()
                                                                                                          End Sub)
                                                                  p.cmdMore.PerformClick()
@@ -39,5 +40,7 @@ Public Class PropertiesTests
         Assert.Equal("Mit " & mc & " am Gerät ein Recht gelöscht: auch in der Datenbank löschen", texts(1))
         Assert.Equal("Mit " & mc & " am Gerät alle Rechte gelöscht: auch in der Datenbank löschen", texts(2))
         Assert.Equal("Handheld (PDA)", texts(3))
+        Assert.Equal(ELS_4.ELS4_INFO & "Einstellungen (1)", texts(4))
+        Assert.Equal(ELS_4.ELS4_INFO & "Einstellungen (2)", texts(5))
     End Sub
 End Class
