@@ -127,6 +127,27 @@ Public Class PrintTests
         End Try
     End Sub
 
+    ' Datei > Drucken with the second list hidden (Ansicht > Liste anzeigen) on the tree's root,
+    ' whose first list is the overview of the tree's entries and is not printed: the message asks
+    ' for an entry of the tree (LG 764 asked for a device).
+    <Fact>
+    Public Sub MainWindowPrintOfTheOverviewAsksForATreeEntry()
+        LoginForJobs(fx)
+        Dim before As Integer = Len(LastMessage())
+        RunOnSta(Sub()
+                     Dim m As els4F = MainWindow()
+                     m.tv1.NodeSelect(m.tv1.FindNode("tvlv-root"))
+                     m.tv1.DoClick()
+                     m.mView_lv2Visible.PerformClick()
+                     Try
+                         m.mFile_Print.PerformClick()
+                     Finally
+                         m.mView_lv2Visible.PerformClick()
+                     End Try
+                 End Sub)
+        Assert.Contains("Bitte zuerst einen Eintrag im Baum auswählen.", Mid(LastMessage(), before + 1))
+    End Sub
+
     <Fact>
     Public Sub FormLetterPrintsAndSavesForAPerson()
         Login()
