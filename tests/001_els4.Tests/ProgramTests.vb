@@ -3,7 +3,8 @@ Imports els4
 
 ' Texts of els4.lg as the user reads them in Konfiguration > Linien (the lines' list, the refusals
 ' of a new line, the question before the line server's files are copied to a line's folder) and
-' in Konfiguration > Upgrade (the field the serial number is typed into).
+' in Konfiguration > Upgrade (the field the serial number is typed into), and in Hilfe > Info (the
+' options of the licence).
 Public Class ProgramTests
     Implements IClassFixture(Of StartFixture)
 
@@ -135,5 +136,29 @@ Public Class ProgramTests
         Dim msg As String = Mid(LastMessage(), before + 1)
         Assert.Contains(ELS4_FCT.using1S(ELS_4.LG(478), "12345-ABC-1"), msg)
         Assert.Equal(Split(ELS_4.LG(478), ":")(0) & " :", label)
+    End Sub
+
+    ''' <summary>
+    ''' Hilfe > Info of a licence with time recording, internal and external (OPTIONEN 4 and 8, as
+    ''' Get_ELS_Config sets KOMGEH and EXTERN_KOMGEH), tried behind the demo licence with the flags
+    ''' set as those options set them: the box names both; its time recording line read
+    ''' 'Demoversion : Ja'.
+    ''' </summary>
+    <Fact>
+    Public Sub InfoNamesTheLicencesTimeRecording()
+        LoginForJobs(fx)
+        Dim before As Integer = Len(LastMessage())
+        Try
+            RunOnSta(Sub()
+                         Dim m As els4F = MainWindow()
+                         ELS_4.KOMGEH = True : ELS_4.EXTERN_KOMGEH = True
+                         GetType(els4F).GetMethod("mHelp_Info1_Click", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).Invoke(m, {m.mHelp_Info1, EventArgs.Empty})
+                     End Sub)
+        Finally
+            ELS_4.KOMGEH = False : ELS_4.EXTERN_KOMGEH = False
+        End Try
+        Dim msg As String = Mid(LastMessage(), before + 1)
+        Assert.Contains(vbCrLf & "Zeiterfassung : Ja" & vbCrLf & "Externe Zeiterfassung : Ja", msg)
+        Assert.DoesNotContain("Demoversion", msg)
     End Sub
 End Class
