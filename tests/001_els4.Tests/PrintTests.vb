@@ -8,8 +8,8 @@ Imports els4
 ' database of scripts/els-db.sh and the printer of scripts/setup.sh (CUPS with the PDF printer of
 ' cups-pdf as the default, whose pages land as PDF in ~/PDF): the journal's list print, the form
 ' letter and the badge of a person, the licence text, the upgrade's serial check and the
-' transponder check's report in the editor (stubs/notepad). Jobs that the demo licence hides are
-' run behind its check, as the menu item runs them after it.
+' transponder check's report in the editor (stubs/notepad), with the check of one blocked person.
+' Jobs that the demo licence hides are run behind its check, as the menu item runs them after it.
 Public Class PrintTests
     Implements IClassFixture(Of StartFixture)
 
@@ -234,11 +234,16 @@ Public Class PrintTests
         Dim running As New HashSet(Of Integer)(Process.GetProcesses().Select(Function(p) p.Id))
         File.Delete(ELS_4.TS_SESSION_ID & "HitagSTrsProgCheck.txt")
         Dim inside As Boolean
+        Dim cancelled As String = Nothing
         Try
             RunOnSta(Sub()
                          Dim f As New trsprogcheckF
                          AddHandler f.Shown, Sub() f.BeginInvoke(Sub()
                                                                      inside = f.ClientRectangle.Contains(f.cmdStart.Bounds) AndAlso f.ClientRectangle.Contains(f.cmdEsc.Bounds)
+                                                                     ' Abbrechen while the check runs, then Start again
+                                                                     f.BeginInvoke(Sub() f.cmdEsc.PerformClick())
+                                                                     f.cmdStart.PerformClick()
+                                                                     cancelled = f.lblPercent.Text
                                                                      f.chkListAll.Checked = True
                                                                      f.cmdStart.PerformClick()
                                                                      f.cmdEsc.PerformClick()
@@ -248,7 +253,12 @@ Public Class PrintTests
                      End Sub)
             ' Start and Fertig within the dialog's client area (not cut off at its bottom)
             Assert.True(inside)
-            Assert.Contains(CStr(TestStammNr), File.ReadAllText(ELS_4.TS_SESSION_ID & "HitagSTrsProgCheck.txt"))
+            ' the cancelled check said it was running ('Prüfung läuft ...')
+            Assert.Equal("Prüfung abgebrochen ...", cancelled)
+            Dim report As String = File.ReadAllText(ELS_4.TS_SESSION_ID & "HitagSTrsProgCheck.txt")
+            Assert.Contains(CStr(TestStammNr), report)
+            ' the closing count is of the transponders the check found incomplete, not of those checked
+            Assert.Contains("Transponder mit unvollständiger Programmierung: ", report)
             ' the editor stand-in, started by its name beside els4.exe, shows the report
             Dim editor As Process = Nothing
             For i As Integer = 1 To 20
@@ -265,6 +275,13 @@ Public Class PrintTests
             Next
             Assert.NotNull(editor)
             editor.Kill()
+            ' the person dialog's check of the person, now blocked (GRUPPE1.HitagSTrsProgCheck, as
+            ' its button runs it): the check names the person blocked, not 'nicht authentifiziert'
+            Exec("update quadalin.Stamms set gesperrt=1 where StammNr=?", TestStammNr)
+            Dim info As String = Nothing, incomplete As Integer
+            Assert.True(GRUPPE1.HitagSTrsProgCheck(TestStammNr, False, info, incomplete))
+            Assert.Equal(-1, incomplete)
+            Assert.Contains("] ist gesperrt.", info)
         Finally
             ELS_4.PRO_TRSMODE_INTELLIGENT = False
             Exec("delete from quadalin.Stamms where StammNr=?", TestStammNr)
