@@ -144,7 +144,7 @@ Module GRUPPE1
         isb.AppendLine(zruser)
 
         zw = using2I(" [#/#]", MinTrsCnt, MaxTrsCnt)
-        ' Example: 5 handhelds and 2 counted entries give 3.
+        ' Example: rights on 5 devices of which 2 do not fit on the tag give 3.
         zr_Deltas = ZrMaxHandheldNr - ZuoCount1
         zruser = using1I(LG(1538), zr_Deltas) + zw
         isb.AppendLine(zruser)

@@ -344,6 +344,14 @@ Public Class DeviceJobs2Tests
                                           DC.dalbevio.Set_HandheldDevice(0, 0)
                                           DEVICE2.HitagSTrsProg(nr)
                                       End Sub)
+            ' the person's transponder check (GRUPPE1.HitagSTrsProgCheck, the person dialog's
+            ' button) counts the devices of the rights and the right that does not fit on the tag;
+            ' it read '1 Handheld ist zugeordnet', 'Änderungen: 0', 'Zuordnungen: 1'
+            Dim info As String = Nothing, incomplete As Integer
+            Assert.True(GRUPPE1.HitagSTrsProgCheck(StammNr, False, info, incomplete), LastMessage())
+            Assert.Equal(1, incomplete)
+            Assert.Contains("Rechte an einem Gerät." & vbLf & "Auf dem Transponder: 0 [0/0]", info.Replace(vbCr, ""))
+            Assert.Contains("Nicht auf dem Transponder: 1", info)
         Finally
             ELS_4.PRO_TRSMODE_INTELLIGENT = False
             StopSim(sim)
