@@ -207,18 +207,22 @@ Public Class PrintTests
     <Fact>
     Public Sub LicenceTextShowsAndTheUpgradeReachesTheSerialCheck()
         Login()
-        Dim shown As String = Nothing
+        Dim shown As String = Nothing, title As String = Nothing
         ' Hilfe > Lizenz (hidden under the demo licence) and the upgrade's first step: licenseF
         RunOnSta(Sub()
+                     MainWindow()
                      Dim licenseF As licenseF = Global.els4.My.MyProject.Forms.licenseF
                      AddHandler licenseF.Shown, Sub() licenseF.BeginInvoke(Sub()
                                                                                shown = licenseF.txtLicense.Text
+                                                                               title = licenseF.Text
                                                                                licenseF.cmdOk.PerformClick()
                                                                            End Sub)
                      Assert.Equal(DialogResult.OK, licenseF.ShowDialog())
                      licenseF.Unload()
                  End Sub)
         Assert.Equal(File.ReadAllText(ELS_4.AppDir & "Lizenz.txt").Replace(vbCrLf, vbLf), shown.Replace(vbCrLf, vbLf))
+        ' its title, the menu item's caption and the dots licenseF adds (it read 'Lizenz ... ...')
+        Assert.Equal(ELS_4.ELS4_INFO & "Lizenz ...", title)
         ' then upgradeF with a serial that is none
         Dim before As Integer = Len(LastMessage())
         TryUpgrade("12345", "Drucktest")
