@@ -300,10 +300,10 @@ Public Class DeviceJobs2Tests
             Next
         End Try
         Dim info As String = String.Join(vbLf, kept.Concat(Messages)) & vbLf & LastMessage()
-        ' the header block on the tag (zeros until the other blocks are on it), the message of its
-        ' validity
+        ' the header block on the tag (zeros until the other blocks are on it), the message that
+        ' its programming is done, with its validity (it read 'Gültigkeit von Hitagtest ... beendet.')
         Assert.True(kept.Any(Function(s) s.StartsWith("tag block 1 ") AndAlso Not s.EndsWith(New String("0"c, 32))), info)
-        Assert.True(Messages.Any(Function(m) m.StartsWith(Split(ELS_4.LG(1405), "#")(0))), info)
+        Assert.True(Messages.Any(Function(m) m.StartsWith("Programmierung von Hitagtest, Hanna") AndAlso m.Contains(Split(ELS_4.LG(1427), "#")(0))), info)
         ' the check lists the person
         Assert.Contains("Hitagtest", report)
         ' the person dialog gives the tag's programming time (not the text now(*))
