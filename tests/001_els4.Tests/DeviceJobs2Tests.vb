@@ -338,6 +338,15 @@ Public Class DeviceJobs2Tests
             ELS_4.PRO_TRSMODE_INTELLIGENT = True
             Assert.True(STAMM1.Insert_Stamm_Dummy(1, "01", "0C", "5A5A12D5", "Hitagrecht", "Hanna", "", "", "", "9925", "DBA", 0, StammNr, True), LastMessage())
             Assert.True(STAMM1.Insert_Device_Rechte(StammNr, door, 1, "DBA", 0, False, True, False, True, ins, upd), LastMessage())
+            ' first a tag of no person: the question, cancelled, says that OK programs it to replace
+            ' a person's transponder (it said 'Bitte die Daten neu schreiben.')
+            sim.StandardInput.WriteLine("tag 0C5A5A12D7")
+            Assert.Equal("ok", sim.StandardOutput.ReadLine())
+            RunOnSta(DialogResult.Cancel, Sub()
+                                              DC.dalbevio.Set_HandheldDevice(0, 0)
+                                              DEVICE2.HitagSTrsProg(nr)
+                                          End Sub)
+            Assert.Contains(Messages, Function(m) m.StartsWith("Transponder 0C.5A5A12D7 ist ungültig.") AndAlso m.Contains("Mit OK wird er als Ersatz für den Transponder einer Person programmiert."))
             sim.StandardInput.WriteLine("tag 0C5A5A12D5")
             Assert.Equal("ok", sim.StandardOutput.ReadLine())
             RunOnSta(DialogResult.OK, Sub()
