@@ -54,10 +54,29 @@ Public Class SplanTests
             Assert.True(STAMM1.Insert_Device_Rechte(s(1), d(1), z, "DBA", 0, False, True, False, True, ins, upd))
             Assert.True(STAMM1.Insert_Device_Rechte(s(2), d(2), z, "DBA", 0, False, True, False, True, ins, upd))
 
-            ' "Berechtigungsplan anzeigen": the plan goes to the Excel stand-in, which writes it.
+            ' "ELS4 aktualisieren" with no Excel holding a plan: told so (it read 'Der Plan wurde
+            ' übernommen.').
             f = New splanF
             Run(f, "splanF_Load", f, EventArgs.Empty)
             Assert.True(CBool(Run(f, "Create_ExcCom")))
+            Dim log As String = ELS_4.AppDir & "els4.err"
+            Dim logLen As Long = If(File.Exists(log), New FileInfo(log).Length, 0)
+            Dim Said = Function() As String
+                           Using r As New StreamReader(log)
+                               r.BaseStream.Seek(logLen, SeekOrigin.Begin)
+                               Dim said1 As String = r.ReadToEnd()
+                               logLen = r.BaseStream.Length
+                               Return said1
+                           End Using
+                       End Function
+            Dim running As Excel.Application = Excel.Application.Running()
+            Do While running IsNot Nothing
+                running.Quit() : running = Excel.Application.Running()
+            Loop
+            Run(f, "cmdUpdate_Click", f.cmdUpdate, EventArgs.Empty)
+            Assert.Contains("Der Plan ist in Microsoft Excel nicht geöffnet.", Said())
+
+            ' "Berechtigungsplan anzeigen": the plan goes to the Excel stand-in, which writes it.
             Run(f, "cmdShow_Click", f.cmdShow, EventArgs.Empty)
             Dim xl As Excel.Application = CType(GetObject(, "Excel.Application"), Excel.Application)
             xl.Workbooks(1).Save()
@@ -89,15 +108,28 @@ Public Class SplanTests
 
             ' "ELS4 aktualisieren" under the demo licence: refused (more devices and persons in the
             ' plan than it allows; splanF tells it as 10013), nothing written.
-            Dim log As String = ELS_4.AppDir & "els4.err"
-            Dim logLen As Long = If(File.Exists(log), New FileInfo(log).Length, 0)
+            Said()
             Run(f, "cmdUpdate_Click", f.cmdUpdate, EventArgs.Empty)
-            Using r As New StreamReader(log)
-                r.BaseStream.Seek(logLen, SeekOrigin.Begin)
-                Assert.Contains(ELS_4.LG(1096), r.ReadToEnd())
-            End Using
+            Assert.Contains(ELS_4.LG(1096), Said())
             Assert.Equal(-1, Rechte(s(1), d(2)))
             Assert.Equal(z, Rechte(s(2), d(2)))
+
+            ' A plan of another time stamp: the Yes/No box asks whether to take it over (it said
+            ' 'Bitte den Plan neu erstellen.'); the unattended answer is no Yes, so nothing is taken.
+            Dim a1 As XmlNode = Cell(1, 1).FirstChild
+            Dim stamp As String = a1.InnerText
+            a1.InnerText = "01/01/2000 00:00:00"
+            doc.Save(book)
+            Run(f, "cmdUpdate_Click", f.cmdUpdate, EventArgs.Empty)
+            Assert.Contains("01/01/2000 00:00:00" & vbCrLf & ELS_4.LG(860) & vbCrLf & vbCrLf & "Den Plan mit diesem Datum übernehmen?", Said())
+            ' A plan whose person count is 0 is refused as holding none (it said 'Die Datenbank wurde
+            ' aktualisiert.'), and nothing is written.
+            a1.InnerText = stamp
+            Cell(1, 2).FirstChild.InnerText = "0"
+            doc.Save(book)
+            Run(f, "cmdUpdate_Click", f.cmdUpdate, EventArgs.Empty)
+            Assert.Contains("Der Plan enthält keine Personen oder keine Geräte.", Said())
+            Assert.Equal(-1, Rechte(s(1), d(2)))
 
             ' What splanF runs once SchliessPlanHolen (which holds the licence limits) has read the
             ' plan back: the callback as it fills it from the edited sheet.
