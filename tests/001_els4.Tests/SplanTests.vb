@@ -130,6 +130,11 @@ Public Class SplanTests
             Run(f, "cmdUpdate_Click", f.cmdUpdate, EventArgs.Empty)
             Assert.Contains("Der Plan enthält keine Personen oder keine Geräte.", Said())
             Assert.Equal(-1, Rechte(s(1), d(2)))
+            ' The plan's sheet in a second workbook too: refused as open more than once (it added
+            ' 'Vorhandene Einträge werden überschrieben.' to 'Die Datenbank wurde nicht geändert.').
+            xl.Workbooks.Add().Worksheets(1).Name = ELS_4.LG(380)
+            Run(f, "cmdUpdate_Click", f.cmdUpdate, EventArgs.Empty)
+            Assert.Contains(ELS_4.LG(1097) & vbCrLf & "Der Plan ist mehrmals in Microsoft Excel geöffnet.", Said())
 
             ' What splanF runs once SchliessPlanHolen (which holds the licence limits) has read the
             ' plan back: the callback as it fills it from the edited sheet.
