@@ -68,6 +68,25 @@ Public Class ExportImportTests
     End Sub
 
     <Fact>
+    Public Sub PeriodWithoutBookingsIsToldSo()
+        ' Anzeigen over the month Zeitauswertung opens with, the person's one booking two months
+        ' before it: the message names the person and says the period has no bookings (it gave
+        ' the period alone, 'Monat: #').
+        LoginForJobs(fx)
+        MakePerson()
+        Exec("insert into quadalin.Ereignisse (SystemDatum, EreignisDatum, EreignisNr, DeviceNr, StammNr, EreignisInfoNr, ZE_Buchung, MandantNr) select now(), ?, 128, 0, ?, max(EreignisInfoNr), 1, 0 from quadalin.Ereignis_Infos where StammNr=?",
+             Now.AddMonths(-2).ToString("yyyy-MM-01 ") & "08:00:00", StammNr, StammNr)
+        Dim msg As String
+        Try
+            msg = RunZeitauswertung(Sub(f) f.cmdOk.PerformClick())
+        Finally
+            Clean()
+        End Try
+        Assert.Contains("Exporttest, Ella", msg)
+        Assert.Contains("Keine Buchungen im Zeitraum ", msg)
+    End Sub
+
+    <Fact>
     Public Sub RefusalTextSaysTheActionIsNotPossible()
         ' LG(269) is what splanF and zeitauswF show when Excel is busy; an inactive device shows
         ' it as well (DEVICE1.Display_DeviceInactive), which is the way to see it here.
