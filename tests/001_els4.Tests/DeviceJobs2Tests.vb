@@ -355,7 +355,7 @@ Public Class DeviceJobs2Tests
                                       End Sub)
             ' the person's transponder check (GRUPPE1.HitagSTrsProgCheck, the person dialog's
             ' button) counts the devices of the rights and the right that does not fit on the tag;
-            ' it read '1 Handheld ist zugeordnet', 'Änderungen: 0', 'Zuordnungen: 1'
+            ' it read 'Ein Handheld ist zugeordnet.', 'Änderungen: 0', 'Zuordnungen: 1'
             Dim info As String = Nothing, incomplete As Integer
             Assert.True(GRUPPE1.HitagSTrsProgCheck(StammNr, False, info, incomplete), LastMessage())
             Assert.Equal(1, incomplete)
