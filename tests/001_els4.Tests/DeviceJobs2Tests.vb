@@ -344,12 +344,29 @@ Public Class DeviceJobs2Tests
             ELS_4.PRO_TRSMODE_INTELLIGENT = True
             Assert.True(STAMM1.Insert_Stamm_Dummy(1, "01", "0C", "5A5A12D5", "Hitagrecht", "Hanna", "", "", "", "9925", "DBA", 0, StammNr, True), LastMessage())
             Assert.True(STAMM1.Insert_Device_Rechte(StammNr, door, 1, "DBA", 0, False, True, False, True, ins, upd), LastMessage())
+            ' first a tag of no person: the question, cancelled, says that OK programs it to replace
+            ' a person's transponder (it said 'Bitte die Daten neu schreiben.')
+            sim.StandardInput.WriteLine("tag 0C5A5A12D7")
+            Assert.Equal("ok", sim.StandardOutput.ReadLine())
+            RunOnSta(DialogResult.Cancel, Sub()
+                                              DC.dalbevio.Set_HandheldDevice(0, 0)
+                                              DEVICE2.HitagSTrsProg(nr)
+                                          End Sub)
+            Assert.Contains(Messages, Function(m) m.StartsWith("Transponder 0C.5A5A12D7 ist ungültig.") AndAlso m.Contains("Mit OK wird er als Ersatz für den Transponder einer Person programmiert."))
             sim.StandardInput.WriteLine("tag 0C5A5A12D5")
             Assert.Equal("ok", sim.StandardOutput.ReadLine())
             RunOnSta(DialogResult.OK, Sub()
                                           DC.dalbevio.Set_HandheldDevice(0, 0)
                                           DEVICE2.HitagSTrsProg(nr)
                                       End Sub)
+            ' the person's transponder check (GRUPPE1.HitagSTrsProgCheck, the person dialog's
+            ' button) counts the devices of the rights and the right that does not fit on the tag;
+            ' it read 'Ein Handheld ist zugeordnet.', 'Änderungen: 0', 'Zuordnungen: 1'
+            Dim info As String = Nothing, incomplete As Integer
+            Assert.True(GRUPPE1.HitagSTrsProgCheck(StammNr, False, info, incomplete), LastMessage())
+            Assert.Equal(1, incomplete)
+            Assert.Contains("Rechte an einem Gerät." & vbLf & "Auf dem Transponder: 0 [0/0]", info.Replace(vbCr, ""))
+            Assert.Contains("Nicht auf dem Transponder: 1", info)
         Finally
             ELS_4.PRO_TRSMODE_INTELLIGENT = False
             StopSim(sim)
