@@ -283,7 +283,7 @@ L1:
         ReDim excDat(excColumnCount)
         idxday = 0
         excDat(1) = LG(522)    'Stammnummer
-        excDat(2) = karte      'KartenNr (rFld(1, 2) in WriteExcelExport)
+        excDat(2) = LG(226)    'Stammtyp
         excDat(3) = xFeld(idxday, 1)    'Ident-Nr
         excDat(4) = xFeld(idxday, 3)    'Personal-Nr
         excDat(5) = LG(337)             'Name

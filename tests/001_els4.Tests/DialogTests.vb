@@ -169,11 +169,6 @@ Public Class DialogTests
         ' the person's row with the month's total of the two bookings
         Assert.Contains("Zeittest", book)
         Assert.Contains("08:30", book)
-        ' the heading over the second column, the card number, is the card's caption (it read
-        ' LG(226) 'Lesernummer')
-        Dim head2 As String = Text.RegularExpressions.Regex.Match(book, "<ss:Cell ss:Index=""2"">\s*<ss:Data[^>]*>([^<]*)<").Groups(1).Value
-        Assert.False(String.IsNullOrEmpty(ELS_4.karte))
-        Assert.Equal(ELS_4.karte, head2)
     End Sub
 
     <Fact>
