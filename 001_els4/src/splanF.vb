@@ -624,7 +624,7 @@ SCN0:
             Else  ' not .SchliessPlanHolen(...
                 CBType = .ErrNumber
                 Select Case CBType
-                    Case 10011     ' no Excel window (XLMAIN) to read the plan from
+                    Case 10011     ' {Err.description='<CallBack-Object not found in T4Exc.dll>'
                         MsgBox1(LG(857), MsgBoxStyle.Information)
 
                     Case 10012
