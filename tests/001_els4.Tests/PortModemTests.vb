@@ -1,7 +1,8 @@
 Imports els4
 
 ' Geräte-Kommunikation's modem dial-in (Connect_Modem, as Bearbeiten > Verbinden runs it on a
-' modem row) and a modem's settings from its device dialog, tried behind the demo licence.
+' modem row), a modem's settings from its device dialog and Schnittstelle einstellen (comportF),
+' tried behind the demo licence.
 Public Class PortModemTests
     Implements IClassFixture(Of StartFixture)
 
@@ -69,5 +70,32 @@ Public Class PortModemTests
         End Try
         Assert.Equal("&Modem-Einstellungen", button)
         Assert.Equal("Wählpräfix : at x3 dt 0,,, | Telefonnummer : 0301234567", fields)
+    End Sub
+
+    ''' <summary>
+    ''' Schnittstelle einstellen names its three port groups after what each port serves, as the
+    ''' third is named Modem: the handheld's port (Handheld_ComPort, els4.lg 0561, which also heads
+    ''' the handheld choice and names the handheld in the device dialog and the settings) and the
+    ''' devices' port (DeviceXX_ComPort, 0560); they read 'Schnittstelle' and 'Schnittstelle 2'.
+    ''' The IR dongle list's first entry stores 0, no IR dongle (no IR burst; a PRO device's data
+    ''' is refused 'nicht verfügbar' without one): 1178 read 'IR-Dongle'.
+    ''' </summary>
+    <Fact>
+    Public Sub PortDialogNamesThePortsByWhatTheyServe()
+        LoginForJobs(fx)
+        Dim groups As String = Nothing, dongle As String = Nothing
+        RunOnSta(Sub()
+                     Dim c As comportF = Global.els4.My.MyProject.Forms.comportF
+                     AddHandler c.Shown, Sub() c.BeginInvoke(Sub()
+                                                                 groups = c.frmCom1.Text & " | " & c.frmCom2.Text & " | " & c.frmCom3.Text
+                                                                 dongle = CStr(c.cbIRDongle1.Items(0))
+                                                                 c.cmdEsc.PerformClick()
+                                                             End Sub)
+                     ' Geräte-Kommunikation > Schnittstelle einstellen (els4F.6.vb)
+                     Dim f As New els4F
+                     GetType(els4F).GetMethod("mDalbeVio_SetPort_Click", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(f, New Object() {Nothing, EventArgs.Empty})
+                 End Sub)
+        Assert.Equal("Handheld | Geräte | Modem", groups)
+        Assert.Equal("Kein IR-Dongle", dongle)
     End Sub
 End Class
