@@ -15,7 +15,7 @@ Public Class PortModemTests
     ''' <summary>
     ''' A modem without a telephone number is not dialled: the message says the number is missing
     ''' (els4.lg 0837, also dalbevio's -20, a dial without a number), not to check the modem and
-    ''' the line.
+    ''' the line, under a heading that says there is no connection (0833).
     ''' </summary>
     <Fact>
     Public Sub ModemWithoutNumberSaysSo()
@@ -30,6 +30,9 @@ Public Class PortModemTests
             Exec("delete from quadalin.Devices where DeviceNr=?", nr)
         End Try
         Assert.Contains("Modem ohne Nummer" & vbCrLf & " -> Keine Telefonnummer angegeben.", Mid(LastMessage(), before + 1))
+        ' the heading of Connect_Modem's refusals (0833, also dalbevio's -21/-22) says there is no
+        ' connection, not that the modem does not answer: it was not dialled
+        Assert.Contains("Keine Verbindung über das Modem." & vbCrLf & vbCrLf & "Modem: Modem ohne Nummer", Mid(LastMessage(), before + 1))
     End Sub
 
     ''' <summary>
