@@ -1,7 +1,8 @@
 Imports els4
 
 ' Geräte-Kommunikation's modem dial-in (Connect_Modem, as Bearbeiten > Verbinden runs it on a
-' modem row) and a modem's settings from its device dialog, tried behind the demo licence.
+' modem row), a modem's settings from its device dialog and Schnittstelle einstellen (comportF),
+' tried behind the demo licence.
 Public Class PortModemTests
     Implements IClassFixture(Of StartFixture)
 
@@ -14,7 +15,7 @@ Public Class PortModemTests
     ''' <summary>
     ''' A modem without a telephone number is not dialled: the message says the number is missing
     ''' (els4.lg 0837, also dalbevio's -20, a dial without a number), not to check the modem and
-    ''' the line.
+    ''' the line, under a heading that says there is no connection (0833).
     ''' </summary>
     <Fact>
     Public Sub ModemWithoutNumberSaysSo()
@@ -29,6 +30,9 @@ Public Class PortModemTests
             Exec("delete from quadalin.Devices where DeviceNr=?", nr)
         End Try
         Assert.Contains("Modem ohne Nummer" & vbCrLf & " -> Keine Telefonnummer angegeben.", Mid(LastMessage(), before + 1))
+        ' the heading of Connect_Modem's refusals (0833, also dalbevio's -21/-22) says there is no
+        ' connection, not that the modem does not answer: it was not dialled
+        Assert.Contains("Keine Verbindung über das Modem." & vbCrLf & vbCrLf & "Modem: Modem ohne Nummer", Mid(LastMessage(), before + 1))
     End Sub
 
     ''' <summary>
@@ -69,5 +73,32 @@ Public Class PortModemTests
         End Try
         Assert.Equal("&Modem-Einstellungen", button)
         Assert.Equal("Wählpräfix : at x3 dt 0,,, | Telefonnummer : 0301234567", fields)
+    End Sub
+
+    ''' <summary>
+    ''' Schnittstelle einstellen names its three port groups after what each port serves, as the
+    ''' third is named Modem: the handheld's port (Handheld_ComPort, els4.lg 0561, which also heads
+    ''' the handheld choice and names the handheld in the device dialog and the settings) and the
+    ''' devices' port (DeviceXX_ComPort, 0560); they read 'Schnittstelle' and 'Schnittstelle 2'.
+    ''' The IR dongle list's first entry stores 0, no IR dongle (no IR burst; a PRO device's data
+    ''' is refused 'nicht verfügbar' without one): 1178 read 'IR-Dongle'.
+    ''' </summary>
+    <Fact>
+    Public Sub PortDialogNamesThePortsByWhatTheyServe()
+        LoginForJobs(fx)
+        Dim groups As String = Nothing, dongle As String = Nothing
+        RunOnSta(Sub()
+                     Dim c As comportF = Global.els4.My.MyProject.Forms.comportF
+                     AddHandler c.Shown, Sub() c.BeginInvoke(Sub()
+                                                                 groups = c.frmCom1.Text & " | " & c.frmCom2.Text & " | " & c.frmCom3.Text
+                                                                 dongle = CStr(c.cbIRDongle1.Items(0))
+                                                                 c.cmdEsc.PerformClick()
+                                                             End Sub)
+                     ' Geräte-Kommunikation > Schnittstelle einstellen (els4F.6.vb)
+                     Dim f As New els4F
+                     GetType(els4F).GetMethod("mDalbeVio_SetPort_Click", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(f, New Object() {Nothing, EventArgs.Empty})
+                 End Sub)
+        Assert.Equal("Handheld | Geräte | Modem", groups)
+        Assert.Equal("Kein IR-Dongle", dongle)
     End Sub
 End Class
