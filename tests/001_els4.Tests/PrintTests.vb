@@ -138,11 +138,13 @@ Public Class PrintTests
                      Dim m As els4F = MainWindow()
                      m.tv1.NodeSelect(m.tv1.FindNode("tvlv-root"))
                      m.tv1.DoClick()
-                     m.mView_lv2Visible.PerformClick()
+                     ' the second list hidden (another test's main window may have it hidden already)
+                     Dim shown As Boolean = m.mView_lv2Visible.Checked
+                     If shown Then m.mView_lv2Visible.PerformClick()
                      Try
                          m.mFile_Print.PerformClick()
                      Finally
-                         m.mView_lv2Visible.PerformClick()
+                         If shown Then m.mView_lv2Visible.PerformClick()
                      End Try
                  End Sub)
         Assert.Contains("Bitte zuerst einen Eintrag im Baum auswählen.", Mid(LastMessage(), before + 1))
