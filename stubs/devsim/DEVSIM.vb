@@ -13,6 +13,9 @@
 '   ("S") and writes blocks to it ("Z", "Z" with bit 7, all at once "1"); the SPS module a door is
 '   written ("F8": OEM and ACM into its memory at the address given, the others their TAB_VZ;
 '   "G8" the others' logic tables, "T8" the ACM parameters, "Q8" the ACM module's name) is kept too;
+'   "Y" at a programming reader gives a page (4 bytes) of the transponder, page 8 the number "tag" gives;
+'   "V8" at an ACM door gives the additional reader of a slot (type, serial) "U8" wrote, else FF FFFFFFFF;
+'   "S8X" at OEM and ACM gives memory type 03, the number of those readers, no add-on modules, which are present;
 ' - a handheld (4-9) answers for the doors it carries cards for: "B8" lists these doors, "O8" those it
 '   holds events for; "T", "I", "J" through it give a door's cards and events in the layout 001
 '   reads for that door through that handheld; "C8" with flag 4 clears the events of the doors
@@ -24,8 +27,8 @@
 '   logout, broadcasts "D"/"V" name the module and "P" sets and confirms its address.
 ' Console: "card TTSSSSSSSS [code]" presents a card (transponder type and serial) at every door
 ' device and records an access event (code 128 unless given), a handheld one for each door it
-' carries cards for, as if collected there, until "C8" clears it; "tag TTSSSSSSSS" puts a Hitag-S
-' transponder into the field of every device ("tag" alone takes it out); "show" prints what the
+' carries cards for, as if collected there, until "C8" clears it; "tag TTSSSSSSSS [PPPPPPPP]" puts a Hitag-S
+' transponder (with its page 8) into the field of every device ("tag" alone takes it out); "show" prints what the
 ' devices and the NetManager keep; "quit" ends. Settings (arguments): /dev=TTSSSSSSSS per door
 ' device (type and serial in hex), /nm=TTSSSSSSSS the NetManager, /tcp=port (door devices and
 ' NetManager, default 10001), /thk=port (NetManager, default 19000), /udp=port (broadcasts and
@@ -153,12 +156,13 @@ Module DEVSIM
                         End If
                     Case "tag"
                         ' a Hitag-S transponder put into (or, without one, taken out of) the field
-                        ' of every door device
+                        ' of every door device, with the number printed on it as its page 8
                         Dim t As Byte, s(3) As Byte
                         Dim ok As Boolean = w.Length > 1 AndAlso ParseDevice(w(1), t, s)
                         For Each d As Door In Doors
                             d.Tag = If(ok, New Byte() {t}.Concat(s).ToArray(), Nothing)
                             d.TagBlocks.Clear()
+                            If ok AndAlso w.Length > 2 Then d.TagBlocks(8) = Enumerable.Range(0, 4).Select(Function(i) CByte(Val("&H" & Mid(w(2), 1 + i * 2, 2)))).ToArray()
                         Next
                         Console.WriteLine("ok")
                     Case "show"
@@ -403,6 +407,10 @@ Module DEVSIM
                 ' a programming reader: the transponder in its field (two bytes 001 doesn't read,
                 ' type, serial, authentication mode 1); no transponder, no data
                 If d.Tag IsNot Nothing Then Return New Byte() {0, 0}.Concat(d.Tag).Concat({CByte(1)}).ToArray()
+            Case "Y"
+                ' a programming reader: a page (4 bytes) of the transponder in its field, as kept
+                ' (page 8 the number printed on it, as "tag" gives it), else zeros
+                If d.Tag IsNot Nothing AndAlso p.Length > 0 Then Return If(d.TagBlocks.ContainsKey(p(0)), d.TagBlocks(p(0)).Take(4).ToArray(), New Byte(3) {})
             Case "Z", Chr(&HDA)
                 ' a block (number, data) written to the transponder in the field
                 If d.Tag IsNot Nothing AndAlso p.Length > 1 Then d.TagBlocks(p(0)) = p.Skip(1).ToArray()
@@ -430,10 +438,20 @@ Module DEVSIM
                 Else
                     d.Sps("F8") = p
                 End If
-            Case Chr(&HC7), Chr(&HD4)
+            Case Chr(&HC7), Chr(&HD4), Chr(&HD5)
                 ' "G8" a logic table ("00" AND, "01" OR), "T8" an ACM parameter (number, value),
-                ' each kept by its first byte
-                If p.Length > 0 Then d.Sps(If(cmd = &HC7, "G8 ", "T8 ") & Hex2({p(0)})) = p
+                ' "U8" an ACM door's additional reader (slot 1-3, type, serial), each kept by its first byte
+                If p.Length > 0 Then d.Sps(If(cmd = &HC7, "G8 ", If(cmd = &HD4, "T8 ", "U8 ")) & Hex2({p(0)})) = p
+            Case Chr(&HD6)
+                ' "V8": the additional reader in the slot named (type, serial) as "U8" wrote it, an
+                ' empty slot FF FFFFFFFF
+                If p.Length > 0 Then Return If(d.Sps.ContainsKey("U8 " & Hex2({p(0)})), d.Sps("U8 " & Hex2({p(0)})).Skip(1).ToArray(), Enumerable.Repeat(CByte(255), 5).ToArray())
+            Case Chr(&HD3)
+                ' "S8X" at OEM and ACM: memory type 03 (as 001 makes it up for a V1 door), the number of
+                ' additional readers (the slots "U8" filled), five bytes of add-on modules (none),
+                ' the readers present (bit 0 slot 1), two bytes 0
+                Dim rd As List(Of Byte) = d.Sps.Where(Function(x) x.Key.StartsWith("U8 ") AndAlso x.Value.Length > 1 AndAlso x.Value(1) <> 255).Select(Function(x) x.Value(0)).ToList()
+                If d.Typ = 21 OrElse d.Typ >= 49 AndAlso d.Typ <= 63 Then Return {3, CByte(rd.Count), 0, 0, 0, 0, 0, CByte(rd.Sum(Function(x) 1 << (x - 1)) And 255), 0, 0}
             Case Chr(&HD1)
                 ' "Q8": the name of the ACM module
                 d.Sps("Q8") = p

@@ -39,7 +39,8 @@ Public Class DeviceJobs2Tests
         Dim t As New Thread(Sub()
                                 Dim tm As System.Windows.Forms.Timer = AnswerMessageBoxes(Function(text)
                                                                                               Messages.Add(text)
-                                                                                              Return answer
+                                                                                              ' the question of a replacement (Yes, No, Cancel): No
+                                                                                              Return If(text.StartsWith(ELS_4.LG(1397)), DialogResult.No, answer)
                                                                                           End Function,
                                                                                           Sub(w)
                                                                                               If TypeOf w Is handheldF AndAlso CStr(w.Tag) = "done" Then
@@ -53,6 +54,11 @@ Public Class DeviceJobs2Tests
                                                                                                   ' a device choice: all devices offered
                                                                                                   Dim l As lvselF = CType(w, lvselF)
                                                                                                   l.cmdSetAll.PerformClick() : l.cmdOk.PerformClick()
+                                                                                              ElseIf TypeOf w Is searchstammF AndAlso w.Visible Then
+                                                                                                  ' the person whose transponder is replaced: searched by name, chosen
+                                                                                                  Dim p As searchstammF = CType(w, searchstammF)
+                                                                                                  If p.lstFound.Items.Count = 0 Then p.txt1(0).Text = "Hitagrecht" Else p.lstFound.SetSelected(0, True)
+                                                                                                  p.cmdOk.PerformClick()
                                                                                               End If
                                                                                           End Sub)
                                 Try
@@ -320,7 +326,10 @@ Public Class DeviceJobs2Tests
     ''' The Hitag-S programming of a person whose one right does not fit on the tag (a door in
     ''' no area, and no single entries in the transponder config I of the demo licence): the message
     ''' gives the rights written with lg(1399)/lg(1400) before the failed one; it read "0
-    ''' Gruppen-IDs konnten nicht geschrieben werden.".
+    ''' Gruppen-IDs konnten nicht geschrieben werden.". Then a tag of no person programmed as the
+    ''' person's replacement (from the main window's device dialog): the reader's "Y" gives the
+    ''' number printed on the tag, of which the card number is made (devsim had no "Y", so the
+    ''' replacement ended there), and lg(1397)/lg(1398) ask whether the old tag stays as a blocked copy.
     ''' </summary>
     <Fact>
     Public Sub HitagSTagWithAFailedRightNamesTheRightsWritten()
@@ -343,12 +352,20 @@ Public Class DeviceJobs2Tests
             Exec("delete from quadalin.Stamms where TransponderTyp='0C' and TransponderSNr='5A5A12D5'")
             ELS_4.PRO_TRSMODE_INTELLIGENT = True
             Assert.True(STAMM1.Insert_Stamm_Dummy(1, "01", "0C", "5A5A12D5", "Hitagrecht", "Hanna", "", "", "", "9925", "DBA", 0, StammNr, True), LastMessage())
+            ' a number of six digits: the person search's choice is read back as eight digits with
+            ' the type (DEVICE2.SelectStammForReplace), which a smaller number does not give
+            Exec("update quadalin.Stamms set StammNr=? where StammNr=?", StammNr + 100000, StammNr)
+            StammNr += 100000
             Assert.True(STAMM1.Insert_Device_Rechte(StammNr, door, 1, "DBA", 0, False, True, False, True, ins, upd), LastMessage())
             ' first a tag of no person: the question, cancelled, says that OK programs it to replace
             ' a person's transponder (it said 'Bitte die Daten neu schreiben.')
             sim.StandardInput.WriteLine("tag 0C5A5A12D7")
             Assert.Equal("ok", sim.StandardOutput.ReadLine())
             RunOnSta(DialogResult.Cancel, Sub()
+                                              ' the main window first, whose start reads the card's caption the
+                                              ' person search shows (els4F_Shown: karte) and the licence config again
+                                              MainWindow()
+                                              ELS_4.PRO_TRSMODE_INTELLIGENT = True
                                               DC.dalbevio.Set_HandheldDevice(0, 0)
                                               DEVICE2.HitagSTrsProg(nr)
                                           End Sub)
@@ -367,13 +384,34 @@ Public Class DeviceJobs2Tests
             Assert.Equal(1, incomplete)
             Assert.Contains("Rechte an einem Gerät." & vbLf & "Auf dem Transponder: 0 [0/0]", info.Replace(vbCr, ""))
             Assert.Contains("Nicht auf dem Transponder: 1", info)
+            ' the tag of no person again (its printed number 1A000042), now programmed with OK to
+            ' replace the person's: the reader's "Y" gives the number the card number is made of,
+            ' then the question whether the old tag stays as a blocked copy, answered No
+            sim.StandardInput.WriteLine("tag 0C5A5A12D7 1A000042")
+            Assert.Equal("ok", sim.StandardOutput.ReadLine())
+            Dim before As Integer = Messages.Count
+            RunOnSta(DialogResult.OK, Sub()
+                                          DC.dalbevio.Set_HandheldDevice(0, 0)
+                                          DEVICE2.HitagSTrsProg(nr)
+                                      End Sub)
+            Dim replaced As String = String.Join(vbLf, Messages.Skip(before)) & vbLf & LastMessage()
+            ' (it read 'Die Person konnte nicht gespeichert werden. (Bitte den Vorgang wiederholen.)')
+            Assert.True(Messages.Skip(before).Contains("Den bisherigen Transponder als gesperrte Kopie der Person behalten?" & vbCrLf & " (Ja: gesperrte Kopie, Nein: keine Kopie; er kommt in beiden Fällen auf die Sperrliste)"), replaced)
+            ' the person holds the new tag with the card number made of 1A000042, no copy the old
+            ' one, which is on the blacklist
+            Dim rows As String = ELS_4.Get_Field("quadalin.Stamms", "TransponderTyp||TransponderSNr||'|'||KartenNr||'|'||gesperrt", "where StammNr=" & StammNr, DbError) & " " &
+                ELS_4.Get_Field("quadalin.Stamms", "count(*)", "where TransponderTyp='0C' and TransponderSNr='5A5A12D5'", DbError) & " " &
+                ELS_4.Get_Field("quadalin.Stamm_Blacklist", "count(*)", "where TransponderTypSNr='0C5A5A12D5'", DbError)
+            Assert.True(rows = "0C5A5A12D7|001AM0042|0 0 1", rows & vbLf & replaced)
         Finally
             ELS_4.PRO_TRSMODE_INTELLIGENT = False
             StopSim(sim)
             Exec("delete from quadalin.Device_Rechte where StammNr=?", StammNr)
-            Exec("delete from quadalin.Stamms where StammNr=?", StammNr)
-            Exec("delete from quadalin.Stamm_History where TransponderTypSNr='0C5A5A12D5'")
-            Exec("delete from quadalin.Journal where Vorgang like '%Hitagrecht%' or Vorgang like '%12D5%' or Vorgang like '%12D6%'")
+            Exec("delete from quadalin.OnlineCmd where Kommando in ('DS','ZU','BL') and (StammNr=? or Parameter like '0C5A5A12D%')", StammNr)
+            Exec("delete from quadalin.Stamms where StammNr=? or TransponderTyp='0C' and TransponderSNr in ('5A5A12D5','5A5A12D7')", StammNr)
+            Exec("delete from quadalin.Stamm_History where TransponderTypSNr in ('0C5A5A12D5','0C5A5A12D7')")
+            Exec("delete from quadalin.Stamm_Blacklist where TransponderTypSNr in ('0C5A5A12D5','0C5A5A12D7')")
+            Exec("delete from quadalin.Journal where Vorgang like '%Hitagrecht%' or Vorgang like '%12D5%' or Vorgang like '%12D6%' or Vorgang like '%12D7%'")
             Exec("delete from quadalin.Device_History where DeviceTypSNr in ('35000012D5', '36000012D6')")
             Exec("delete from quadalin.Devices where DeviceTyp='35' and DeviceSerienNr='000012D5' or DeviceTyp='36' and DeviceSerienNr='000012D6'")
             If zone Then

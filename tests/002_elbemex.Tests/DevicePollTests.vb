@@ -89,7 +89,10 @@ Public Class DevicePollTests
     ''' <summary>
     ''' DS (001 deletes a person) after ZU has written two persons' cards (type 01) to both doors:
     ''' the line sends the deleted card with "G" (ACM 5 bytes a card, type 12 six), and both doors
-    ''' keep only the other card. devsim had no "G" and kept the deleted card.
+    ''' keep only the other card. devsim had no "G" and kept the deleted card. Then CT (001's
+    ''' device dialog) with an additional reader saved for the ACM door: the line reads the door's
+    ''' reader slots ("V8"), writes the reader into the first ("U8") and logs the readers the door
+    ''' reports ("S8X"); devsim answered neither "V8" nor "S8X", and CT failed.
     ''' </summary>
     <Fact>
     Public Sub DeletedPersonsCardLeavesTheDoors()
@@ -99,7 +102,7 @@ Public Class DevicePollTests
         Dim dir As String = SeedTests.StartLine(LineNr, "")
         Dim f As onlineF = elbemex.My.MyProject.Forms.onlineF
         Dim clean() As String = {"delete from quadalin.Device_Rechte where StammNr in (9953,9954)", "delete from quadalin.Stamms where StammNr in (9953,9954)",
-                                 "delete from quadalin.OnlineCmd where LineNr=" & LineNr, "delete from quadalin.OnlineCmd_Failed where DeviceNr in (9053,9054)",
+                                 "delete from quadalin.OnlineCmd where LineNr=" & LineNr, "delete from quadalin.OnlineCmd_Failed where DeviceNr in (9053,9054)", "delete from quadalin.Device_OtherData where DeviceNr=9053",
                                  "delete from quadalin.OnlineStat where DeviceNr in (9053,9054)", "delete from quadalin.Devices where DeviceNr in (9053,9054)"}
         ' the doors and the cards devsim's show lists (type and serial)
         Dim cards = Function()
@@ -148,6 +151,11 @@ Public Class DevicePollTests
             work({"'DS',0,0,'0153539953Loesch, P9953'"})
             Assert.Contains("Transponder 01.53539953 <Loesch, P9953> wird gelöscht", f.txt1.Text)
             Assert.Equal("device 32000053AC|cards 0153539954|device 12000053B0|cards 0153539954", cards())
+            Assert.True(WSQLLINE.SQL_ExecSqlStatement("insert into quadalin.Device_OtherData (DeviceNr, DeviceTyp, DeviceSerienNr, LeserIdx, Beschreibung, MandantNr) values (9053, '31', '00C7EDD1', 1, 'Zusatzleser', 0)", 0, False, True), "insert " & WSQLLINE.LastSqlError)
+            work({"'CT',9053,0,null"})
+            Dim err2 As Boolean
+            Assert.Equal("0", ONLINE1.Get_Field("quadalin.OnlineCmd_Failed", "count(*)", "where DeviceNr=9053", err2))
+            Assert.Contains("Leser - Anzahl: 1 - Online-Status: OK, XX, XX", f.txt1.Text)
         Finally
             For Each q As String In clean
                 WSQLLINE.SQL_ExecSqlStatement(q, 100, False, True)
