@@ -581,8 +581,8 @@ err_:
 			Call pause(100)
 			If res = System.Windows.Forms.DialogResult.OK Then
 				s = CStr(.lstFound.ItemData(.lstFound.ListIndex))
-				If Len(s) = 8 Then
-					StammNr = valI(Mid(s, 1, 6))
+				If Len(s) > 2 Then
+					StammNr = valI(Left(s, Len(s) - 2))
 					SelectStammForReplace = True
 				End If
 			End If

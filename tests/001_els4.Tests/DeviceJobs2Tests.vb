@@ -352,10 +352,6 @@ Public Class DeviceJobs2Tests
             Exec("delete from quadalin.Stamms where TransponderTyp='0C' and TransponderSNr='5A5A12D5'")
             ELS_4.PRO_TRSMODE_INTELLIGENT = True
             Assert.True(STAMM1.Insert_Stamm_Dummy(1, "01", "0C", "5A5A12D5", "Hitagrecht", "Hanna", "", "", "", "9925", "DBA", 0, StammNr, True), LastMessage())
-            ' a number of six digits: the person search's choice is read back as eight digits with
-            ' the type (DEVICE2.SelectStammForReplace), which a smaller number does not give
-            Exec("update quadalin.Stamms set StammNr=? where StammNr=?", StammNr + 100000, StammNr)
-            StammNr += 100000
             Assert.True(STAMM1.Insert_Device_Rechte(StammNr, door, 1, "DBA", 0, False, True, False, True, ins, upd), LastMessage())
             ' first a tag of no person: the question, cancelled, says that OK programs it to replace
             ' a person's transponder (it said 'Bitte die Daten neu schreiben.')
