@@ -11,6 +11,7 @@ Public Class DeviceWalkTests
 
     Private Const DevNr As Integer = 10985
     Private Const RfDevNr As Integer = 10980
+    Private Const OemDevNr As Integer = 10976
     Private ReadOnly fx As StartFixture
 
     Public Sub New(ByVal f As StartFixture)
@@ -91,6 +92,59 @@ Public Class DeviceWalkTests
         End Try
         Assert.Null(failed)
         Assert.Contains("RF NetManager", shown)
+    End Sub
+
+    ''' <summary>
+    ''' The outputs dialog of an OEM door (Sonderfunktion, conf_zmF, opened by the device dialog's
+    ''' button) shows the door's module layout (DX_I4 "31": a module of 2 outputs, then one of 4) with
+    ''' each choice named by its outputs, as its ItemData counts them (none, 2, 4; els4.lg 1278-1280
+    ''' read "aus", "ein", "Impuls"), a row per output whose label shows its number whole, and OK
+    ''' stores the descriptions typed, one row per output.
+    ''' </summary>
+    <Fact>
+    Public Sub OemOutputsDialogNamesTheModulesAndStoresTheDescriptions()
+        LoginForJobs(fx)
+        Exec("delete from quadalin.IO_Device_OutputDesc where DeviceNr=?", OemDevNr)
+        Exec("delete from quadalin.Devices where DeviceNr=?", OemDevNr)
+        Exec("insert into quadalin.Devices values(?,'15','0000E976',null,'127.0.0.1','1','Walk OEM',0,1000,1,0,0,0,null,null,-256,0,0,31,null,null,null,null,null,null,null,null,1,0,'1111111111111111',repeat('1',256),now(),'DBA',0)", OemDevNr)
+        Dim modules As New List(Of String)
+        Dim rows As New List(Of String)
+        Try
+            RunOnSta(Sub()
+                         Dim f As deviceF = Global.els4.My.MyProject.Forms.deviceF
+                         ELS_4.deviceF_loaded = False
+                         AddHandler f.Shown, Sub() f.BeginInvoke(Sub()
+                                                                     Dim t As New System.Windows.Forms.Timer With {.Interval = 200}
+                                                                     AddHandler t.Tick, Sub()
+                                                                                            Dim z As conf_zmF = Global.els4.My.MyProject.Forms.conf_zmF
+                                                                                            If Not z.Visible OrElse modules.Count > 0 Then Return
+                                                                                            For i As Integer = 1 To 4
+                                                                                                modules.Add(z.cb(i).Text)
+                                                                                            Next
+                                                                                            For i As Integer = 1 To 16
+                                                                                                If Not z.txt(i).Enabled Then Exit For
+                                                                                                Dim l As Label = z.lblZM(i)
+                                                                                                rows.Add(l.Text & If(TextRenderer.MeasureText(l.Text, l.Font).Width > l.Width, " (cut)", ""))
+                                                                                                z.txt(i).Text = "Ausgang " & i
+                                                                                            Next
+                                                                                            z.cmdOk.PerformClick()
+                                                                                        End Sub
+                                                                     t.Start()
+                                                                     GetType(deviceF).GetMethod("cmdConfZMLE_Click", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(f, {f.cmdConfZMLE, EventArgs.Empty})
+                                                                     t.Stop()
+                                                                     f.Unload()
+                                                                 End Sub)
+                         DEVICE1.Edit_Device(OemDevNr)
+                     End Sub)
+            Dim DbError As Boolean
+            Assert.Equal("Ausgang 6", ELS_4.Get_Field("quadalin.IO_Device_OutputDesc", "Beschreibung", "where DeviceNr=" & OemDevNr & " and Ausgang=6", DbError))
+            Assert.Equal(6, ELS_4.Get_Count("quadalin.IO_Device_OutputDesc", "where DeviceNr=" & OemDevNr, 0, DbError))
+        Finally
+            Exec("delete from quadalin.IO_Device_OutputDesc where DeviceNr=?", OemDevNr)
+            Exec("delete from quadalin.Devices where DeviceNr=?", OemDevNr)
+        End Try
+        Assert.Equal({"  1 - 2 Ausgänge", "  2 - 4 Ausgänge", "  3 - kein Modul", "  4 - kein Modul"}, modules)
+        Assert.Equal({"Modul: 1 - Ausgang: 1", "Modul: 1 - Ausgang: 2", "Modul: 2 - Ausgang: 1", "Modul: 2 - Ausgang: 2", "Modul: 2 - Ausgang: 3", "Modul: 2 - Ausgang: 4"}, rows)
     End Sub
 
 End Class
