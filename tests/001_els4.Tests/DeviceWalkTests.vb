@@ -55,7 +55,8 @@ Public Class DeviceWalkTests
     ''' The RF I/O button of an RF NetManager (type 4B) opens its I/O dialog: the dialog's load
     ''' chose the first entry of an input or output list while that list's extra-code list was
     ''' still empty, and the selection's handler set the empty list's index (out of range), so the
-    ''' dialog never opened.
+    ''' dialog never opened. Input 1's entry that opens the door opener's time (Zeit B, as
+    ''' CheckTuerOffenOk has it for entries 8-11) is named a door opener (els4.lg 1482 read "Klingel").
     ''' </summary>
     <Fact>
     Public Sub RFNetManagerOpensItsIODialog()
@@ -63,6 +64,7 @@ Public Class DeviceWalkTests
         Exec("delete from quadalin.Devices where DeviceNr=?", RfDevNr)
         Exec("insert into quadalin.Devices values(?,'4B','0000E2A5',null,'127.0.0.1','1','Walk RF',0,1000,1,0,0,0,null,null,-256,0,0,null,null,null,null,null,null,null,null,null,1,0,'1111111111111111',repeat('1',256),now(),'DBA',0)", RfDevNr)
         Dim shown As String = ""
+        Dim opener As String = ""
         Dim failed As Exception = Nothing
         Try
             RunOnSta(Sub()
@@ -73,7 +75,11 @@ Public Class DeviceWalkTests
                                                                      Dim t As New System.Windows.Forms.Timer With {.Interval = 200}
                                                                      AddHandler t.Tick, Sub()
                                                                                             For Each o As Form In Application.OpenForms
-                                                                                                If TypeOf o Is rfioconfigF AndAlso o.Visible Then shown = o.Text : o.Close() : Exit For
+                                                                                                If TypeOf o Is rfioconfigF AndAlso o.Visible Then
+                                                                                                    ' input 1's first entry that opens the door opener's time (Zeit B)
+                                                                                                    opener = CType(o, rfioconfigF).cbEingang1.List(8)
+                                                                                                    shown = o.Text : o.Close() : Exit For
+                                                                                                End If
                                                                                             Next
                                                                                         End Sub
                                                                      t.Start()
@@ -92,6 +98,7 @@ Public Class DeviceWalkTests
         End Try
         Assert.Null(failed)
         Assert.Contains("RF NetManager", shown)
+        Assert.Equal("Türöffner", opener)
     End Sub
 
     ''' <summary>
