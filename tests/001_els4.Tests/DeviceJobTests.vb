@@ -74,9 +74,10 @@ Public Class DeviceJobTests
                                          End Sub
                      DEVICE1.Edit_Device(nr)
                  End Sub)
-        ' the E reply as the dialog shows it: weekday, date and time of the device
+        ' the E reply as the dialog shows it: weekday, date and time of the device, its first 24
+        ' characters and nothing of the holiday dates behind them (with two-letter weekdays a "0")
         Assert.True(shown IsNot Nothing, "the dialog ended before its clock was read" & vbLf & LastMessage())
-        Assert.Matches("^ \S+ +\d{1,2}\.\d\d\.\d{4} +\d{1,2}:\d\d:\d\d", shown)
+        Assert.Matches("^ \S+ +\d{1,2}\.\d\d\.\d{4} +\d{1,2}:\d\d:\d\d *$", shown)
         Assert.Contains("." & Now.ToString("MM.yyyy") & " ", shown)
     End Sub
 
