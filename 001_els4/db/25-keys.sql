@@ -8,6 +8,9 @@ alter table quadalin.Ereignis_Info_Devices add foreign key (DeviceNr) references
 -- calendar, and a new one takes the lowest free number).
 alter table quadalin.Feiertage add foreign key (FTagKalenderNr) references quadalin.FTagKalender on delete cascade;
 alter table quadalin.Ferientage add foreign key (FTagKalenderNr) references quadalin.FTagKalender on delete cascade;
+-- A device's readers and other data go with it (Delete_Device deletes its other tables, not
+-- this one; a reader left behind could not be given to another device).
+alter table quadalin.Device_OtherData add foreign key (DeviceNr) references quadalin.Devices on delete cascade;
 
 -- Unique indexes behind the -196 (index not unique) that the inserts expect and turn into "found":
 -- a transponder (type, serial) and a device (type, serial) are stored once (STAMM1.8, DEVICE1.8);

@@ -154,4 +154,24 @@ Public Class DeviceWalkTests
         Assert.Equal({"Modul: 1 - Ausgang: 1", "Modul: 1 - Ausgang: 2", "Modul: 2 - Ausgang: 1", "Modul: 2 - Ausgang: 2", "Modul: 2 - Ausgang: 3", "Modul: 2 - Ausgang: 4"}, rows)
     End Sub
 
+    ''' <summary>
+    ''' A deleted device (Bearbeiten > Löschen runs Delete_Device) takes its readers (Device_OtherData)
+    ''' with it: one left behind was refused to any other device as already present.
+    ''' </summary>
+    <Fact>
+    Public Sub DeletedDeviceTakesItsReadersWithIt()
+        LoginForJobs(fx)
+        Dim DbError, done As Boolean
+        Exec("delete from quadalin.Devices where DeviceNr=?", OemDevNr + 1)
+        Exec("insert into quadalin.Devices values(?,'32','0000E977',null,'127.0.0.1','1','Walk ACM',0,1000,1,0,0,0,null,null,-256,0,0,0,null,null,null,null,null,null,null,null,1,0,'1111111111111111',repeat('1',256),now(),'DBA',0)", OemDevNr + 1)
+        Try
+            Assert.True(DEVICE1.Write_DeviceOtherData(OemDevNr + 1, 1, "DeviceSerienNr", "00C0FFEE"), LastMessage())
+            Assert.True(DEVICE1.Delete_Device("k_32_" & (OemDevNr + 1), False, True, done) AndAlso done, LastMessage())
+            Assert.Equal(0, ELS_4.Get_Count("quadalin.Device_OtherData", "where DeviceNr=" & (OemDevNr + 1), 0, DbError))
+        Finally
+            Exec("delete from quadalin.Device_OtherData where DeviceNr=?", OemDevNr + 1)
+            Exec("delete from quadalin.Devices where DeviceNr=?", OemDevNr + 1)
+        End Try
+    End Sub
+
 End Class
