@@ -83,8 +83,8 @@ Module ZEITZONE1
 
         Dim ret_zero As Boolean
         If Not DATABASE.SQL_ExecDeleteStatement(ELS_4.TBL_ZEITZONE, "", zzone_txt, Sqlstring, -198, ret_zero, bediener, Mandant_Nr, DoCommit) Then Exit Function
-        ' ret_zero means no row was deleted. The rollback happens only when this call owns the
-        ' transaction.
+        ' ret_zero means the delete was refused (-198) as the zone is still in use. The rollback
+        ' happens only when this call owns the transaction.
         If ret_zero Then
             If DoCommit Then DATABASE.Rollback()
             sret = using1S(LG(138), zzone_txt)

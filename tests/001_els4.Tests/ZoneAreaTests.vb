@@ -5,6 +5,7 @@ Imports els4
 ' timestamps of the table, and a period lying inside a stored one was stored beside it while
 ' one overlapping the stored one's start was refused as already there. Konfiguration > Bereiche:
 ' a door assigned on an area's Geräte tab was added to the list of the areas.
+' Konfiguration > Zeitzonen: a zone still in use, which the database keeps, was said not to be found.
 Public Class ZoneAreaTests
     Implements IClassFixture(Of StartFixture)
 
@@ -12,6 +13,8 @@ Public Class ZoneAreaTests
     Private Const TestKalenderNr As Integer = 95
     Private Const TestAreaNr As Integer = 19561
     Private Const TestDoorNr As Integer = 19562
+    Private Const TestZoneNr As Integer = 46
+    Private Const TestStammNr As Integer = 4862
 
     Public Sub New(ByVal f As StartFixture)
         fx = f
@@ -111,5 +114,31 @@ Public Class ZoneAreaTests
         Assert.True(assigned.StartsWith("Listtür"), "not assigned: " & assigned & vbLf & LastMessage())
         Assert.Equal(2, listed.Where(Function(t) t.EndsWith(" Listbereich")).Count())
         Assert.DoesNotContain(listed, Function(t) t.EndsWith(" Listtür"))
+    End Sub
+
+    ''' <summary>
+    ''' Konfiguration > Zeitzonen, Bearbeiten > Löschen of a zone that a person's access right still
+    ''' names (ZEITZONE1.Delete_Zeitzone, as the deletion of several zones runs it): the database
+    ''' refuses the delete and the message says the zone is still in use.
+    ''' </summary>
+    <Fact>
+    Public Sub TimeZoneStillInUseIsKeptAndSaysSo()
+        LoginWithConfig(fx)
+        Dim clean As Action = Sub()
+                                  Exec("delete from quadalin.Device_Rechte where StammNr=? and DeviceNr=?", TestStammNr, TestDoorNr)
+                                  Exec("delete from quadalin.Zeitzonen where ZeitzonenNr=? and Beschreibung='Löschprobe'", TestZoneNr)
+                              End Sub
+        clean()
+        Exec("insert into quadalin.Zeitzonen (ZeitzonenNr, Beschreibung, LetzteAenderung_von, MandantNr) values (?, 'Löschprobe', 'DBA', 0)", TestZoneNr)
+        Exec("insert into quadalin.Device_Rechte (StammNr, DeviceNr, ZeitzonenNr, LetzteAenderung_von) values (?, ?, ?, 'DBA')", TestStammNr, TestDoorNr, TestZoneNr)
+        Dim DbError As Boolean
+        Try
+            IO.File.Delete(ELS_4.AppDir & "els4.err")
+            Assert.False(ZEITZONE1.Delete_Zeitzone("Z-" & TestZoneNr, False, True))
+            Assert.Equal(1, ELS_4.Get_Count("quadalin.Zeitzonen", "where ZeitzonenNr=" & TestZoneNr, 0, DbError))
+            Assert.Contains("Zeitzone " & TestZoneNr & " (Löschprobe) wird noch verwendet", LastMessage())
+        Finally
+            clean()
+        End Try
     End Sub
 End Class
