@@ -2,7 +2,7 @@ Imports System.IO
 Imports System.Threading
 Imports els4
 
-' The person jobs walked from the main window: Personen > Suchen.
+' The person jobs walked from the main window: Personen > Suchen, Bearbeiten > Ändern of several persons.
 Public Class PersonWalkTests
     Implements IClassFixture(Of StartFixture)
 
@@ -46,5 +46,55 @@ Public Class PersonWalkTests
             Exec("delete from quadalin.Stamms where StammNr=?", StammNr)
         End Try
         Assert.True(found.Contains(StammNr & " - Suchprobe, Ida"), String.Join(vbLf, found) & vbLf & LastMessage())
+    End Sub
+
+    ''' <summary>
+    ''' Two persons selected in the main list and Bearbeiten > Ändern: the options dialog's first
+    ''' option opens the rights editor of the selected persons (granteditF, "Rechte bearbeiten: ..."),
+    ''' and its text says so; it read "Gruppe entfernen".
+    ''' </summary>
+    <Fact>
+    Public Sub FirstOptionForSeveralPersonsNamesTheRightsEditor()
+        LoginWithConfig(fx)
+        Dim nrs() As Integer = {9984, 9985}
+        For Each nr As Integer In nrs
+            Exec("delete from quadalin.Stamms where StammNr=?", nr)
+            Exec("insert into quadalin.Stamms (StammNr, StammTyp, TransponderTyp, TransponderSNr, Name, Vorname, MandantNr, Gueltig_von, Gueltig_bis, LetzteAenderung_von, ST_S1, gesperrt) values (?, '01', '01', ?, 'Optionprobe', 'Ida', 0, ?, ?, 'DBA', 1, 0)",
+                 nr, "7E99" & nr, New Date(2020, 1, 1), New Date(2099, 12, 31, 23, 59, 0))
+        Next
+        Dim door As Integer = DeviceRow("32", "0000E984", "Optiontuer")
+        Dim opt As String = Nothing, editor As String = Nothing
+        Try
+            RunOnSta(Sub()
+                         Dim m As els4F = ShowPersonList()
+                         For Each it As ListViewItem In m.lv1.ListItems
+                             If nrs.Any(Function(nr) it.Name.EndsWith("_" & nr)) Then it.Selected = True
+                         Next
+                         m.lv1.DoClick()
+                         Dim o As optionstammF = Global.els4.My.MyProject.Forms.optionstammF
+                         Dim g As granteditF = Global.els4.My.MyProject.Forms.granteditF
+                         AddHandler g.Shown, Sub() g.BeginInvoke(Sub()
+                                                                     editor = g.Text
+                                                                     g.cmdEsc.PerformClick()
+                                                                 End Sub)
+                         AddHandler o.Shown, Sub() o.BeginInvoke(Sub()
+                                                                     opt = o.optStamm(0).Text
+                                                                     o.optStamm(0).Checked = True
+                                                                     o.cmdOk.PerformClick()
+                                                                     o.cmdEsc.PerformClick()
+                                                                 End Sub)
+                         m.mEdit_EditMode_Edit.PerformClick()
+                         PumpUntil(Function() editor IsNot Nothing AndAlso Not o.Visible, 30)
+                     End Sub)
+        Finally
+            For Each nr As Integer In nrs
+                Exec("delete from quadalin.Stamms where StammNr=?", nr)
+            Next
+            Exec("delete from quadalin.Devices where DeviceNr=?", door)
+            Exec("delete from quadalin.Device_History where DeviceNr=?", door)
+            Exec("delete from quadalin.Journal where Vorgang like ?", "%Optiontuer%")
+        End Try
+        Assert.True(editor IsNot Nothing, opt & vbLf & LastMessage())
+        Assert.StartsWith(opt & ":", editor)
     End Sub
 End Class
