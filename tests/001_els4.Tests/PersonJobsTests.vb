@@ -66,7 +66,9 @@ Public Class PersonJobsTests
     ''' Personen > Person, Bearbeiten > Neu: the new-person dialog offers the transponder types of
     ''' quadalin.Transponder_Typen that the licence allows (the demo licence allows Hitag S, 0C);
     ''' Hitag S chosen, its serial entered and a name given in the person dialog, OK stores the
-    ''' person with type 0C, its transponder mode in ST_S1 and its index in ST_S2. The demo licence
+    ''' person with type 0C, its transponder mode in ST_S1 and its index in ST_S2; the dialog's
+    ''' heading asks for the data (it asked to hold the transponder to a reader, which nothing
+    ''' reads here). The demo licence
     ''' row allows no person (its Max_Personen 0) and no transponder mode: tried behind that check
     ''' with a licence's count of persons and the intelligent mode, as Get_ELS_Config sets them.
     ''' </summary>
@@ -74,7 +76,7 @@ Public Class PersonJobsTests
     Public Sub NewHitagSPersonIsMadeInTheNewPersonDialog()
         Const Snr As String = "5A5A0C39"
         LoginWithConfig(fx)
-        Dim offered As New List(Of String), DbError, done As Boolean
+        Dim offered As New List(Of String), DbError, done As Boolean, heading As String = Nothing
         Dim clean As Action = Sub()
                                   Exec("delete from quadalin.Journal where Vorgang like ?", "%Hitagneu%")
                                   Exec("delete from quadalin.Stamm_History where TransponderTypSNr=?", "0C" & Snr)
@@ -102,6 +104,7 @@ Public Class PersonJobsTests
                          Dim f As stammF = Global.els4.My.MyProject.Forms.stammF
                          ELS_4.stammF_loaded = False
                          AddHandler f.Shown, Sub() f.BeginInvoke(Sub()
+                                                                     heading = f.lblAction.Text
                                                                      f.txtEdit(1).Text = "Hitagneu"
                                                                      f.cmdOk.PerformClick()
                                                                      If CStr(f.Tag) <> "ok" Then f.Unload()
@@ -117,6 +120,7 @@ Public Class PersonJobsTests
             Dim row As String = "where TransponderTyp='0C' and TransponderSNr='" & Snr & "'"
             Assert.Equal("1", ELS_4.Get_Field("quadalin.Stamms", "ST_S1", row, DbError, False))
             Assert.Equal("-1", ELS_4.Get_Field("quadalin.Stamms", "ST_S2", row, DbError, False))
+            Assert.Equal("Bitte die Daten eingeben.", heading)
         Finally
             ELS_4.MAX_PERSON = 0
             ELS_4.PRO_TRSMODE_INTELLIGENT = False
