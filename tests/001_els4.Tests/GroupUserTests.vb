@@ -117,7 +117,7 @@ Public Class GroupUserTests
         End Try
         Assert.True(kept, "group deleted")
         ' one member, whose rights on the two doors of the group's area go with the group
-        Assert.Contains("Gruppe Gruppentest [Gruppe: " & TestGruppenNr & "] wirklich löschen?", question)
+        Assert.Contains("Gruppe Gruppentest [Gruppen-Nr: " & TestGruppenNr & "] wirklich löschen?", question)
         Assert.Contains("Zutrittsrechte, die mit gelöscht werden: 2", question)
     End Sub
 

@@ -4,7 +4,8 @@ Imports els4
 ' A person edited from the main window's list (Bearbeiten > Ändern): after OK the list shows the
 ' saved name. The label between the validity's start and end fits its text (it showed 'Gült').
 ' Kopieren offers the person's data first (ChooseCopy's first entry, the name, fields, card number,
-' validity and remark Einfügen writes; it read 'Personentyp ändern').
+' validity and remark Einfügen writes; it read 'Personentyp ändern'). The group lists head the group's
+' number apart from its code (both read 'Gruppe').
 Public Class PersonEditTests
     Implements IClassFixture(Of StartFixture)
 
@@ -21,12 +22,13 @@ Public Class PersonEditTests
         Exec("delete from quadalin.Stamms where StammNr=?", TestStammNr)
         Exec("insert into quadalin.Stamms (StammNr, StammTyp, TransponderTyp, TransponderSNr, Name, Vorname, MandantNr, Gueltig_von, Gueltig_bis, LetzteAenderung_von) values (?, '01', '01', ?, ?, ?, 0, ?, ?, 'DBA')",
              TestStammNr, "7E993101", "Editprobe", "Hanna", New Date(2020, 1, 1), New Date(2099, 12, 31, 23, 59, 0))
-        Dim saved As String = Nothing, listed As String = Nothing, bis As String = Nothing, bisCut As Boolean = True, copied As String = Nothing
+        Dim saved As String = Nothing, listed As String = Nothing, bis As String = Nothing, bisCut As Boolean = True, copied As String = Nothing, grpNr As String = Nothing
         Try
             RunOnSta(
                 Sub()
                     Dim m As els4F = EditPersonFromMainList(TestStammNr, Sub(f)
                                                                              bis = f.lblEdit(8).Text
+                                                                             grpNr = f._lvGroup_0.Columns(1).Text
                                                                              bisCut = TextRenderer.MeasureText(bis, f.lblEdit(8).Font, Size.Empty, TextFormatFlags.NoPadding).Width > f.lblEdit(8).Width
                                                                              Dim tm As System.Windows.Forms.Timer = AnswerMessageBoxes(Function(t) DialogResult.Cancel,
                                                                                  Sub(w)
@@ -54,5 +56,6 @@ Public Class PersonEditTests
         Assert.Equal("Neuname, Hanna", listed)
         Assert.False(bisCut, bis)
         Assert.Equal("Personendaten", copied)
+        Assert.Equal("Gruppen-Nr", grpNr)
     End Sub
 End Class
