@@ -51,10 +51,11 @@ Public Class PersonWalkTests
     ''' <summary>
     ''' Two persons selected in the main list and Bearbeiten > Ändern: the options dialog's first
     ''' option opens the rights editor of the selected persons (granteditF, "Rechte bearbeiten: ..."),
-    ''' and its text says so; it read "Gruppe entfernen".
+    ''' and its text says so; it read "Gruppe entfernen". Vornamen ändern journals each person's new
+    ''' first name as such; it journaled "Idaneu entfernt".
     ''' </summary>
     <Fact>
-    Public Sub FirstOptionForSeveralPersonsNamesTheRightsEditor()
+    Public Sub OptionsForSeveralPersonsSayWhatTheyDo()
         LoginWithConfig(fx)
         Dim nrs() As Integer = {9984, 9985}
         For Each nr As Integer In nrs
@@ -63,7 +64,7 @@ Public Class PersonWalkTests
                  nr, "7E99" & nr, New Date(2020, 1, 1), New Date(2099, 12, 31, 23, 59, 0))
         Next
         Dim door As Integer = DeviceRow("32", "0000E984", "Optiontuer")
-        Dim opt As String = Nothing, editor As String = Nothing
+        Dim opt As String = Nothing, editor As String = Nothing, journaled As String = Nothing
         Try
             RunOnSta(Sub()
                          Dim m As els4F = ShowPersonList()
@@ -81,20 +82,32 @@ Public Class PersonWalkTests
                                                                      opt = o.optStamm(0).Text
                                                                      o.optStamm(0).Checked = True
                                                                      o.cmdOk.PerformClick()
+                                                                     o.optStamm(5).Checked = True
+                                                                     o.txtEdit.Text = "Idaneu"
+                                                                     ELS_4.AUTO_DB_BACKUP = False        ' the question is shown and answered Yes
+                                                                     Dim tm As System.Windows.Forms.Timer = AnswerMessageBoxes(Function(t) DialogResult.Yes)
+                                                                     o.cmdOk.PerformClick()
+                                                                     tm.Stop()
+                                                                     ELS_4.AUTO_DB_BACKUP = True
                                                                      o.cmdEsc.PerformClick()
                                                                  End Sub)
                          m.mEdit_EditMode_Edit.PerformClick()
                          PumpUntil(Function() editor IsNot Nothing AndAlso Not o.Visible, 30)
                      End Sub)
+            Dim DbError As Boolean
+            journaled = ELS_4.Get_Field("quadalin.Journal", "Vorgang", "where Vorgang like '%Optionprobe%Idaneu'", DbError, False)
         Finally
+            ELS_4.AUTO_DB_BACKUP = True
             For Each nr As Integer In nrs
+                Exec("delete from quadalin.Stamm_History where StammNr=?", nr)
                 Exec("delete from quadalin.Stamms where StammNr=?", nr)
             Next
             Exec("delete from quadalin.Devices where DeviceNr=?", door)
             Exec("delete from quadalin.Device_History where DeviceNr=?", door)
-            Exec("delete from quadalin.Journal where Vorgang like ?", "%Optiontuer%")
+            Exec("delete from quadalin.Journal where Vorgang like ? or Vorgang like ?", "%Optiontuer%", "%Optionprobe%")
         End Try
         Assert.True(editor IsNot Nothing, opt & vbLf & LastMessage())
         Assert.StartsWith(opt & ":", editor)
+        Assert.EndsWith(" : Vorname: Idaneu", journaled)
     End Sub
 End Class
