@@ -68,7 +68,8 @@ Public Class PersonJobsTests
     ''' Hitag S chosen, its serial entered and a name given in the person dialog, OK stores the
     ''' person with type 0C, its transponder mode in ST_S1 and its index in ST_S2; the dialog's
     ''' heading asks for the data (it asked to hold the transponder to a reader, which nothing
-    ''' reads here). The demo licence
+    ''' reads here). Neu with the same tag again asks whether to take over the person holding it
+    ''' (Yes opens that person; it said 'Die Daten werden übernommen.' in the Yes/No box). The demo licence
     ''' row allows no person (its Max_Personen 0) and no transponder mode: tried behind that check
     ''' with a licence's count of persons and the intelligent mode, as Get_ELS_Config sets them.
     ''' </summary>
@@ -76,7 +77,7 @@ Public Class PersonJobsTests
     Public Sub NewHitagSPersonIsMadeInTheNewPersonDialog()
         Const Snr As String = "5A5A0C39"
         LoginWithConfig(fx)
-        Dim offered As New List(Of String), DbError, done As Boolean, heading As String = Nothing
+        Dim offered As New List(Of String), DbError, done As Boolean, heading As String = Nothing, again As String = Nothing
         Dim clean As Action = Sub()
                                   Exec("delete from quadalin.Journal where Vorgang like ?", "%Hitagneu%")
                                   Exec("delete from quadalin.Stamm_History where TransponderTypSNr=?", "0C" & Snr)
@@ -113,6 +114,10 @@ Public Class PersonJobsTests
                          ' the menu item's job runs on the main window's timer
                          m.mEdit_EditMode_New.PerformClick()
                          PumpUntil(Function() done, 30)
+                         File.Delete(ELS_4.AppDir & "els4.err")
+                         m.mEdit_EditMode_New.PerformClick()
+                         PumpUntil(Function() LastMessage().Contains(Snr), 30)
+                         again = LastMessage()
                      End Sub)
             Assert.True(ELS_4.Get_Count("quadalin.Stamms", "where TransponderTyp='0C' and TransponderSNr='" & Snr & "' and Name='Hitagneu'", 0, DbError) = 1,
                         String.Join(vbLf, offered) & vbLf & LastMessage())
@@ -121,6 +126,7 @@ Public Class PersonJobsTests
             Assert.Equal("1", ELS_4.Get_Field("quadalin.Stamms", "ST_S1", row, DbError, False))
             Assert.Equal("-1", ELS_4.Get_Field("quadalin.Stamms", "ST_S2", row, DbError, False))
             Assert.Equal("Bitte die Daten eingeben.", heading)
+            Assert.Contains("Die vorhandenen Daten übernehmen?", again)
         Finally
             ELS_4.MAX_PERSON = 0
             ELS_4.PRO_TRSMODE_INTELLIGENT = False
