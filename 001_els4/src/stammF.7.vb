@@ -294,7 +294,7 @@ Partial Friend Class stammF
 			stamm.TransponderSNr.Value = ar(5)
 			Dim s As String
 			s = ar(4) & "." & ar(5)
-			xxxhistoryF.lblInfo.Text = using2S(LG(1018), LG(523), Format2(s, ar(7)))
+			xxxhistoryF.lblInfo.Tag = using2S(LG(1018), LG(523), Format2(s, ar(7)))
 			xxxhistoryF.Tag = "1"
 			xxxhistoryF.ShowDialog()
 			Call DoEvents(False)

@@ -5,7 +5,8 @@ Imports els4
 ' saved name. The label between the validity's start and end fits its text (it showed 'Gült').
 ' Kopieren offers the person's data first (ChooseCopy's first entry, the name, fields, card number,
 ' validity and remark Einfügen writes; it read 'Personentyp ändern'). The group lists head the group's
-' number apart from its code (both read 'Gruppe').
+' number apart from its code (both read 'Gruppe'). A double-click on the transponder's label opens its
+' history with the transponder named above the list (the line stayed empty).
 Public Class PersonEditTests
     Implements IClassFixture(Of StartFixture)
 
@@ -22,13 +23,19 @@ Public Class PersonEditTests
         Exec("delete from quadalin.Stamms where StammNr=?", TestStammNr)
         Exec("insert into quadalin.Stamms (StammNr, StammTyp, TransponderTyp, TransponderSNr, Name, Vorname, MandantNr, Gueltig_von, Gueltig_bis, LetzteAenderung_von) values (?, '01', '01', ?, ?, ?, 0, ?, ?, 'DBA')",
              TestStammNr, "7E993101", "Editprobe", "Hanna", New Date(2020, 1, 1), New Date(2099, 12, 31, 23, 59, 0))
-        Dim saved As String = Nothing, listed As String = Nothing, bis As String = Nothing, bisCut As Boolean = True, copied As String = Nothing, grpNr As String = Nothing
+        Dim saved As String = Nothing, listed As String = Nothing, bis As String = Nothing, bisCut As Boolean = True, copied As String = Nothing, grpNr As String = Nothing, histInfo As String = Nothing
         Try
             RunOnSta(
                 Sub()
                     Dim m As els4F = EditPersonFromMainList(TestStammNr, Sub(f)
                                                                              bis = f.lblEdit(8).Text
                                                                              grpNr = f._lvGroup_0.Columns(1).Text
+                                                                             Dim h As xxxhistoryF = Global.els4.My.MyProject.Forms.xxxhistoryF
+                                                                             AddHandler h.Shown, Sub() h.BeginInvoke(Sub()
+                                                                                                                         histInfo = h.lblInfo.Text
+                                                                                                                         h.cmdEsc.PerformClick()
+                                                                                                                     End Sub)
+                                                                             GetType(Control).GetMethod("OnDoubleClick", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(f.lblEdit(5), New Object() {EventArgs.Empty})
                                                                              bisCut = TextRenderer.MeasureText(bis, f.lblEdit(8).Font, Size.Empty, TextFormatFlags.NoPadding).Width > f.lblEdit(8).Width
                                                                              Dim tm As System.Windows.Forms.Timer = AnswerMessageBoxes(Function(t) DialogResult.Cancel,
                                                                                  Sub(w)
@@ -57,5 +64,6 @@ Public Class PersonEditTests
         Assert.False(bisCut, bis)
         Assert.Equal("Personendaten", copied)
         Assert.Equal("Gruppen-Nr", grpNr)
+        Assert.StartsWith("Transponder : 01.7E993101", histInfo)
     End Sub
 End Class
