@@ -14,8 +14,8 @@ Partial Module STAMM1
 
     ''' <summary>
     ''' Gives StammNr the right on DeviceNr with time zone ZeitzonenNr. A present right is
-    ''' updated only with UpdateExisting. UpdateStamm marks the record changed, SendZUCmd sends the
-    ''' right to the line (and writes the programming flag). InsertDone / UpdateDone tell what was
+    ''' updated only with UpdateExisting. UpdateStamm marks the record changed, SendZUCmd (the person
+    ''' is valid) sends the right to the line (and writes the programming flag). InsertDone / UpdateDone tell what was
     ''' written.
     ''' </summary>
     Public Function Insert_Device_Rechte(ByVal StammNr As Integer, ByVal DeviceNr As Integer, ByVal ZeitzonenNr As Integer, ByVal uid As String, ByVal DeviceMndt As Integer, ByVal UpdateStamm As Boolean, ByVal UpdateExisting As Boolean, ByVal SendZUCmd As Boolean, ByVal DoCommit As Boolean, ByRef InsertDone As Boolean, ByRef UpdateDone As Boolean) As Boolean
@@ -44,7 +44,9 @@ Partial Module STAMM1
                 If Not Update_StammAenderung(StammNr, uid, False) Then GoTo Insert_Device_Rechte_Err
             End If
             If SendZUCmd Or ELSLINE_ONLINE2 Then
-                Send_OnlineCmd("ZU", DeviceNr, StammNr, CStr(ZeitzonenNr), False, 0, False)
+                ' a person not valid or blocked (SendZUCmd False) goes to the door with time zone 0
+                ' ("00"), as the line's repeat of a failed ZU sends such a person
+                Send_OnlineCmd("ZU", DeviceNr, StammNr, If(SendZUCmd, CStr(ZeitzonenNr), "00"), False, 0, False)
                 If SendZUCmd Then
                     If Not Write_ProgFlag(StammNr, CStr(DeviceNr), False) Then GoTo Insert_Device_Rechte_Err
                 End If

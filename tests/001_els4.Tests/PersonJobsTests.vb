@@ -4,7 +4,7 @@ Imports els4
 
 ' The person jobs of els4 as their buttons run them: a photo too large to store as it is, stored
 ' from the person dialog, and a new person of a transponder type other than 01 (the form letter
-' and the badge are printed in PrintTests).
+' and the badge are printed in PrintTests); a right given to a blocked person with the line online.
 Public Class PersonJobsTests
     Implements IClassFixture(Of StartFixture)
 
@@ -122,5 +122,59 @@ Public Class PersonJobsTests
             ELS_4.PRO_TRSMODE_INTELLIGENT = False
             clean()
         End Try
+    End Sub
+
+    ''' <summary>
+    ''' Person dialog of a blocked person with the line online (licence option 2, tried behind the
+    ''' demo licence with ELSLINE_ONLINE2 set as Get_ELS_Config sets it): a door on a line given in
+    ''' Transponder-Rechte with a time zone, OK. The line gets ZU "00" for the door, the card with
+    ''' time zone 0, as the line's repeat of a failed ZU sends a person not valid; it got the time
+    ''' zone, and the line wrote the blocked card into the door with it, so it opened the door.
+    ''' </summary>
+    <Fact>
+    Public Sub BlockedPersonsNewRightGoesToTheLineWithoutTimeZone()
+        Const StammNr As Integer = 9977
+        LoginWithConfig(fx)
+        AddPerson(StammNr, "Sperrprobe")
+        Exec("update quadalin.Stamms set gesperrt=1 where StammNr=?", StammNr)
+        Dim door As Integer = DeviceRow("32", "000077C7", "Sperrtuer")
+        Exec("update quadalin.Devices set LineNr=1 where DeviceNr=?", door)
+        Dim DbError As Boolean, sent As String = Nothing, assigned As String = Nothing
+        If ELS_4.Get_Count("quadalin.Zeitzonen", "where ZeitzonenNr=1", 0, DbError) = 0 Then
+            Assert.True(ZEITZONE1.Insert_Zeitzone_Dummy(1, "DBA", True), "Insert_Zeitzone_Dummy" & vbLf & LastMessage())
+        End If
+        Try
+            RunOnSta(Sub()
+                         ' Transponder-Rechte: the door and time zone 1 selected, Zuordnen, OK
+                         EditPersonFromMainList(StammNr, Sub(f)
+                                                             ' the main window's start has read the licence row
+                                                             ELS_4.ELSLINE_ONLINE2 = True
+                                                             LINE1.Read_Lines()
+                                                             f.TabStamm.SelectedTab = f._TabStamm_TabPage2
+                                                             For Each it As ListViewItem In f.lvRechte.ListItems
+                                                                 it.Selected = (it.SubItems(1).Text = CStr(door))
+                                                             Next
+                                                             For Each it As ListViewItem In f.lvZzone.ListItems
+                                                                 it.Selected = (it.SubItems(1).Text = "1")
+                                                             Next
+                                                             f.cmdZzoneZuo.PerformClick()
+                                                             f.cmdOk.PerformClick()
+                                                             If CStr(f.Tag) <> "ok" Then f.Unload()
+                                                         End Sub)
+                     End Sub)
+            assigned = ELS_4.Get_Field("quadalin.Device_Rechte", "ZeitzonenNr", "where StammNr=" & StammNr & " and DeviceNr=" & door, DbError)
+            sent = ELS_4.Get_Field("quadalin.OnlineCmd", "Parameter", "where Kommando='ZU' and LineNr=1 and DeviceNr=" & door & " and StammNr=" & StammNr, DbError)
+        Finally
+            ELS_4.ELSLINE_ONLINE2 = False
+            LINE1.Read_Lines()
+            Exec("delete from quadalin.OnlineCmd where DeviceNr=?", door)
+            Exec("delete from quadalin.Device_Rechte where StammNr=?", StammNr)
+            Exec("delete from quadalin.Stamm_History where StammNr=?", StammNr)
+            Exec("delete from quadalin.Stamms where StammNr=?", StammNr)
+            Exec("delete from quadalin.Journal where Vorgang like ?", "%[Person: " & StammNr & "]%")
+            Exec("update quadalin.Devices set LineNr=0 where DeviceNr=?", door)
+        End Try
+        Assert.True(assigned = "1", "right '" & assigned & "'" & vbLf & LastMessage())
+        Assert.Equal("00", sent)
     End Sub
 End Class
