@@ -141,8 +141,8 @@ Partial Module DEVICE1
         Dim sTyp As String
         Dim IsLoop As Boolean
 
-        ' A "Z-" prefix selects the set variant. For example, "Z-5" gives zone 5 with IsSetZZone
-        ' True, while "12" gives zone 12 with IsSetZZone False.
+        ' A "Z-" prefix marks a deleted zone ("Z-5" is zone 5). Prepare_Zeitzone then sets
+        ' IsSetZZone to whether the zone has no row, so that the devices clear it (lg(101)).
         Select Case Mid$(CmdPara, 1, 2)
             Case "Z-"
                 ZZone = valI(Mid$(CmdPara, 3))

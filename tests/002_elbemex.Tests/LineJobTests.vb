@@ -67,6 +67,17 @@ Public Class LineJobTests
     End Sub
 
     ''' <summary>
+    ''' ZE of a deleted time zone ("Z-030", 001's Zeitzonen > Löschen) for a device clears the zone
+    ''' in the device (Prepare_Zeitzone finds no row): the log says so with lg(101), which read
+    ''' "Zeitzone # wird zu # übertragen" as for a zone sent.
+    ''' </summary>
+    <Fact>
+    Public Sub DeletedTimeZoneIsLoggedAsDeleted()
+        Dim log As String = WorkQueue("'ZE'," & DevNr & ",0,'Z-030'")
+        Assert.Contains("Zeitzone 30 wird in <w31dev> [Leser-Nr.: " & DevNr & "] gelöscht", log)
+    End Sub
+
+    ''' <summary>
     ''' DS for all doors (001 deletes a person: transponder and name) logs the transponder with
     ''' lg(71), which read "Gültig bis:"; a ZU still queued for the person (device, time zone)
     ''' names device and zone with lg(76), which read "Transponder # gelöscht".
