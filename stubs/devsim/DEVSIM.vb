@@ -16,6 +16,8 @@
 '   "Y" at a programming reader gives a page (4 bytes) of the transponder, page 8 the number "tag" gives;
 '   "V8" at an ACM door gives the additional reader of a slot (type, serial) "U8" wrote, else FF FFFFFFFF;
 '   "S8X" at OEM and ACM gives memory type 03, the number of those readers, no add-on modules, which are present;
+'   "C" gives the bytes at an address of a door's memory: byte 4 the memory type 08 (002 reads it for
+'   a door's transponder limit), every other byte 0;
 ' - a handheld (4-9) answers for the doors it carries cards for: "B8" lists these doors, "O8" those it
 '   holds events for; "T", "I", "J" through it give a door's cards and events in the layout 001
 '   reads for that door through that handheld; "C8" with flag 4 clears the events of the doors
@@ -69,6 +71,8 @@ Module DEVSIM
         ''' <summary>What a handheld is written with "S" (type, serial, two texts, for a PDA
         ''' also the transponder's data), once for each type and serial.</summary>
         Public Descs As New List(Of Byte())
+        ''' <summary>The memory "C" reads: byte 4 the memory type 08, the others zeros.</summary>
+        Public Eprom() As Byte = {0, 0, 0, 0, 8}
     End Class
 
     Private Class NetManager
@@ -403,6 +407,9 @@ Module DEVSIM
                 If Not IsDirect(d.Typ) AndAlso p.Length > 0 Then Return d.Cards.SelectMany(Function(c) c).Skip(p(0) * 60).Take(60).ToArray()
                 If p.Length < 2 Then Exit Select
                 Return d.Cards.SelectMany(Function(c) c).Skip((p(0) + p(1) * 256) * 105).Take(105).ToArray()
+            Case "C"
+                ' the memory at an address: count, address low byte first (OEM and ACM a third byte)
+                If p.Length >= 3 Then Return Enumerable.Range(p(1) + p(2) * 256, p(0)).Select(Function(i) If(i < d.Eprom.Length, d.Eprom(i), CByte(0))).ToArray()
             Case "S"
                 ' a programming reader: the transponder in its field (two bytes 001 doesn't read,
                 ' type, serial, authentication mode 1); no transponder, no data

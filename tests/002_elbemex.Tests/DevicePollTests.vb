@@ -145,6 +145,16 @@ Public Class DevicePollTests
             ' saving the two persons: their cards to both doors (ZU device, person, zone)
             work({"'ZU',9053,9953,'1'", "'ZU',9054,9953,'1'", "'ZU',9053,9954,'1'", "'ZU',9054,9954,'1'"})
             Assert.Equal("device 32000053AC|cards 0153539953|cards 0153539954|device 12000053B0|cards 0153539953|cards 0153539954", cards())
+            ' the line's start (InitProgram's Counter60xxx: the doors' versions, then their memory
+            ' types) reads the type-12 door's memory type ("C", address 4: 08) and sets its limit;
+            ' devsim answered "C" with no data, the limit became 0 and 001 refused every right there
+            ONLINE1.Counter60xxx = True
+            Dim err0 As Boolean, t0 As Date = Now
+            Do While (Now - t0).TotalSeconds < 10 AndAlso DEVICE1.xDevice.Skip(1).Take(2).Any(Function(x) x.DeviceVersion = "")
+                ONLINE1.DoMainLoop()
+                Threading.Thread.Sleep(100)
+            Loop
+            Assert.Equal("1000", ONLINE1.Get_Field("quadalin.Devices", "Max_Transponder", "where DeviceNr=9054", err0))
             ' deleting one: the person's rows gone, DS for all doors with transponder and name
             WSQLLINE.SQL_ExecSqlStatement("delete from quadalin.Device_Rechte where StammNr=9953", 100, False, True)
             WSQLLINE.SQL_ExecSqlStatement("delete from quadalin.Stamms where StammNr=9953", 100, False, True)
