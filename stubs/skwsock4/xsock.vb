@@ -1,7 +1,9 @@
 ' Stand-in for skwsock4.xsock, the maker's TCP/UDP client driven the MSComm way (Settings = host,
 ' CommPort = port, PortOpen = connect/close, InBufferCount, xInput, Output: polled, no events),
-' over System.Net.Sockets. The *_V40 protocols are the same IPv4 sockets. With UDP, Output sends a
-' datagram to Settings:CommPort and xInput takes every datagram that came to the local port.
+' over System.Net.Sockets. The *_V40 protocols are the same IPv4 sockets. As with MSComm, PortOpen
+' reads False once a TCP connection is lost (a send or receive failed), and True connects anew.
+' With UDP, Output sends a datagram to Settings:CommPort and xInput takes every datagram that came
+' to the local port.
 ' Strings carry one byte per character: a byte is read as Chr(b) (the code page of VB's Chr and
 ' Asc), a character is sent as its code when below 256, else as Asc(c).
 Option Strict Off
@@ -72,7 +74,7 @@ Namespace skwsock4
 
         Public Property PortOpen() As Boolean
             Get
-                Return Sock IsNot Nothing
+                Return Sock IsNot Nothing AndAlso (IsUdp OrElse Sock.Connected)
             End Get
             Set(ByVal Value As Boolean)
                 If Not Value Then
@@ -86,7 +88,8 @@ Namespace skwsock4
                     End If
                     Exit Property
                 End If
-                If Sock IsNot Nothing Then Throw New InvalidOperationException("Port already open")
+                If PortOpen Then Throw New InvalidOperationException("Port already open")
+                If Sock IsNot Nothing Then PortOpen = False
                 Dim ep As New IPEndPoint(HostAddress(_Settings), _CommPort)
                 Dim s As Socket
                 If IsUdp Then

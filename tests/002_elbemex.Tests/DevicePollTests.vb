@@ -77,6 +77,21 @@ Public Class DevicePollTests
                 Threading.Thread.Sleep(100)
             Loop
             Assert.Equal("128|0C|55667799", ONLINE1.Get_Field("quadalin.Ereignisse", "EreignisNr||'|'||TransponderTyp||'|'||TransponderSNr", "where DeviceNr=9009", err1))
+
+            ' the doors restarted (devsim again on its port): their TCP connection is gone, the line
+            ' connects anew and reads the next card (xsock's PortOpen stayed True over the dead
+            ' socket, and every poll failed with "The socket has been shut down")
+            sim.StandardInput.WriteLine("quit")
+            If Not sim.WaitForExit(5000) Then sim.Kill()
+            sim = StartSim("/dev=32000012AC /dev=12000012B0", port)
+            sim.StandardInput.WriteLine("card 0C55667799")
+            Assert.Equal("ok", sim.StandardOutput.ReadLine())
+            t = Now
+            Do While (Now - t).TotalSeconds < 30 AndAlso ONLINE1.Get_Field("quadalin.Ereignisse", "count(*)", "where DeviceNr=9009 and EreignisNr=128", err1) = "1"
+                ONLINE1.DoMainLoop()
+                Threading.Thread.Sleep(100)
+            Loop
+            Assert.True(ONLINE1.Get_Field("quadalin.Ereignisse", "count(*)", "where DeviceNr=9009 and EreignisNr=128", err1) = "2", f.txt1.Text)
         Finally
             Clean()
             DEVICE1.Execute_OnlineCmd("", "", "RD", 0, 0, "")

@@ -31,12 +31,14 @@ Friend Module LineTest
     End Function
 
     ''' <summary>The device stand-in (devsim.exe beside the tests) with the devices of devs (/dev=...),
-    ''' ready on a free TCP port of 127.0.0.1, which it gives in port.</summary>
+    ''' ready on TCP port port of 127.0.0.1, or when it is 0 on a free one, which it gives in port.</summary>
     Function StartSim(ByVal devs As String, ByRef port As Integer) As Process
-        Dim l As New TcpListener(IPAddress.Loopback, 0)
-        l.Start()
-        port = CType(l.LocalEndpoint, IPEndPoint).Port
-        l.Stop()
+        If port = 0 Then
+            Dim l As New TcpListener(IPAddress.Loopback, 0)
+            l.Start()
+            port = CType(l.LocalEndpoint, IPEndPoint).Port
+            l.Stop()
+        End If
         Dim psi As New ProcessStartInfo("mono", """" & Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "devsim.exe") & """ " & devs & " /tcp=" & port & " /thk=0 /udp=0")
         psi.UseShellExecute = False
         psi.RedirectStandardInput = True
