@@ -54,11 +54,7 @@ Public Class DevicePollTests
 
             ' the main loop polls the device ("R") at most once a second; the fourth failed poll in
             ' a row would mark it offline (SetNoConnection: "Timeoutfehler bei ...")
-            Dim t As Date = Now
-            Do While (Now - t).TotalSeconds < 6
-                ONLINE1.DoMainLoop()
-                Threading.Thread.Sleep(100)
-            Loop
+            RunLineWhile(6, Function() True)
             ' onlineF's timer counts the devices online into its status line
             GetType(onlineF).GetMethod("Timer2_Tick", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(f, {f.Timer2, EventArgs.Empty})
             Assert.Equal(USINGX.using2I(ONLINE1.lg(12), 2, 2), f.stb2.Items(0).Text)
@@ -71,11 +67,7 @@ Public Class DevicePollTests
             ' and stored
             sim.StandardInput.WriteLine("card 0C55667799")
             Assert.Equal("ok", sim.StandardOutput.ReadLine())
-            t = Now
-            Do While (Now - t).TotalSeconds < 15 AndAlso ONLINE1.Get_Field("quadalin.Ereignisse", "count(*)", "where DeviceNr=9009", err1) = "0"
-                ONLINE1.DoMainLoop()
-                Threading.Thread.Sleep(100)
-            Loop
+            RunLineWhile(15, Function() ONLINE1.Get_Field("quadalin.Ereignisse", "count(*)", "where DeviceNr=9009", err1) = "0")
             Assert.Equal("128|0C|55667799", ONLINE1.Get_Field("quadalin.Ereignisse", "EreignisNr||'|'||TransponderTyp||'|'||TransponderSNr", "where DeviceNr=9009", err1))
 
             ' the doors restarted (devsim again on its port): their TCP connection is gone, the line
@@ -86,11 +78,7 @@ Public Class DevicePollTests
             sim = StartSim("/dev=32000012AC /dev=12000012B0", port)
             sim.StandardInput.WriteLine("card 0C55667799")
             Assert.Equal("ok", sim.StandardOutput.ReadLine())
-            t = Now
-            Do While (Now - t).TotalSeconds < 30 AndAlso ONLINE1.Get_Field("quadalin.Ereignisse", "count(*)", "where DeviceNr=9009 and EreignisNr=128", err1) = "1"
-                ONLINE1.DoMainLoop()
-                Threading.Thread.Sleep(100)
-            Loop
+            RunLineWhile(30, Function() ONLINE1.Get_Field("quadalin.Ereignisse", "count(*)", "where DeviceNr=9009 and EreignisNr=128", err1) = "1")
             Assert.True(ONLINE1.Get_Field("quadalin.Ereignisse", "count(*)", "where DeviceNr=9009 and EreignisNr=128", err1) = "2", f.txt1.Text)
         Finally
             Clean()
@@ -150,12 +138,11 @@ Public Class DevicePollTests
                            For Each v As String In rows
                                Assert.True(WSQLLINE.SQL_ExecSqlStatement("insert into quadalin.OnlineCmd values(null,3," & LineNr & ",now(*)," & v & ")", 0, False, True), "insert " & WSQLLINE.LastSqlError)
                            Next
-                           Dim err1 As Boolean, t As Date = Now
-                           Do While (Now - t).TotalSeconds < 20 AndAlso ONLINE1.Get_Field("quadalin.OnlineCmd", "count(*)", "where LineNr=" & LineNr, err1) <> "0"
-                               ONLINE1.Counter5 = True
-                               ONLINE1.DoMainLoop()
-                               Threading.Thread.Sleep(100)
-                           Loop
+                           Dim err1 As Boolean
+                           RunLineWhile(20, Function()
+                                                ONLINE1.Counter5 = True
+                                                Return ONLINE1.Get_Field("quadalin.OnlineCmd", "count(*)", "where LineNr=" & LineNr, err1) <> "0"
+                                            End Function)
                        End Sub
             ' saving the two persons: their cards to both doors (ZU device, person, zone)
             work({"'ZU',9053,9953,'1'", "'ZU',9054,9953,'1'", "'ZU',9053,9954,'1'", "'ZU',9054,9954,'1'"})
@@ -164,11 +151,8 @@ Public Class DevicePollTests
             ' types) reads the type-12 door's memory type ("C", address 4: 08) and sets its limit;
             ' devsim answered "C" with no data, the limit became 0 and 001 refused every right there
             ONLINE1.Counter60xxx = True
-            Dim err0 As Boolean, t0 As Date = Now
-            Do While (Now - t0).TotalSeconds < 10 AndAlso DEVICE1.xDevice.Skip(1).Take(2).Any(Function(x) x.DeviceVersion = "")
-                ONLINE1.DoMainLoop()
-                Threading.Thread.Sleep(100)
-            Loop
+            Dim err0 As Boolean
+            RunLineWhile(10, Function() DEVICE1.xDevice.Skip(1).Take(2).Any(Function(x) x.DeviceVersion = ""))
             Assert.Equal("1000", ONLINE1.Get_Field("quadalin.Devices", "Max_Transponder", "where DeviceNr=9054", err0))
             ' deleting one: the person's rows gone, DS for all doors with transponder and name
             WSQLLINE.SQL_ExecSqlStatement("delete from quadalin.Device_Rechte where StammNr=9953", 100, False, True)

@@ -48,6 +48,15 @@ Friend Module LineTest
         Return sim
     End Function
 
+    ''' <summary>The line's main loop, every 100 ms, while busy holds, for at most seconds.</summary>
+    Sub RunLineWhile(ByVal seconds As Integer, ByVal busy As Func(Of Boolean))
+        Dim t As Date = Now
+        Do While (Now - t).TotalSeconds < seconds AndAlso busy()
+            ONLINE1.DoMainLoop()
+            Thread.Sleep(100)
+        Loop
+    End Sub
+
     ''' <summary>
     ''' MainInit of line LineNr in a LineFolder(LineNr, ini), before the licence check: the line
     ''' log beside its AppDir, DebugOn (DoMainLoop hands errors to its caller instead of End), the

@@ -77,11 +77,7 @@ Public Class SeedTests
             sim.StandardInput.WriteLine("card 0C55667788")
             Assert.Equal("ok", sim.StandardOutput.ReadLine())
             ' the main loop alone: its status poll sees the device's message bit and reads the event
-            Dim t As Date = Now
-            Do While (Now - t).TotalSeconds < 15 AndAlso Field("quadalin.Ereignisse", "count(*)", "where DeviceNr=" & DevNr) = "0"
-                ONLINE1.DoMainLoop()
-                Threading.Thread.Sleep(100)
-            Loop
+            RunLineWhile(15, Function() Field("quadalin.Ereignisse", "count(*)", "where DeviceNr=" & DevNr) = "0")
             Assert.Equal("128|1|" & TestStammNr & "|0C|55667788|4712|1", Field("quadalin.Ereignisse", "EreignisNr||'|'||EreignisLogNr||'|'||StammNr||'|'||TransponderTyp||'|'||TransponderSNr||'|'||KartenNr||'|'||ZE_Buchung", "where DeviceNr=" & DevNr))
             Assert.Equal("Transponder --> OK Relais 1", HISTORY.xEventDesc(128))
         Finally
@@ -121,11 +117,7 @@ Public Class SeedTests
             sim.StandardInput.WriteLine("card 0C43434343")
             Assert.Equal("ok", sim.StandardOutput.ReadLine())
             ' the main loop alone reads the event and stores the entry
-            Dim t As Date = Now
-            Do While (Now - t).TotalSeconds < 15 AndAlso Field("quadalin.Ereignisse", "count(*)", "where DeviceNr=" & DevNr) = "0"
-                ONLINE1.DoMainLoop()
-                Threading.Thread.Sleep(100)
-            Loop
+            RunLineWhile(15, Function() Field("quadalin.Ereignisse", "count(*)", "where DeviceNr=" & DevNr) = "0")
             Dim evt As String = Field("quadalin.Ereignisse", "Ereignisdatum", "where DeviceNr=" & DevNr)
             Assert.Equal("1|60|" & evt & "|" & DevNr, Field("quadalin.Stamm_OtherData", "STOD_I1||'|'||STOD_I2||'|'||STOD_T1||'|'||STOD_C1", "where StammNr=" & StammNr))
         Finally
