@@ -29,14 +29,7 @@ Public Class CommJobTests
         Try
             ELS_4.ELSLINE_ONLINE2 = True
             RunOnSta(Sub()
-                         ELS_4.selectF_loaded = False           ' this thread's dialog is a new one
-                         Dim s As selectF = Global.els4.My.MyProject.Forms.selectF
-                         AddHandler s.Shown, Sub() s.BeginInvoke(Sub()
-                                                                    For Each it As ListViewItem In s.lvSelect.ListItems
-                                                                        it.Selected = (it.Name = "D-32-" & nr)
-                                                                    Next
-                                                                    s.cmdOK.PerformClick()
-                                                                End Sub)
+                         Dim s As selectF = ChooseInSelect("D-32-" & nr)
                          DEVICE1.Execute_Progdev()
                          s.Dispose()
                      End Sub)

@@ -24,43 +24,23 @@ Public Class SpsConfigTests
 
 
     ''' <summary>
-    ''' A module file of an ACM door (.sp3, 5472 bytes as Load_SPS_Config_deviceF reads it):
-    ''' description, contact and timer texts, the timers' edit flags, the module's memory (hex,
-    ''' NUL padded), Z66, no additional readers, group 0 (type 32), the rest empty.
+    ''' A module file as Load_SPS_Config_deviceF reads it: description, the contact and timer texts
+    ''' (80 characters each), the timers' edit flags, the module's memory (hex, NUL padded), then
+    ''' the rest of its layout. An ACM door's .sp3 (5472 bytes): seven texts, flags 1010, Z66, no
+    ''' additional readers, group 0 (type 32), the rest empty. An OEM door's .sp2 (4840 bytes): eight
+    ''' texts, flags 0000, no inputs or outputs of the access module needed, the rest zero.
     ''' </summary>
-    Private Shared Function ModuleFile(ByVal eep As String, ByVal z66 As String) As String
+    Private Shared Function ModuleFile(ByVal ext As String, ByVal texts As Integer, ByVal flags As String, ByVal eep As String, ByVal rest As String) As String
         Dim b As New List(Of Byte)
         Dim txt As Func(Of String, Integer, Char, Byte()) = Function(s, n, pad) Encoding.ASCII.GetBytes(s.PadRight(n, pad))
         b.AddRange(txt(Desc, 80, " "c))
-        For i As Integer = 1 To 7
+        For i As Integer = 1 To texts
             b.AddRange(txt("", 80, " "c))
         Next
-        b.AddRange(txt("1010", 4, " "c))
+        b.AddRange(txt(flags, 4, " "c))
         b.AddRange(txt(eep, 4096, Chr(0)))
-        b.AddRange(txt(z66, 66, " "c))
-        b.AddRange(txt("00" & "0000" & "0000" & "00000000" & "00000000", 26, " "c))
-        b.AddRange(txt("", 640, " "c))
-        Dim f As String = Path.Combine(Path.GetTempPath(), "de_spstest.sp3")
-        File.WriteAllBytes(f, b.ToArray())
-        Return f
-    End Function
-
-    ''' <summary>
-    ''' A module file of an OEM door (.sp2, 4840 bytes as Load_SPS_Config_deviceF reads it):
-    ''' description, contact and timer texts, the timers' edit flags, the module's memory (hex,
-    ''' NUL padded), no inputs or outputs of the access module needed, the rest zero.
-    ''' </summary>
-    Private Shared Function OemModuleFile(ByVal eep As String) As String
-        Dim b As New List(Of Byte)
-        Dim txt As Func(Of String, Integer, Char, Byte()) = Function(s, n, pad) Encoding.ASCII.GetBytes(s.PadRight(n, pad))
-        b.AddRange(txt(Desc, 80, " "c))
-        For i As Integer = 1 To 8
-            b.AddRange(txt("", 80, " "c))
-        Next
-        b.AddRange(txt("0000", 4, " "c))
-        b.AddRange(txt(eep, 4096, Chr(0)))
-        b.AddRange(txt(New String("0"c, 20), 20, " "c))
-        Dim f As String = Path.Combine(Path.GetTempPath(), "de_spstest.sp2")
+        b.AddRange(Encoding.ASCII.GetBytes(rest))
+        Dim f As String = Path.Combine(Path.GetTempPath(), "de_spstest." & ext)
         File.WriteAllBytes(f, b.ToArray())
         Return f
     End Function
@@ -159,7 +139,7 @@ Public Class SpsConfigTests
     <Fact>
     Public Sub ConfigureWritesTheLoadedModuleIntoAnAcmDoor()
         Dim eep As String = "6020" & String.Concat(Enumerable.Range(2, 198).Select(Function(i) i.ToString("X2")))
-        Dim file As String = ModuleFile(eep, "0A001E00320064000500" & New String("0"c, 46))
+        Dim file As String = ModuleFile("sp3", 7, "1010", eep, ("0A001E00320064000500" & New String("0"c, 46)).PadRight(66) & ("00" & "0000" & "0000" & "00000000" & "00000000").PadRight(26) & Space(640))
         Dim chosen As String = Nothing, times As String = Nothing, shown As String = Nothing, page As String = Nothing
         Dim kept As List(Of String) = Configure(DevTyp, file, "SPS_Config_ACM", "ACM_SPS_Zuordnung", chosen, times, shown, "12", page)
         Dim info As String = chosen & vbLf & String.Join(vbLf, kept) & vbLf & shown
@@ -186,7 +166,7 @@ Public Class SpsConfigTests
         ' what the loader checks (6020 at 1, 3400 at 9, 20 at 17, 4200..4203 at 23, 31, 39, 47);
         ' time zone 00 at 11, times 10, 30, 50, 100 low byte first at 27, 35, 43, 51
         Dim eep As String = "60200000340000002000004200" & "0A00" & "4201" & "1E00" & "4202" & "3200" & "4203" & "6400" & String.Concat(Enumerable.Range(27, 60).Select(Function(i) i.ToString("X2")))
-        Dim file As String = OemModuleFile(eep)
+        Dim file As String = ModuleFile("sp2", 8, "0000", eep, New String("0"c, 20))
         Dim chosen As String = Nothing, times As String = Nothing, shown As String = Nothing
         Dim kept As List(Of String) = Configure("15", file, "SPS_Config_OEM", "OEM_SPS_Zuordnung", chosen, times, shown)
         Assert.True(chosen IsNot Nothing AndAlso chosen.Contains(Desc), chosen & vbLf & String.Join(vbLf, kept) & vbLf & shown)

@@ -90,6 +90,19 @@ Public Module Els4Test
         Return r
     End Function
 
+    ''' <summary>The selection dialog (selectF, a new one on this thread) answered, when shown, with the item of that key chosen.</summary>
+    Friend Function ChooseInSelect(ByVal key As String) As selectF
+        ELS_4.selectF_loaded = False
+        Dim s As selectF = Global.els4.My.MyProject.Forms.selectF
+        AddHandler s.Shown, Sub() s.BeginInvoke(Sub()
+                                                   For Each it As ListViewItem In s.lvSelect.ListItems
+                                                       it.Selected = (it.Name = key)
+                                                   Next
+                                                   s.cmdOK.PerformClick()
+                                               End Sub)
+        Return s
+    End Function
+
     ''' <summary>A device row as the new-device path inserts it, made once and kept.</summary>
     Public Function DeviceRow(ByVal typ As String, ByVal snr As String, ByVal desc As String, Optional ByVal status As Integer = 1) As Integer
         Dim DbError As Boolean

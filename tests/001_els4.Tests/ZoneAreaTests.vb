@@ -78,14 +78,7 @@ Public Class ZoneAreaTests
             RunOnSta(Sub()
                          Dim m As els4F = MainWindow()
                          m.Select_tv1("tvlv-area", False, False)
-                         Dim s As selectF = Global.els4.My.MyProject.Forms.selectF
-                         ELS_4.selectF_loaded = False           ' this thread's dialogs are new ones
-                         AddHandler s.Shown, Sub() s.BeginInvoke(Sub()
-                                                                    For Each it As ListViewItem In s.lvSelect.ListItems
-                                                                        it.Selected = (it.Name = "D-32-" & TestDoorNr)
-                                                                    Next
-                                                                    s.cmdOK.PerformClick()
-                                                                End Sub)
+                         Dim s As selectF = ChooseInSelect("D-32-" & TestDoorNr)
                          Dim f As deviceF = Global.els4.My.MyProject.Forms.deviceF
                          ELS_4.deviceF_loaded = False
                          AddHandler f.Shown, Sub() f.BeginInvoke(Sub()
