@@ -91,7 +91,7 @@ Public Class SpsConfigTests
                                                  f.BeginInvoke(Sub()
                                                                    If ELS_4.device.DeviceNr = nr2 Then
                                                                        ' the door with no module: its page as shown
-                                                                       pg = String.Join("|", Enumerable.Range(0, 8).Select(Function(i) f.lblSPS(i).Text & CStr(f.lblSPS(i).Tag) & f.ToolTip1.GetToolTip(f.lblSPS(i)))) & "|" & String.Join("|", Enumerable.Range(8, 5).Select(Function(i) f.txtEdit(i).Text))
+                                                                       pg = String.Join("|", Enumerable.Range(0, 8).Select(Function(i) f.lblSPS(i).Text & CStr(f.lblSPS(i).Tag) & f.ToolTip1.GetToolTip(f.lblSPS(i)))) & "|" & String.Join("|", Enumerable.Range(8, 5).Select(Function(i) f.txtEdit(i).Text)) & "|" & f.lblEdit(20).Text
                                                                        f.Unload()
                                                                        Return
                                                                    End If
@@ -152,8 +152,9 @@ Public Class SpsConfigTests
         Assert.Contains("sps Q8 " & String.Concat(Encoding.ASCII.GetBytes(Desc.PadRight(32)).Select(Function(c) c.ToString("X2"))), kept)
         ' its five parameters as the page shows them from the module's Z66 (times flagged "0" in tenths)
         Assert.Equal({"sps T8 00 00000A", "sps T8 01 01001E", "sps T8 02 020032", "sps T8 03 030064", "sps T8 04 040005"}, kept.Where(Function(s) s.StartsWith("sps T8 ")))
-        ' a type-12 door with no module opened next in the same dialog keeps none of this one's page
-        Assert.Equal(New String("|"c, 12), page)
+        ' a type-12 door with no module opened next in the same dialog keeps none of this one's page;
+        ' the first time is captioned as the module's timer it stands beside
+        Assert.Equal(New String("|"c, 13) & "Zeit 1 :", page)
     End Sub
 
     ''' <summary>
