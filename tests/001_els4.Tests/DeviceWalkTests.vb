@@ -121,24 +121,22 @@ Public Class DeviceWalkTests
                          Dim f As deviceF = Global.els4.My.MyProject.Forms.deviceF
                          ELS_4.deviceF_loaded = False
                          AddHandler f.Shown, Sub() f.BeginInvoke(Sub()
-                                                                     Dim t As New System.Windows.Forms.Timer With {.Interval = 200}
-                                                                     AddHandler t.Tick, Sub()
-                                                                                            Dim z As conf_zmF = Global.els4.My.MyProject.Forms.conf_zmF
-                                                                                            If Not z.Visible OrElse modules.Count > 0 Then Return
-                                                                                            For i As Integer = 1 To 4
-                                                                                                modules.Add(z.cb(i).Text)
-                                                                                            Next
-                                                                                            For i As Integer = 1 To 16
-                                                                                                If Not z.txt(i).Enabled Then Exit For
-                                                                                                Dim l As Label = z.lblZM(i)
-                                                                                                rows.Add(l.Text & If(TextRenderer.MeasureText(l.Text, l.Font).Width > l.Width, " (cut)", ""))
-                                                                                                z.txt(i).Text = "Ausgang " & i
-                                                                                            Next
-                                                                                            z.cmdOk.PerformClick()
-                                                                                        End Sub
-                                                                     t.Start()
+                                                                     ' the outputs dialog is filled in once shown: its Load, run while it
+                                                                     ' is already Visible, lets messages through (xSetFocus) half way
+                                                                     Dim z As conf_zmF = Global.els4.My.MyProject.Forms.conf_zmF
+                                                                     AddHandler z.Shown, Sub() z.BeginInvoke(Sub()
+                                                                                                                 For i As Integer = 1 To 4
+                                                                                                                     modules.Add(z.cb(i).Text)
+                                                                                                                 Next
+                                                                                                                 For i As Integer = 1 To 16
+                                                                                                                     If Not z.txt(i).Enabled Then Exit For
+                                                                                                                     Dim l As Label = z.lblZM(i)
+                                                                                                                     rows.Add(l.Text & If(TextRenderer.MeasureText(l.Text, l.Font).Width > l.Width, " (cut)", ""))
+                                                                                                                     z.txt(i).Text = "Ausgang " & i
+                                                                                                                 Next
+                                                                                                                 z.cmdOk.PerformClick()
+                                                                                                             End Sub)
                                                                      GetType(deviceF).GetMethod("cmdConfZMLE_Click", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(f, {f.cmdConfZMLE, EventArgs.Empty})
-                                                                     t.Stop()
                                                                      f.Unload()
                                                                  End Sub)
                          DEVICE1.Edit_Device(OemDevNr)
