@@ -47,6 +47,9 @@ Friend Class blacklistF
         ' Must be set before Close, or FormClosing would cancel it and restart the timer.
         UnloadMode = CONSTS.UnloadModeEnum.ulUnload
         Me.Close()
+        ' Mono ignores Close while a modal dialog (the device dialog of the Hitag-S programming)
+        ' disables the form: disposed, so blacklistF_loaded is reset and the menu opens it anew.
+        If Not Me.IsDisposed Then Me.Dispose()
     End Sub
     '-------------------------------------------------
     Private FormMousePtr As Integer

@@ -252,7 +252,7 @@ Public Class DeviceJobs2Tests
         Dim sim As Process = StartSim("/dev=35000012D1 /tcp=0 /thk=0 /udp=" & port, Nothing)
         Dim kept As List(Of String)
         Dim report As String = "", programmed As String = Nothing
-        Dim started As Date = Now
+        Dim started As Date = Now, gone As Boolean
         Try
             Dim nr As Integer = DeviceRow("35", "000012D1", "Programmierleser")
             Assert.True(DEVICE1.Update_DeviceFeldX("35", nr, "TCP_HostAdresse", "127.0.0.1", "IP", "DBA", True), LastMessage())
@@ -269,10 +269,17 @@ Public Class DeviceJobs2Tests
             Dim rep As String = Path.GetFullPath(ELS_4.TS_SESSION_ID & "HitagSTrsProgCheck.txt")
             If File.Exists(rep) Then File.Delete(rep)
             RunOnSta(DialogResult.OK, Sub()
-                                          ' the device dialog's Hitag-S button; the dialog of an ACM reader
-                                          ' first clears the handheld an earlier transfer left set (deviceF)
-                                          DC.dalbevio.Set_HandheldDevice(0, 0)
-                                          DEVICE2.HitagSTrsProg(nr)
+                                          ' Personen > Sperrliste open, then the device dialog's Hitag-S button
+                                          Dim b As blacklistF = Global.els4.My.MyProject.Forms.blacklistF
+                                          b.Show()
+                                          Dim d As deviceF = Global.els4.My.MyProject.Forms.deviceF
+                                          ELS_4.deviceF_loaded = False
+                                          AddHandler d.Shown, Sub() d.BeginInvoke(Sub()
+                                                                                      GetType(deviceF).GetMethod("cmdTrsProg_Click", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(d, {d.cmdTrsProg, EventArgs.Empty})
+                                                                                      d.Unload()
+                                                                                  End Sub)
+                                          DEVICE1.Edit_Device(nr)
+                                          gone = b.IsDisposed AndAlso Not ELS_4.blacklistF_loaded
                                           ' Personen > Transponder-Programmierung prüfen, all listed
                                           Dim c As trsprogcheckF = Global.els4.My.MyProject.Forms.trsprogcheckF
                                           AddHandler c.Shown, Sub() c.BeginInvoke(Sub()
@@ -316,6 +323,8 @@ Public Class DeviceJobs2Tests
         Assert.True(Messages.Any(Function(m) m.StartsWith("Gültigkeit von Hitagtest, Hanna") AndAlso m.Contains("geschrieben.")), info)
         ' then that it was taken off the blacklist
         Assert.True(Messages.Any(Function(m) m.Contains("Der Transponder stand auf der Sperrliste und wurde daraus entfernt.")), info)
+        ' and the open Sperrliste window unloaded, so the menu opens it anew (it stayed open, emptied)
+        Assert.True(gone, info)
         ' the check lists the person
         Assert.Contains("Hitagtest", report)
         ' the person dialog gives the tag's programming time (not the text now(*))
