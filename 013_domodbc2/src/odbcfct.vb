@@ -189,7 +189,7 @@
     ' ################################################################################
     Private Declare Function SQLExecDirect Lib "odbc32.dll" ( _
                                             ByVal hstmt As IntPtr, _
-                                            ByVal SqlCmd As String, _
+                                            <Runtime.InteropServices.MarshalAs(Runtime.InteropServices.UnmanagedType.LPStr)> ByVal SqlCmd As String, _
                                             ByVal CmdLen As Integer) As Short
 
     Public Declare Function SQLBindCol Lib "odbc32.dll" _

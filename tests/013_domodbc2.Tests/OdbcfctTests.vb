@@ -31,6 +31,24 @@ Public Class OdbcfctTests
     End Sub
 
     ''' <summary>
+    ''' A select whose last characters are umlauts ("select 'äöü'") runs; Mono copied the Declare's
+    ''' ByVal String back after SQLExecDirect by its character count from UTF-8 bytes and threw
+    ''' "Partial byte sequence" out of the call.
+    ''' </summary>
+    <Fact>
+    Public Sub Read_SelectEndingInUmlauts_Runs()
+        Dim odbc As New domodbc2.odbcfct
+        Dim rows(1, 1) As String
+        Dim cols As Short
+        Dim truncated As Boolean
+        Assert.True(odbc.ODBC_Connect("els4db-els4", "dba", "SQL"))
+        Dim found As Integer = odbc.HandleSQLExec(0, "select 'äöü'", 1, 1, rows, cols, truncated)
+        odbc.ODBC_Disconnect()
+        Assert.Equal(1, found)
+        Assert.Equal("äöü", rows(1, 1))
+    End Sub
+
+    ''' <summary>
     ''' GetFromUserTable lists a schema's tables of one type through SQLTables; the catalog is passed as
     ''' vbNullString, which Mono's marshalling of a Declare's ByVal String could not pass (NullReferenceException).
     ''' </summary>
