@@ -103,4 +103,24 @@ Public Class KonfigMenuTests
         End Try
         Assert.Contains("Feiertagskalender Löschprobe wirklich löschen?", asked)
     End Sub
+
+    ''' <summary>
+    ''' Konfiguration's device items name the lists they open (the tree's device nodes): without the line
+    ''' option the second reads "Inaktive Geräte (ohne Bereich)" as its node; it read "Offline-Geräte (ohne
+    ''' Bereich)" (els4.lg 1026 and 1028, the menu's forms of 1025 and 1027, were exchanged).
+    ''' </summary>
+    <Fact>
+    Public Sub DeviceItemsNameTheirTreeNodes()
+        Login()
+        Dim items As New List(Of String), nodes As New List(Of String)
+        RunOnSta(Sub()
+                     Dim m As els4F = MainWindow()
+                     PumpUntil(Function() m.mConfig_Device_X0.Text <> "", 20)
+                     items.AddRange({m.mConfig_Device_X1.Text.Replace("&", ""), m.mConfig_Device_X0.Text.Replace("&", "")})
+                     nodes.AddRange({m.tv1.FindNode("tvlv-geraet_X1").Text, m.tv1.FindNode("tvlv-geraet_X0").Text})
+                 End Sub)
+        Assert.False(ELS_4.ELSLINE_ONLINE2)
+        Assert.Equal(nodes, items)
+        Assert.Equal("Inaktive Geräte (ohne Bereich)", items(1))
+    End Sub
 End Class
