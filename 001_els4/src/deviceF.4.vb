@@ -195,10 +195,10 @@ ReadRESTOfInputData2:
       conf_ipF.ShowDialog()
       DoEvents(False)
       conf_ipF.Unload()
-      ' The mask and gateway the module answered (or those the dialog started with).
-      txtEdit(DXS3_IDX).Text = device.IP_SubnetMask
-      txtEdit(16).Text = device.IP_Gateway
     End If
+    ' The mask and gateway the module answered (or those the dialog started with).
+    txtEdit(DXS3_IDX).Text = device.IP_SubnetMask
+    txtEdit(16).Text = device.IP_Gateway
 
     ' A 46-character parameter after the dialog locks the network fields, and cbAK opens for
     ' ProgFlag 4 only when a key came back.

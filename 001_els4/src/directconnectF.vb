@@ -295,6 +295,8 @@ Friend Class directconnectF
 		DoEvents(False)
 		
 		conf_ipF.Unload()
+		' Ends this hidden dialog: Mono gives the owner (deviceF) back only to a modal dialog closed, not hidden.
+		Me.DialogResult = System.Windows.Forms.DialogResult.OK
 		
 exit_cmdOk: 
 		Exit Sub

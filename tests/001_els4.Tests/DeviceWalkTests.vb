@@ -174,4 +174,57 @@ Public Class DeviceWalkTests
         End Try
     End Sub
 
+    ''' <summary>
+    ''' Device dialog > IP, "Konfiguration >>> RS232" checked and the NetManager button (run as the demo
+    ''' licence keeps it disabled): the interface dialog (directconnectF) hides itself for the network
+    ''' module's dialog (conf_ipF), Konfigurieren against devsim's NetManager (ports 19000/19001, the
+    ''' broadcasts to this machine). Afterwards the device dialog takes clicks again (under Mono a modal
+    ''' dialog ended by hiding it left its owner disabled: the device dialog stayed grey and the program had
+    ''' to be ended) and shows the mask and gateway the module answered, as without the RS232 box (it kept
+    ''' the old ones).
+    ''' </summary>
+    <Fact>
+    Public Sub RS232ConfigurationGivesTheDeviceDialogBack()
+        LoginForJobs(fx)
+        Const nr As Integer = 7273
+        Exec("delete from quadalin.Devices where DeviceNr=?", nr)
+        Exec("insert into quadalin.Devices values(?,'32','00007273',null,'127.0.0.1','1','Walk RS232',0,1000,1,2,0,0,null,null,-256,0,0,null,null,null,null,null,null,null,null,null,1,0,'1111111111111111',repeat('1',256),now(),'DBA',0)", nr)
+        Environment.SetEnvironmentVariable("SKWSOCK4_BROADCAST", "127.0.0.1")
+        Dim sim As Process = StartSim("/nm=C0007273AB /tcp=0", Nothing)
+        Dim status As String = "", enabled As Boolean, fields As String = ""
+        Try
+            RunOnSta(Sub()
+                         Dim f As deviceF = Global.els4.My.MyProject.Forms.deviceF
+                         ELS_4.deviceF_loaded = False
+                         AddHandler f.Shown, Sub() f.BeginInvoke(Sub()
+                                                                     Dim d As directconnectF = Global.els4.My.MyProject.Forms.directconnectF
+                                                                     AddHandler d.Shown, Sub() d.BeginInvoke(Sub() d.cmdOK.PerformClick())
+                                                                     Dim c As conf_ipF = Global.els4.My.MyProject.Forms.conf_ipF
+                                                                     AddHandler c.Shown, Sub() c.BeginInvoke(Sub()
+                                                                                                                 c.txtMask.Text = "255.255.0.0"
+                                                                                                                 c.txtGate.Text = "127.0.0.254"
+                                                                                                                 ' the winsock stand-in's events where they arrive (DeviceCommTests)
+                                                                                                                 Threading.SynchronizationContext.SetSynchronizationContext(Nothing)
+                                                                                                                 c.cmdOk.PerformClick()
+                                                                                                                 status = c.DialogResult.ToString() & " " & c.lblStatus.Text
+                                                                                                                 If c.DialogResult = DialogResult.None Then c.cmdEsc.PerformClick()
+                                                                                                             End Sub)
+                                                                     f.chkRS232IPConfig.CheckState = CheckState.Checked
+                                                                     GetType(deviceF).GetMethod("cmdConfigIPDevice_Click", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(f, {f.cmdConfigIPDevice, EventArgs.Empty})
+                                                                     enabled = f.Enabled
+                                                                     fields = f.txtEdit(15).Text & " " & f.txtEdit(16).Text
+                                                                     f.DialogResult = DialogResult.Cancel
+                                                                 End Sub)
+                         DEVICE1.Edit_Device(nr)
+                         f.Dispose()
+                     End Sub)
+        Finally
+            StopSim(sim)
+            Exec("delete from quadalin.Device_History where DeviceNr=?", nr)
+            Exec("delete from quadalin.Devices where DeviceNr=?", nr)
+        End Try
+        Assert.True(status.StartsWith("OK"), status & vbLf & LastMessage())
+        Assert.True(enabled, "the device dialog stays disabled")
+        Assert.Equal("255.255.0.0 127.0.0.254", fields)
+    End Sub
 End Class
