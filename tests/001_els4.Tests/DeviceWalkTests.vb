@@ -220,6 +220,7 @@ Public Class DeviceWalkTests
                      End Sub)
         Finally
             StopSim(sim)
+            Exec("delete from quadalin.Journal where position(? in Vorgang) > 0", "Walk RS232 [Geräte-Nr: 7273]")
             Exec("delete from quadalin.Device_History where DeviceNr=?", nr)
             Exec("delete from quadalin.Devices where DeviceNr=?", nr)
         End Try
