@@ -232,7 +232,7 @@ Public Class DialogTests
                      ELS_4.device.FTagKalenderNr = FEIERTAG1.Get_Default_FTagKalenderNr("32")
                      ELS_4.device.LineNr = 0
                      ' the main window, in whose lists OK shows the new device
-                     MainWindow().Select_tv1("tvlv-geraet_X0", False, False)    ' Konfiguration > Offline-Geräte
+                     MainWindow().Select_tv1("tvlv-geraet_X0", False, False)    ' Konfiguration > Inaktive Geräte (ohne Bereich)
                      Application.DoEvents()
                      Dim f As deviceF = Global.els4.My.MyProject.Forms.deviceF
                      ELS_4.deviceF_loaded = False               ' this thread's dialog is a new one
