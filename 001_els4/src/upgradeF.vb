@@ -84,11 +84,11 @@ Friend Class upgradeF
         Select Case cDlg2Open.ShowDialog()
             Case System.Windows.Forms.DialogResult.Cancel
             Case Else
-                ' The file dialog leaves the current directory at the chosen folder; that folder
-                ' is remembered, then the current directory is set back to AppDir0.
+                ' The chosen file's folder is remembered (Mono's file dialog leaves the current
+                ' directory as it was), then the current directory is set back to AppDir0.
                 DoEvents(False)
 
-                LastUsedDir = VB.CurDir()
+                LastUsedDir = Extract_Pathname(cDlg2Open.FileName)
                 If Mid(AppDir0, 2, 1) = ":" Then ChDrive(AppDir0)
                 ChDir(AppDir0)
 

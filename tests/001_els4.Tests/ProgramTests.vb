@@ -139,6 +139,42 @@ Public Class ProgramTests
     End Sub
 
     ''' <summary>
+    ''' Konfiguration > Upgrade, Yes (load an upgrade file): the file dialog opens again in the
+    ''' folder of the file chosen last (it opened in the program's folder again: the folder was
+    ''' taken from the current directory, which Mono's file dialog leaves as it was).
+    ''' </summary>
+    <Fact>
+    Public Sub UpgradeFileDialogOpensInTheFolderOfTheLastFile()
+        LoginWithConfig(fx)
+        Dim dir As String = Path.Combine(Path.GetTempPath(), "els4-upgradetest")
+        Directory.CreateDirectory(dir)
+        File.WriteAllText(Path.Combine(dir, "test.els"), "no upgrade")
+        Dim opened As New List(Of String), f As upgradeF = Nothing
+        Try
+            RunOnSta(New List(Of String), DialogResult.OK,
+                     Sub()
+                         f = New upgradeF
+                         f.Handle_UpgradeFile()
+                         f.Handle_UpgradeFile()
+                         f.Dispose()
+                     End Sub,
+                     Sub(w)
+                         ' the file dialog: the folder it opens in noted, the file typed in and opened
+                         If w.GetType().Name <> "DialogForm" Then Return
+                         opened.Add(f.cDlg2Open.InitialDirectory)
+                         Dim bf As Reflection.BindingFlags = Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance
+                         CType(GetType(FileDialog).GetField("fileNameComboBox", bf).GetValue(f.cDlg2Open), ComboBox).Text = Path.Combine(dir, "test.els")
+                         CType(GetType(FileDialog).GetField("openSaveButton", bf).GetValue(f.cDlg2Open), Button).PerformClick()
+                     End Sub)
+            Assert.Equal(2, opened.Count)
+            Assert.Equal(dir, opened(1))
+        Finally
+            Directory.Delete(dir, True)
+            SaveSetting(ELS_4.AppTitle, "Settings", "upgradeF_LastUsedDir", "")
+        End Try
+    End Sub
+
+    ''' <summary>
     ''' Hilfe > Info of a licence with time recording, internal and external (OPTIONEN 4 and 8, as
     ''' Get_ELS_Config sets KOMGEH and EXTERN_KOMGEH), tried behind the demo licence with the flags
     ''' set as those options set them: the box names both; its time recording line read
