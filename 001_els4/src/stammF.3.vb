@@ -649,9 +649,9 @@ Get_Device_Rechte_Exit:
         DResult0 = cDlg1Open.ShowDialog()
         DoEvents(False)
         Cancel1 = (DResult0 = System.Windows.Forms.DialogResult.Cancel)
-        ' The folder chosen last is kept for the next call, and then the working directory is set
-        ' back to AppDir0.
-        bUser_AttachDirExt = CurDir()
+        ' The chosen file's folder is kept for the next call (Mono's file dialog leaves the working
+        ' directory as it was), and then the working directory is set back to AppDir0.
+        bUser_AttachDirExt = Extract_Pathname(cDlg1Open.FileName)
         If Mid(AppDir0, 2, 1) = ":" Then ChDrive(AppDir0)
         ChDir(AppDir0)
 
