@@ -57,7 +57,7 @@ Public Class PersonJobsTests
         Finally
             Exec("delete from quadalin.Stamm_PicData where StammNr=?", StammNr)
             Exec("delete from quadalin.Stamms where StammNr=?", StammNr)
-            Exec("delete from quadalin.Journal where Vorgang like ?", "%[Person: " & StammNr & "]%")
+            Exec("delete from quadalin.Journal where Vorgang like ?", "%[[]Person: " & StammNr & "]%")
             File.Delete(photo)
         End Try
     End Sub
@@ -181,7 +181,7 @@ Public Class PersonJobsTests
             Exec("delete from quadalin.Device_Rechte where StammNr=?", StammNr)
             Exec("delete from quadalin.Stamm_History where StammNr=?", StammNr)
             Exec("delete from quadalin.Stamms where StammNr=?", StammNr)
-            Exec("delete from quadalin.Journal where Vorgang like ?", "%[Person: " & StammNr & "]%")
+            Exec("delete from quadalin.Journal where Vorgang like ?", "%[[]Person: " & StammNr & "]%")
             Exec("update quadalin.Devices set LineNr=0 where DeviceNr=?", door)
         End Try
         Assert.True(assigned = "1", "right '" & assigned & "'" & vbLf & LastMessage())
