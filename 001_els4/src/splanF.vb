@@ -739,7 +739,7 @@ SCN9:   Frame1.Enabled = True
         End If
         lblPassword.Text = LG(4)
 
-        cmdShow.Text = LG(1092) '"In Excel anzeigen"
+        cmdShow.Text = LG(1092) '"Berechtigungsplan anzeigen"
 
         cmdUpdate.Text = LG(856) '"ELS4 aktualisieren"
         cmdEsc.Text = LG(6)

@@ -98,7 +98,7 @@ Partial Friend Class userF
             xtable = "quadalin.Users"
             xview = "quadalin.VUsers"
 
-            cmdSetAll.Text = LG(413) 'alles aufmachen
+            cmdSetAll.Text = LG(413) 'alles aufmachen/schließen
 
             cmdOk.Text = LG(97)
             cmdEsc.Text = LG(10)

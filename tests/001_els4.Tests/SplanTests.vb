@@ -76,7 +76,7 @@ Public Class SplanTests
             Run(f, "cmdUpdate_Click", f.cmdUpdate, EventArgs.Empty)
             Assert.Contains("Der Plan ist in Microsoft Excel nicht geöffnet.", Said())
 
-            ' "In Excel anzeigen": the plan goes to the Excel stand-in, which writes it.
+            ' "Berechtigungsplan anzeigen": the plan goes to the Excel stand-in, which writes it.
             Run(f, "cmdShow_Click", f.cmdShow, EventArgs.Empty)
             Dim xl As Excel.Application = CType(GetObject(, "Excel.Application"), Excel.Application)
             xl.Workbooks(1).Save()
