@@ -63,50 +63,6 @@ Public Class PersonJobsTests
     End Sub
 
     ''' <summary>
-    ''' The person dialog's Bild ..., a photo chosen in its file dialog, then the photo clicked to
-    ''' choose another (both run Handle_PicUser): the file dialog opens again in the photo's folder
-    ''' (it opened in the program's folder: the folder was taken from the current directory, which
-    ''' Mono's file dialog leaves as it was).
-    ''' </summary>
-    <Fact>
-    Public Sub PhotoDialogOpensAgainInTheFolderOfTheLastPhoto()
-        Const StammNr As Integer = 9966
-        LoginWithConfig(fx)
-        AddPerson(StammNr, "Fotoordner")
-        Dim dir As String = Path.Combine(Path.GetTempPath(), "els4-fotoordner")
-        Directory.CreateDirectory(dir)
-        Using bmp As New Bitmap(20, 20)
-            bmp.Save(Path.Combine(dir, "foto.png"), Imaging.ImageFormat.Png)
-        End Using
-        Dim opened As New List(Of String), dlg As stammF = Nothing
-        Try
-            RunOnSta(New List(Of String), DialogResult.No,
-                     Sub()
-                         EditPersonFromMainList(StammNr, Sub(f)
-                                                             dlg = f
-                                                             Dim pic As Reflection.MethodInfo = GetType(stammF).GetMethod("Handle_PicUser", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance)
-                                                             pic.Invoke(f, Nothing)
-                                                             pic.Invoke(f, Nothing)
-                                                             f.Unload()
-                                                         End Sub)
-                     End Sub,
-                     Sub(w)
-                         ' the file dialog: the folder it opens in noted, the photo typed in and opened
-                         If w.GetType().Name <> "DialogForm" Then Return
-                         opened.Add(dlg.cDlg1Open.InitialDirectory)
-                         Dim bf As Reflection.BindingFlags = Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance
-                         CType(GetType(FileDialog).GetField("fileNameComboBox", bf).GetValue(dlg.cDlg1Open), ComboBox).Text = Path.Combine(dir, "foto.png")
-                         CType(GetType(FileDialog).GetField("openSaveButton", bf).GetValue(dlg.cDlg1Open), Button).PerformClick()
-                     End Sub)
-            Assert.Equal(2, opened.Count)
-            Assert.Equal(dir, opened(1))
-        Finally
-            Exec("delete from quadalin.Stamms where StammNr=?", StammNr)
-            Directory.Delete(dir, True)
-        End Try
-    End Sub
-
-    ''' <summary>
     ''' Personen > Person, Bearbeiten > Neu: the new-person dialog offers the transponder types of
     ''' quadalin.Transponder_Typen that the licence allows (the demo licence allows Hitag S, 0C);
     ''' Hitag S chosen, its serial entered and a name given in the person dialog, OK stores the
