@@ -294,8 +294,9 @@ Partial Class els4F
 
       n = CToVb6LvView(lv1.View)
       ' Toolbar buttons from index 15 onward correspond to the list view modes, so the current
-      ' view's button is checked.
+      ' view's button is checked, and its Ansicht menu item, as mView_ListMode_Click checks both.
       CType(tbToolBar.Items(n + 15), System.Windows.Forms.ToolStripButton).Checked = True
+      mView_ListMode(n).Checked = True
 
       MaxListTrspndr = StringToInt(SearchIniString(ELS4_Inifile, "Settings", "SplitStammData", "@"), 1000, 500, 2000)
       MaxListEntries = StringToInt(Read_VarConfig("S1", Ini_DbName), 1000, 100, 5000)

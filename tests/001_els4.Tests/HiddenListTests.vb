@@ -2,7 +2,8 @@ Imports System.Threading
 Imports els4
 
 ' The main window with its second list hidden (Ansicht > Liste anzeigen off, saved as
-' els4F_lv2_Ok = 0): a person selected in the first list opens with Bearbeiten > Ändern.
+' els4F_lv2_Ok = 0): a person selected in the first list opens with Bearbeiten > Ändern; its
+' Ansicht menu shows the list mode it opened with checked.
 Public Class HiddenListTests
     Implements IClassFixture(Of StartFixture)
 
@@ -39,5 +40,21 @@ Public Class HiddenListTests
         End Try
         Assert.True(hidden)
         Assert.True(opened = "Listtest", "no person dialog" & vbLf & LastMessage())
+    End Sub
+
+    ' The list mode saved as Details (els4F_lv1_ListMode 3) came back with its toolbar button
+    ' checked but no Ansicht item checked, until another mode was chosen.
+    <Fact>
+    Public Sub AnsichtChecksTheListModeTheWindowOpensWith()
+        LoginWithConfig(fx)
+        Dim was As String = GetSetting(ELS_4.AppTitle, "Settings", "els4F_lv1_ListMode", "?")
+        SaveSetting(ELS_4.AppTitle, "Settings", "els4F_lv1_ListMode", "3")
+        Dim details As Boolean
+        Try
+            RunOnSta(Sub() details = MainWindow().mView_ListMode(3).Checked)
+        Finally
+            If was = "?" Then DeleteSetting(ELS_4.AppTitle, "Settings", "els4F_lv1_ListMode") Else SaveSetting(ELS_4.AppTitle, "Settings", "els4F_lv1_ListMode", was)
+        End Try
+        Assert.True(details, LastMessage())
     End Sub
 End Class
