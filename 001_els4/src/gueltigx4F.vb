@@ -68,15 +68,16 @@ Partial Friend Class gueltigx4F
             numTage.Value = in_numTage
         End If
         in_opt = GetSetting(AppTitle, "Settings", "gueltigx4F_opt", "")
+        ' The saved choice is clicked, so its handler sets the end it names (Select only checked it).
         Select Case in_opt
             Case "1"
-                opt1.Select()
+                opt1.PerformClick()
             Case "2"
-                opt2.Select()
+                opt2.PerformClick()
             Case "3"
-                opt3.Select()
+                opt3.PerformClick()
             Case Else
-                opt4.Select()
+                opt4.PerformClick()
         End Select
 
         On Error GoTo 0

@@ -331,6 +331,30 @@ Public Class DeviceJobs2Tests
         Assert.Matches("^\[@\] : \d\d\.\d\d\.\d{4} \d\d:\d\d$", programmed)
     End Sub
 
+    ' The validity dialog of the Hitag-S programming (gueltigx4F) opened with the choice saved
+    ' before, 'Gültig bis morgen', checked, but its date kept the tag's end, which OK then wrote.
+    <Fact>
+    Public Sub ValidityDialogSetsTheEndOfTheSavedChoice()
+        Assert.True(fx.Started, "MainInit" & vbLf & LastMessage())
+        Dim was As String = GetSetting(ELS_4.AppTitle, "Settings", "gueltigx4F_opt", "?")
+        SaveSetting(ELS_4.AppTitle, "Settings", "gueltigx4F_opt", "2")
+        Dim bis As Date
+        Try
+            RunOnSta(DialogResult.OK, Sub()
+                                          Dim f As New gueltigx4F
+                                          ' the tag's end, as DEVICE2.SelectStammValidTo gives it
+                                          f.dtBis.Value = Today.AddYears(1)
+                                          AddHandler f.Shown, Sub() f.BeginInvoke(Sub() f.cmdOk.PerformClick())
+                                          f.ShowDialog()
+                                          bis = f.dtBis.Value
+                                          f.Dispose()
+                                      End Sub)
+        Finally
+            If was = "?" Then DeleteSetting(ELS_4.AppTitle, "Settings", "gueltigx4F_opt") Else SaveSetting(ELS_4.AppTitle, "Settings", "gueltigx4F_opt", was)
+        End Try
+        Assert.Equal(Today.AddDays(1).Add(New TimeSpan(23, 50, 59)), bis)
+    End Sub
+
     ''' <summary>
     ''' The Hitag-S programming of a person whose one right does not fit on the tag (a door in
     ''' no area, and no single entries in the transponder config I of the demo licence): the message
