@@ -17,35 +17,22 @@ Public Class OdbcfctTests
         Assert.False(truncated)
     End Sub
 
+    ''' <summary>
+    ''' Umlauts come back decoded, also from a select whose last characters are umlauts (Mono copied
+    ''' the Declare's ByVal String back after SQLExecDirect by its character count from UTF-8 bytes
+    ''' and threw "Partial byte sequence" out of the call).
+    ''' </summary>
     <Fact>
     Public Sub Read_TextWithUmlaut_DecodesTheDriversUtf8()
         Dim odbc As New domodbc2.odbcfct
-        Dim rows(1, 2) As String
+        Dim rows(1, 3) As String
         Dim cols As Short
         Dim truncated As Boolean
         Assert.True(odbc.ODBC_Connect("els4db-els4", "dba", "SQL"))
-        Dim found As Integer = odbc.HandleSQLExec(0, "select 'QF Tür', char_length('QF Tür')", 1, 2, rows, cols, truncated)
+        Dim found As Integer = odbc.HandleSQLExec(0, "select 'QF Tür', char_length('QF Tür'), 'äöü'", 1, 3, rows, cols, truncated)
         odbc.ODBC_Disconnect()
         Assert.Equal(1, found)
-        Assert.Equal({"QF Tür", "6"}, {rows(1, 1), rows(1, 2)})
-    End Sub
-
-    ''' <summary>
-    ''' A select whose last characters are umlauts ("select 'äöü'") runs; Mono copied the Declare's
-    ''' ByVal String back after SQLExecDirect by its character count from UTF-8 bytes and threw
-    ''' "Partial byte sequence" out of the call.
-    ''' </summary>
-    <Fact>
-    Public Sub Read_SelectEndingInUmlauts_Runs()
-        Dim odbc As New domodbc2.odbcfct
-        Dim rows(1, 1) As String
-        Dim cols As Short
-        Dim truncated As Boolean
-        Assert.True(odbc.ODBC_Connect("els4db-els4", "dba", "SQL"))
-        Dim found As Integer = odbc.HandleSQLExec(0, "select 'äöü'", 1, 1, rows, cols, truncated)
-        odbc.ODBC_Disconnect()
-        Assert.Equal(1, found)
-        Assert.Equal("äöü", rows(1, 1))
+        Assert.Equal({"QF Tür", "6", "äöü"}, {rows(1, 1), rows(1, 2), rows(1, 3)})
     End Sub
 
     ''' <summary>
