@@ -125,12 +125,13 @@ Partial Friend Class deviceF
     End Function
 
     ''' <summary>
-    ''' Asks the device for its version ("Q") and shows the answer.
+    ''' Asks the device for its version ("Q") and shows the answer in the Firmware-Version field.
     ''' </summary>
     Private Sub Get_Version()
         Dim gx2 As String = ""
+        txtEdit(3).Text = ""
         If Send_DalbeVio(ar(6), ar(7), ar(2), ar(4), ar(8), "Q", -1, 0, deviceX.IsProgramer, gx2) Then
-            MsgBox1(LG(207) & ": " & gx2, MsgBoxStyle.Information, "")
+            txtEdit(3).Text = " " & gx2
         End If
     End Sub
 

@@ -82,6 +82,28 @@ Public Class DeviceJobTests
     End Sub
 
     <Fact>
+    Public Sub DeviceDialogShowsTheVersionReadInItsField()
+        Dim nr As Integer = PrepareDevice()
+        Dim shown As String = Nothing
+        RunOnSta(Sub()
+                     ELS_4.deviceF_loaded = False               ' this thread's dialog is a new one
+                     Dim f As deviceF = Global.els4.My.MyProject.Forms.deviceF
+                     AddHandler f.Shown, Sub()
+                                             f.BeginInvoke(Sub()
+                                                               ' Version lesen, behind the demo licence's disabled buttons
+                                                               GetType(deviceF).GetMethod("cmdGetVersion_Click", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(f, {f.cmdGetVersion, EventArgs.Empty})
+                                                               shown = f.txtEdit(3).Text
+                                                               f.Unload()
+                                                           End Sub)
+                                         End Sub
+                     DEVICE1.Edit_Device(nr)
+                 End Sub)
+        ' the Q reply (devsim: V1.6 and its build date) in the field headed Firmware-Version
+        Assert.True(shown IsNot Nothing, "the dialog ended before the version was read" & vbLf & LastMessage())
+        Assert.StartsWith(" V1.6", shown)
+    End Sub
+
+    <Fact>
     Public Sub WriteDataWritesTheTimeZonesIntoTheDevice()
         Dim nr As Integer = PrepareDevice()
         Dim DbError As Boolean
