@@ -84,7 +84,9 @@ Friend Class lineF
         showdirF.Tag = Trim(txtPath.Text)
         showdirF.UsedLabelText = lblPath.Text
         SelectResult = ""
-        If showdirF.ShowDialog() = System.Windows.Forms.DialogResult.OK Then txtPath.Text = SelectResult
+        ' showdirF closes itself on OK and sets SelectResult only then
+        showdirF.ShowDialog()
+        If SelectResult <> "" Then txtPath.Text = SelectResult
         showdirF.Unload()
     End Sub
 

@@ -28,11 +28,6 @@ Friend Class showdirF
     ''' </summary>
     Const key_root As String = "KeyRoot"
 
-    ''' <summary>
-    ''' ANSI call; it expects a root such as "C:\" and returns one of the DRIVE_ values above.
-    ''' </summary>
-    Private Declare Function GetDriveType Lib "kernel32" Alias "GetDriveTypeA" (ByVal nDrive As String) As Integer
-
     Private LabelInfoText As String
     Private UnloadMode As UnloadModeEnum = UnloadModeEnum.ulUser
     ''' <summary>
@@ -365,7 +360,8 @@ L1:
         'wait-cursor
         ELS4_FCT.ScreenMousePointer = 11
 
-        EnableCmd = lineF.cmdOk.Enabled
+        ' lineF is disabled while this dialog is modal, and then its buttons report disabled too.
+        EnableCmd = lineF.cmdOk.Enabled OrElse Not lineF.Enabled
 
         DirNames = Split(CStr(Me.Tag), "\", -1, CompareMethod.Text)
         ' An empty Tag splits to no elements, so nothing is preselected.

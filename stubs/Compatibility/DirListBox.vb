@@ -14,8 +14,8 @@ Namespace Microsoft.VisualBasic.Compatibility.VB6
             Path = Directory.GetCurrentDirectory()
         End Sub
 
-        ' Setting Path ("..": its parent) lists its sub-directories; as in VB6 their full paths
-        ' are Path & "\" & name.
+        ' Setting Path ("..": its parent) lists its sub-directories with their full paths. Where
+        ' "/" is the root, a Path of drive c: (as DriveListBox shows "/") and "\" name its folders.
         Public Property Path() As String
             Get
                 Return m_Path
@@ -28,7 +28,13 @@ Namespace Microsoft.VisualBasic.Compatibility.VB6
                     If i = 0 OrElse m_Path(i - 1) = ":"c Then i += 1
                     value = m_Path.Substring(0, i)
                 End If
-                Dim Names As String() = Directory.GetDirectories(value)
+                Dim FsPath As String = value
+                If IO.Path.DirectorySeparatorChar = "/"c Then
+                    If FsPath Like "[Cc]:*" Then FsPath = FsPath.Substring(2)
+                    FsPath = FsPath.Replace("\"c, "/"c)
+                    If FsPath = "" Then FsPath = "/"
+                End If
+                Dim Names As String() = Directory.GetDirectories(FsPath)
                 For i As Integer = 0 To Names.Length - 1
                     Names(i) = IO.Path.GetFileName(Names(i))
                 Next
@@ -38,7 +44,7 @@ Namespace Microsoft.VisualBasic.Compatibility.VB6
                 Items.AddRange(Names)
                 m_Dirs = New String(Names.Length - 1) {}
                 For i As Integer = 0 To Names.Length - 1
-                    m_Dirs(i) = value.TrimEnd("\"c, "/"c) & "\" & Names(i)
+                    m_Dirs(i) = IO.Path.Combine(FsPath, Names(i))
                 Next
             End Set
         End Property

@@ -161,4 +161,38 @@ Public Class ProgramTests
         Assert.Contains(vbCrLf & "Zeiterfassung : Ja" & vbCrLf & "Externe Zeiterfassung : Ja", msg)
         Assert.DoesNotContain("Demoversion", msg)
     End Sub
+    ''' <summary>
+    ''' The line dialog's "..." beside Programmverzeichnis: the folder choice (showdirF) opens with
+    ''' the drive (c:, the root "/") in its tree, the drive opened lists its folders, and the folder
+    ''' chosen with OK is the line dialog's Programmverzeichnis.
+    ''' </summary>
+    <Fact>
+    Public Sub LineFolderChosenIsTheLinesFolder()
+        LoginForJobs(fx)
+        Dim chosen As String = Nothing
+        RunOnSta(Sub()
+                     Dim f As showdirF = Global.els4.My.MyProject.Forms.showdirF
+                     AddHandler f.Shown, Sub() f.BeginInvoke(Sub()
+                                                                Dim drive As TreeNode = f.tv1.Nodes(0).Nodes(0)
+                                                                drive.Expand()
+                                                                For Each n As TreeNode In drive.Nodes
+                                                                    If n.Text = "tmp" Then f.tv1.SelectedNode = n
+                                                                Next
+                                                                f.cmdOk.PerformClick()
+                                                                f.Unload()
+                                                            End Sub)
+                     Dim l As lineF = Global.els4.My.MyProject.Forms.lineF
+                     AddHandler l.Shown, Sub() l.BeginInvoke(Sub()
+                                                                l.cmdPath.PerformClick()
+                                                                chosen = l.txtPath.Text
+                                                                l.Unload()
+                                                            End Sub)
+                     l.Tag = "insert"
+                     l.UsedLineNr = TestLineNr
+                     l.ShowDialog()
+                     l.Unload()
+                 End Sub)
+        Assert.Equal("/tmp", chosen)
+    End Sub
+
 End Class
