@@ -18,6 +18,10 @@
 '   "S8X" at OEM and ACM gives memory type 03, the number of those readers, no add-on modules, which are present;
 '   "C" gives the bytes at an address of a door's memory: byte 4 the memory type 08 (002 reads it for
 '   a door's transponder limit), every other byte 0;
+' - a Butler (16) or Butler reader (0E), which dalbevio talks to in BI frames (command, four bytes,
+'   XOR; no type or serial, no short request), answers each with command, the two address bytes,
+'   two data bytes and XOR: 8 reads its EEPROM (version 1.6 at 0F and 0E, the clock BCD at 61-67),
+'   9 writes it (the clock too), 70 gives its version data, 10 an empty event;
 ' - a handheld (4-9) answers for the doors it carries cards for: "B8" lists these doors, "O8" those it
 '   holds events for; "T", "I", "J" through it give a door's cards and events in the layout 001
 '   reads for that door through that handheld; "C8" with flag 4 clears the events of the doors
@@ -73,6 +77,10 @@ Module DEVSIM
         Public Descs As New List(Of Byte())
         ''' <summary>The memory "C" reads: byte 4 the memory type 08, the others zeros.</summary>
         Public Eprom() As Byte = {0, 0, 0, 0, 8}
+        ''' <summary>A Butler's EEPROM (BI commands 8 and 9), its version 1.6 at &amp;HF and &amp;HE;
+        ''' addresses 61-67 are its clock, written one field after the other (ClockSet).</summary>
+        Public BiMemory() As Byte = New Byte(32767) {}
+        Public ClockSet() As Byte
     End Class
 
     Private Class NetManager
@@ -117,6 +125,7 @@ Module DEVSIM
             Select Case k
                 Case "/dev"
                     Dim d As New Door
+                    d.BiMemory(&HF) = 1 : d.BiMemory(&HE) = 6
                     If ParseDevice(v, d.Typ, d.SNr) Then Doors.Add(d)
                 Case "/nm" : ParseDevice(v, NM.Typ, NM.SNr)
                 Case "/tcp" : tcpPort = CInt(v)
@@ -259,6 +268,8 @@ Module DEVSIM
                         flen = buf(7) + 10
                     ElseIf buf(0) = Asc("+") Then
                         Exit Do
+                    ElseIf Doors.Any(Function(x) IsButler(x.Typ)) Then
+                        flen = 6
                     Else
                         buf.RemoveAt(0)
                         Continue Do
@@ -268,7 +279,13 @@ Module DEVSIM
                     buf.RemoveRange(0, flen)
                     Dim reply() As Byte
                     SyncLock Lock
-                        If f(0) = 2 Then reply = NetManagerFrame(f) Else reply = DoorFrame(f)
+                        If f(0) = 2 Then
+                            reply = NetManagerFrame(f)
+                        ElseIf f(0) = &H41 Then
+                            reply = DoorFrame(f)
+                        Else
+                            reply = ButlerFrame(f)
+                        End If
                     End SyncLock
                     If reply IsNot Nothing Then write(reply)
                 Loop
@@ -318,6 +335,58 @@ Module DEVSIM
         r(n - 1) = Sum(r, 2, n - 2) : r(n) = 13
         Scramble(d.Typ, d.SNr, r)
         Return r.Skip(1).ToArray()
+    End Function
+
+    ''' <summary>The Butler (16) and the Butler reader (0E), which dalbevio addresses as a Butler.</summary>
+    Private Function IsButler(ByVal typ As Byte) As Boolean
+        Return typ = &H16 OrElse typ = &HE
+    End Function
+
+    ''' <summary>The Butler's clock as its EEPROM holds it at 61-67: second, minute, hour, weekday
+    ''' (Sunday 0), day, month, year, in BCD.</summary>
+    Private Function ButlerClock(ByVal d As Door) As Byte()
+        Dim t As DateTime = Now + d.ClockOffset
+        Return {Bcd(t.Second), Bcd(t.Minute), Bcd(t.Hour), CByte(t.DayOfWeek), Bcd(t.Day), Bcd(t.Month), Bcd(t.Year Mod 100)}
+    End Function
+
+    ''' <summary>
+    ''' A Butler's BI frame (dalbevio's Send_BI_Command): command, four bytes, the XOR of them; no
+    ''' type or serial, so the first Butler answers. The reply is the command, the two address bytes
+    ''' echoed and two data bytes, with its XOR; 8 reads a byte of the EEPROM (the first data byte), 9
+    ''' writes one, 70 gives the version data (four bytes), 10 (an event) 12 bytes, all FF: none.
+    ''' </summary>
+    Private Function ButlerFrame(ByVal f() As Byte) As Byte()
+        Dim d As Door = Doors.FirstOrDefault(Function(x) IsButler(x.Typ))
+        If d Is Nothing OrElse f.Length <> 6 OrElse (f(0) Xor f(1) Xor f(2) Xor f(3) Xor f(4)) <> f(5) Then Return Nothing
+        Dim adr As Integer = f(1) + f(2) * 256
+        Dim r() As Byte = {f(0), f(1), f(2), 0, 0, 0}
+        Select Case f(0)
+            Case 8
+                r(3) = If(adr >= 61 AndAlso adr <= 67, ButlerClock(d)(adr - 61), d.BiMemory(adr And &H7FFF))
+            Case 9
+                If adr >= 61 AndAlso adr <= 67 Then
+                    ' dalbevio's "D" writes year, month, day, weekday, hour, minute, second
+                    If d.ClockSet Is Nothing Then d.ClockSet = ButlerClock(d)
+                    d.ClockSet(adr - 61) = f(3)
+                    Dim c() As Integer = d.ClockSet.Select(Function(b) CInt(b \ 16) * 10 + (b And 15)).ToArray()
+                    Dim t As DateTime
+                    If DateTime.TryParse(String.Format("{0}-{1}-{2} {3}:{4}:{5}", 2000 + c(6), c(5), c(4), c(2), c(1), c(0)), Globalization.CultureInfo.InvariantCulture, Globalization.DateTimeStyles.None, t) Then d.ClockOffset = t - Now
+                    If adr = 61 Then d.ClockSet = Nothing
+                Else
+                    d.BiMemory(adr And &H7FFF) = f(3)
+                End If
+            Case 70
+                Dim t As DateTime = IO.File.GetLastWriteTime(Reflection.Assembly.GetExecutingAssembly().Location)
+                r = {f(0), CByte(t.Month * 16), Bcd(t.Day), Bcd(t.Minute), Bcd(t.Year Mod 100), 0}
+            Case 10
+                r = {f(0), f(1), f(2), &HFF, &HFF, &HFF, &HFF, &HFF, &HFF, &HFF, &HFF, 0}
+        End Select
+        Dim bcc As Byte = 0
+        For i As Integer = 0 To r.Length - 2
+            bcc = bcc Xor r(i)
+        Next
+        r(r.Length - 1) = bcc
+        Return r
     End Function
 
     ''' <summary>The types that answer each command with its data reply: the handhelds (4-9), OEM and ACM.</summary>
@@ -713,6 +782,15 @@ Module DEVSIM
                 Dim a() As Byte
                 SyncLock Lock
                     a = DoorFrame(raw)
+                End SyncLock
+                If a IsNot Nothing Then u.Send(a, a.Length, from)
+                Continue Do
+            End If
+            If raw.Length = 6 AndAlso raw(0) <> 2 Then
+                ' a Butler's BI frame
+                Dim a() As Byte
+                SyncLock Lock
+                    a = ButlerFrame(raw)
                 End SyncLock
                 If a IsNot Nothing Then u.Send(a, a.Length, from)
                 Continue Do
