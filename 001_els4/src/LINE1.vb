@@ -973,7 +973,7 @@ Module LINE1
         xlist(1) = "vbntsvc.dll" 'VB6 Dll		#24/10/00
         xlist(2) = "elbemex.exe"
         xlist(3) = "elbemex.lg"
-        xlist(4) = "oemansi.dat"
+        xlist(4) = "OEMANSI.DAT" ' as els4 and elbemex read it (the name's case counts off Windows)
         xlist(5) = "capt4line.exe" 'neu 10/03/06
         xlist(6) = "ralvavel.exe"
         xlist(7) = "ralvavel.lg"
@@ -1016,6 +1016,16 @@ Module LINE1
             xlist(n) = FileNameES
         End If
 
+        ' Off Windows the line server also needs this build's stand-ins for what Windows brings (Win32
+        ' calls and vbntsvc.dll's, VB6 compatibility, the SQL Anywhere ODBC driver, resource reading).
+        If Environment.OSVersion.Platform <> PlatformID.Win32NT Then
+            For Each FileNameES In Split("Win32.dll Microsoft.VisualBasic.Compatibility.dll saodbc.dll elbemex.exe.config System.Resources.Extensions.dll System.Memory.dll System.Buffers.dll System.Numerics.Vectors.dll System.Runtime.CompilerServices.Unsafe.dll")
+                n = n + 1
+                ReDim Preserve xlist(n) : ReDim Preserve xOK(n)
+                xlist(n) = FileNameES
+            Next
+        End If
+
         If Not CheckCreateDirectory(dstPath1) Then GoTo End1
 
         erg = True
@@ -1024,6 +1034,12 @@ Module LINE1
             p1 = srcPath1 & xlist(i)
             p2 = dstPath1 & xlist(i)
 
+            ' Off Windows vbntsvc.dll (service host), the log viewers capt4line.exe and capt4psrv.exe and
+            ' line 1's evt4-export.exe, evt4-exp.lg and evt4.db0 (SQL Anywhere) can't be had: they count as matching.
+            If Environment.OSVersion.Platform <> PlatformID.Win32NT And (i = 1 Or i = 5 Or i = 8 Or (LineNr = 1 And i > 20 And i < 24)) Then
+                xOK(i) = True
+                Continue For
+            End If
             If USE_ODBC Then
                 If SQLANY1X >= 10 Then
                     ' These slots (rtdsk50.exe to wtr50t.dll) are skipped by index under ODBC with

@@ -110,7 +110,7 @@ Public Class ProgramTests
         Dim src As String = Path.Combine(Path.GetTempPath(), "els4-linesrc" & Process.GetCurrentProcess().Id)
         Dim dst As String = Path.Combine(Path.GetTempPath(), "els4-linedst" & Process.GetCurrentProcess().Id)
         Directory.CreateDirectory(src)
-        For Each n As String In {"vbntsvc.dll", "elbemex.exe", "elbemex.lg", "oemansi.dat", "capt4line.exe", "ralvavel.exe", "ralvavel.lg", "capt4psrv.exe", "rtdsk50.exe", "dbstop.exe", "wsqlcalt.dll", "dbl50t.dll", "dbtl50t.dll", "wl50ent.dll", "wtr50t.dll", "skctrl4.dll", "hli2odbc4.dll", "dalvobex.dll", "skwsock4.dll", "skwcomm4.dll"}
+        For Each n As String In {"vbntsvc.dll", "elbemex.exe", "elbemex.lg", "OEMANSI.DAT", "capt4line.exe", "ralvavel.exe", "ralvavel.lg", "capt4psrv.exe", "rtdsk50.exe", "dbstop.exe", "wsqlcalt.dll", "dbl50t.dll", "dbtl50t.dll", "wl50ent.dll", "wtr50t.dll", "skctrl4.dll", "hli2odbc4.dll", "dalvobex.dll", "skwsock4.dll", "skwcomm4.dll", "Win32.dll", "Microsoft.VisualBasic.Compatibility.dll", "saodbc.dll", "elbemex.exe.config", "System.Resources.Extensions.dll", "System.Memory.dll", "System.Buffers.dll", "System.Numerics.Vectors.dll", "System.Runtime.CompilerServices.Unsafe.dll"}
             File.WriteAllText(Path.Combine(src, n), n)
         Next
         Try
@@ -122,6 +122,42 @@ Public Class ProgramTests
             Assert.False(File.Exists(Path.Combine(dst, "elbemex.exe")))
         Finally
             Directory.Delete(src, True)
+            If Directory.Exists(dst) Then Directory.Delete(dst, True)
+        End Try
+    End Sub
+
+    ''' <summary>
+    ''' A new line (28) with its own Programmverzeichnis, OK in the line dialog, Yes to the question:
+    ''' the line server's files this build has are copied to the folder, with what elbemex.exe needs
+    ''' to start from there (the copy stopped at vbntsvc.dll, which only Windows has).
+    ''' </summary>
+    <Fact>
+    Public Sub NewLinesFolderGetsTheLineServer()
+        LoginForJobs(fx)
+        Dim dst As String = Path.Combine(Path.GetTempPath(), "els4-linie28-" & Process.GetCurrentProcess().Id)
+        Exec("delete from quadalin.Lines where LineNr=28")
+        Try
+            ELS_4.AUTO_DB_BACKUP = False : ELS_4.IsRemoteApplication = True : ELS_4.DO_SILENTMODE = True
+            RunOnSta(Sub()
+                         Dim l As lineF = Global.els4.My.MyProject.Forms.lineF
+                         AddHandler l.Shown, Sub() l.BeginInvoke(Sub()
+                                                                    l.txtPath.Text = dst
+                                                                    l.cmdOk.PerformClick()
+                                                                    l.Unload()
+                                                                End Sub)
+                         l.Tag = "insert"
+                         l.UsedLineNr = 28
+                         l.ShowDialog()
+                         l.Unload()
+                     End Sub)
+        Finally
+            ELS_4.IsRemoteApplication = False : ELS_4.DO_SILENTMODE = False : ELS_4.AUTO_DB_BACKUP = True
+            Exec("delete from quadalin.Lines where LineNr=28")
+        End Try
+        Try
+            Assert.True(File.Exists(Path.Combine(dst, "elbemex.exe")), LastMessage())
+            Assert.True(File.Exists(Path.Combine(dst, "Win32.dll")))
+        Finally
             If Directory.Exists(dst) Then Directory.Delete(dst, True)
         End Try
     End Sub
