@@ -85,11 +85,11 @@ Public Class ctrl_lst
         End Set
     End Property
 
-    ''' <summary>As VB6 Click, ClickX follows every change of the selection, by the user or by code,
-    ''' and a click that leaves nothing selected.</summary>
+    ''' <summary>As VB6 Click, ClickX follows every change of the selection, by the user or by code
+    ''' (also one that leaves nothing selected), and a click that leaves nothing selected.</summary>
     Protected Overrides Sub OnSelectedIndexChanged(ByVal e As EventArgs)
         MyBase.OnSelectedIndexChanged(e)
-        If SelectedIndex >= 0 Then RaiseEvent ClickX()
+        RaiseEvent ClickX()
     End Sub
 
     Protected Overrides Sub OnClick(ByVal e As EventArgs)
