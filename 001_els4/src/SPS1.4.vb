@@ -115,10 +115,9 @@ Partial Module SPS1
 			' Cancel returns False with nothing read or stored.
 			retL = Dlg = Windows.Forms.DialogResult.Cancel
 			
-			' With RestoreDirectory False the dialog leaves the current directory where the user
-			' browsed. It is saved for the next dialog before the application directory is
-			' restored.
-			LastUsedDir = CurDir()
+			' The chosen file's folder is saved for the next dialog (Mono's file dialog leaves the
+			' current directory as it was) before the application directory is restored.
+			LastUsedDir = Extract_Pathname(.cDlg1Open.FileName)
 			If Mid(AppDir0, 2, 1) = ":" Then ChDrive(AppDir0)
 			ChDir(AppDir0)
 			

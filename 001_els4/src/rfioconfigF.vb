@@ -276,9 +276,9 @@ Friend Class rfioconfigF
 
         If d <> DialogResult.OK Then Exit Sub 'Abbruch
 
-        ' RestoreDirectory is False, so the dialog has left the current directory at the chosen
-        ' folder. It is remembered before ChDir below switches back to AppDir0.
-        LastUsedDir = CurDir()     'Aktuelles Verzeichnis
+        ' The chosen file's folder is remembered (Mono's file dialog leaves the current directory
+        ' as it was) before ChDir below switches back to AppDir0.
+        LastUsedDir = Extract_Pathname(s)     'Aktuelles Verzeichnis
         SaveSetting(AppTitle, "Settings", "rfioconfigF_LastUsedDir", LastUsedDir)
 
         MousePointer = 13
@@ -358,8 +358,8 @@ Label1:
 
         If d <> System.Windows.Forms.DialogResult.OK Then Exit Sub 'Abbruch
 
-        ' Same as in LoadIOConfig: the current directory is still the folder chosen in the dialog.
-        LastUsedDir = CurDir()     'Aktuelles Verzeichnis
+        ' Same as in LoadIOConfig: the chosen file's folder.
+        LastUsedDir = Extract_Pathname(s)     'Aktuelles Verzeichnis
         SaveSetting(AppTitle, "Settings", "rfioconfigF_LastUsedDir", LastUsedDir)
 
         MousePointer = 11
