@@ -5,7 +5,8 @@ Imports skwsock4
 ''' <summary>
 ''' What 001's device jobs send to an ACM door device (type 32 hex) and a programming reader (type
 ''' 33 hex), through dalbevio as 001's DC.Send_DalbeVioX calls it, against the device stand-in
-''' (stubs/devsim) on a free TCP port.
+''' (stubs/devsim) on a free TCP port; and a Butler (type 16 hex), to which dalbevio sends BI frames
+''' of six bytes and no short request.
 ''' </summary>
 Public Class DoorJobTests
     Implements IDisposable
@@ -21,7 +22,7 @@ Public Class DoorJobTests
         Port = CType(l.LocalEndpoint, IPEndPoint).Port
         l.Stop()
         Dim dir As String = IO.Path.GetDirectoryName(New Uri(GetType(DoorJobTests).Assembly.CodeBase).LocalPath)
-        Dim psi As New ProcessStartInfo("mono", """" & IO.Path.Combine(dir, "devsim.exe") & """ /dev=32000012AB /dev=33000012AC /tcp=" & Port & " /thk=0 /udp=0")
+        Dim psi As New ProcessStartInfo("mono", """" & IO.Path.Combine(dir, "devsim.exe") & """ /dev=32000012AB /dev=33000012AC /dev=16000012AD /tcp=" & Port & " /thk=0 /udp=0")
         psi.UseShellExecute = False
         psi.RedirectStandardInput = True
         psi.RedirectStandardOutput = True
@@ -47,6 +48,17 @@ Public Class DoorJobTests
         retinfo = ""
         Return d.Send_Command(Typ, SNr, cmd, block, 500, 2000, 0, True, True, False, True, False, retinfo)
     End Function
+
+    <Fact>
+    Public Sub ButlerReadsClockAndVersion()
+        Dim d As dalvobex.dalbevio = Connect()
+        Dim retinfo As String = ""
+        Dim t As DateTime = Now
+        Assert.Equal(0, d.Send_Command(&H16, &H12AD, "E", -1, 500, 2000, 0, True, True, False, True, False, retinfo))
+        Assert.StartsWith(CStr((t.DayOfWeek + 6) Mod 7) & " " & Right(" " & t.Day, 2) & "." & t.ToString("MM.yyyy") & " ", retinfo)
+        Assert.Equal(0, d.Send_Command(&H16, &H12AD, "Q", -1, 500, 2000, 0, True, True, False, True, False, retinfo))
+        Assert.StartsWith("V1.6 - ", retinfo)
+    End Sub
 
     <Fact>
     Public Sub CardsWritten_AreReadBackBlockByBlock()
