@@ -57,9 +57,9 @@ Public Class DeviceJobTests
     End Function
 
     <Fact>
-    Public Sub DeviceDialogReadsTheDeviceClock()
+    Public Sub DeviceDialogReadsTheDeviceClockAndVersion()
         Dim nr As Integer = PrepareDevice()
-        Dim shown As String = Nothing
+        Dim shown As String = Nothing, version As String = Nothing
         RunOnSta(Sub()
                      ELS_4.deviceF_loaded = False               ' this thread's dialog is a new one
                      Dim f As deviceF = Global.els4.My.MyProject.Forms.deviceF
@@ -69,6 +69,9 @@ Public Class DeviceJobTests
                                                                ' disabled (Buttons_Enable): run what the button runs
                                                                GetType(deviceF).GetMethod("cmdGetDateTime_Click", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(f, {f.cmdGetDateTime, EventArgs.Empty})
                                                                shown = f.txtEdit(4).Text
+                                                               ' and Version lesen, into the field headed Firmware-Version
+                                                               GetType(deviceF).GetMethod("cmdGetVersion_Click", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(f, {f.cmdGetVersion, EventArgs.Empty})
+                                                               version = f.txtEdit(3).Text
                                                                f.Unload()
                                                            End Sub)
                                          End Sub
@@ -79,28 +82,8 @@ Public Class DeviceJobTests
         Assert.True(shown IsNot Nothing, "the dialog ended before its clock was read" & vbLf & LastMessage())
         Assert.Matches("^ \S+ +\d{1,2}\.\d\d\.\d{4} +\d{1,2}:\d\d:\d\d *$", shown)
         Assert.Contains("." & Now.ToString("MM.yyyy") & " ", shown)
-    End Sub
-
-    <Fact>
-    Public Sub DeviceDialogShowsTheVersionReadInItsField()
-        Dim nr As Integer = PrepareDevice()
-        Dim shown As String = Nothing
-        RunOnSta(Sub()
-                     ELS_4.deviceF_loaded = False               ' this thread's dialog is a new one
-                     Dim f As deviceF = Global.els4.My.MyProject.Forms.deviceF
-                     AddHandler f.Shown, Sub()
-                                             f.BeginInvoke(Sub()
-                                                               ' Version lesen, behind the demo licence's disabled buttons
-                                                               GetType(deviceF).GetMethod("cmdGetVersion_Click", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(f, {f.cmdGetVersion, EventArgs.Empty})
-                                                               shown = f.txtEdit(3).Text
-                                                               f.Unload()
-                                                           End Sub)
-                                         End Sub
-                     DEVICE1.Edit_Device(nr)
-                 End Sub)
-        ' the Q reply (devsim: V1.6 and its build date) in the field headed Firmware-Version
-        Assert.True(shown IsNot Nothing, "the dialog ended before the version was read" & vbLf & LastMessage())
-        Assert.StartsWith(" V1.6", shown)
+        ' the Q reply (devsim: V1.6 and its build date)
+        Assert.StartsWith(" V1.6", version)
     End Sub
 
     <Fact>
