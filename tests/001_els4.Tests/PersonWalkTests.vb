@@ -14,17 +14,21 @@ Public Class PersonWalkTests
 
     ''' <summary>
     ''' Personen > Suchen, "Suchen in: Personalnummer" and a number with a wildcard (998%): the
-    ''' search dialog lists the person, as SQL Anywhere takes LIKE on the integer StammNr, instead
-    ''' of the database's error on "StammNr like '998%'".
+    ''' search dialog lists the persons, as SQL Anywhere takes LIKE on the integer StammNr, instead
+    ''' of the database's error on "StammNr like '998%'". Two found and none chosen yet, its button
+    ''' reads Suchen (and searches again); it kept "Weitersuchen", as the list's code that takes the
+    ''' selection away gave no ClickX (skctrl4 ctrl_lst).
     ''' </summary>
     <Fact>
     Public Sub PersonnelNumberWithWildcardIsFound()
         Const StammNr As Integer = 9983
         LoginWithConfig(fx)
-        Exec("delete from quadalin.Stamms where StammNr=?", StammNr)
-        Exec("insert into quadalin.Stamms (StammNr, StammTyp, TransponderTyp, TransponderSNr, Name, Vorname, MandantNr, Gueltig_von, Gueltig_bis, LetzteAenderung_von, ST_S1, gesperrt) values (?, '01', '01', ?, 'Suchprobe', 'Ida', 0, ?, ?, 'DBA', 1, 0)",
-             StammNr, "7E99" & StammNr, New Date(2020, 1, 1), New Date(2099, 12, 31, 23, 59, 0))
-        Dim found As New List(Of String)
+        For Each nr As Integer In {StammNr, 9986}
+            Exec("delete from quadalin.Stamms where StammNr=?", nr)
+            Exec("insert into quadalin.Stamms (StammNr, StammTyp, TransponderTyp, TransponderSNr, Name, Vorname, MandantNr, Gueltig_von, Gueltig_bis, LetzteAenderung_von, ST_S1, gesperrt) values (?, '01', '01', ?, 'Suchprobe', 'Ida', 0, ?, ?, 'DBA', 1, 0)",
+                 nr, "7E99" & nr, New Date(2020, 1, 1), New Date(2099, 12, 31, 23, 59, 0))
+        Next
+        Dim found As New List(Of String), chosen As Integer, caption As String = Nothing
         Try
             File.Delete(ELS_4.AppDir & "els4.err")
             RunOnSta(Sub()
@@ -38,14 +42,19 @@ Public Class PersonWalkTests
                                                                      For Each it As Object In s.lstFound.Items
                                                                          found.Add(it.ToString())
                                                                      Next
+                                                                     chosen = s.lstFound.SelectedItems.Count
+                                                                     caption = s.cmdOk.Text
                                                                      s.cmdEsc.PerformClick()
                                                                  End Sub)
                          m.mStamm_Search.PerformClick()
                      End Sub)
         Finally
-            Exec("delete from quadalin.Stamms where StammNr=?", StammNr)
+            Exec("delete from quadalin.Stamms where StammNr in (?, 9986)", StammNr)
         End Try
         Assert.True(found.Contains(StammNr & " - Suchprobe, Ida"), String.Join(vbLf, found) & vbLf & LastMessage())
+        Assert.Equal(2, found.Count)
+        Assert.Equal(0, chosen)
+        Assert.Equal(ELS_4.LG(583), caption)
     End Sub
 
     ''' <summary>
@@ -109,45 +118,5 @@ Public Class PersonWalkTests
         Assert.True(editor IsNot Nothing, opt & vbLf & LastMessage())
         Assert.StartsWith(opt & ":", editor)
         Assert.EndsWith(" : Vorname: Idaneu", journaled)
-    End Sub
-    ''' <summary>
-    ''' Personen > Suchen with two persons found: none is chosen yet, so the dialog's button reads
-    ''' Suchen (and searches again); it kept "Weitersuchen", as the list's code that takes the
-    ''' selection away gave no ClickX (skctrl4 ctrl_lst).
-    ''' </summary>
-    <Fact>
-    Public Sub SeveralFoundAndNoneChosenTheButtonSearches()
-        LoginWithConfig(fx)
-        Dim nrs() As Integer = {9986, 9987}
-        For Each nr As Integer In nrs
-            Exec("delete from quadalin.Stamms where StammNr=?", nr)
-            Exec("insert into quadalin.Stamms (StammNr, StammTyp, TransponderTyp, TransponderSNr, Name, Vorname, MandantNr, Gueltig_von, Gueltig_bis, LetzteAenderung_von, ST_S1, gesperrt) values (?, '01', '01', ?, 'Knopfprobe', 'Ida', 0, ?, ?, 'DBA', 1, 0)",
-                 nr, "7E99" & nr, New Date(2020, 1, 1), New Date(2099, 12, 31, 23, 59, 0))
-        Next
-        Dim caption As String = Nothing, found As Integer, chosen As Integer
-        Try
-            RunOnSta(Sub()
-                         Dim m As els4F = ShowPersonList()
-                         ELS_4.searchstammF_loaded = False
-                         Dim s As searchstammF = Global.els4.My.MyProject.Forms.searchstammF
-                         AddHandler s.Shown, Sub() s.BeginInvoke(Sub()
-                                                                     s.cb1.ListIndex = 0        ' Name
-                                                                     s.txt1(0).Text = "Knopfprobe"
-                                                                     s.cmdOk.PerformClick()
-                                                                     found = s.lstFound.Items.Count
-                                                                     chosen = s.lstFound.SelectedItems.Count
-                                                                     caption = s.cmdOk.Text
-                                                                     s.cmdEsc.PerformClick()
-                                                                 End Sub)
-                         m.mStamm_Search.PerformClick()
-                     End Sub)
-        Finally
-            For Each nr As Integer In nrs
-                Exec("delete from quadalin.Stamms where StammNr=?", nr)
-            Next
-        End Try
-        Assert.Equal(2, found)
-        Assert.Equal(0, chosen)
-        Assert.Equal(ELS_4.LG(583), caption)
     End Sub
 End Class
