@@ -777,20 +777,11 @@ Module DEVSIM
             Catch ex As SocketException
                 Continue Do
             End Try
-            If raw.Length > 0 AndAlso raw(0) = &H41 Then
-                ' a door device's frame, as dalbevio sends it to a device on UDP
+            If raw.Length > 0 AndAlso raw(0) = &H41 OrElse raw.Length = 6 AndAlso raw(0) <> 2 Then
+                ' a door device's frame, as dalbevio sends it to a device on UDP, or a Butler's BI frame
                 Dim a() As Byte
                 SyncLock Lock
-                    a = DoorFrame(raw)
-                End SyncLock
-                If a IsNot Nothing Then u.Send(a, a.Length, from)
-                Continue Do
-            End If
-            If raw.Length = 6 AndAlso raw(0) <> 2 Then
-                ' a Butler's BI frame
-                Dim a() As Byte
-                SyncLock Lock
-                    a = ButlerFrame(raw)
+                    a = If(raw(0) = &H41, DoorFrame(raw), ButlerFrame(raw))
                 End SyncLock
                 If a IsNot Nothing Then u.Send(a, a.Length, from)
                 Continue Do
