@@ -156,4 +156,31 @@ Public Class SeedTests
         End Try
     End Sub
 
+    ''' <summary>
+    ''' Area 1 counts persons with trigger '>0'; with none inside, the line's recount
+    ''' (Check_StammAreaDuration) finds the trigger off and logs it as event 231 reads
+    ''' (Trigger(--)). It logged 'Personenanzahl überschritten' (number exceeded) for an empty area.
+    ''' </summary>
+    <Fact>
+    Public Sub EmptyAreaIsLoggedAsTriggerOff()
+        Const LineNr As Integer = 27, DevNr As Integer = 17101
+        Dim dir As String = StartLine(LineNr, "[AREA_XX]" & vbCrLf & "AreaControlMainDescription=Haus" & vbCrLf & "[AREA_01]" & vbCrLf &
+                                      "AreaDescription=Lager27" & vbCrLf & "InDeviceID=" & DevNr & vbCrLf & "OutDeviceID=" & vbCrLf & "TimeDuration=0100" & vbCrLf & "TriggerPersons=>0" & vbCrLf)
+        Dim f As onlineF = elbemex.My.MyProject.Forms.onlineF
+        Try
+            Exec("insert into quadalin.Devices values(" & DevNr & ",'32','000071AC',null,'127.0.0.1','1','area27'," & LineNr & ",1000,0,0,0,null,null,null,-256,0,0,null,null,null,null,null,null,null,null,null,0,0,'" & New String("1"c, 16) & "','" & New String("1"c, 256) & "',now(*),'DBA',0)")
+            Assert.True(DEVICE1.Execute_OnlineCmd("", "", "RD", 0, 0, ""), "RD" & vbLf & f.txt1.Text)
+            DEVICE2.Check_StammAreaDuration(False)
+            Assert.Contains("Lager27 - Trigger(--): Personenanzahl", f.txt1.Text)
+        Finally
+            ' the event 231 the recount writes without a device, and its info row with the area's name
+            For Each q As String In {"delete from quadalin.Ereignisse where EreignisNr=231 and EreignisInfoNr in (select EreignisInfoNr from quadalin.Ereignis_Infos where EreignisInfo='Lager27')",
+                                     "delete from quadalin.Ereignis_Infos where EreignisInfo='Lager27'",
+                                     "delete from quadalin.OnlineStat where DeviceNr=" & DevNr, "delete from quadalin.Devices where DeviceNr=" & DevNr}
+                WSQLLINE.SQL_ExecSqlStatement(q, 100, False, True)
+            Next
+            StopLine(LineNr, dir)
+        End Try
+    End Sub
+
 End Class
