@@ -157,25 +157,37 @@ Public Class SeedTests
     End Sub
 
     ''' <summary>
-    ''' Area 1 counts persons with trigger '>0'; with none inside, the line's recount
-    ''' (Check_StammAreaDuration) finds the trigger off and logs it as event 231 reads
-    ''' (Trigger(--)). It logged 'Personenanzahl überschritten' (number exceeded) for an empty area.
+    ''' Area 1 counts persons with trigger '>0' and its trigger alarm on. Empty, the line's recount
+    ''' (Check_StammAreaDuration) logs the trigger off as event 231 reads (Trigger(--)); with a person
+    ''' inside, on (Trigger(+)), and the alarm window names the trigger. The log said 'Personenanzahl
+    ''' überschritten' for the empty area and 'unterschritten' for the person, and the window
+    ''' 'Aufenthaltsdauer überschritten'.
     ''' </summary>
     <Fact>
-    Public Sub EmptyAreaIsLoggedAsTriggerOff()
-        Const LineNr As Integer = 27, DevNr As Integer = 17101
-        Dim dir As String = StartLine(LineNr, "[AREA_XX]" & vbCrLf & "AreaControlMainDescription=Haus" & vbCrLf & "[AREA_01]" & vbCrLf &
-                                      "AreaDescription=Lager27" & vbCrLf & "InDeviceID=" & DevNr & vbCrLf & "OutDeviceID=" & vbCrLf & "TimeDuration=0100" & vbCrLf & "TriggerPersons=>0" & vbCrLf)
+    Public Sub AreaTriggerIsLoggedAndShownAsTrigger()
+        Const LineNr As Integer = 27, DevNr As Integer = 17101, StammNr As Integer = 17101
+        Dim dir As String = StartLine(LineNr, "[AREA_XX]" & vbCrLf & "AreaControlMainDescription=Haus" & vbCrLf & "[AREA_01]" & vbCrLf & "AreaDescription=Lager27" & vbCrLf &
+                                      "InDeviceID=" & DevNr & vbCrLf & "OutDeviceID=" & vbCrLf & "TimeDuration=0100" & vbCrLf & "TriggerPersons=>0" & vbCrLf & "AlarmIfTriggered=1" & vbCrLf & "AlarmIfTriggeredTZone=0" & vbCrLf)
         Dim f As onlineF = elbemex.My.MyProject.Forms.onlineF
         Try
             Exec("insert into quadalin.Devices values(" & DevNr & ",'32','000071AC',null,'127.0.0.1','1','area27'," & LineNr & ",1000,0,0,0,null,null,null,-256,0,0,null,null,null,null,null,null,null,null,null,0,0,'" & New String("1"c, 16) & "','" & New String("1"c, 256) & "',now(*),'DBA',0)")
             Assert.True(DEVICE1.Execute_OnlineCmd("", "", "RD", 0, 0, ""), "RD" & vbLf & f.txt1.Text)
             DEVICE2.Check_StammAreaDuration(False)
             Assert.Contains("Lager27 - Trigger(--): Personenanzahl", f.txt1.Text)
+            ' a person who entered at the entry reader just now, as the line stores it
+            Exec("insert into quadalin.Stamms (StammNr, StammTyp, TransponderTyp, TransponderSNr, KartenNr, Name, Vorname, MandantNr, LetzteAenderung_von) values (" & StammNr & ", '01', '0C', '17101171', '17101', 'Bereich', 'Tina', 0, 'DBA')")
+            Exec("insert into quadalin.Stamm_OtherData (StammNr, STOD_I1, STOD_I2, STOD_T1, STOD_C1, LetzteAenderung_am, LetzteAenderung_von, MandantNr) values (" & StammNr & ", 1, 60, now(*), '" & DevNr & "', now(*), 'DBA', 0)")
+            DEVICE2.Check_StammAreaDuration(False)
+            Assert.Contains("Lager27 - Trigger(+): Personenanzahl", f.txt1.Text)
+            Dim w As stammF = Application.OpenForms.OfType(Of stammF)().Single()
+            Assert.Equal("Trigger-Anzahl erreicht.!", w.lblZeit.Text)
+            w.Close()
         Finally
-            ' the event 231 the recount writes without a device, and its info row with the area's name
-            For Each q As String In {"delete from quadalin.Ereignisse where EreignisNr=231 and EreignisInfoNr in (select EreignisInfoNr from quadalin.Ereignis_Infos where EreignisInfo='Lager27')",
-                                     "delete from quadalin.Ereignis_Infos where EreignisInfo='Lager27'",
+            ' the events the recount writes (231 without a device), their info rows with the area's name
+            For Each q As String In {"delete from quadalin.Ereignisse where DeviceNr=" & DevNr, "delete from quadalin.Ereignis_Info_Devices where DeviceNr=" & DevNr,
+                                     "delete from quadalin.Ereignisse where EreignisNr=231 and EreignisInfoNr in (select EreignisInfoNr from quadalin.Ereignis_Infos where EreignisInfo='Lager27')",
+                                     "delete from quadalin.Ereignis_Infos where EreignisInfo='Lager27' or StammNr=" & StammNr, "delete from quadalin.Stamm_OtherData where StammNr=" & StammNr,
+                                     "delete from quadalin.Aufenthalt where StammNr=" & StammNr, "delete from quadalin.Stamm_History where StammNr=" & StammNr, "delete from quadalin.Stamms where StammNr=" & StammNr,
                                      "delete from quadalin.OnlineStat where DeviceNr=" & DevNr, "delete from quadalin.Devices where DeviceNr=" & DevNr}
                 WSQLLINE.SQL_ExecSqlStatement(q, 100, False, True)
             Next
