@@ -195,4 +195,38 @@ Public Class SeedTests
         End Try
     End Sub
 
+    ''' <summary>
+    ''' A reading at area 1's exit reader (17102) of a person already gone (STOD_I2 -1) is a double
+    ''' exit (InsertOrUpdateAreaControl, event 228); the line logged it as 'Aufenthaltsdauer im
+    ''' Bereich Lager27 überschritten'.
+    ''' </summary>
+    <Fact>
+    Public Sub SecondExitIsLoggedAsDoubleExit()
+        Const LineNr As Integer = 27, StammNr As Integer = 17102
+        Dim dir As String = StartLine(LineNr, "[AREA_XX]" & vbCrLf & "AreaControlMainDescription=Haus" & vbCrLf & "[AREA_01]" & vbCrLf & "AreaDescription=Lager27" & vbCrLf &
+                                      "InDeviceID=17101" & vbCrLf & "OutDeviceID=17102" & vbCrLf & "TimeDuration=0100" & vbCrLf)
+        Dim f As onlineF = elbemex.My.MyProject.Forms.onlineF
+        Try
+            For Each d As Integer In {17101, 17102}
+                Exec("insert into quadalin.Devices values(" & d & ",'32','000" & d & "',null,'127.0.0.1','1','area" & d & "'," & LineNr & ",1000,0,0,0,null,null,null,-256,0,0,null,null,null,null,null,null,null,null,null,0,0,'" & New String("1"c, 16) & "','" & New String("1"c, 256) & "',now(*),'DBA',0)")
+            Next
+            Assert.True(DEVICE1.Execute_OnlineCmd("", "", "RD", 0, 0, ""), "RD" & vbLf & f.txt1.Text)
+            Dim dIdx As Integer = If(DEVICE1.xDevice(1).DeviceNr = 17102, 1, 2)
+            ' the reader's events are read up (bit 8), as the main loop marks it
+            DEVICE1.xDevice(dIdx).LowHighLevelDone = 8
+            Exec("insert into quadalin.Stamms (StammNr, StammTyp, TransponderTyp, TransponderSNr, KartenNr, Name, Vorname, MandantNr, LetzteAenderung_von) values (" & StammNr & ", '01', '0C', '17102171', '17102', 'Bereich', 'Udo', 0, 'DBA')")
+            Exec("insert into quadalin.Stamm_OtherData (StammNr, STOD_I1, STOD_I2, STOD_T1, STOD_C1, LetzteAenderung_am, LetzteAenderung_von, MandantNr) values (" & StammNr & ", 1, -1, now(*) - interval '5 minutes', '17102', now(*), 'DBA', 0)")
+            Assert.True(DEVICE2.InsertOrUpdateAreaControl(Left(WSQLLINE.XDtDb(False), 19), dIdx, 1, 17102, StammNr, 0), f.txt1.Text)
+            Assert.Contains("Doppelaustritt im Bereich Lager27", f.txt1.Text)
+        Finally
+            For Each q As String In {"delete from quadalin.Ereignisse where DeviceNr in (17101,17102)", "delete from quadalin.Ereignis_Info_Devices where DeviceNr in (17101,17102)",
+                                     "delete from quadalin.Ereignis_Infos where EreignisInfo='Lager27' or StammNr=" & StammNr, "delete from quadalin.Stamm_OtherData where StammNr=" & StammNr,
+                                     "delete from quadalin.Aufenthalt where StammNr=" & StammNr, "delete from quadalin.Stamm_History where StammNr=" & StammNr, "delete from quadalin.Stamms where StammNr=" & StammNr,
+                                     "delete from quadalin.OnlineStat where DeviceNr in (17101,17102)", "delete from quadalin.Devices where DeviceNr in (17101,17102)"}
+                WSQLLINE.SQL_ExecSqlStatement(q, 100, False, True)
+            Next
+            StopLine(LineNr, dir)
+        End Try
+    End Sub
+
 End Class
