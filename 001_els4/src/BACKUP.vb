@@ -132,7 +132,7 @@ Module BACKUP
                 ff = .cDlg1Save.FileName
                 ' Backing up onto the live database file in the program folder is refused. Names
                 ' are compared without regard to case.
-                If UCase(ff) = UCase(AppDir & DbFile & DB_EXT) Then
+                If UCase(Add_BS(Extract_Pathname(ff)) & Extract_FileName(ff)) = UCase(AppDir & DbFile & DB_EXT) Then
                     Call MsgBox1(using1S(LG(961), AddChr34(AppDir0)), MsgBoxStyle.Exclamation, "")
                 Else
 

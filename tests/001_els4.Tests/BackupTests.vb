@@ -42,4 +42,33 @@ Public Class BackupTests
             If Directory.Exists(dir) Then Directory.Delete(dir, True)
         End Try
     End Sub
+
+    ''' <summary>
+    ''' Datei > Datenbank sichern into the program folder (the live database's place) is refused,
+    ''' also where "/" separates the dialog's folders (Mono), and the dialog shows again (else the
+    ''' settings files were copied onto themselves, leaving els4.ini empty).
+    ''' </summary>
+    <Fact>
+    Public Sub BackupDialogRefusesTheProgramFolder()
+        LoginAsDba(fx)
+        Dim db As String = Path.Combine(ELS_4.AppDir0, "els4.db")
+        Dim before As Integer = Len(LastMessage()), shown As Integer
+        Try
+            RunOnSta(New List(Of String), DialogResult.OK,
+                     Sub() BACKUP.DbBackup("els4"),
+                     Sub(w)
+                         ' the program folder typed in and saved; the dialog shown again is cancelled
+                         If w.GetType().Name <> "DialogForm" OrElse Not w.Visible Then Return
+                         shown += 1
+                         Dim bf As Reflection.BindingFlags = Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance
+                         Dim d As Object = w.GetType().GetField("owner", bf).GetValue(w)
+                         CType(GetType(FileDialog).GetField("fileNameComboBox", bf).GetValue(d), ComboBox).Text = db
+                         CType(GetType(FileDialog).GetField(If(shown = 1, "openSaveButton", "cancelButton"), bf).GetValue(d), Button).PerformClick()
+                     End Sub)
+            Assert.False(File.Exists(db))
+            Assert.Contains(using1S(ELS_4.LG(961), AddChr34(ELS_4.AppDir0)), Mid(LastMessage(), before + 1))
+        Finally
+            File.Delete(db)
+        End Try
+    End Sub
 End Class
