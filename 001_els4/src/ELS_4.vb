@@ -3484,7 +3484,7 @@ rek1:   x = DefaultValue
     Public Sub DisplayDebug(ByVal s As String)
     End Sub
 
-    Private Function IsWinNT() As Boolean
+    Friend Function IsWinNT() As Boolean
         Dim tt As PlatformID
         tt = System.Environment.OSVersion.Platform
         IsWinNT = (tt = PlatformID.Win32NT)

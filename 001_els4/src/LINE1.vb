@@ -1018,7 +1018,7 @@ Module LINE1
 
         ' Off Windows the line server also needs this build's stand-ins for what Windows brings (Win32
         ' calls and vbntsvc.dll's, VB6 compatibility, the SQL Anywhere ODBC driver, resource reading).
-        If Environment.OSVersion.Platform <> PlatformID.Win32NT Then
+        If Not IsWinNT() Then
             For Each FileNameES In Split("Win32.dll Microsoft.VisualBasic.Compatibility.dll saodbc.dll elbemex.exe.config System.Resources.Extensions.dll System.Memory.dll System.Buffers.dll System.Numerics.Vectors.dll System.Runtime.CompilerServices.Unsafe.dll")
                 n = n + 1
                 ReDim Preserve xlist(n) : ReDim Preserve xOK(n)
@@ -1036,7 +1036,7 @@ Module LINE1
 
             ' Off Windows vbntsvc.dll (service host), the log viewers capt4line.exe and capt4psrv.exe and
             ' line 1's evt4-export.exe, evt4-exp.lg and evt4.db0 (SQL Anywhere) can't be had: they count as matching.
-            If Environment.OSVersion.Platform <> PlatformID.Win32NT And (i = 1 Or i = 5 Or i = 8 Or (LineNr = 1 And i > 20 And i < 24)) Then
+            If Not IsWinNT() And (i = 1 Or i = 5 Or i = 8 Or (LineNr = 1 And i > 20 And i < 24)) Then
                 xOK(i) = True
                 Continue For
             End If
