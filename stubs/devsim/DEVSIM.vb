@@ -376,8 +376,7 @@ Module DEVSIM
                     d.BiMemory(adr And &H7FFF) = f(3)
                 End If
             Case 70
-                Dim t As DateTime = IO.File.GetLastWriteTime(Reflection.Assembly.GetExecutingAssembly().Location)
-                r = {f(0), CByte(t.Month * 16), Bcd(t.Day), Bcd(t.Minute), Bcd(t.Year Mod 100), 0}
+                r = {f(0), CByte(FirmwareDate.Month * 16), Bcd(FirmwareDate.Day), Bcd(FirmwareDate.Minute), Bcd(FirmwareDate.Year Mod 100), 0}
             Case 10
                 r = {f(0), f(1), f(2), &HFF, &HFF, &HFF, &HFF, &HFF, &HFF, &HFF, &HFF, 0}
         End Select
