@@ -60,10 +60,8 @@ Public Class BackupTests
                          ' the program folder typed in and saved; the dialog shown again is cancelled
                          If w.GetType().Name <> "DialogForm" OrElse Not w.Visible Then Return
                          shown += 1
-                         Dim bf As Reflection.BindingFlags = Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance
-                         Dim d As Object = w.GetType().GetField("owner", bf).GetValue(w)
-                         CType(GetType(FileDialog).GetField("fileNameComboBox", bf).GetValue(d), ComboBox).Text = db
-                         CType(GetType(FileDialog).GetField(If(shown = 1, "openSaveButton", "cancelButton"), bf).GetValue(d), Button).PerformClick()
+                         Dim d As Object = w.GetType().GetField("owner", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(w)
+                         AnswerFileDialog(CType(d, FileDialog), db, If(shown = 1, "openSaveButton", "cancelButton"))
                      End Sub)
             Assert.False(File.Exists(db))
             Assert.Contains(using1S(ELS_4.LG(961), AddChr34(ELS_4.AppDir0)), Mid(LastMessage(), before + 1))

@@ -198,9 +198,7 @@ Public Class ProgramTests
                          ' the file dialog: the folder it opens in noted, the file typed in and opened
                          If w.GetType().Name <> "DialogForm" Then Return
                          opened.Add(f.cDlg2Open.InitialDirectory)
-                         Dim bf As Reflection.BindingFlags = Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance
-                         CType(GetType(FileDialog).GetField("fileNameComboBox", bf).GetValue(f.cDlg2Open), ComboBox).Text = Path.Combine(dir, "test.els")
-                         CType(GetType(FileDialog).GetField("openSaveButton", bf).GetValue(f.cDlg2Open), Button).PerformClick()
+                         AnswerFileDialog(f.cDlg2Open, Path.Combine(dir, "test.els"))
                      End Sub)
             Assert.Equal(2, opened.Count)
             Assert.Equal(dir, opened(1))

@@ -81,10 +81,7 @@ Public Class SpsConfigTests
                          Dim tm As System.Windows.Forms.Timer = AnswerMessageBoxes(Function(text) DialogResult.OK,
                                                                                     Sub(w)
                                                                                         If w.GetType().Name <> "DialogForm" Then Return
-                                                                                        Dim d As Object = f.cDlg1Open
-                                                                                        Dim bf As Reflection.BindingFlags = Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance
-                                                                                        CType(GetType(FileDialog).GetField("fileNameComboBox", bf).GetValue(d), ComboBox).Text = file
-                                                                                        CType(GetType(FileDialog).GetField("openSaveButton", bf).GetValue(d), Button).PerformClick()
+                                                                                        AnswerFileDialog(f.cDlg1Open, file)
                                                                                     End Sub)
                          ELS_4.deviceF_loaded = False               ' this thread's dialog is a new one
                          AddHandler f.Shown, Sub()

@@ -90,6 +90,14 @@ Public Module Els4Test
         Return r
     End Function
 
+    ''' <summary>A file dialog (Mono's, shown) answered as a user answers it: the file typed in, then
+    ''' its button (open/save, or cancelButton) clicked.</summary>
+    Friend Sub AnswerFileDialog(ByVal d As FileDialog, ByVal file As String, Optional ByVal button As String = "openSaveButton")
+        Dim bf As Reflection.BindingFlags = Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance
+        CType(GetType(FileDialog).GetField("fileNameComboBox", bf).GetValue(d), ComboBox).Text = file
+        CType(GetType(FileDialog).GetField(button, bf).GetValue(d), Button).PerformClick()
+    End Sub
+
     ''' <summary>The selection dialog (selectF, a new one on this thread) answered, when shown, with the item of that key chosen.</summary>
     Friend Function ChooseInSelect(ByVal key As String) As selectF
         ELS_4.selectF_loaded = False
