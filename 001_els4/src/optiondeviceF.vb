@@ -396,9 +396,9 @@ NextCnt:
 
         'UPGRADE_WARNING: Untergrenze des ersten For...Next-Schleifenindex 'Opt' wurde von 1 auf 0 geändert. Klicken Sie hier für weitere Informationen.
         For Opt = 0 To 3
-            ' If no button is checked, SelOpt keeps 0.
+            ' If no button is checked, SelOpt keeps 0. Option_Devices_lv2 counts the buttons from 1.
             If optDevice.Item(Opt).Checked = True Then
-                SelOpt = Opt
+                SelOpt = Opt + 1
                 Exit For
             End If
         Next Opt

@@ -226,4 +226,56 @@ Public Class DeviceWalkTests
         Assert.True(enabled, "the device dialog stays disabled")
         Assert.Equal("255.255.0.0 127.0.0.254", fields)
     End Sub
+
+    ''' <summary>
+    ''' Two doors selected in the device list and Bearbeiten > Ändern (Geräte-Optionen, with the
+    ''' online option set as Get_ELS_Config sets it from the licence): "Freigabe löschen" asks
+    ''' whether to delete the doors' SQL release and takes them offline (Status 0). Each option ran
+    ''' the action of the option listed before it (this one asked to release the doors).
+    ''' </summary>
+    <Fact>
+    Public Sub DeviceOptionRunsTheActionItNames()
+        LoginForJobs(fx)
+        Dim nrs() As Integer = {10970, 10971}
+        For Each nr As Integer In nrs
+            Exec("delete from quadalin.Devices where DeviceNr=?", nr)
+            Exec("insert into quadalin.Devices values(?,'32',?,null,'127.0.0.1','1','Walk Option',0,1000,1,0,0,0,null,null,-256,0,0,null,null,null,null,null,null,null,null,null,1,0,'1111111111111111',repeat('1',256),now(),'DBA',0)", nr, "0000" & Hex(nr))
+        Next
+        Dim online As Boolean = ELS_4.ELSDB_ONLINE1, messages As New List(Of String), title As String = "", DbError, done As Boolean
+        Try
+            ELS_4.AUTO_DB_BACKUP = False        ' the question is shown and answered Yes
+            RunOnSta(messages, DialogResult.Yes, Sub()
+                                                     Dim m As els4F = MainWindow()
+                                                     ELS_4.ELSDB_ONLINE1 = True
+                                                     m.Select_tv1("tvlv-geraet_X1", False, False)
+                                                     Application.DoEvents()
+                                                     For Each it As ListViewItem In m.lv2.ListItems
+                                                         it.Selected = nrs.Any(Function(nr) it.Name.EndsWith("-" & nr))
+                                                     Next
+                                                     m.lv2.DoClick()
+                                                     title = m.lblTitle.Text
+                                                     Dim o As optiondeviceF = Global.els4.My.MyProject.Forms.optiondeviceF
+                                                     AddHandler o.Shown, Sub() o.BeginInvoke(Sub()
+                                                                                                 o.optDevice(1).Checked = True
+                                                                                                 o.cmdOk.PerformClick()
+                                                                                                 o.cmdEsc.PerformClick()
+                                                                                                 done = True
+                                                                                             End Sub)
+                                                     m.mEdit_EditMode_Edit.PerformClick()
+                                                     PumpUntil(Function() done, 60)
+                                                 End Sub)
+            For Each nr As Integer In nrs
+                Assert.True("0" = ELS_4.Get_Field("quadalin.Devices", "Status", "where DeviceNr=" & nr, DbError), String.Join(vbLf, messages) & vbLf & LastMessage())
+            Next
+        Finally
+            ELS_4.AUTO_DB_BACKUP = True
+            ELS_4.ELSDB_ONLINE1 = online
+            For Each nr As Integer In nrs
+                Exec("delete from quadalin.Device_History where DeviceNr=?", nr)
+                Exec("delete from quadalin.Devices where DeviceNr=?", nr)
+            Next
+            Exec("delete from quadalin.Journal where Vorgang like ?", "%Walk Option%")
+        End Try
+        Assert.Equal(using1S(ELS_4.LG(264), title), messages.FirstOrDefault())
+    End Sub
 End Class
