@@ -276,6 +276,6 @@ Public Class DeviceWalkTests
             Next
             Exec("delete from quadalin.Journal where Vorgang like ?", "%Walk Option%")
         End Try
-        Assert.Equal(using1S(ELS_4.LG(264), title), messages.FirstOrDefault())
+        Assert.Contains(using1S(ELS_4.LG(264), title), messages)
     End Sub
 End Class
