@@ -113,6 +113,43 @@ Public Class CalendarTests
     End Sub
 
     <Fact>
+    Public Sub HolidayDeletedInTheMainListSaysWhereHolidaysAreDeleted()
+        LoginWithConfig(fx)
+        Const KalenderNr As Integer = 92
+        Exec("delete from quadalin.Feiertage where FTagKalenderNr=?", KalenderNr)
+        Exec("delete from quadalin.FTagKalender where FTagKalenderNr=?", KalenderNr)
+        Exec("insert into quadalin.FTagKalender values (?, 'W2 Listentage', '', '', '', '', '', '', '', '', now(), 'DBA', 0)", KalenderNr)
+        Exec("insert into quadalin.Feiertage values (null, 'W2 Listentag', ?, ?, 0, now(), 'DBA', 0)", DateSerial(Today.Year + 1, 1, 21), KalenderNr)
+        Dim said As String = Nothing, kept As Integer
+        Try
+            RunOnSta(Sub()
+                         ' Konfiguration > Feiertage, the calendar opened in the tree, its holiday
+                         ' clicked in the list, Bearbeiten > Löschen
+                         Dim m As els4F = MainWindow()
+                         m.tv1.FindNode("tvlv-ftagkl").Expand()
+                         m.tv1.NodeSelect(m.tv1.FindNode("tvlv-ftagkl_" & KalenderNr))
+                         m.tv1.DoClick()
+                         For Each it As ListViewItem In m.lv1.ListItems
+                             it.Selected = True : it.Focused = True
+                         Next
+                         m.lv1.DoClick()
+                         Dim before As Integer = LastMessage().Length
+                         m.mEdit_EditMode_Delete.PerformClick()
+                         PumpUntil(Function() LastMessage().Length > before, 20)
+                         said = Mid(LastMessage(), before + 1)
+                     End Sub)
+            Dim DbError As Boolean
+            kept = ELS_4.Get_Count("quadalin.Feiertage", "where FTagKalenderNr=" & KalenderNr, 0, DbError)
+        Finally
+            Exec("delete from quadalin.Feiertage where FTagKalenderNr=?", KalenderNr)
+            Exec("delete from quadalin.FTagKalender where FTagKalenderNr=?", KalenderNr)
+        End Try
+        ' nothing is deleted here: the holiday stays, and the message says where it is deleted
+        Assert.Equal(1, kept)
+        Assert.Contains("Feiertage werden im Feiertagskalender gelöscht", said)
+    End Sub
+
+    <Fact>
     Public Sub SummerTimeDialogNamesTheHoursItStoresInFull()
         LoginAsDba(fx)
         Dim notes() As String = Nothing
