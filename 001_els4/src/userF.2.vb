@@ -518,6 +518,10 @@ Partial Friend Class userF
         End If
 
         Dim btn As ToolStripButton
+        ' Opens every right the administrator may grant; when all of them are open already, the
+        ' second pass closes them all.
+        Dim setOn As Boolean = True, changed As Boolean
+        Do
         For k = 0 To 9
             Select Case k
                 Case 0 : tbUserRechte = tb0
@@ -537,9 +541,9 @@ Partial Friend Class userF
                     j = j + 1
                     If tbUserRechte.Items(i).Enabled Then
                         btn = tbUserRechte.Items(i)
-                        If btn.Checked = False Then
-                            CType(tbUserRechte.Items(i), ToolStripButton).Checked = True
-                            tbUserRechte.Items(i).ImageIndex = j
+                        If btn.Checked <> setOn Then
+                            CType(tbUserRechte.Items(i), ToolStripButton).Checked = setOn : changed = True
+                            tbUserRechte.Items(i).ImageIndex = If(setOn, j, 0)
                         End If
                     End If
                 End If
@@ -547,12 +551,15 @@ Partial Friend Class userF
         Next k
 
         For k = 0 To 6
-            If chkDevice(k).Enabled Then chkDevice(k).CheckState = System.Windows.Forms.CheckState.Checked
+            If chkDevice(k).Enabled AndAlso chkDevice(k).Checked <> setOn Then chkDevice(k).Checked = setOn : changed = True
         Next k
 
         For k = 0 To 1
-            If chkOther(k).Enabled Then chkOther(k).CheckState = System.Windows.Forms.CheckState.Checked
+            If chkOther(k).Enabled AndAlso chkOther(k).Checked <> setOn Then chkOther(k).Checked = setOn : changed = True
         Next k
+            If changed OrElse Not setOn Then Exit Do
+            setOn = False
+        Loop
 
     End Sub
 

@@ -155,4 +155,36 @@ Public Class GroupUserTests
         ' the label of the client list on the client tab
         Assert.Equal(clientTab & " :", clientLabel)
     End Sub
+
+    <Fact>
+    Public Sub OpenCloseAllOpensTheRightsThenClosesThem()
+        LoginWithConfig(fx)
+        Dim caption As String = Nothing, opened As New List(Of Boolean), closed As New List(Of Boolean)
+        RunOnSta(Sub()
+                     ' Konfiguration > Bediener, Bearbeiten > Neu, 'Alle öffnen/schließen' clicked twice
+                     MainWindow()
+                     Dim f As userF = Global.els4.My.MyProject.Forms.userF
+                     ELS_4.userF_loaded = False                  ' this thread's dialog is a new one
+                     Dim rights = Function() Enumerable.Range(0, 7).Select(Function(k) f.chkDevice(CShort(k)).Checked).Concat(
+                                                 {f.tb0.Items(0), f.tb2.Items(2), f.tb4.Items(4)}.Select(Function(b) CType(b, ToolStripButton).Checked)).ToList()
+                     AddHandler f.Shown, Sub() f.BeginInvoke(Sub()
+                                                                caption = f.cmdSetAll.Text
+                                                                f.cmdSetAll.PerformClick()
+                                                                opened.AddRange(rights())
+                                                                f.cmdSetAll.PerformClick()
+                                                                closed.AddRange(rights())
+                                                                f.cmdEsc.PerformClick()
+                                                            End Sub)
+                     ELS_4.xxuser.UserNr = 99
+                     ELS_4.xxuser.UserDesc.Value = ""
+                     ELS_4.xxuser.Username.Value = ""
+                     ELS_4.xxuser.UserAccess.Value = New String("@"c, 60)
+                     f.Tag = "insert"
+                     f.ShowDialog()
+                     f.Dispose()
+                 End Sub)
+        Assert.Equal("Alle öffnen/schließen", caption)
+        Assert.True(opened.Count > 0 AndAlso opened.All(Function(c) c), "not all opened")
+        Assert.True(closed.All(Function(c) Not c), "not all closed")
+    End Sub
 End Class
