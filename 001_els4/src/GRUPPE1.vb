@@ -458,10 +458,11 @@ ExitFunction:
         ' Cancelling returns False without writing anything.
         If zeviraus <> DialogResult.OK Then gruppezuoF.Unload() : Exit Function
 
-        ' The same 32 goes into the third column of Device_GpZuordnung and is passed to
-        ' Insert_Gruppen_Rechte as ZeitzonenNr. This keeps the assignment and the person rights in
-        ' step.
+        ' The time zone chosen in the dialog (32 when none is chosen) goes into the third column of
+        ' Device_GpZuordnung and is passed to Insert_Gruppen_Rechte as ZeitzonenNr. This keeps the
+        ' assignment and the person rights in step.
         Dim you As Integer = 32
+        If gruppezuoF.lvZeitzonen.SelectedItem IsNot Nothing Then you = valI(CStr(gruppezuoF.lvZeitzonen.SelectedItem.Tag))
         gruppezuoF.Unload()
         ' Get_GruppenName20 returns the group's MandantNr in MaxGruppe. That value is then written
         ' as the mandant of every new assignment row. It stays 0 when the group is not found.

@@ -109,6 +109,7 @@ Inherits System.Windows.Forms.Form
         '------------------------------------------
         'Spaltenueberschriften in lvZeistzonen austauschen:
         Dim lvZ As ctrl_lv
+        stammF.LoadForm()                   ' its columns are read here, as gruppeF_Load reads them
         lvZ = stammF.lvZzone
 
         Dim cHeader As System.Windows.Forms.ColumnHeader

@@ -157,6 +157,56 @@ Public Class GroupUserTests
     End Sub
 
     <Fact>
+    Public Sub DeviceDroppedOnAGroupTakesTheTimeZoneChosen()
+        LoginWithConfig(fx)
+        Const GruppenNr As Integer = 978, Door As Integer = 10911, ZoneA As Integer = 29, ZoneB As Integer = 30
+        Dim clean = Sub()
+                        Exec("delete from quadalin.Device_GpZuordnung where GruppenNr=?", GruppenNr)
+                        Exec("delete from quadalin.Gruppen where GruppenNr=?", GruppenNr)
+                        Exec("delete from quadalin.Devices where DeviceNr=?", Door)
+                        Exec("delete from quadalin.Zeitzonen where ZeitzonenNr in (?, ?) and Beschreibung like 'W2 Zone _'", ZoneA, ZoneB)
+                    End Sub
+        clean()
+        Exec("insert into quadalin.Zeitzonen (ZeitzonenNr, Beschreibung, LetzteAenderung_von, MandantNr) values (?, 'W2 Zone A', 'DBA', 0), (?, 'W2 Zone B', 'DBA', 0)", ZoneA, ZoneB)
+        Exec("insert into quadalin.Devices (DeviceNr, DeviceTyp, DeviceSerienNr, LeserNr, TCP_HostPort, Beschreibung, LineNr, Max_Transponder, FTagKalenderNr, Status, ZE_Buchung, LetzteAenderung_von, MandantNr) values (?, '32', '0000A911', '0', '0', 'W2 Tür B', 0, 1000, 1, 1, 0, 'DBA', 0)", Door)
+        Exec("insert into quadalin.Gruppen (GruppenNr, Beschreibung, LetzteAenderung_von, MandantNr) values (?, 'W2 Gruppe C', 'DBA', 0)", GruppenNr)
+        Dim offered As Boolean, zone As String = Nothing
+        Try
+            RunOnSta(Sub()
+                         ' the door dragged from the device list onto the group in the tree, zone A
+                         ' chosen in the dialog, OK
+                         Dim m As els4F = MainWindow()
+                         ELS_4.stammF_loaded = False                 ' no person dialog opened on this thread
+                         m.tv1.FindNode("tvlv-gruppe").Expand()
+                         Dim node As TreeNode = m.tv1.FindNode("tvlv-gruppe_" & GruppenNr)
+                         node.EnsureVisible()
+                         Dim d As gruppezuoF = Global.els4.My.MyProject.Forms.gruppezuoF
+                         AddHandler d.Shown, Sub() d.BeginInvoke(Sub()
+                                                                    For Each it As ListViewItem In d.lvZeitzonen.Items
+                                                                        it.Selected = (CStr(it.Tag) = CStr(ZoneA))
+                                                                        offered = offered Or it.Selected
+                                                                    Next
+                                                                    d.cmdOk.PerformClick()
+                                                                End Sub)
+                         Dim keys As New Specialized.StringCollection
+                         keys.Add("tvlv-geraet_X1_32_" & Door)
+                         Dim data As New DataObject
+                         data.SetFileDropList(keys)
+                         Dim p As Point = m.tv1.PointToScreen(New Point(node.Bounds.X + 5, node.Bounds.Y + node.Bounds.Height \ 2))
+                         GetType(Control).GetMethod("OnDragDrop", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(m.tv1,
+                             New Object() {New DragEventArgs(data, 0, p.X, p.Y, DragDropEffects.Move Or DragDropEffects.Copy, DragDropEffects.Move)})
+                         d.Dispose()
+                     End Sub)
+            Dim DbError As Boolean
+            zone = ELS_4.Get_Field("quadalin.Device_GpZuordnung", "ZeitzonenNr", "where GruppenNr=" & GruppenNr & " and DeviceNr=" & Door, DbError)
+        Finally
+            clean()
+        End Try
+        Assert.True(offered, "time zone not offered")
+        Assert.Equal(CStr(ZoneA), zone)
+    End Sub
+
+    <Fact>
     Public Sub OpenCloseAllOpensTheRightsThenClosesThem()
         LoginWithConfig(fx)
         Dim caption As String = Nothing, opened As New List(Of Boolean), closed As New List(Of Boolean)
