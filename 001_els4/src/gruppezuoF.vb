@@ -99,10 +99,6 @@ Inherits System.Windows.Forms.Form
         pic(2).Image = els4F.imgLargeIcons.Images(18)
 
 
-        Dim i As Integer
-        For i = 0 To 2
-            lblInfo(i).Text = ""
-        Next i
 
         lvZeitzonen.SmallIcons = els4F.imgSmallIcons
 

@@ -170,7 +170,7 @@ Public Class GroupUserTests
         Exec("insert into quadalin.Zeitzonen (ZeitzonenNr, Beschreibung, LetzteAenderung_von, MandantNr) values (?, 'W2 Zone A', 'DBA', 0), (?, 'W2 Zone B', 'DBA', 0)", ZoneA, ZoneB)
         Exec("insert into quadalin.Devices (DeviceNr, DeviceTyp, DeviceSerienNr, LeserNr, TCP_HostPort, Beschreibung, LineNr, Max_Transponder, FTagKalenderNr, Status, ZE_Buchung, LetzteAenderung_von, MandantNr) values (?, '32', '0000A911', '0', '0', 'W2 Tür B', 0, 1000, 1, 1, 0, 'DBA', 0)", Door)
         Exec("insert into quadalin.Gruppen (GruppenNr, Beschreibung, LetzteAenderung_von, MandantNr) values (?, 'W2 Gruppe C', 'DBA', 0)", GruppenNr)
-        Dim offered As Boolean, zone As String = Nothing
+        Dim offered As Boolean, zone As String = Nothing, asked As String = Nothing
         Try
             RunOnSta(Sub()
                          ' the door dragged from the device list onto the group in the tree, zone A
@@ -182,6 +182,7 @@ Public Class GroupUserTests
                          node.EnsureVisible()
                          Dim d As gruppezuoF = Global.els4.My.MyProject.Forms.gruppezuoF
                          AddHandler d.Shown, Sub() d.BeginInvoke(Sub()
+                                                                    asked = d.lblInfo(0).Text
                                                                     For Each it As ListViewItem In d.lvZeitzonen.Items
                                                                         it.Selected = (CStr(it.Tag) = CStr(ZoneA))
                                                                         offered = offered Or it.Selected
@@ -204,6 +205,9 @@ Public Class GroupUserTests
         End Try
         Assert.True(offered, "time zone not offered")
         Assert.Equal(CStr(ZoneA), zone)
+        ' the dialog asks about the door and the group it was dropped on
+        Assert.Contains("W2 Tür B", asked)
+        Assert.Contains("W2 Gruppe C", asked)
     End Sub
 
     <Fact>
