@@ -99,16 +99,13 @@ Inherits System.Windows.Forms.Form
         pic(2).Image = els4F.imgLargeIcons.Images(18)
 
 
-        Dim i As Integer
-        For i = 0 To 2
-            lblInfo(i).Text = ""
-        Next i
 
         lvZeitzonen.SmallIcons = els4F.imgSmallIcons
 
         '------------------------------------------
         'Spaltenueberschriften in lvZeistzonen austauschen:
         Dim lvZ As ctrl_lv
+        stammF.LoadForm()                   ' its columns are read here, as gruppeF_Load reads them
         lvZ = stammF.lvZzone
 
         Dim cHeader As System.Windows.Forms.ColumnHeader
