@@ -157,8 +157,10 @@ Public Class PrintTests
         Dim saved As String = ELS_4.AppDir & "RTF01\Drucktest, Berta (" & TestStammNr & ").rtf"
         If File.Exists(saved) Then File.Delete(saved)
         Dim since As DateTime = Now.AddSeconds(-2)
+        Dim bin As String = Nothing, tray As Printing.PaperSourceKind
         Try
-            ' stammF's Formular button, OK in the mode "print and save" (the check box's third state)
+            ' stammF's Formular button, OK in the mode "print and save" (the check box's third state);
+            ' the paper tray "Manuelle Zufuhr" chosen is the manual feed (it gave the middle tray)
             RunOnSta(Sub()
                          Global.els4.My.MyProject.Forms.stammF._txtEdit_1.Text = "Drucktest"
                          Global.els4.My.MyProject.Forms.stammF._txtEdit_2.Text = "Berta"
@@ -166,9 +168,12 @@ Public Class PrintTests
                          f.Tag = TestStammNr
                          AddHandler f.Shown, Sub() f.BeginInvoke(Sub()
                                                                      f.chkFileRTF.CheckState = CheckState.Indeterminate
+                                                                     f.optPaperBin(2).Checked = True
+                                                                     bin = f.optPaperBin(2).Text
                                                                      f.cmdOk.PerformClick()
                                                                  End Sub)
                          f.ShowDialog()
+                         tray = f.rtb.PrintDocument.DefaultPageSettings.PaperSource.Kind
                          f.Unload()
                          f.Dispose()
                      End Sub)
@@ -181,6 +186,8 @@ Public Class PrintTests
             ' points), not 15 points in, with the line width the page counts past its right edge
             Dim first As Match = Regex.Match(PrintedPdf(since, "pdftotext", "Drucktest", "-bbox "), "<word xMin=""([\d.]+)""")
             Assert.InRange(Val(first.Groups(1).Value), 10.0, 11.6)
+            Assert.Equal("Manuelle Zufuhr", bin)
+            Assert.Equal(Printing.PaperSourceKind.Manual, tray)
         Finally
             Exec("delete from quadalin.Stamms where StammNr=?", TestStammNr)
         End Try
