@@ -3,7 +3,7 @@ Imports System.Threading
 Imports els4
 
 ' The person jobs of els4 as their buttons run them: a photo too large to store as it is, stored
-' from the person dialog, and a new person of a transponder type other than 01 (the form letter
+' from the person dialog, a file that is no picture chosen there, and a new person of a transponder type other than 01 (the form letter
 ' and the badge are printed in PrintTests); a right given to a blocked person with the line online.
 Public Class PersonJobsTests
     Implements IClassFixture(Of StartFixture)
@@ -60,6 +60,35 @@ Public Class PersonJobsTests
             Exec("delete from quadalin.Journal where Vorgang like ?", "%[[]Person: " & StammNr & "]%")
             File.Delete(photo)
         End Try
+    End Sub
+
+    ''' <summary>
+    ''' Person dialog, Bild ...: a file that is no picture, chosen in the file dialog, is told as a
+    ''' picture that could not be loaded; it was told as data that could not be saved.
+    ''' </summary>
+    <Fact>
+    Public Sub UnreadablePhotoIsToldAsNotLoaded()
+        Const StammNr As Integer = 9765
+        LoginWithConfig(fx)
+        AddPerson(StammNr, "Fotofehler")
+        Exec("update quadalin.Stamms set TransponderSNr='7E969765' where StammNr=?", StammNr)
+        Dim bad As String = Path.Combine(Path.GetTempPath(), "w5-kein-bild.png")
+        File.WriteAllText(bad, "kein Bild")
+        Dim dlg As OpenFileDialog = Nothing, before As Integer = Len(LastMessage())
+        Try
+            RunOnSta(New List(Of String), DialogResult.OK,
+                     Sub() EditPersonFromMainList(StammNr, Sub(f)
+                                                              dlg = f.cDlg1Open
+                                                              PumpUntil(Function() f.cmdPicUser.Visible, 10)   ' shown by the dialog's timer
+                                                              f.cmdPicUser.PerformClick()
+                                                              f.Unload()
+                                                          End Sub),
+                     Sub(w) If dlg IsNot Nothing AndAlso w.GetType().Name = "DialogForm" Then AnswerFileDialog(dlg, bad))
+        Finally
+            Exec("delete from quadalin.Stamms where StammNr=?", StammNr)
+            File.Delete(bad)
+        End Try
+        Assert.Contains("Das Bild konnte nicht geladen werden.", Mid(LastMessage(), before + 1))
     End Sub
 
     ''' <summary>
