@@ -164,6 +164,32 @@ Public Class PersonJobsTests
     End Sub
 
     ''' <summary>
+    ''' Bearbeiten > Neu with the Butler transponder type chosen (offered where the licence has Butler
+    ''' devices, XXX_BUT_DEVICES, set here as Get_ELS_Config sets it): refused, as no Butler transponder
+    ''' is made by hand, and told so; it said 'Keine Person ausgewählt.'.
+    ''' </summary>
+    <Fact>
+    Public Sub ButlerTransponderIsRefusedAsSuch()
+        LoginWithConfig(fx)
+        Dim before As Integer = Len(LastMessage()), done As Boolean
+        Try
+            RunOnSta(Sub()
+                         Dim m As els4F = ShowPersonList()
+                         ELS_4.MAX_PERSON = 1000                ' after the main window's start read the licence row
+                         ELS_4.XXX_BUT_DEVICES = True
+                         Dim s As selectF = ChooseInSelect("ttyp-" & STAMM1.TTYP_BUTLER)
+                         AddHandler s.FormClosed, Sub() done = True
+                         m.mEdit_EditMode_New.PerformClick()
+                         PumpUntil(Function() done, 30)
+                     End Sub)
+        Finally
+            ELS_4.MAX_PERSON = 0
+            ELS_4.XXX_BUT_DEVICES = False
+        End Try
+        Assert.Contains("Butler-Transponder können hier nicht angelegt werden.", Mid(LastMessage(), before + 1))
+    End Sub
+
+    ''' <summary>
     ''' Person dialog of a blocked person with the line online (licence option 2, tried behind the
     ''' demo licence with ELSLINE_ONLINE2 set as Get_ELS_Config sets it): a door on a line given in
     ''' Transponder-Rechte with a time zone, OK. The line gets ZU "00" for the door, the card with
