@@ -60,7 +60,8 @@ Public Class PersonWalkTests
     ''' <summary>
     ''' Two persons selected in the main list and Bearbeiten > Ändern: the options dialog's first
     ''' option opens the rights editor of the selected persons (granteditF, "Rechte bearbeiten: ..."),
-    ''' and its text says so; it read "Gruppe entfernen". Vornamen ändern journals each person's new
+    ''' and its text says so; it read "Gruppe entfernen"; its line asks for the devices and a time zone
+    ''' (it told of a double-click on a time zone, which does nothing there). Vornamen ändern journals each person's new
     ''' first name as such; it journaled "Idaneu entfernt".
     ''' </summary>
     <Fact>
@@ -73,7 +74,7 @@ Public Class PersonWalkTests
                  nr, "7E99" & nr, New Date(2020, 1, 1), New Date(2099, 12, 31, 23, 59, 0))
         Next
         Dim door As Integer = DeviceRow("32", "0000E984", "Optiontuer")
-        Dim opt As String = Nothing, editor As String = Nothing, journaled As String = Nothing
+        Dim opt As String = Nothing, editor As String = Nothing, journaled As String = Nothing, info As String = Nothing
         Try
             RunOnSta(Sub()
                          Dim m As els4F = ShowPersonList()
@@ -85,6 +86,7 @@ Public Class PersonWalkTests
                          Dim g As granteditF = Global.els4.My.MyProject.Forms.granteditF
                          AddHandler g.Shown, Sub() g.BeginInvoke(Sub()
                                                                      editor = g.Text
+                                                                     info = g.lblInfo.Text
                                                                      g.cmdEsc.PerformClick()
                                                                  End Sub)
                          AddHandler o.Shown, Sub() o.BeginInvoke(Sub()
@@ -117,6 +119,7 @@ Public Class PersonWalkTests
         End Try
         Assert.True(editor IsNot Nothing, opt & vbLf & LastMessage())
         Assert.StartsWith(opt & ":", editor)
+        Assert.Equal("Bitte die Geräte und eine Zeitzone auswählen.", info)
         Assert.EndsWith(" : Vorname: Idaneu", journaled)
     End Sub
 End Class
