@@ -650,9 +650,9 @@ err_ConvertRTF:
         ' against the printer's sources.
         optPaperBin(0).Text = LG(1154) : optPaperBin(0).Tag = "15"
         optPaperBin(1).Text = LG(1155) : optPaperBin(1).Tag = "1"
-        optPaperBin(2).Text = LG(1156) : optPaperBin(2).Tag = "4"
+        optPaperBin(2).Text = LG(1156) : optPaperBin(2).Tag = "3"
         optPaperBin(3).Text = LG(1157) : optPaperBin(3).Tag = "2"
-        optPaperBin(4).Text = LG(1158) : optPaperBin(4).Tag = "3"
+        optPaperBin(4).Text = LG(1158) : optPaperBin(4).Tag = "4"
         Dim xx, zz As String
         xx = GetSetting(AppTitle, "Settings", "printform01F_PrnDeviceName", PRINT_LV.PrinterDeviceName)
         Dim lastDevice As Integer = -1

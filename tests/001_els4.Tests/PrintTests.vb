@@ -168,8 +168,8 @@ Public Class PrintTests
                          f.Tag = TestStammNr
                          AddHandler f.Shown, Sub() f.BeginInvoke(Sub()
                                                                      f.chkFileRTF.CheckState = CheckState.Indeterminate
-                                                                     f.optPaperBin(2).Checked = True
-                                                                     bin = f.optPaperBin(2).Text
+                                                                     f.optPaperBin(4).Checked = True
+                                                                     bin = f.optPaperBin(4).Text
                                                                      f.cmdOk.PerformClick()
                                                                  End Sub)
                          f.ShowDialog()
