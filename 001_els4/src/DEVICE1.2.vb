@@ -579,9 +579,9 @@ Partial Module DEVICE1
                 End If
                 If MsgBox1(meldung, MsgBoxStyle.Question _
                     Or MsgBoxStyle.OkCancel Or MsgBoxStyle.DefaultButton2, "") <> vbOK Then Exit Sub
-                ' One flag per line, index 0 to xLineCount. Each line gets a single RD after the
-                ' commit, however many of its devices were deleted.
-                ReDim lOnline(LINE1.xLineCount)
+                ' One flag per line, by its place 1 to xLineCount in LineArray (0 for none). Each line
+                ' gets a single RD after the commit, however many of its devices were deleted.
+                ReDim lOnline(UBound(LINE1.LineArray))
                 With lv2
                     Do
                         ZAntwortCnt = 0
@@ -603,7 +603,7 @@ Partial Module DEVICE1
                         If lError Then Exit Sub
 
                         If ONLINE.Device_IsOnline2Device(MDevType, True) Then
-                            lOnline(LineNr) = True
+                            lOnline(MaxI(0, Array.IndexOf(LINE1.LineArray, LineNr, 1))) = True
                         End If
 
                         ' On the first failure all deletes of this batch are rolled back, and
@@ -632,7 +632,7 @@ Partial Module DEVICE1
                         'kommunikationsserverseitig löschen
                         For i = 1 To LINE1.xLineCount
                             If lOnline(i) Then
-                                Send_OnlineCmd("RD", 0 - i, 0, "null", True, 0, False)
+                                Send_OnlineCmd("RD", 0 - LINE1.LineArray(i), 0, "null", True, 0, False)
                             End If
                         Next i
                     Else

@@ -134,4 +134,58 @@ Public Class ZoneAreaTests
             clean()
         End Try
     End Sub
+
+    ''' <summary>
+    ''' Konfiguration > Bereiche, an area's two doors on online line 92 (beside line 1) selected and
+    ''' Bearbeiten > Löschen answered OK: both are deleted and line 92 is told (RD). The delete
+    ''' flagged the lines by number in an array as long as the count of lines, so a line numbered
+    ''' above that count stopped it with "Index was outside the bounds of the array".
+    ''' </summary>
+    <Fact>
+    Public Sub AreaDoorsOfAHighLineAreDeletedTogether()
+        LoginForJobs(fx)
+        Const area As Integer = 10908, line As Integer = 92
+        Dim clean As Action = Sub()
+                                  Exec("delete from quadalin.OnlineCmd where LineNr=?", line)
+                                  Exec("delete from quadalin.Device_Zuordnung where HandheldNr=?", area)
+                                  Exec("delete from quadalin.Device_History where DeviceNr between ? and ?", 10906, area)
+                                  Exec("delete from quadalin.Devices where DeviceNr between ? and ?", 10906, area)
+                                  Exec("delete from quadalin.Lines where LineNr=?", line)
+                                  Exec("delete from quadalin.Journal where Vorgang like ?", "%Hochtür%")
+                              End Sub
+        clean()
+        Exec("insert into quadalin.Lines (LineNr, PC_Name, Beschreibung, LetzteAenderung_von, MandantNr) values (?, 'w1-test', 'Hochlinie', 'DBA', 0)", line)
+        Exec("insert into quadalin.Devices (DeviceNr, DeviceTyp, DeviceSerienNr, TCP_HostPort, Beschreibung, LineNr, Max_Transponder, FTagKalenderNr, Status, ZE_Buchung, LetzteAenderung_von, MandantNr) values (?, 'FF', '00010908', '0', 'Hochbereich', 0, 0, 1, 1, 0, 'DBA', 0)", area)
+        For Each d As Integer In {10906, 10907}
+            Exec("insert into quadalin.Devices (DeviceNr, DeviceTyp, DeviceSerienNr, TCP_HostPort, Beschreibung, LineNr, Max_Transponder, FTagKalenderNr, Status, ZE_Buchung, LetzteAenderung_von, MandantNr) values (?, '32', ?, '0', ?, ?, 1000, 1, 1, 0, 'DBA', 0)", d, "000" & d, "Hochtür " & d, line)
+            Exec("insert into quadalin.Device_Zuordnung (HandheldNr, DeviceNr, LetzteAenderung_von) values (?, ?, 'DBA')", area, d)
+        Next
+        Dim online As Boolean = ELS_4.ELSLINE_ONLINE2, messages As New List(Of String), left, told As Boolean, DbError As Boolean
+        Dim RD As String = "where Kommando='RD' and LineNr=" & line & " and DeviceNr=0"
+        Try
+            ELS_4.AUTO_DB_BACKUP = False                ' the question is shown and answered OK
+            RunOnSta(messages, DialogResult.OK, Sub()
+                                                    Dim m As els4F = MainWindow()
+                                                    ELS_4.ELSLINE_ONLINE2 = True        ' as Get_ELS_Config sets it from the licence
+                                                    LINE1.Read_Lines()
+                                                    m.Select_tv1("tvlv-area", False, True)
+                                                    m.Select_tv1("tvlv-area_FF_" & area, False, False)
+                                                    For Each it As ListViewItem In m.lv2.ListItems
+                                                        it.Selected = True
+                                                    Next
+                                                    m.lv2.DoClick()
+                                                    m.mEdit_EditMode_Delete.PerformClick()
+                                                    PumpUntil(Function() messages.Any(Function(t) t.Contains("löschen?")), 20)
+                                                End Sub)
+            left = ELS_4.Get_Count("quadalin.Devices", "where DeviceNr in (10906, 10907)", 0, DbError) > 0
+            told = ELS_4.Get_Count("quadalin.OnlineCmd", RD, 0, DbError) = 1
+        Finally
+            ELS_4.AUTO_DB_BACKUP = True
+            ELS_4.ELSLINE_ONLINE2 = online
+            LINE1.Read_Lines()
+            clean()
+        End Try
+        Assert.False(left, String.Join(vbLf, messages))
+        Assert.True(told, String.Join(vbLf, messages))
+    End Sub
 End Class
