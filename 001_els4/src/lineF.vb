@@ -130,6 +130,7 @@ Friend Class lineF
         If done And txtPath.Text <> ar(4) Then LINE1.CheckLineServerFiles(AppDir, txtPath.Text, LineNr)
         Me.Cursor = Cursors.Default
         If Not done Then Exit Sub
+        If CStr(Me.Tag) = "insert" Then LINE1.Read_Lines()      ' the new line joins the lines that Start, Stop and the commands go to
 
         If CStr(els4F.lv2.Tag) = "Key_Lines" Then LINE1.Get_Lines_lv12(els4F.lv1, els4F.lv2, LineNr, True)
         UnloadMode = CONSTS.UnloadModeEnum.ulOk

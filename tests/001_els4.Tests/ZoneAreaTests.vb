@@ -6,6 +6,8 @@ Imports els4
 ' one overlapping the stored one's start was refused as already there. Konfiguration > Bereiche:
 ' a door assigned on an area's Geräte tab was added to the list of the areas.
 ' Konfiguration > Zeitzonen: a zone still in use, which the database keeps, was said not to be found.
+' Several doors of an area deleted at once stopped on a line numbered above the count of lines, and
+' a line made in Konfiguration > Linien was left out of the program's lines until the next start.
 Public Class ZoneAreaTests
     Implements IClassFixture(Of StartFixture)
 
@@ -143,6 +145,43 @@ Public Class ZoneAreaTests
     ''' </summary>
     <Fact>
     Public Sub AreaDoorsOfAHighLineAreDeletedTogether()
+        Dim messages As New List(Of String)
+        Assert.True(DeleteAreaDoorsOfLine92(messages, Sub()
+                                                          Exec("insert into quadalin.Lines (LineNr, PC_Name, Beschreibung, LetzteAenderung_von, MandantNr) values (92, 'w1-test', 'Hochlinie', 'DBA', 0)")
+                                                          LINE1.Read_Lines()      ' as the start reads the lines
+                                                      End Sub), String.Join(vbLf, messages))
+    End Sub
+
+    ''' <summary>
+    ''' Konfiguration > Linien, Neu: line 92 made in the line dialog (OK, the copy question answered
+    ''' OK, not Yes); then its two doors deleted from their area (as above): line 92 is told (RD).
+    ''' The program's lines stayed as read at the start, so Start, Stop and the commands to all lines
+    ''' left out a line made since.
+    ''' </summary>
+    <Fact>
+    Public Sub NewLineIsToldOfItsDeletedDoors()
+        Dim messages As New List(Of String)
+        Assert.True(DeleteAreaDoorsOfLine92(messages, Sub()
+                                                          LINE1.Read_Lines()      ' as the start reads the lines
+                                                          Dim l As lineF = Global.els4.My.MyProject.Forms.lineF
+                                                          AddHandler l.Shown, Sub() l.BeginInvoke(Sub()
+                                                                                                     l.txtDesc.Text = "Hochlinie"
+                                                                                                     l.txtPC.Text = "w1-test"
+                                                                                                     l.cmdOk.PerformClick()
+                                                                                                 End Sub)
+                                                          l.Tag = "insert"
+                                                          l.UsedLineNr = 92
+                                                          l.ShowDialog()
+                                                          l.Unload()
+                                                      End Sub), String.Join(vbLf, messages))
+    End Sub
+
+    ''' <summary>
+    ''' Area 10908 with doors 10906 and 10907 on line 92, the main window (online, as the licence
+    ''' sets it) and addLine run in it; then the doors selected in the area's list and Bearbeiten >
+    ''' Löschen, each question answered OK. True when both doors are gone and line 92 got its RD.
+    ''' </summary>
+    Private Function DeleteAreaDoorsOfLine92(ByVal messages As List(Of String), ByVal addLine As Action) As Boolean
         LoginForJobs(fx)
         Const area As Integer = 10908, line As Integer = 92
         Dim clean As Action = Sub()
@@ -151,23 +190,21 @@ Public Class ZoneAreaTests
                                   Exec("delete from quadalin.Device_History where DeviceNr between ? and ?", 10906, area)
                                   Exec("delete from quadalin.Devices where DeviceNr between ? and ?", 10906, area)
                                   Exec("delete from quadalin.Lines where LineNr=?", line)
-                                  Exec("delete from quadalin.Journal where Vorgang like ?", "%Hochtür%")
+                                  Exec("delete from quadalin.Journal where Vorgang like ? or Vorgang like ?", "%Hochtür%", "%Hochlinie%")
                               End Sub
         clean()
-        Exec("insert into quadalin.Lines (LineNr, PC_Name, Beschreibung, LetzteAenderung_von, MandantNr) values (?, 'w1-test', 'Hochlinie', 'DBA', 0)", line)
         Exec("insert into quadalin.Devices (DeviceNr, DeviceTyp, DeviceSerienNr, TCP_HostPort, Beschreibung, LineNr, Max_Transponder, FTagKalenderNr, Status, ZE_Buchung, LetzteAenderung_von, MandantNr) values (?, 'FF', '00010908', '0', 'Hochbereich', 0, 0, 1, 1, 0, 'DBA', 0)", area)
         For Each d As Integer In {10906, 10907}
             Exec("insert into quadalin.Devices (DeviceNr, DeviceTyp, DeviceSerienNr, TCP_HostPort, Beschreibung, LineNr, Max_Transponder, FTagKalenderNr, Status, ZE_Buchung, LetzteAenderung_von, MandantNr) values (?, '32', ?, '0', ?, ?, 1000, 1, 1, 0, 'DBA', 0)", d, "000" & d, "Hochtür " & d, line)
             Exec("insert into quadalin.Device_Zuordnung (HandheldNr, DeviceNr, LetzteAenderung_von) values (?, ?, 'DBA')", area, d)
         Next
-        Dim online As Boolean = ELS_4.ELSLINE_ONLINE2, messages As New List(Of String), left, told As Boolean, DbError As Boolean
-        Dim RD As String = "where Kommando='RD' and LineNr=" & line & " and DeviceNr=0"
+        Dim online As Boolean = ELS_4.ELSLINE_ONLINE2, DbError, done As Boolean
         Try
-            ELS_4.AUTO_DB_BACKUP = False                ' the question is shown and answered OK
+            ELS_4.AUTO_DB_BACKUP = False                ' the questions are shown and answered OK
             RunOnSta(messages, DialogResult.OK, Sub()
                                                     Dim m As els4F = MainWindow()
                                                     ELS_4.ELSLINE_ONLINE2 = True        ' as Get_ELS_Config sets it from the licence
-                                                    LINE1.Read_Lines()
+                                                    addLine()
                                                     m.Select_tv1("tvlv-area", False, True)
                                                     m.Select_tv1("tvlv-area_FF_" & area, False, False)
                                                     For Each it As ListViewItem In m.lv2.ListItems
@@ -175,17 +212,16 @@ Public Class ZoneAreaTests
                                                     Next
                                                     m.lv2.DoClick()
                                                     m.mEdit_EditMode_Delete.PerformClick()
-                                                    PumpUntil(Function() messages.Any(Function(t) t.Contains("löschen?")), 20)
+                                                    PumpUntil(Function() messages.Any(Function(t) t.Contains("Geräte aus")), 20)
                                                 End Sub)
-            left = ELS_4.Get_Count("quadalin.Devices", "where DeviceNr in (10906, 10907)", 0, DbError) > 0
-            told = ELS_4.Get_Count("quadalin.OnlineCmd", RD, 0, DbError) = 1
+            done = ELS_4.Get_Count("quadalin.Devices", "where DeviceNr in (10906, 10907)", 0, DbError) = 0 AndAlso
+                   ELS_4.Get_Count("quadalin.OnlineCmd", "where Kommando='RD' and LineNr=" & line & " and DeviceNr=0", 0, DbError) = 1
         Finally
             ELS_4.AUTO_DB_BACKUP = True
             ELS_4.ELSLINE_ONLINE2 = online
             LINE1.Read_Lines()
             clean()
         End Try
-        Assert.False(left, String.Join(vbLf, messages))
-        Assert.True(told, String.Join(vbLf, messages))
-    End Sub
+        Return done
+    End Function
 End Class
