@@ -123,4 +123,29 @@ Public Class KonfigMenuTests
         Assert.Equal(nodes, items)
         Assert.Equal("Inaktive Geräte (ohne Bereich)", items(1))
     End Sub
+
+    ''' <summary>
+    ''' Konfiguration > Handhelds, Bearbeiten > Neu: the device types offered name the reader at the
+    ''' ACM door (31) "ACM (...)", as the note beside LG(1549) words it; it read "Gerätetyp (...)".
+    ''' </summary>
+    <Fact>
+    Public Sub NewHandheldOffersTheAcmReaderByName()
+        Login()
+        Dim row As String = Nothing
+        RunOnSta(Sub()
+                     Dim m As els4F = MainWindow()
+                     m.Select_tv1("tvlv-hheld", False, False)
+                     ELS_4.selectF_loaded = False                ' this thread's selection is a new one
+                     Dim s As selectF = Global.els4.My.MyProject.Forms.selectF
+                     AddHandler s.Shown, Sub() s.BeginInvoke(Sub()
+                                                                For Each it As ListViewItem In s.lvSelect.ListItems
+                                                                    If it.Name = "gtyp-31" Then row = it.Text
+                                                                Next
+                                                                s.cmdEsc.PerformClick()
+                                                            End Sub)
+                     m.mEdit_EditMode_New.PerformClick()
+                     PumpUntil(Function() row IsNot Nothing, 20)
+                 End Sub)
+        Assert.Equal("ACM (" & DEVICE1.xDeviceTypen(&H31) & ")", row)
+    End Sub
 End Class
