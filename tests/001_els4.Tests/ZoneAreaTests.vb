@@ -224,4 +224,27 @@ Public Class ZoneAreaTests
         End Try
         Return done
     End Function
+
+    ''' <summary>
+    ''' Konfiguration > Bereiche, an area clicked in the tree: the title over its doors is worded as
+    ''' the note beside LG(1031) words it; it read "Alle Geräte im Bereich: Bereich: ...".
+    ''' </summary>
+    <Fact>
+    Public Sub AreaDoorListIsTitledAsWorded()
+        LoginForJobs(fx)
+        Exec("delete from quadalin.Devices where DeviceNr=10903")
+        Exec("insert into quadalin.Devices (DeviceNr, DeviceTyp, DeviceSerienNr, TCP_HostPort, Beschreibung, LineNr, Max_Transponder, FTagKalenderNr, Status, ZE_Buchung, LetzteAenderung_von, MandantNr) values (10903, 'FF', '00010903', '0', 'Titelbereich', 0, 0, 1, 1, 0, 'DBA', 0)")
+        Dim title As String = Nothing
+        Try
+            RunOnSta(Sub()
+                         Dim m As els4F = MainWindow()
+                         m.Select_tv1("tvlv-area", False, True)
+                         m.Select_tv1("tvlv-area_FF_10903", False, False)
+                         title = m.lblTitle.Text
+                     End Sub)
+        Finally
+            Exec("delete from quadalin.Devices where DeviceNr=10903")
+        End Try
+        Assert.Equal("Alle Geräte, die für den Bereich 'Bereich: Titelbereich' freigegeben sind", title)
+    End Sub
 End Class
