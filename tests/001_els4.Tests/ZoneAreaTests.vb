@@ -6,6 +6,8 @@ Imports els4
 ' one overlapping the stored one's start was refused as already there. Konfiguration > Bereiche:
 ' a door assigned on an area's Geräte tab was added to the list of the areas.
 ' Konfiguration > Zeitzonen: a zone still in use, which the database keeps, was said not to be found.
+' Several doors of an area deleted at once stopped on a line numbered above the count of lines, and
+' a line made in Konfiguration > Linien was left out of the program's lines until the next start.
 Public Class ZoneAreaTests
     Implements IClassFixture(Of StartFixture)
 
@@ -133,5 +135,116 @@ Public Class ZoneAreaTests
         Finally
             clean()
         End Try
+    End Sub
+
+    ''' <summary>
+    ''' Konfiguration > Bereiche, an area's two doors on online line 92 (beside line 1) selected and
+    ''' Bearbeiten > Löschen answered OK: both are deleted and line 92 is told (RD). The delete
+    ''' flagged the lines by number in an array as long as the count of lines, so a line numbered
+    ''' above that count stopped it with "Index was outside the bounds of the array".
+    ''' </summary>
+    <Fact>
+    Public Sub AreaDoorsOfAHighLineAreDeletedTogether()
+        Dim messages As New List(Of String)
+        Assert.True(DeleteAreaDoorsOfLine92(messages, Sub()
+                                                          Exec("insert into quadalin.Lines (LineNr, PC_Name, Beschreibung, LetzteAenderung_von, MandantNr) values (92, 'w1-test', 'Hochlinie', 'DBA', 0)")
+                                                          LINE1.Read_Lines()      ' as the start reads the lines
+                                                      End Sub), String.Join(vbLf, messages))
+    End Sub
+
+    ''' <summary>
+    ''' Konfiguration > Linien, Neu: line 92 made in the line dialog (OK, the copy question answered
+    ''' OK, not Yes); then its two doors deleted from their area (as above): line 92 is told (RD).
+    ''' The program's lines stayed as read at the start, so Start, Stop and the commands to all lines
+    ''' left out a line made since.
+    ''' </summary>
+    <Fact>
+    Public Sub NewLineIsToldOfItsDeletedDoors()
+        Dim messages As New List(Of String)
+        Assert.True(DeleteAreaDoorsOfLine92(messages, Sub()
+                                                          LINE1.Read_Lines()      ' as the start reads the lines
+                                                          Dim l As lineF = Global.els4.My.MyProject.Forms.lineF
+                                                          AddHandler l.Shown, Sub() l.BeginInvoke(Sub()
+                                                                                                     l.txtDesc.Text = "Hochlinie"
+                                                                                                     l.txtPC.Text = "w1-test"
+                                                                                                     l.cmdOk.PerformClick()
+                                                                                                 End Sub)
+                                                          l.Tag = "insert"
+                                                          l.UsedLineNr = 92
+                                                          l.ShowDialog()
+                                                          l.Unload()
+                                                      End Sub), String.Join(vbLf, messages))
+    End Sub
+
+    ''' <summary>
+    ''' Area 10908 with doors 10906 and 10907 on line 92, the main window (online, as the licence
+    ''' sets it) and addLine run in it; then the doors selected in the area's list and Bearbeiten >
+    ''' Löschen, each question answered OK. True when both doors are gone and line 92 got its RD.
+    ''' </summary>
+    Private Function DeleteAreaDoorsOfLine92(ByVal messages As List(Of String), ByVal addLine As Action) As Boolean
+        LoginForJobs(fx)
+        Const area As Integer = 10908, line As Integer = 92
+        Dim clean As Action = Sub()
+                                  Exec("delete from quadalin.OnlineCmd where LineNr=?", line)
+                                  Exec("delete from quadalin.Device_Zuordnung where HandheldNr=?", area)
+                                  Exec("delete from quadalin.Device_History where DeviceNr between ? and ?", 10906, area)
+                                  Exec("delete from quadalin.Devices where DeviceNr between ? and ?", 10906, area)
+                                  Exec("delete from quadalin.Lines where LineNr=?", line)
+                                  Exec("delete from quadalin.Journal where Vorgang like ? or Vorgang like ?", "%Hochtür%", "%Hochlinie%")
+                              End Sub
+        clean()
+        Exec("insert into quadalin.Devices (DeviceNr, DeviceTyp, DeviceSerienNr, TCP_HostPort, Beschreibung, LineNr, Max_Transponder, FTagKalenderNr, Status, ZE_Buchung, LetzteAenderung_von, MandantNr) values (?, 'FF', '00010908', '0', 'Hochbereich', 0, 0, 1, 1, 0, 'DBA', 0)", area)
+        For Each d As Integer In {10906, 10907}
+            Exec("insert into quadalin.Devices (DeviceNr, DeviceTyp, DeviceSerienNr, TCP_HostPort, Beschreibung, LineNr, Max_Transponder, FTagKalenderNr, Status, ZE_Buchung, LetzteAenderung_von, MandantNr) values (?, '32', ?, '0', ?, ?, 1000, 1, 1, 0, 'DBA', 0)", d, "000" & d, "Hochtür " & d, line)
+            Exec("insert into quadalin.Device_Zuordnung (HandheldNr, DeviceNr, LetzteAenderung_von) values (?, ?, 'DBA')", area, d)
+        Next
+        Dim online As Boolean = ELS_4.ELSLINE_ONLINE2, DbError, done As Boolean
+        Try
+            ELS_4.AUTO_DB_BACKUP = False                ' the questions are shown and answered OK
+            RunOnSta(messages, DialogResult.OK, Sub()
+                                                    Dim m As els4F = MainWindow()
+                                                    ELS_4.ELSLINE_ONLINE2 = True        ' as Get_ELS_Config sets it from the licence
+                                                    addLine()
+                                                    m.Select_tv1("tvlv-area", False, True)
+                                                    m.Select_tv1("tvlv-area_FF_" & area, False, False)
+                                                    For Each it As ListViewItem In m.lv2.ListItems
+                                                        it.Selected = True
+                                                    Next
+                                                    m.lv2.DoClick()
+                                                    m.mEdit_EditMode_Delete.PerformClick()
+                                                    PumpUntil(Function() messages.Any(Function(t) t.Contains("Geräte aus")), 20)
+                                                End Sub)
+            done = ELS_4.Get_Count("quadalin.Devices", "where DeviceNr in (10906, 10907)", 0, DbError) = 0 AndAlso
+                   ELS_4.Get_Count("quadalin.OnlineCmd", "where Kommando='RD' and LineNr=" & line & " and DeviceNr=0", 0, DbError) = 1
+        Finally
+            ELS_4.AUTO_DB_BACKUP = True
+            ELS_4.ELSLINE_ONLINE2 = online
+            LINE1.Read_Lines()
+            clean()
+        End Try
+        Return done
+    End Function
+
+    ''' <summary>
+    ''' Konfiguration > Bereiche, an area clicked in the tree: the title over its doors is worded as
+    ''' the note beside LG(1031) words it; it read "Alle Geräte im Bereich: Bereich: ...".
+    ''' </summary>
+    <Fact>
+    Public Sub AreaDoorListIsTitledAsWorded()
+        LoginForJobs(fx)
+        Exec("delete from quadalin.Devices where DeviceNr=10903")
+        Exec("insert into quadalin.Devices (DeviceNr, DeviceTyp, DeviceSerienNr, TCP_HostPort, Beschreibung, LineNr, Max_Transponder, FTagKalenderNr, Status, ZE_Buchung, LetzteAenderung_von, MandantNr) values (10903, 'FF', '00010903', '0', 'Titelbereich', 0, 0, 1, 1, 0, 'DBA', 0)")
+        Dim title As String = Nothing
+        Try
+            RunOnSta(Sub()
+                         Dim m As els4F = MainWindow()
+                         m.Select_tv1("tvlv-area", False, True)
+                         m.Select_tv1("tvlv-area_FF_10903", False, False)
+                         title = m.lblTitle.Text
+                     End Sub)
+        Finally
+            Exec("delete from quadalin.Devices where DeviceNr=10903")
+        End Try
+        Assert.Equal("Alle Geräte, die für den Bereich 'Bereich: Titelbereich' freigegeben sind", title)
     End Sub
 End Class
