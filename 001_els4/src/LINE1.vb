@@ -669,11 +669,11 @@ Module LINE1
             If TraceIP <> "" Then
                 'Vorgabewert vorhanden
                 For Xnr = 1 To xLineCount
-                    TPSrvIP = Get_LinePSrvIP2(Xnr, DbError)
+                    TPSrvIP = Get_LinePSrvIP2(LineArray(Xnr), DbError)
                     If DbError Then Exit Function
 
                     If TraceIP = TPSrvIP Then
-                        LineNr = Xnr : Exit For
+                        LineNr = LineArray(Xnr) : Exit For
                     End If
                 Next Xnr
 

@@ -177,6 +177,32 @@ Public Class ZoneAreaTests
     End Sub
 
     ''' <summary>
+    ''' The network module's port server for a device on no line (device dialog > IP > NetManager,
+    ''' conf_ipF, with the line option as the licence sets it): the line whose port server is this
+    ''' PC's chosen address gives it, also where the lines' numbers leave gaps; it took the lines'
+    ''' places 1, 2 ... as their numbers, and so line 1's port.
+    ''' </summary>
+    <Fact>
+    Public Sub DeviceOnNoLineGetsThePortServerOfItsAddress()
+        LoginForJobs(fx)
+        Exec("delete from quadalin.Lines where LineNr=96")
+        Exec("insert into quadalin.Lines (LineNr, PC_Name, Beschreibung, LX_C2, LX_I2, LetzteAenderung_von, MandantNr) values (96, ?, 'Portlinie', '127.0.0.1', 4796, 'DBA', 0)", ELS_4.PC_NAME)
+        Dim online As Boolean = ELS_4.ELSLINE_ONLINE2, ip As String = DC.xSock1.LocalHostIP2, PSrvIP As String = "", PSrvPort As Integer, DbError As Boolean
+        Try
+            ELS_4.ELSLINE_ONLINE2 = True
+            DC.xSock1.LocalHostIP2 = "127.0.0.1"
+            LINE1.Read_Lines()
+            Assert.True(LINE1.Get_LineIPData(0, 0, PSrvIP, PSrvPort, DbError), LastMessage())
+        Finally
+            ELS_4.ELSLINE_ONLINE2 = online
+            DC.xSock1.LocalHostIP2 = ip
+            Exec("delete from quadalin.Lines where LineNr=96")
+            LINE1.Read_Lines()
+        End Try
+        Assert.Equal(4796, PSrvPort)
+    End Sub
+
+    ''' <summary>
     ''' Area 10908 with doors 10906 and 10907 on line 92, the main window (online, as the licence
     ''' sets it) and addLine run in it; then the doors selected in the area's list and Bearbeiten >
     ''' Löschen, each question answered OK. True when both doors are gone and line 92 got its RD.
