@@ -1834,9 +1834,9 @@ quit_fromtop:
 
 
         If cbEreignisNr.Items.Count > 0 Then
-            ' With all seven group entries, an index above 6 is a single event, and clicking an
-            ' event-info entry sets the choice back to all events.
-            If cbEreignisNr.ListIndex > 6 Then
+            ' An index above the last group entry is a single event, and clicking an event-info
+            ' entry sets the choice back to all events.
+            If cbEreignisNr.ListIndex > EventGroupIdx Then
                 cbEreignisNr.ListIndex = 0
             End If
         End If

@@ -158,4 +158,37 @@ Public Class CommJobTests
         Assert.Equal(ELS_4.LG(641) & " - Systemereignisse", texts(1))
         Assert.Equal(ELS_4.LG(641) & " - Personenereignisse", texts(2))
     End Sub
+
+    ''' <summary>
+    ''' Ereignis-Historie's search: a single event chosen (the first one after the event groups, then
+    ''' the second), then an event info clicked: the choice goes back to all events for either,
+    ''' however many event groups the operator's rights and the licence list.
+    ''' </summary>
+    <Fact>
+    Public Sub HistoryInfoClickResetsAnySingleEvent()
+        LoginForJobs(fx)
+        Const Info As String = "Gruppentest 9741"
+        Exec("delete from quadalin.Ereignis_Infos where EreignisInfo=?", Info)
+        Exec("insert into quadalin.Ereignis_Infos (EreignisDatum, StammNr, KartenNr, EreignisInfo, MandantNr) values (now(), 0, '', ?, 0)", Info)
+        Dim after As New List(Of Integer)
+        Try
+            RunOnSta(Sub() RunHistory(Sub(s)
+                                          Dim first As Integer = Enumerable.Range(0, s.cbEreignisNr.Items.Count).First(Function(i) s.cbEreignisNr.ItemData(i) >= 0)
+                                          For Each k As Integer In {first, first + 1}
+                                              s.cbEreignisNr.ListIndex = k
+                                              For Each it As ListViewItem In s.lvEreignisInfo.ListItems
+                                                  it.Selected = (it.Text = Info)
+                                              Next
+                                              s.lvEreignisInfo.DoClick()
+                                              after.Add(s.cbEreignisNr.ListIndex)
+                                          Next
+                                          s.cmdEsc.PerformClick()
+                                      End Sub,
+                                      Sub(h)
+                                      End Sub))
+        Finally
+            Exec("delete from quadalin.Ereignis_Infos where EreignisInfo=?", Info)
+        End Try
+        Assert.Equal({0, 0}, after)
+    End Sub
 End Class
