@@ -149,14 +149,19 @@ Public Class DeviceJobs2Tests
             End If
             Assert.True(STAMM1.Insert_Stamm_Dummy(-1, "01", "01", "7D8000B4", "Handheld", "Hanna", "", "", "", "", "DBA", 0, s, True), LastMessage())
             Assert.True(STAMM1.Insert_Device_Rechte(s, door, 1, "DBA", 0, False, True, False, True, ins, upd), LastMessage())
+            Dim labels As New List(Of String)
             RunOnSta(DialogResult.OK, Sub()
                                           Dim p As progselF = Global.els4.My.MyProject.Forms.progselF
                                           AddHandler p.Shown, Sub() p.BeginInvoke(Sub() p.cmdOk.PerformClick())
+                                          ' the steps as the transfer's dialog names them
+                                          AddHandler Global.els4.My.MyProject.Forms.progdevF.lblProgdevInfo.TextChanged, Sub(l, e) labels.Add(CType(l, Label).Text)
                                           DEVICE1.Execute_Progdev(CStr(nr), "08", "PDA")
                                       End Sub)
             Dim kept As List(Of String) = Show(sim)
             ' the card for the door (type, serial), in time zone 1
             Assert.True(kept.Any(Function(c) c.StartsWith("cards 32000000B4017D8000B401")), String.Join(vbLf, kept.Concat(Messages)) & vbLf & LastMessage())
+            ' the device descriptions' step (Prepare_DeviceDesc) names them, as its option does
+            Assert.True(labels.Contains("<PDA>" & vbCrLf & "Gerätebezeichnungen .........." & vbCrLf & ELS_4.LG(611)), String.Join(vbLf, labels))
         Finally
             StopSim(sim)
             DC.CloseComm(DC.xComm1)
