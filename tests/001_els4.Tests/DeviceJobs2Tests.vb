@@ -162,6 +162,8 @@ Public Class DeviceJobs2Tests
             Assert.True(kept.Any(Function(c) c.StartsWith("cards 32000000B4017D8000B401")), String.Join(vbLf, kept.Concat(Messages)) & vbLf & LastMessage())
             ' the device descriptions' step (Prepare_DeviceDesc) names them, as its option does
             Assert.True(labels.Contains("<PDA>" & vbCrLf & "Gerätebezeichnungen .........." & vbCrLf & ELS_4.LG(611)), String.Join(vbLf, labels))
+            ' and the transponders' step (F) says that the handheld is written, not read
+            Assert.True(labels.Contains("<PDA>" & vbCrLf & "Handheld wird beschrieben .........." & vbCrLf & ELS_4.LG(611)), String.Join(vbLf, labels))
         Finally
             StopSim(sim)
             DC.CloseComm(DC.xComm1)
