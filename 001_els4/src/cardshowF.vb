@@ -1085,6 +1085,7 @@ ExitFunctionOk:
                 Else
                     msg = LG(1083) 'keine karte wurde bearbeitet
                 End If
+                MsgBox1(msg, MsgBoxStyle.Information, "")
 
                 grantsbitsF.Unload()
             End If

@@ -191,4 +191,52 @@ Public Class CommJobTests
         End Try
         Assert.Equal({0, 0}, after)
     End Sub
+
+    ''' <summary>
+    ''' Transponder-Rechte of one ELS-P door (type 15), a card holder chosen and its context menu's
+    ''' Berechtigungen (Alarmrelais - Sonderfunktion): output 1 ticked and OK, then the window
+    ''' tells how many entries were changed, as Rechte bearbeiten does.
+    ''' </summary>
+    <Fact>
+    Public Sub ShowCardsOutputRightsTellWhatChanged()
+        LoginForJobs(fx)
+        Dim nr As Integer = DeviceRow("15", "7E970027", "Sbitstest")
+        Exec("delete from quadalin.Device_Rechte where StammNr=9741")
+        Exec("delete from quadalin.Stamms where StammNr=9741")
+        Exec("insert into quadalin.Stamms (StammNr, StammTyp, TransponderTyp, TransponderSNr, KartenNr, Name, Vorname, gesperrt, Gueltig_von, Gueltig_bis, ST_S1, ST_I1, ST_I2, MandantNr, LetzteAenderung_von) values (9741, '01', '01', '7E970041', '9741', 'Sbitstest', 'Sina', 0, ?, ?, 0, 0, 0, 0, 'DBA')", Today.AddDays(-1), Today.AddYears(1))
+        Exec("insert into quadalin.Device_Rechte (StammNr, DeviceNr, LetzteAenderung_von) values (9741, ?, 'DBA')", nr)
+        Dim before As Integer = Len(LastMessage())
+        Dim sbits As String = ""
+        Try
+            RunOnSta(Sub()
+                         MainWindow()
+                         ELS_4.cardshowF_loaded = False
+                         Dim c As cardshowF = Global.els4.My.MyProject.Forms.cardshowF
+                         DEVICE1.Execute_ShowCardsX(CStr(nr), False, 0, True)
+                         PumpUntil(Function() c.lvCardShow.ListItems.Count > 0, 20)
+                         c.lvCardShow.ListItems(0).Selected = True
+                         Dim g As grantsbitsF = Global.els4.My.MyProject.Forms.grantsbitsF
+                         AddHandler g.Shown, Sub() g.BeginInvoke(Sub()
+                                                                     g.lstOutputs.SetItemChecked(0, True)
+                                                                     g.cmdOk.PerformClick()
+                                                                 End Sub)
+                         c.cmsGrants_SBits_Click(c.cmsGrants_SBits, EventArgs.Empty)
+                         PumpUntil(Function() ELS_4.Get_Field("quadalin.Device_Rechte", "sBytes", "where StammNr=9741", False) <> "", 20)
+                         PumpUntil(Function() False, 1)
+                         sbits = ELS_4.Get_Field("quadalin.Device_Rechte", "sBytes", "where StammNr=9741", False)
+                         c.Unload()
+                         Application.DoEvents()
+                     End Sub)
+        Finally
+            Exec("delete from quadalin.Device_Rechte where StammNr=9741")
+            Exec("delete from quadalin.Stamm_History where StammNr=9741")
+            Exec("delete from quadalin.Stamms where StammNr=9741")
+            Exec("delete from quadalin.Device_History where DeviceNr=?", nr)
+            Exec("delete from quadalin.Devices where DeviceNr=?", nr)
+            Exec("delete from quadalin.Journal where Vorgang like ?", "%Sbitstest%")
+        End Try
+        Assert.NotEqual("", sbits)
+        Dim said As String = Mid(LastMessage(), before + 1)
+        Assert.True(said.Contains(ELS_4.LG(1081)), said)
+    End Sub
 End Class
