@@ -131,21 +131,11 @@ Public Class GroupUserTests
                          ' operators, a free number chosen) in the client version
                          MainWindow()
                          ELS_4.ShowMandant = True
-                         Dim f As userF = Global.els4.My.MyProject.Forms.userF
-                         ELS_4.userF_loaded = False                  ' this thread's dialog is a new one
-                         AddHandler f.Shown, Sub() f.BeginInvoke(Sub()
-                                                                    rightText = f.chkDevice(6).Text
-                                                                    clientLabel = f.lblEdit(5).Text
-                                                                    clientTab = f._TabX_TabMandant.Text
-                                                                    f.cmdEsc.PerformClick()
-                                                                End Sub)
-                         ELS_4.xxuser.UserNr = 99
-                         ELS_4.xxuser.UserDesc.Value = ""
-                         ELS_4.xxuser.Username.Value = ""
-                         ELS_4.xxuser.UserAccess.Value = New String("@"c, 60)
-                         f.Tag = "insert"
-                         f.ShowDialog()
-                         f.Dispose()
+                         NewOperator(Sub(f)
+                                         rightText = f.chkDevice(6).Text
+                                         clientLabel = f.lblEdit(5).Text
+                                         clientTab = f._TabX_TabMandant.Text
+                                     End Sub)
                      End Sub)
         Finally
             ELS_4.ShowMandant = False
@@ -217,28 +207,38 @@ Public Class GroupUserTests
         RunOnSta(Sub()
                      ' Konfiguration > Bediener, Bearbeiten > Neu, 'Alle öffnen/schließen' clicked twice
                      MainWindow()
-                     Dim f As userF = Global.els4.My.MyProject.Forms.userF
-                     ELS_4.userF_loaded = False                  ' this thread's dialog is a new one
-                     Dim rights = Function() Enumerable.Range(0, 7).Select(Function(k) f.chkDevice(CShort(k)).Checked).Concat(
-                                                 {f.tb0.Items(0), f.tb2.Items(2), f.tb4.Items(4)}.Select(Function(b) CType(b, ToolStripButton).Checked)).ToList()
-                     AddHandler f.Shown, Sub() f.BeginInvoke(Sub()
-                                                                caption = f.cmdSetAll.Text
-                                                                f.cmdSetAll.PerformClick()
-                                                                opened.AddRange(rights())
-                                                                f.cmdSetAll.PerformClick()
-                                                                closed.AddRange(rights())
-                                                                f.cmdEsc.PerformClick()
-                                                            End Sub)
-                     ELS_4.xxuser.UserNr = 99
-                     ELS_4.xxuser.UserDesc.Value = ""
-                     ELS_4.xxuser.Username.Value = ""
-                     ELS_4.xxuser.UserAccess.Value = New String("@"c, 60)
-                     f.Tag = "insert"
-                     f.ShowDialog()
-                     f.Dispose()
+                     NewOperator(Sub(f)
+                                     Dim rights = Function() Enumerable.Range(0, 7).Select(Function(k) f.chkDevice(CShort(k)).Checked).Concat(
+                                                                 {f.tb0.Items(0), f.tb2.Items(2), f.tb4.Items(4)}.Select(Function(b) CType(b, ToolStripButton).Checked)).ToList()
+                                     caption = f.cmdSetAll.Text
+                                     f.cmdSetAll.PerformClick()
+                                     opened.AddRange(rights())
+                                     f.cmdSetAll.PerformClick()
+                                     closed.AddRange(rights())
+                                 End Sub)
                  End Sub)
         Assert.Equal("Alle öffnen/schließen", caption)
         Assert.True(opened.Count > 0 AndAlso opened.All(Function(c) c), "not all opened")
         Assert.True(closed.All(Function(c) Not c), "not all closed")
+    End Sub
+
+    ''' <summary>
+    ''' Konfiguration > Bediener, Bearbeiten > Neu (behind the licence's count of operators, a free
+    ''' number chosen): onShown runs in the shown dialog, which is then left with Zurück.
+    ''' </summary>
+    Private Shared Sub NewOperator(ByVal onShown As Action(Of userF))
+        Dim f As userF = Global.els4.My.MyProject.Forms.userF
+        ELS_4.userF_loaded = False                  ' this thread's dialog is a new one
+        AddHandler f.Shown, Sub() f.BeginInvoke(Sub()
+                                                   onShown(f)
+                                                   f.cmdEsc.PerformClick()
+                                               End Sub)
+        ELS_4.xxuser.UserNr = 99
+        ELS_4.xxuser.UserDesc.Value = ""
+        ELS_4.xxuser.Username.Value = ""
+        ELS_4.xxuser.UserAccess.Value = New String("@"c, 60)
+        f.Tag = "insert"
+        f.ShowDialog()
+        f.Dispose()
     End Sub
 End Class
