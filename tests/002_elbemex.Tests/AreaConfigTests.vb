@@ -58,6 +58,25 @@ Public Class AreaConfigTests
     End Sub
 
     ''' <summary>
+    ''' The time frame's first option saves the area without a stay limit (TimeDuration -2, the
+    ''' time field locked) and is captioned so; the second takes the limit as hh:mm, where 00:00
+    ''' is refused. They read 'Stunden' / 'Minuten' and '(0 = keine Prüfung)'.
+    ''' </summary>
+    <Fact>
+    Public Sub TimeOptionsSayWhatTheySave()
+        Dim captions As String = Nothing, saved As String = Nothing
+        RunAreaConfig(Function(f)
+                          captions = f._optTime_0.Text & "|" & f._optTime_1.Text & "|" & f.lblTimeInfo.Text
+                          f.frmTime.Controls.OfType(Of RadioButton)().First(Function(o) o.Text = "keine Prüfung").Checked = True
+                          f.cmdOk.PerformClick()
+                          saved = ONLINE1.SearchIniString(ONLINE1.LINE_Inifile, "AREA_01", "TimeDuration", "")
+                          Return True
+                      End Function)
+        Assert.Equal("keine Prüfung|Aufenthaltsdauer prüfen|(hh:mm)", captions)
+        Assert.Equal("-2", saved)
+    End Sub
+
+    ''' <summary>
     ''' The stay list (Aufenthalt ...) opens modally; its Datei > Schließen (and Esc) give the area
     ''' configuration back. It only hid itself, which ends a modal dialog under Windows but not
     ''' under Mono: cmdShow never returned and the configuration stayed disabled ("areaconfigF
