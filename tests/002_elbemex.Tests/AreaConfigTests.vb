@@ -80,7 +80,8 @@ Public Class AreaConfigTests
     ''' The stay list (Aufenthalt ...) opens modally; its Datei > Schließen (and Esc) give the area
     ''' configuration back. It only hid itself, which ends a modal dialog under Windows but not
     ''' under Mono: cmdShow never returned and the configuration stayed disabled ("areaconfigF
-    ''' hangs"). Its headings name the card number and the entry time that stand below them.
+    ''' hangs"). Its headings name the card number, the time of the stay (elbemex.lg 0177, which
+    ''' read 'Uhrzeit' over a duration) and the entry time that stand below them.
     ''' </summary>
     <Fact>
     Public Sub StayListClosesBackToTheAreaConfiguration()
@@ -102,7 +103,7 @@ Public Class AreaConfigTests
                           Return True
                       End Function)
         Assert.True(back)
-        Assert.Equal({"Nummer", "Eintritt"}, {headings.Split("|"c)(2), headings.Split("|"c)(4)})
+        Assert.Equal({"Nummer", "Zeit (Aufenthalt)", "Eintritt"}, headings.Split("|"c).Skip(2).Take(3).ToArray())
     End Sub
 
 End Class
