@@ -983,7 +983,7 @@ quit:
         If (lrc) Then
             Dim msgo As String
             msgo = using1I16("SQLBindCol(#)", ccol)
-            ODBC_ErrInfo(lrc, sqldbc, stmt, fct, "")
+            ODBC_ErrInfo(lrc, sqldbc, stmt, fct & " - " & msgo, "")
             Exit Function
         End If
         Return True
@@ -1008,7 +1008,7 @@ quit:
         lrc = SQLDescribeCol(stmt, ccol, xxx.Value, 64, cbColName, fSqlType, cbColDef, ibScale, fNullable)
         If (lrc) Then
             msgo = using1I16("SQLDescribeCol(#)", ccol)
-            ODBC_ErrInfo(lrc, sqldbc, stmt, fct, "")
+            ODBC_ErrInfo(lrc, sqldbc, stmt, fct & " - " & msgo, "")
             Exit Function
         End If
         ColName = ExchangeChr0(xxx.Value)
@@ -1026,7 +1026,7 @@ quit:
             Dim msgo As String
 
             msgo = "SQLNumResultCols()"
-            ODBC_ErrInfo(lrc, sqldbc, stmt, fct, "")
+            ODBC_ErrInfo(lrc, sqldbc, stmt, fct & " - " & msgo, "")
             Exit Function
         End If
         Return True
@@ -1087,10 +1087,10 @@ quit:
         Dim rRes As Short
         If SwitchOn Then
             rRes = SQLSetConnectOption(sqldbc, SQL_AUTOCOMMIT, 1)
-            ODBC_ErrInfo(rRes, sqldbc, SQL_NULL_STMT, "SQLSetConnectOption(SQL_AUTOCOMMIT=1)", "")
+            If rRes Then ODBC_ErrInfo(rRes, sqldbc, SQL_NULL_STMT, "SQLSetConnectOption(SQL_AUTOCOMMIT=1)", "")
         Else
             rRes = SQLSetConnectOption(sqldbc, SQL_AUTOCOMMIT, 0)
-            ODBC_ErrInfo(rRes, sqldbc, SQL_NULL_STMT, "SQLSetConnectOption(SQL_AUTOCOMMIT=0)", "")
+            If rRes Then ODBC_ErrInfo(rRes, sqldbc, SQL_NULL_STMT, "SQLSetConnectOption(SQL_AUTOCOMMIT=0)", "")
         End If
         SqlState = LastSqlState
         SwitchAutoCommit = rRes

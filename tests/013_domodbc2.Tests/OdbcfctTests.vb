@@ -56,4 +56,29 @@ Public Class OdbcfctTests
         Assert.Contains("devices", names)
     End Sub
 
+    ''' <summary>
+    ''' What GetErrMsg hands out names the ODBC call that failed and its column, as the message
+    ''' ODBC_DescribeCol (ODBC_BindCol, ODBC_NumResultCols) builds for it: it got only the select's
+    ''' context, the built "SQLDescribeCol(3)" was never shown. A successful SwitchAutoCommit leaves
+    ''' no message; it left "UNKNOWN ERROR: 0".
+    ''' </summary>
+    <Fact>
+    Public Sub ErrorMessages_NameTheFailingCallAndNoneAfterSuccess()
+        Dim odbc As New domodbc2.odbcfct
+        Dim rows(10, 3) As String
+        Dim cols As Short
+        Dim truncated As Boolean
+        Dim s1 As String = "", s2 As String = "", s3 As String = "", s4 As String = "", state As String = ""
+        Assert.True(odbc.ODBC_Connect("els4db-els4", "dba", "SQL"))
+        Dim found As Integer = odbc.HandleSQLExec(0, "select 1, 2", 10, 3, rows, cols, truncated)
+        odbc.GetErrMsg(s1, s2, s3, s4)
+        Dim failed As String = s1
+        Dim rc As Short = odbc.SwitchAutoCommit(True, state)
+        odbc.GetErrMsg(s1, s2, s3, s4)
+        odbc.ODBC_Disconnect()
+        Assert.Equal(-1, found)
+        Assert.EndsWith("SQLDescribeCol(3)", failed)
+        Assert.Equal({"0", ""}, {CStr(rc), s3})
+    End Sub
+
 End Class
