@@ -77,6 +77,21 @@ Public Class AreaConfigTests
     End Sub
 
     ''' <summary>
+    ''' The reader lists' second column holds each reader's device number (DeviceNr, what the ini's
+    ''' InDeviceID/OutDeviceID keep) and is headed so (elbemex.lg 0091, also the line log's
+    ''' '[Geräte-Nr.: n]' for a reader without reader number, as 001 words it); it read 'Leser-Nr.'.
+    ''' </summary>
+    <Fact>
+    Public Sub ReaderListsHeadTheDeviceNumbers()
+        Dim shown As String = Nothing
+        RunAreaConfig(Function(f)
+                          shown = f.lv1.ColumnHeaders(1).Text & "|" & f.lv1.ListItems(0).SubItems(1).Text
+                          Return True
+                      End Function)
+        Assert.Equal("Geräte-Nr.|91501", shown)
+    End Sub
+
+    ''' <summary>
     ''' The stay list (Aufenthalt ...) opens modally; its Datei > Schließen (and Esc) give the area
     ''' configuration back. It only hid itself, which ends a modal dialog under Windows but not
     ''' under Mono: cmdShow never returned and the configuration stayed disabled ("areaconfigF

@@ -53,7 +53,7 @@ Public Class LineJobTests
     <Fact>
     Public Sub DeviceProgrammingOfADeviceNotOnTheLineIsLoggedAsFailed()
         Dim log As String = WorkQueue("'PR'," & DevNr & ",0,null")
-        Assert.Contains("Kommando an <w31dev> [Leser-Nr.: " & DevNr & "] ist fehlgeschlagen", log)
+        Assert.Contains("Kommando an <w31dev> [Geräte-Nr.: " & DevNr & "] ist fehlgeschlagen", log)
     End Sub
 
     ''' <summary>
@@ -63,7 +63,7 @@ Public Class LineJobTests
     <Fact>
     Public Sub SummerTimeForADeviceIsLoggedWithTheDevice()
         Dim log As String = WorkQueue("'SZ'," & DevNr & ",0,null")
-        Assert.Contains("Sommerzeit (erweitert): <w31dev> [Leser-Nr.: " & DevNr & "]", log)
+        Assert.Contains("Sommerzeit (erweitert): <w31dev> [Geräte-Nr.: " & DevNr & "]", log)
     End Sub
 
     ''' <summary>
@@ -74,7 +74,7 @@ Public Class LineJobTests
     <Fact>
     Public Sub DeletedTimeZoneIsLoggedAsDeleted()
         Dim log As String = WorkQueue("'ZE'," & DevNr & ",0,'Z-030'")
-        Assert.Contains("Zeitzone 30 wird in <w31dev> [Leser-Nr.: " & DevNr & "] gelöscht", log)
+        Assert.Contains("Zeitzone 30 wird in <w31dev> [Geräte-Nr.: " & DevNr & "] gelöscht", log)
     End Sub
 
     ''' <summary>
@@ -119,7 +119,7 @@ Public Class LineJobTests
     <Fact>
     Public Sub TransponderTypeConfigurationNamesTheDevice()
         Dim log As String = WorkQueue("'CT'," & DevNr & ",0,null")
-        Assert.Contains("Transpondertypen werden konfiguriert: <w31dev> [Leser-Nr.: " & DevNr & "]", log)
+        Assert.Contains("Transpondertypen werden konfiguriert: <w31dev> [Geräte-Nr.: " & DevNr & "]", log)
     End Sub
 
     ''' <summary>
