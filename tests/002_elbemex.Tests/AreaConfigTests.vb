@@ -58,10 +58,45 @@ Public Class AreaConfigTests
     End Sub
 
     ''' <summary>
+    ''' The time frame's first option saves the area without a stay limit (TimeDuration -2, the
+    ''' time field locked) and is captioned so; the second takes the limit as hh:mm, where 00:00
+    ''' is refused. They read 'Stunden' / 'Minuten' and '(0 = keine Prüfung)'.
+    ''' </summary>
+    <Fact>
+    Public Sub TimeOptionsSayWhatTheySave()
+        Dim captions As String = Nothing, saved As String = Nothing
+        RunAreaConfig(Function(f)
+                          captions = f._optTime_0.Text & "|" & f._optTime_1.Text & "|" & f.lblTimeInfo.Text
+                          f.frmTime.Controls.OfType(Of RadioButton)().First(Function(o) o.Text = "keine Prüfung").Checked = True
+                          f.cmdOk.PerformClick()
+                          saved = ONLINE1.SearchIniString(ONLINE1.LINE_Inifile, "AREA_01", "TimeDuration", "")
+                          Return True
+                      End Function)
+        Assert.Equal("keine Prüfung|Aufenthaltsdauer prüfen|(hh:mm)", captions)
+        Assert.Equal("-2", saved)
+    End Sub
+
+    ''' <summary>
+    ''' The reader lists' second column holds each reader's device number (DeviceNr, what the ini's
+    ''' InDeviceID/OutDeviceID keep) and is headed so (elbemex.lg 0091, also the line log's
+    ''' '[Geräte-Nr.: n]' for a reader without reader number, as 001 words it); it read 'Leser-Nr.'.
+    ''' </summary>
+    <Fact>
+    Public Sub ReaderListsHeadTheDeviceNumbers()
+        Dim shown As String = Nothing
+        RunAreaConfig(Function(f)
+                          shown = f.lv1.ColumnHeaders(1).Text & "|" & f.lv1.ListItems(0).SubItems(1).Text
+                          Return True
+                      End Function)
+        Assert.Equal("Geräte-Nr.|91501", shown)
+    End Sub
+
+    ''' <summary>
     ''' The stay list (Aufenthalt ...) opens modally; its Datei > Schließen (and Esc) give the area
     ''' configuration back. It only hid itself, which ends a modal dialog under Windows but not
     ''' under Mono: cmdShow never returned and the configuration stayed disabled ("areaconfigF
-    ''' hangs"). Its headings name the card number and the entry time that stand below them.
+    ''' hangs"). Its headings name the card number, the time of the stay (elbemex.lg 0177, which
+    ''' read 'Uhrzeit' over a duration) and the entry time that stand below them.
     ''' </summary>
     <Fact>
     Public Sub StayListClosesBackToTheAreaConfiguration()
@@ -83,7 +118,7 @@ Public Class AreaConfigTests
                           Return True
                       End Function)
         Assert.True(back)
-        Assert.Equal({"Nummer", "Eintritt"}, {headings.Split("|"c)(2), headings.Split("|"c)(4)})
+        Assert.Equal({"Nummer", "Zeit (Aufenthalt)", "Eintritt"}, headings.Split("|"c).Skip(2).Take(3).ToArray())
     End Sub
 
 End Class
