@@ -175,4 +175,55 @@ Public Class DevicePollTests
         End Try
     End Sub
 
+    ''' <summary>
+    ''' 001's Geräte-Optionen > Freischalten with several lines: R1 for the door, R1 for all and
+    ''' R3 for a door behind a NetManager (DX_S0 2, its key in DX_C3; devsim's module on port 19000,
+    ''' its reader link left with the settings 001 gives a ComServer). The line checks the module
+    ''' and writes it what differs from the device row, naming each value: the reader link with
+    ''' lg(258), subnet mask lg(254), gateway lg(255); the round ends with lg(269). They read
+    ''' "Subnetz", "IP-Adresse", "Portserver" and "Netzwerkmodul antwortet nicht".
+    ''' </summary>
+    <Fact>
+    Public Sub NetworkModuleCheckNamesWhatItSets()
+        Const LineNr As Integer = 94, DevNr As Integer = 10934
+        Dim port As Integer
+        Dim sim As Process = StartSim("/dev=32000093A4", port, 19000)
+        Dim dir As String = SeedTests.StartLine(LineNr, "")
+        Dim f As onlineF = elbemex.My.MyProject.Forms.onlineF
+        Dim clean() As String = {"delete from quadalin.OnlineCmd where LineNr=" & LineNr, "delete from quadalin.OnlineStat where DeviceNr=" & DevNr, "delete from quadalin.Devices where DeviceNr=" & DevNr}
+        Try
+            For Each q As String In clean
+                WSQLLINE.SQL_ExecSqlStatement(q, 100, False, True)
+            Next
+            ' subnet mask 255.255.255.0, gateway 127.0.0.254; the module's key as 001 stores it
+            Assert.True(WSQLLINE.SQL_ExecSqlStatement("insert into quadalin.Devices values(" & DevNr & ",'32','000093A4',null,'127.0.0.1','" & port & "','w4 NM-Tür'," & LineNr & ",1000,0,2,0,null,null,null,-256,2130706686,0,null,null,null,null,null,null,null,'C0000000010000" & THREADS1.EncryptELS2(New dalvobex.FUNCTIONS.clsAESub.AES128().AES(True)) & "',null,1,0,'" & New String("1"c, 16) & "','" & New String("1"c, 256) & "',now(*),'DBA',0)", 0, False, True), "insert " & WSQLLINE.LastSqlError)
+            Assert.True(DEVICE1.Execute_OnlineCmd("", "", "RD", 0, 0, ""), "RD" & vbLf & f.txt1.Text)
+            ' the module's reader link as 001's NetManager configuration writes it for a ComServer
+            Dim x As CONFIG.DeviceType = DEVICE1.xDevice(DEVICE1.Get_DeviceIndex(DevNr)), a As String = ""
+            x.DeviceTyp = x.TheklaTyp : x.DeviceSNr = x.TheklaSNr : x.IsUdp2Device = False : x.Port = "19000"
+            ONLINE1.dalbevio.Set_EpromAddr(7, -1)
+            ONLINE1.dalbevio.Set_EpromHexBuf("32000093A4001A")
+            Assert.True(DC.Send_DalbeVio(x, "S_", -1, 2, a, False), a)
+            For Each v As String In {"'R1'," & DevNr & ",0,'1'", "'R1',0,0,null", "'R3'," & DevNr & ",0,null"}
+                Assert.True(WSQLLINE.SQL_ExecSqlStatement("insert into quadalin.OnlineCmd values(null,2," & LineNr & ",now(*)," & v & ")", 0, False, True), "insert " & WSQLLINE.LastSqlError)
+            Next
+            f.txt1.Clear()
+            Dim err1 As Boolean
+            RunLineWhile(30, Function()
+                                 ONLINE1.Counter5 = True
+                                 Return ONLINE1.Get_Field("quadalin.OnlineCmd", "count(*)", "where LineNr=" & LineNr, err1) <> "0"
+                             End Function)
+            For Each t As String In {"] - Leser: 32.000093A4 -> 32000093A4", "] - Subnetzmaske: 255.0.0.0 -> 255.255.255.0", "] - Gateway: 0.0.0.0 -> 127.0.0.254", "Netzwerkmodule wurden geprüft"}
+                Assert.True(f.txt1.Text.Contains(t), f.txt1.Text)
+            Next
+        Finally
+            For Each q As String In clean
+                WSQLLINE.SQL_ExecSqlStatement(q, 100, False, True)
+            Next
+            SeedTests.StopLine(LineNr, dir)
+            sim.StandardInput.WriteLine("quit")
+            If Not sim.WaitForExit(5000) Then sim.Kill()
+        End Try
+    End Sub
+
 End Class

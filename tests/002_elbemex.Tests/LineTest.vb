@@ -31,15 +31,16 @@ Friend Module LineTest
     End Function
 
     ''' <summary>The device stand-in (devsim.exe beside the tests) with the devices of devs (/dev=...),
-    ''' ready on TCP port port of 127.0.0.1, or when it is 0 on a free one, which it gives in port.</summary>
-    Function StartSim(ByVal devs As String, ByRef port As Integer) As Process
+    ''' ready on TCP port port of 127.0.0.1, or when it is 0 on a free one, which it gives in port;
+    ''' its NetManager on TCP port thk (0: none).</summary>
+    Function StartSim(ByVal devs As String, ByRef port As Integer, Optional ByVal thk As Integer = 0) As Process
         If port = 0 Then
             Dim l As New TcpListener(IPAddress.Loopback, 0)
             l.Start()
             port = CType(l.LocalEndpoint, IPEndPoint).Port
             l.Stop()
         End If
-        Dim psi As New ProcessStartInfo("mono", """" & Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "devsim.exe") & """ " & devs & " /tcp=" & port & " /thk=0 /udp=0")
+        Dim psi As New ProcessStartInfo("mono", """" & Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "devsim.exe") & """ " & devs & " /tcp=" & port & " /thk=" & thk & " /udp=0")
         psi.UseShellExecute = False
         psi.RedirectStandardInput = True
         psi.RedirectStandardOutput = True
