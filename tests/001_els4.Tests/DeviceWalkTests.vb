@@ -57,6 +57,7 @@ Public Class DeviceWalkTests
     ''' still empty, and the selection's handler set the empty list's index (out of range), so the
     ''' dialog never opened. Input 1's entry that opens the door opener's time (Zeit B, as
     ''' CheckTuerOffenOk has it for entries 8-11) is named a door opener (els4.lg 1482 read "Klingel").
+    ''' Each input's 'invertiert' box names its own input (input 1's read 'Eingang 2 invertiert').
     ''' </summary>
     <Fact>
     Public Sub RFNetManagerOpensItsIODialog()
@@ -65,6 +66,7 @@ Public Class DeviceWalkTests
         Exec("insert into quadalin.Devices values(?,'4B','0000E2A5',null,'127.0.0.1','1','Walk RF',0,1000,1,0,0,0,null,null,-256,0,0,null,null,null,null,null,null,null,null,null,1,0,'1111111111111111',repeat('1',256),now(),'DBA',0)", RfDevNr)
         Dim shown As String = ""
         Dim opener As String = ""
+        Dim inverted As String = ""
         Dim failed As Exception = Nothing
         Try
             RunOnSta(Sub()
@@ -78,6 +80,7 @@ Public Class DeviceWalkTests
                                                                                                 If TypeOf o Is rfioconfigF AndAlso o.Visible Then
                                                                                                     ' input 1's first entry that opens the door opener's time (Zeit B)
                                                                                                     opener = CType(o, rfioconfigF).cbEingang1.List(8)
+                                                                                                    inverted = CType(o, rfioconfigF).chkEingang1.Text & " / " & CType(o, rfioconfigF).chkEingang2.Text
                                                                                                     shown = o.Text : o.Close() : Exit For
                                                                                                 End If
                                                                                             Next
@@ -99,6 +102,7 @@ Public Class DeviceWalkTests
         Assert.Null(failed)
         Assert.Contains("RF NetManager", shown)
         Assert.Equal("Türöffner", opener)
+        Assert.Equal("Eingang 1 invertiert / Eingang 2 invertiert", inverted)
     End Sub
 
     ''' <summary>
