@@ -473,10 +473,10 @@ Partial Friend Class userF
                 xListIndex_Found = 0
             Else
                 For i = 0 To .Count - 1
-                    ' Each list item's Tag must hold an integer equal to the combo index of its
-                    ' tenant, or CInt fails. Only the first matching item is remembered for
-                    ' scrolling and focus.
-                    .Items(i).Checked = (CInt(.Items(i).Tag) = xListIndex)
+                    ' Each list item's Tag holds its tenant's number (Get_Mandanten_lv), the
+                    ' ItemData of the combo entry. Only the first matching item is remembered
+                    ' for scrolling and focus.
+                    .Items(i).Checked = (CInt(.Items(i).Tag) = cbMandant.ItemData(xListIndex))
                     If xListIndex_Found = -1 Then
                         If .Items(i).Checked Then xListIndex_Found = i
                     End If

@@ -156,6 +156,50 @@ Public Class GroupUserTests
         Assert.Equal(clientTab & " :", clientLabel)
     End Sub
 
+    ''' <summary>
+    ''' Konfiguration > Bediener > Neu in the client version: a client chosen in the combo of the
+    ''' client tab is the one checked in the list that then shows (the list's Tag is the client's
+    ''' number, which was compared with the combo's index, so a client numbered other than its
+    ''' place checked none).
+    ''' </summary>
+    <Fact>
+    Public Sub NewOperatorTakesTheClientChosen()
+        LoginWithConfig(fx)
+        Exec("delete from quadalin.Mandanten where MandantNr in (9840, 9841)")
+        Exec("insert into quadalin.Mandanten values (9840, 'Bedienertest A', now(), 'DBA'), (9841, 'Bedienertest B', now(), 'DBA')")
+        Dim chosen As String = Nothing, checkedTags As New List(Of String)
+        Dim maxMandant As Integer = ELS_4.MAX_MANDANT
+        Try
+            RunOnSta(Sub()
+                         MainWindow()
+                         ELS_4.MAX_MANDANT = 10 : ELS_4.MANDANTEN_VERSION = True : ELS_4.ShowMandant = True
+                         Dim f As userF = Global.els4.My.MyProject.Forms.userF
+                         ELS_4.userF_loaded = False                  ' this thread's dialog is a new one
+                         AddHandler f.Shown, Sub() f.BeginInvoke(Sub()
+                                                                    For i As Integer = 0 To f.cbMandant.ListCount - 1
+                                                                        If f.cbMandant.ItemData(i) = 9841 Then f.cbMandant.SelectedIndex = i : chosen = f.cbMandant.List(i)
+                                                                    Next
+                                                                    For Each it As ListViewItem In f.lvMndtZuo.Items
+                                                                        If it.Checked Then checkedTags.Add(CStr(it.Tag))
+                                                                    Next
+                                                                    f.cmdEsc.PerformClick()
+                                                                End Sub)
+                         ELS_4.xxuser.UserNr = 99
+                         ELS_4.xxuser.UserDesc.Value = ""
+                         ELS_4.xxuser.Username.Value = ""
+                         ELS_4.xxuser.UserAccess.Value = New String("@"c, 60)
+                         f.Tag = "insert"
+                         f.ShowDialog()
+                         f.Dispose()
+                     End Sub)
+        Finally
+            ELS_4.ShowMandant = False : ELS_4.MANDANTEN_VERSION = False : ELS_4.MAX_MANDANT = maxMandant
+            Exec("delete from quadalin.Mandanten where MandantNr in (9840, 9841)")
+        End Try
+        Assert.Contains("Bedienertest B", chosen)
+        Assert.Equal({"9841"}, checkedTags)
+    End Sub
+
     <Fact>
     Public Sub DeviceDroppedOnAGroupTakesTheTimeZoneChosen()
         LoginWithConfig(fx)
