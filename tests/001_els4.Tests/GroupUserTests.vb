@@ -163,24 +163,14 @@ Public Class GroupUserTests
             RunOnSta(Sub()
                          MainWindow()
                          ELS_4.MAX_MANDANT = 10 : ELS_4.MANDANTEN_VERSION = True : ELS_4.ShowMandant = True
-                         Dim f As userF = Global.els4.My.MyProject.Forms.userF
-                         ELS_4.userF_loaded = False                  ' this thread's dialog is a new one
-                         AddHandler f.Shown, Sub() f.BeginInvoke(Sub()
-                                                                    For i As Integer = 0 To f.cbMandant.ListCount - 1
-                                                                        If f.cbMandant.ItemData(i) = 9841 Then f.cbMandant.SelectedIndex = i : chosen = f.cbMandant.List(i)
-                                                                    Next
-                                                                    For Each it As ListViewItem In f.lvMndtZuo.Items
-                                                                        If it.Checked Then checkedTags.Add(CStr(it.Tag))
-                                                                    Next
-                                                                    f.cmdEsc.PerformClick()
-                                                                End Sub)
-                         ELS_4.xxuser.UserNr = 99
-                         ELS_4.xxuser.UserDesc.Value = ""
-                         ELS_4.xxuser.Username.Value = ""
-                         ELS_4.xxuser.UserAccess.Value = New String("@"c, 60)
-                         f.Tag = "insert"
-                         f.ShowDialog()
-                         f.Dispose()
+                         NewOperator(Sub(f)
+                                         For i As Integer = 0 To f.cbMandant.ListCount - 1
+                                             If f.cbMandant.ItemData(i) = 9841 Then f.cbMandant.SelectedIndex = i : chosen = f.cbMandant.List(i)
+                                         Next
+                                         For Each it As ListViewItem In f.lvMndtZuo.Items
+                                             If it.Checked Then checkedTags.Add(CStr(it.Tag))
+                                         Next
+                                     End Sub)
                      End Sub)
         Finally
             ELS_4.ShowMandant = False : ELS_4.MANDANTEN_VERSION = False : ELS_4.MAX_MANDANT = maxMandant
