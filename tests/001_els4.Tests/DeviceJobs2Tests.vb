@@ -425,6 +425,8 @@ Public Class DeviceJobs2Tests
             ' then the question whether the old tag stays as a blocked copy, answered No
             sim.StandardInput.WriteLine("tag 0C5A5A12D7 1A000042")
             Assert.Equal("ok", sim.StandardOutput.ReadLine())
+            ' the person's tag already on the blacklist (as a blocked person's tag stays on it)
+            Exec("insert into quadalin.Stamm_Blacklist (TransponderTypSNr, DeInitialisiert, LetzteAenderung_am) values ('0C5A5A12D5', 0, ?)", Now.AddDays(-1))
             Dim before As Integer = Messages.Count
             RunOnSta(DialogResult.OK, Sub()
                                           DC.dalbevio.Set_HandheldDevice(0, 0)
@@ -439,6 +441,9 @@ Public Class DeviceJobs2Tests
                 ELS_4.Get_Field("quadalin.Stamms", "count(*)", "where TransponderTyp='0C' and TransponderSNr='5A5A12D5'", DbError) & " " &
                 ELS_4.Get_Field("quadalin.Stamm_Blacklist", "count(*)", "where TransponderTypSNr='0C5A5A12D5'", DbError)
             Assert.True(rows = "0C5A5A12D7|001AM0042|0 0 1", rows & vbLf & replaced)
+            ' the journal says it was already on the blacklist (it said 'Sperrliste voll!')
+            Dim journal As String = ELS_4.Get_Field("quadalin.Journal", "Vorgang", "where Vorgang like '%Hitagrecht%Sperrliste:%'", DbError)
+            Assert.EndsWith("Sperrliste: Ja (Bereits auf der Sperrliste!)", journal)
         Finally
             ELS_4.PRO_TRSMODE_INTELLIGENT = False
             StopSim(sim)
