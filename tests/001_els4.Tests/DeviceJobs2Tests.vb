@@ -444,6 +444,10 @@ Public Class DeviceJobs2Tests
             ' the journal says it was already on the blacklist (it said 'Sperrliste voll!')
             Dim journal As String = ELS_4.Get_Field("quadalin.Journal", "Vorgang", "where Vorgang like '%Hitagrecht%Sperrliste:%'", DbError)
             Assert.EndsWith("Sperrliste: Ja (Bereits auf der Sperrliste!)", journal)
+            ' and that the person's transponder was replaced, as the person's remark does (they said
+            ' 'Gesperrt von (...)' and 'Entsperrt von (DBA)' of a person neither blocked nor unblocked)
+            Assert.Contains("Transponder ersetzt (0C.5A5A12D5 -> 0C.5A5A12D7)", ELS_4.Get_Field("quadalin.Journal", "Vorgang", "where Vorgang like '%Hitagrecht%->%'", DbError))
+            Assert.Contains(" : Neuer Transponder (DBA)", ELS_4.Get_Field("quadalin.Stamms", "Bemerkung", "where StammNr=" & StammNr, DbError))
         Finally
             ELS_4.PRO_TRSMODE_INTELLIGENT = False
             StopSim(sim)
