@@ -467,4 +467,37 @@ Public Class DeviceJobs2Tests
         Assert.Contains(Messages, Function(m) m.StartsWith("0 Gruppen-IDs wurden geschrieben." & vbCrLf))
     End Sub
 
+    ''' <summary>
+    ''' The person dialog (as Bearbeiten > Ändern opens it) of a Hitag-S person whose tag a door
+    ''' reported deinitialised (Sperrliste, DeInitialisiert 1, event 224): the tooltip of its
+    ''' blacklist icon says so; it said 'Sperrliste (voll)'.
+    ''' </summary>
+    <Fact>
+    Public Sub DeinitialisedTagIsNamedSoInThePersonDialog()
+        Login()
+        Dim StammNr As Integer, tip As String = Nothing
+        Exec("delete from quadalin.Stamms where TransponderTyp='0C' and TransponderSNr='7E9812D8'")
+        Try
+            RunOnSta(DialogResult.OK, Sub()
+                                          MainWindow()
+                                          ELS_4.PRO_TRSMODE_INTELLIGENT = True
+                                          Assert.True(STAMM1.Insert_Stamm_Dummy(1, "01", "0C", "7E9812D8", "Deinittest", "Dora", "", "", "", "9821", "DBA", 0, StammNr, True), LastMessage())
+                                          Exec("insert into quadalin.Stamm_Blacklist (TransponderTypSNr, DeInitialisiert, LetzteAenderung_am) values ('0C7E9812D8', 1, ?)", Now.AddDays(-1))
+                                          Dim f As stammF = Global.els4.My.MyProject.Forms.stammF
+                                          ELS_4.stammF_loaded = False
+                                          AddHandler f.Shown, Sub() f.BeginInvoke(Sub()
+                                                                                      tip = f.ToolTip1.GetToolTip(f.picBlacklist1)
+                                                                                      f.Close()
+                                                                                  End Sub)
+                                          STAMM1.Edit_Stamm(StammNr, "01", False)
+                                      End Sub)
+        Finally
+            ELS_4.PRO_TRSMODE_INTELLIGENT = False
+            Exec("delete from quadalin.Stamms where StammNr=?", StammNr)
+            Exec("delete from quadalin.Stamm_Blacklist where TransponderTypSNr='0C7E9812D8'")
+            Exec("delete from quadalin.Journal where Vorgang like '%Deinittest%'")
+        End Try
+        Assert.StartsWith("Sperrliste (deinitialisiert): ", Trim(tip))
+    End Sub
+
 End Class
