@@ -425,6 +425,8 @@ Public Class DeviceJobs2Tests
             ' then the question whether the old tag stays as a blocked copy, answered No
             sim.StandardInput.WriteLine("tag 0C5A5A12D7 1A000042")
             Assert.Equal("ok", sim.StandardOutput.ReadLine())
+            ' the person's tag already on the blacklist (as a blocked person's tag stays on it)
+            Exec("insert into quadalin.Stamm_Blacklist (TransponderTypSNr, DeInitialisiert, LetzteAenderung_am) values ('0C5A5A12D5', 0, ?)", Now.AddDays(-1))
             Dim before As Integer = Messages.Count
             RunOnSta(DialogResult.OK, Sub()
                                           DC.dalbevio.Set_HandheldDevice(0, 0)
@@ -439,6 +441,13 @@ Public Class DeviceJobs2Tests
                 ELS_4.Get_Field("quadalin.Stamms", "count(*)", "where TransponderTyp='0C' and TransponderSNr='5A5A12D5'", DbError) & " " &
                 ELS_4.Get_Field("quadalin.Stamm_Blacklist", "count(*)", "where TransponderTypSNr='0C5A5A12D5'", DbError)
             Assert.True(rows = "0C5A5A12D7|001AM0042|0 0 1", rows & vbLf & replaced)
+            ' the journal says it was already on the blacklist (it said 'Sperrliste voll!')
+            Dim journal As String = ELS_4.Get_Field("quadalin.Journal", "Vorgang", "where Vorgang like '%Hitagrecht%Sperrliste:%'", DbError)
+            Assert.EndsWith("Sperrliste: Ja (Bereits auf der Sperrliste!)", journal)
+            ' and that the person's transponder was replaced, as the person's remark does (they said
+            ' 'Gesperrt von (...)' and 'Entsperrt von (DBA)' of a person neither blocked nor unblocked)
+            Assert.Contains("Transponder ersetzt (0C.5A5A12D5 -> 0C.5A5A12D7)", ELS_4.Get_Field("quadalin.Journal", "Vorgang", "where Vorgang like '%Hitagrecht%->%'", DbError))
+            Assert.Contains(" : Neuer Transponder (DBA)", ELS_4.Get_Field("quadalin.Stamms", "Bemerkung", "where StammNr=" & StammNr, DbError))
         Finally
             ELS_4.PRO_TRSMODE_INTELLIGENT = False
             StopSim(sim)
@@ -456,6 +465,39 @@ Public Class DeviceJobs2Tests
             End If
         End Try
         Assert.Contains(Messages, Function(m) m.StartsWith("0 Gruppen-IDs wurden geschrieben." & vbCrLf))
+    End Sub
+
+    ''' <summary>
+    ''' The person dialog (as Bearbeiten > Ändern opens it) of a Hitag-S person whose tag a door
+    ''' reported deinitialised (Sperrliste, DeInitialisiert 1, event 224): the tooltip of its
+    ''' blacklist icon says so; it said 'Sperrliste (voll)'.
+    ''' </summary>
+    <Fact>
+    Public Sub DeinitialisedTagIsNamedSoInThePersonDialog()
+        Login()
+        Dim StammNr As Integer, tip As String = Nothing
+        Exec("delete from quadalin.Stamms where TransponderTyp='0C' and TransponderSNr='7E9812D8'")
+        Try
+            RunOnSta(DialogResult.OK, Sub()
+                                          MainWindow()
+                                          ELS_4.PRO_TRSMODE_INTELLIGENT = True
+                                          Assert.True(STAMM1.Insert_Stamm_Dummy(1, "01", "0C", "7E9812D8", "Deinittest", "Dora", "", "", "", "9821", "DBA", 0, StammNr, True), LastMessage())
+                                          Exec("insert into quadalin.Stamm_Blacklist (TransponderTypSNr, DeInitialisiert, LetzteAenderung_am) values ('0C7E9812D8', 1, ?)", Now.AddDays(-1))
+                                          Dim f As stammF = Global.els4.My.MyProject.Forms.stammF
+                                          ELS_4.stammF_loaded = False
+                                          AddHandler f.Shown, Sub() f.BeginInvoke(Sub()
+                                                                                      tip = f.ToolTip1.GetToolTip(f.picBlacklist1)
+                                                                                      f.Close()
+                                                                                  End Sub)
+                                          STAMM1.Edit_Stamm(StammNr, "01", False)
+                                      End Sub)
+        Finally
+            ELS_4.PRO_TRSMODE_INTELLIGENT = False
+            Exec("delete from quadalin.Stamms where StammNr=?", StammNr)
+            Exec("delete from quadalin.Stamm_Blacklist where TransponderTypSNr='0C7E9812D8'")
+            Exec("delete from quadalin.Journal where Vorgang like '%Deinittest%'")
+        End Try
+        Assert.StartsWith("Sperrliste (deinitialisiert): ", Trim(tip))
     End Sub
 
 End Class
