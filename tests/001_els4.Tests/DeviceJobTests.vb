@@ -86,6 +86,33 @@ Public Class DeviceJobTests
         Assert.StartsWith(" V1.6", version)
     End Sub
 
+    ''' <summary>
+    ''' The dialog's configure button of an ACM door (the IR dongle's page) sends the system number
+    ''' with ">", which no device answers, and then asks whether the device took it: Ja reports it
+    ''' written, Nein not (els4.lg 1550 asked 'Die Einstellung wirklich ändern?' after the fact).
+    ''' </summary>
+    <Fact>
+    Public Sub ConfigureAsksWhetherTheDeviceTookTheSetting()
+        Dim nr As Integer = PrepareDevice()
+        Dim messages As New List(Of String)
+        ELS_4.AUTO_DB_BACKUP = False                    ' the question is shown and answered Ja
+        Try
+            RunOnSta(messages, DialogResult.Yes,
+                     Sub()
+                         ELS_4.deviceF_loaded = False
+                         Dim f As deviceF = Global.els4.My.MyProject.Forms.deviceF
+                         AddHandler f.Shown, Sub() f.BeginInvoke(Sub()
+                                                                     GetType(deviceF).GetMethod("cmdConfigTTyp2_Click", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(f, {f.cmdConfigTTyp2, EventArgs.Empty})
+                                                                     f.Unload()
+                                                                 End Sub)
+                         DEVICE1.Edit_Device(nr)
+                     End Sub)
+        Finally
+            ELS_4.AUTO_DB_BACKUP = True
+        End Try
+        Assert.Equal({"Hat das Gerät die Einstellung übernommen?", "Die Konfiguration wurde geschrieben."}, messages)
+    End Sub
+
     <Fact>
     Public Sub WriteDataWritesTheTimeZonesIntoTheDevice()
         Dim nr As Integer = PrepareDevice()
