@@ -94,7 +94,8 @@ Partial Friend Class deviceF
     End Sub
 
     Private Sub Get_PRO_IO_Config()
-        SPS1.Get_PRO_IO_Config_deviceF(IsProBSDevice, ar(DXS4_IDX), ar(DXI4_IDX))
+        ' DX_S4 and DX_I4 are numbers; the page reads their hex digits, as Config_PRO_IO sends them.
+        SPS1.Get_PRO_IO_Config_deviceF(IsProBSDevice, hex0(valI(ar(DXS4_IDX)), 4), hex0(valI(ar(DXI4_IDX)), 8))
     End Sub
 
     ''' <summary>

@@ -46,4 +46,33 @@ Public Class DeviceDialogTests
         Assert.Empty(cut)
     End Sub
 
+    ''' <summary>
+    ''' The configuration page of a Pro cylinder shows the times its row keeps: DX_S4 and DX_I4 are
+    ''' numbers whose hex digits hold them (as Config_PRO_IO sends them: hex0 of 4 and 8 places),
+    ''' here 1283 = &amp;H0503 (Ablauf 5, Expertensperre 3) and 50661890 = &amp;H03050A02 (Pulssperre 5);
+    ''' the page read the decimal digits as hex (18, 131, 102).
+    ''' </summary>
+    <Fact>
+    Public Sub ProCylinderPageShowsItsStoredTimes()
+        LoginForJobs(fx)
+        Const nr As Integer = 10815
+        Exec("delete from quadalin.Devices where DeviceNr=?", nr)
+        Exec("insert into quadalin.Devices values(?,'41','0000EA06',null,'127.0.0.1','1','R2 PRO',0,1000,1,0,0,0,null,1283,0,0,0,50661890,null,null,null,null,null,null,null,null,1,0,'1111111111111111',repeat('1',256),now(),'DBA',0)", nr)
+        Dim shown As String() = Nothing
+        Try
+            RunOnSta(Sub()
+                         ELS_4.deviceF_loaded = False
+                         Dim f As deviceF = Global.els4.My.MyProject.Forms.deviceF
+                         AddHandler f.Shown, Sub() f.BeginInvoke(Sub()
+                                                                     shown = {f.txtEdit(8).Text, f.txtEdit(12).Text, f.txtEdit(9).Text}
+                                                                     f.Unload()
+                                                                 End Sub)
+                         DEVICE1.Edit_Device(nr)
+                     End Sub)
+        Finally
+            Exec("delete from quadalin.Devices where DeviceNr=?", nr)
+        End Try
+        Assert.Equal({"5", "3", "5"}, shown)
+    End Sub
+
 End Class
