@@ -1024,7 +1024,7 @@ Err_Renamed: Return False
 
             .MaxDropDownItems = .ListCount
         End With
-        chkE1Text = Using1I(LG(1487), 2)
+        chkE1Text = Using1I(LG(1487), 1)
         chkEingang1.Text = chkE1Text
         lblSpecE1.Text = Using1I(LG(1488), 1) & " :"
         ' ItemData 0, 1, &H80 and &H81 are the stored extra-code bytes. ShowIOConfig maps them
@@ -1056,7 +1056,7 @@ Err_Renamed: Return False
             Next i8
             .MaxDropDownItems = .ListCount
         End With
-        chkE2Text = Using1I(LG(1487), 1)
+        chkE2Text = Using1I(LG(1487), 2)
         chkEingang2.Text = chkE2Text
         lblSpecE2.Text = Using1I(LG(1488), 2) & " :"
         With cbSpecE2
