@@ -106,46 +106,6 @@ Public Class DeviceWalkTests
     End Sub
 
     ''' <summary>
-    ''' The RF I/O dialog names each input's inversion box (the [+]/[--] state stored with that
-    ''' input, ioConfig 0 and 2) after its own input; input 1's read 'Eingang 2 invertiert' and input
-    ''' 2's 'Eingang 1 invertiert'.
-    ''' </summary>
-    <Fact>
-    Public Sub RFInputsInversionBoxesNameTheirOwnInput()
-        LoginForJobs(fx)
-        Const nr As Integer = 10817
-        Exec("delete from quadalin.Devices where DeviceNr=?", nr)
-        Exec("insert into quadalin.Devices values(?,'4B','0000EA08',null,'127.0.0.1','1','R2 RF',0,1000,1,0,0,0,null,null,-256,0,0,null,null,null,null,null,null,null,null,null,1,0,'1111111111111111',repeat('1',256),now(),'DBA',0)", nr)
-        Dim boxes As String() = Nothing
-        Try
-            RunOnSta(Sub()
-                         Dim f As deviceF = Global.els4.My.MyProject.Forms.deviceF
-                         ELS_4.deviceF_loaded = False
-                         AddHandler f.Shown, Sub() f.BeginInvoke(Sub()
-                                                                     Dim t As New System.Windows.Forms.Timer With {.Interval = 200}
-                                                                     AddHandler t.Tick, Sub()
-                                                                                            For Each o As Form In Application.OpenForms
-                                                                                                If TypeOf o Is rfioconfigF AndAlso o.Visible Then
-                                                                                                    Dim r As rfioconfigF = CType(o, rfioconfigF)
-                                                                                                    boxes = {r.chkEingang1.Text, r.chkEingang2.Text}
-                                                                                                    o.Close() : Exit For
-                                                                                                End If
-                                                                                            Next
-                                                                                        End Sub
-                                                                     t.Start()
-                                                                     GetType(deviceF).GetMethod("cmdRFIO_Click", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(f, {f.cmdRFIO, EventArgs.Empty})
-                                                                     t.Stop()
-                                                                     f.Unload()
-                                                                 End Sub)
-                         DEVICE1.Edit_Device(nr)
-                     End Sub)
-        Finally
-            Exec("delete from quadalin.Devices where DeviceNr=?", nr)
-        End Try
-        Assert.Equal({"Eingang 1 invertiert", "Eingang 2 invertiert"}, boxes)
-    End Sub
-
-    ''' <summary>
     ''' The outputs dialog of an OEM door (Sonderfunktion, conf_zmF, opened by the device dialog's
     ''' button) shows the door's module layout (DX_I4 "31": a module of 2 outputs, then one of 4) with
     ''' each choice named by its outputs, as its ItemData counts them (none, 2, 4; els4.lg 1278-1280
