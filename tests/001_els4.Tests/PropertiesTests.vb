@@ -43,4 +43,25 @@ Public Class PropertiesTests
         Assert.Equal(ELS_4.ELS4_INFO & "Einstellungen (1)", texts(4))
         Assert.Equal(ELS_4.ELS4_INFO & "Einstellungen (2)", texts(5))
     End Sub
+
+    ' With clients (MANDANTEN_VERSION, as Get_ELS_Config sets it for a licence of more than one
+    ' client) the dialog warns as it shows that its settings, which no client owns, apply to all
+    ' clients; the warning spoke of the persons of one type.
+    <Fact>
+    Public Sub ClientVersionWarnsThatTheSettingsApplyToAllClients()
+        LoginForJobs(fx)
+        Dim before As Integer = Len(LastMessage())
+        Try
+            RunOnSta(Sub()
+                         Dim m As els4F = MainWindow()
+                         ELS_4.MANDANTEN_VERSION = True      ' after the licence row its Shown reads
+                         Dim p As propertiesF = Global.els4.My.MyProject.Forms.propertiesF
+                         AddHandler p.Shown, Sub() p.BeginInvoke(Sub() p.cmdEsc.PerformClick())
+                         m.mFile_Properties.PerformClick()
+                     End Sub)
+        Finally
+            ELS_4.MANDANTEN_VERSION = False
+        End Try
+        Assert.Contains("Die Änderungen gelten für alle Mandanten.", Mid(LastMessage(), before + 1))
+    End Sub
 End Class
