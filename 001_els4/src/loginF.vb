@@ -288,6 +288,12 @@ Friend Class loginF
 		UnloadMode = UnloadModeEnum.ulUser
 	End Sub
 	
+	' Shown comes only at the first showing; the re-login (els4F Datei > Anmelden) shows the form
+	' again through Visible, and each showing is set up as the first.
+	Private Sub loginF_VisibleChanged(ByVal eventSender As Object, ByVal eventArgs As EventArgs) Handles MyBase.VisibleChanged
+		If Visible AndAlso InitDone Then loginF_Shown(Me, eventArgs)
+	End Sub
+	
 	Private Sub loginF_Load(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles MyBase.Load
 		' Guards against running setup twice. Disposed clears the flag.
 		If (loginF_loaded = True) Then Exit Sub

@@ -28,6 +28,28 @@ Public Class DateiMenuTests
         Assert.True(dlg.IsDisposed, "languageF still loaded" & vbLf & LastMessage())
     End Sub
 
+    ' Datei > Anmelden shows the login window again (loginF.Visible = True): each showing counts
+    ' its own three tries. Two failed tries before the first login left the count at 2, and the
+    ' first failed try of the re-login ended the program as 'dreimal fehlgeschlagen'.
+    <Fact>
+    Public Sub ReLoginCountsItsOwnThreeTries()
+        LoginAsDba(fx)
+        Dim before As Integer = Len(LastMessage())
+        RunOnSta(Sub()
+                     Dim f As New loginF
+                     f.Show()
+                     Application.DoEvents()
+                     For Each pw As String In {"falsch", "falsch", "", "falsch"}
+                         If pw = "" Then f.Visible = False : f.Visible = True : Continue For
+                         f.txtUsername.Text = "dba"
+                         f.txtPassword.Text = pw
+                         f.cmdLogin.PerformClick()
+                     Next
+                     f.Dispose()
+                 End Sub)
+        Assert.DoesNotContain(ELS_4.LG(1), Mid(LastMessage(), before + 1))
+    End Sub
+
     ' The heading named the PRO device type in place of its "#", not after it.
     <Fact>
     Public Sub BatteryDialogNamesTheDeviceTypeInItsHeading()
