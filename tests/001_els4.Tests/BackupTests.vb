@@ -64,7 +64,8 @@ Public Class BackupTests
                          AnswerFileDialog(CType(d, FileDialog), db, If(shown = 1, "openSaveButton", "cancelButton"))
                      End Sub)
             Assert.False(File.Exists(db))
-            Assert.Contains(using1S(ELS_4.LG(961), AddChr34(ELS_4.AppDir0)), Mid(LastMessage(), before + 1))
+            ' the refusal says why: the program folder (the live database's place), not a folder that can't be written
+            Assert.Contains("In das Programmverzeichnis " & AddChr34(ELS_4.AppDir0) & " kann nicht gesichert werden.", Mid(LastMessage(), before + 1))
         Finally
             File.Delete(db)
         End Try
