@@ -50,6 +50,20 @@ Public Class DateiMenuTests
         Assert.DoesNotContain(ELS_4.LG(1), Mid(LastMessage(), before + 1))
     End Sub
 
+    ' The device list's line in the status bar, which Datei > Drucken prints as the list's title
+    ' (Last_Edit), is worded as the first-commit note beside LG(289) words it.
+    <Fact>
+    Public Sub DeviceListTitleIsWordedAsItsNote()
+        LoginForJobs(fx)
+        Dim s As String = Nothing
+        RunOnSta(Sub()
+                     Dim m As els4F = MainWindow()
+                     m.Select_tv1("tvlv-geraet_X1", False, False)
+                     s = m.sb2.Items(0).Text
+                 End Sub)
+        Assert.Equal("Es wurden alle Geräte angezeigt.", s)
+    End Sub
+
     ' The heading named the PRO device type in place of its "#", not after it.
     <Fact>
     Public Sub BatteryDialogNamesTheDeviceTypeInItsHeading()
