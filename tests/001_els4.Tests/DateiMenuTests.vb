@@ -28,6 +28,42 @@ Public Class DateiMenuTests
         Assert.True(dlg.IsDisposed, "languageF still loaded" & vbLf & LastMessage())
     End Sub
 
+    ' Datei > Anmelden shows the login window again (loginF.Visible = True): each showing counts
+    ' its own three tries. Two failed tries before the first login left the count at 2, and the
+    ' first failed try of the re-login ended the program as 'dreimal fehlgeschlagen'.
+    <Fact>
+    Public Sub ReLoginCountsItsOwnThreeTries()
+        LoginAsDba(fx)
+        Dim before As Integer = Len(LastMessage())
+        RunOnSta(Sub()
+                     Dim f As New loginF
+                     f.Show()
+                     Application.DoEvents()
+                     For Each pw As String In {"falsch", "falsch", "", "falsch"}
+                         If pw = "" Then f.Visible = False : f.Visible = True : Continue For
+                         f.txtUsername.Text = "dba"
+                         f.txtPassword.Text = pw
+                         f.cmdLogin.PerformClick()
+                     Next
+                     f.Dispose()
+                 End Sub)
+        Assert.DoesNotContain(ELS_4.LG(1), Mid(LastMessage(), before + 1))
+    End Sub
+
+    ' The device list's line in the status bar, which Datei > Drucken prints as the list's title
+    ' (Last_Edit), is worded as the first-commit note beside LG(289) words it.
+    <Fact>
+    Public Sub DeviceListTitleIsWordedAsItsNote()
+        LoginForJobs(fx)
+        Dim s As String = Nothing
+        RunOnSta(Sub()
+                     Dim m As els4F = MainWindow()
+                     m.Select_tv1("tvlv-geraet_X1", False, False)
+                     s = m.sb2.Items(0).Text
+                 End Sub)
+        Assert.Equal("Es wurden alle Geräte angezeigt.", s)
+    End Sub
+
     ' The heading named the PRO device type in place of its "#", not after it.
     <Fact>
     Public Sub BatteryDialogNamesTheDeviceTypeInItsHeading()
