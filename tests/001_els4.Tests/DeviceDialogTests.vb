@@ -25,19 +25,13 @@ Public Class DeviceDialogTests
         Dim heading As String = Nothing
         Dim cut As New List(Of String)
         Try
-            RunOnSta(Sub()
-                         ELS_4.deviceF_loaded = False
-                         Dim f As deviceF = Global.els4.My.MyProject.Forms.deviceF
-                         AddHandler f.Shown, Sub() f.BeginInvoke(Sub()
-                                                                     heading = f.lblAction.Text
-                                                                     For i As Integer = 25 To 28
-                                                                         Dim l As Label = f.lblEdit(i)
-                                                                         If l.Text = "" OrElse TextRenderer.MeasureText(l.Text, l.Font, Size.Empty, TextFormatFlags.NoPadding).Width > l.Width Then cut.Add(i & ": " & l.Text)
-                                                                     Next
-                                                                     f.Unload()
-                                                                 End Sub)
-                         DEVICE1.Edit_Device(nr)
-                     End Sub)
+            RunOnSta(Sub() EditDevice(nr, Sub(f)
+                                              heading = f.lblAction.Text
+                                              For i As Integer = 25 To 28
+                                                  Dim l As Label = f.lblEdit(i)
+                                                  If l.Text = "" OrElse TextRenderer.MeasureText(l.Text, l.Font, Size.Empty, TextFormatFlags.NoPadding).Width > l.Width Then cut.Add(i & ": " & l.Text)
+                                              Next
+                                          End Sub))
         Finally
             Exec("delete from quadalin.Devices where DeviceNr=?", nr)
             Exec("delete from quadalin.Device_History where DeviceNr=?", nr)
@@ -60,15 +54,7 @@ Public Class DeviceDialogTests
         Exec("insert into quadalin.Devices values(?,'41','0000EA06',null,'127.0.0.1','1','R2 PRO',0,1000,1,0,0,0,null,1283,0,0,0,50661890,null,null,null,null,null,null,null,null,1,0,'1111111111111111',repeat('1',256),now(),'DBA',0)", nr)
         Dim shown As String() = Nothing
         Try
-            RunOnSta(Sub()
-                         ELS_4.deviceF_loaded = False
-                         Dim f As deviceF = Global.els4.My.MyProject.Forms.deviceF
-                         AddHandler f.Shown, Sub() f.BeginInvoke(Sub()
-                                                                     shown = {f.txtEdit(8).Text, f.txtEdit(12).Text, f.txtEdit(9).Text}
-                                                                     f.Unload()
-                                                                 End Sub)
-                         DEVICE1.Edit_Device(nr)
-                     End Sub)
+            RunOnSta(Sub() EditDevice(nr, Sub(f) shown = {f.txtEdit(8).Text, f.txtEdit(12).Text, f.txtEdit(9).Text}))
         Finally
             Exec("delete from quadalin.Devices where DeviceNr=?", nr)
         End Try

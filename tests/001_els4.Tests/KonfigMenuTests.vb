@@ -145,6 +145,7 @@ Public Class KonfigMenuTests
                                                             End Sub)
                      m.mEdit_EditMode_New.PerformClick()
                      PumpUntil(Function() row IsNot Nothing, 20)
+                     s.Dispose()                                 ' the cancelled selection stays loaded in the program
                  End Sub)
         Assert.Equal("ACM (" & DEVICE1.xDeviceTypen(&H31) & ")", row)
     End Sub

@@ -50,22 +50,18 @@ Public Class PortModemTests
         Dim button As String = Nothing, fields As String = Nothing
         Try
             RunOnSta(Sub()
-                         ELS_4.deviceF_loaded = False
-                         Dim f As deviceF = Global.els4.My.MyProject.Forms.deviceF
                          Dim m As modemparaF = Global.els4.My.MyProject.Forms.modemparaF
                          AddHandler m.Shown, Sub() m.BeginInvoke(Sub()
                                                                      fields = m.lblPara(0).Text & " " & m.txtPara(0).Text & " | " & m.lblPara(1).Text & " " & m.txtPara(1).Text
                                                                      m.cmdEsc.PerformClick()
                                                                  End Sub)
-                         AddHandler f.Shown, Sub() f.BeginInvoke(Sub()
-                                                                     button = f.cmdGetVersion.Text
-                                                                     ' what the button runs for a modem (deviceF.cmdGetVersion_Click)
-                                                                     m.Tag = CStr(nr)
-                                                                     m.ShowDialog()
-                                                                     m.Unload()
-                                                                     f.Unload()
-                                                                 End Sub)
-                         DEVICE1.Edit_Device(nr)
+                         EditDevice(nr, Sub(f)
+                                            button = f.cmdGetVersion.Text
+                                            ' what the button runs for a modem (deviceF.cmdGetVersion_Click)
+                                            m.Tag = CStr(nr)
+                                            m.ShowDialog()
+                                            m.Unload()
+                                        End Sub)
                      End Sub)
         Finally
             Exec("delete from quadalin.Devices where DeviceNr=?", nr)

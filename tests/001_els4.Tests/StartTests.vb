@@ -325,6 +325,20 @@ Public Module Els4Test
             Thread.Sleep(20)
         Loop
     End Sub
+
+    ''' <summary>
+    ''' The device dialog of device nr, opened as a double click on its row opens it (Edit_Device,
+    ''' a new dialog on this thread): onShown runs in it as it shows, then it is closed.
+    ''' </summary>
+    Friend Sub EditDevice(ByVal nr As Integer, ByVal onShown As Action(Of deviceF))
+        ELS_4.deviceF_loaded = False
+        Dim f As deviceF = Global.els4.My.MyProject.Forms.deviceF
+        AddHandler f.Shown, Sub() f.BeginInvoke(Sub()
+                                                   onShown(f)
+                                                   f.Unload()
+                                               End Sub)
+        DEVICE1.Edit_Device(nr)
+    End Sub
 End Module
 
 Public Class StartFixture

@@ -73,8 +73,7 @@ Public Class DevicePollTests
             ' the doors restarted (devsim again on its port): their TCP connection is gone, the line
             ' connects anew and reads the next card (xsock's PortOpen stayed True over the dead
             ' socket, and every poll failed with "The socket has been shut down")
-            sim.StandardInput.WriteLine("quit")
-            If Not sim.WaitForExit(5000) Then sim.Kill()
+            StopSim(sim)
             sim = StartSim("/dev=32000012AC /dev=12000012B0", port)
             sim.StandardInput.WriteLine("card 0C55667799")
             Assert.Equal("ok", sim.StandardOutput.ReadLine())
@@ -84,8 +83,7 @@ Public Class DevicePollTests
             Clean()
             DEVICE1.Execute_OnlineCmd("", "", "RD", 0, 0, "")
             CloseLine(LineNr, dir)
-            sim.StandardInput.WriteLine("quit")
-            If Not sim.WaitForExit(5000) Then sim.Kill()
+            StopSim(sim)
         End Try
     End Sub
 
@@ -170,8 +168,7 @@ Public Class DevicePollTests
                 WSQLLINE.SQL_ExecSqlStatement(q, 100, False, True)
             Next
             SeedTests.StopLine(LineNr, dir)
-            sim.StandardInput.WriteLine("quit")
-            If Not sim.WaitForExit(5000) Then sim.Kill()
+            StopSim(sim)
         End Try
     End Sub
 
@@ -221,8 +218,7 @@ Public Class DevicePollTests
                 WSQLLINE.SQL_ExecSqlStatement(q, 100, False, True)
             Next
             SeedTests.StopLine(LineNr, dir)
-            sim.StandardInput.WriteLine("quit")
-            If Not sim.WaitForExit(5000) Then sim.Kill()
+            StopSim(sim)
         End Try
     End Sub
 

@@ -49,6 +49,12 @@ Friend Module LineTest
         Return sim
     End Function
 
+    ''' <summary>devsim ended with its console's quit (killed after 5 s).</summary>
+    Sub StopSim(ByVal sim As Process)
+        sim.StandardInput.WriteLine("quit")
+        If Not sim.WaitForExit(5000) Then sim.Kill()
+    End Sub
+
     ''' <summary>The line's main loop, every 100 ms, while busy holds, for at most seconds.</summary>
     Sub RunLineWhile(ByVal seconds As Integer, ByVal busy As Func(Of Boolean))
         Dim t As Date = Now

@@ -83,8 +83,7 @@ Public Class SeedTests
         Finally
             CleanPoll(DevNr)
             StopLine(LineNr, dir)
-            sim.StandardInput.WriteLine("quit")
-            If Not sim.WaitForExit(5000) Then sim.Kill()
+            StopSim(sim)
         End Try
     End Sub
 
@@ -125,8 +124,7 @@ Public Class SeedTests
                 WSQLLINE.SQL_ExecSqlStatement(q, 100, False, True)
             Next
             StopLine(LineNr, dir)
-            sim.StandardInput.WriteLine("quit")
-            If Not sim.WaitForExit(5000) Then sim.Kill()
+            StopSim(sim)
         End Try
     End Sub
 
