@@ -118,6 +118,7 @@ Public Class PersonJobsTests
                          Dim m As els4F = ShowPersonList()
                          ELS_4.MAX_PERSON = 1000                ' after the main window's start read the licence row
                          ELS_4.PRO_TRSMODE_INTELLIGENT = True
+                         ELS_4.selectF_loaded = False                ' this thread's selection is a new one
                          Dim s As selectF = Global.els4.My.MyProject.Forms.selectF
                          AddHandler s.Shown, Sub() s.BeginInvoke(Sub()
                                                                      For Each it As ListViewItem In s.lvSelect.ListItems
@@ -181,6 +182,7 @@ Public Class PersonJobsTests
                          AddHandler s.FormClosed, Sub() done = True
                          m.mEdit_EditMode_New.PerformClick()
                          PumpUntil(Function() done, 30)
+                         s.Dispose()                                 ' the program keeps the selection loaded
                      End Sub)
         Finally
             ELS_4.MAX_PERSON = 0
