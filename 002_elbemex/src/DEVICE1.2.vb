@@ -461,6 +461,7 @@ Partial Module DEVICE1
         Else
             ret = USING1S(lg(94), LeserNameX(xDevice(DeviceIndex)))
         End If
+        onlineF.AddToText(ret, 9, False, False)
 
         '----------------------------
 

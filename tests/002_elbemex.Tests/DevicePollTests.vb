@@ -222,4 +222,40 @@ Public Class DevicePollTests
         End Try
     End Sub
 
+    ''' <summary>
+    ''' R2 with "1" (001's device dialog sets a door active) for a door of the line logs lg(93),
+    ''' "... ist aktiv", as R1 with a parameter does; the line built the text and never logged it.
+    ''' </summary>
+    <Fact>
+    Public Sub DoorSetActiveIsLogged()
+        Const LineNr As Integer = 99, DevNr As Integer = 10860
+        Dim port As Integer = 10091
+        Dim sim As Process = StartSim("/dev=32000099AC", port)
+        Dim dir As String = SeedTests.StartLine(LineNr, "")
+        Dim f As onlineF = elbemex.My.MyProject.Forms.onlineF
+        Dim clean() As String = {"delete from quadalin.OnlineCmd where LineNr=" & LineNr, "delete from quadalin.OnlineStat where DeviceNr=" & DevNr, "delete from quadalin.Devices where DeviceNr=" & DevNr}
+        Try
+            For Each q As String In clean
+                WSQLLINE.SQL_ExecSqlStatement(q, 100, False, True)
+            Next
+            Assert.True(WSQLLINE.SQL_ExecSqlStatement("insert into quadalin.Devices values(" & DevNr & ",'32','000099AC',null,'127.0.0.1','" & port & "','w99door'," & LineNr & ",1000,0,0,0,null,null,null,-256,0,0,null,null,null,null,null,null,null,null,null,1,0,'" & New String("1"c, 16) & "','" & New String("1"c, 256) & "',now(*),'DBA',0)", 0, False, True), "insert " & WSQLLINE.LastSqlError)
+            Assert.True(DEVICE1.Execute_OnlineCmd("", "", "RD", 0, 0, ""), "RD" & vbLf & f.txt1.Text)
+            ' the row as 001's Send_OnlineCmd("R2", DeviceNr, 0, "1", ...) queues it
+            Assert.True(WSQLLINE.SQL_ExecSqlStatement("insert into quadalin.OnlineCmd values(null,2," & LineNr & ",now(*),'R2'," & DevNr & ",0,'1')", 0, False, True), "insert " & WSQLLINE.LastSqlError)
+            f.txt1.Clear()
+            Dim err1 As Boolean
+            RunLineWhile(20, Function()
+                                 ONLINE1.Counter5 = True
+                                 Return ONLINE1.Get_Field("quadalin.OnlineCmd", "count(*)", "where LineNr=" & LineNr, err1) <> "0"
+                             End Function)
+            Assert.Contains("<w99door> [Geräte-Nr.: " & DevNr & "] ist aktiv", f.txt1.Text)
+        Finally
+            For Each q As String In clean
+                WSQLLINE.SQL_ExecSqlStatement(q, 100, False, True)
+            Next
+            SeedTests.StopLine(LineNr, dir)
+            StopSim(sim)
+        End Try
+    End Sub
+
 End Class
