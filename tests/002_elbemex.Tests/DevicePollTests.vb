@@ -229,7 +229,7 @@ Public Class DevicePollTests
     <Fact>
     Public Sub DoorSetActiveIsLogged()
         Const LineNr As Integer = 99, DevNr As Integer = 10860
-        Dim port As Integer = 10091
+        Dim port As Integer
         Dim sim As Process = StartSim("/dev=32000099AC", port)
         Dim dir As String = SeedTests.StartLine(LineNr, "")
         Dim f As onlineF = elbemex.My.MyProject.Forms.onlineF
