@@ -89,13 +89,54 @@ Partial Friend Class deviceF
         Check_SPS_Config = SPS1.Check_SPS_Config_deviceF(ELS_4.device.DeviceTyp.Value, SPS_ConfigNr, zx, SPS_changed)
     End Function
 
+    ''' <summary>
+    ''' The PTG page; cbSPSConfig (hidden) gets the one entry Steuerung konfigurieren asks for.
+    ''' </summary>
     Private Sub Get_PTG_IO_Config()
         SPS1.Get_PTG_IO_Config_deviceF(ar(DXC1_IDX))
+        cbSPSConfig.Items.Clear()
+        cbSPSConfig.Items.Add(ELS_4.LG(494))
+        cbSPSConfig.SelectedIndex = 0
     End Sub
 
+    ''' <summary>
+    ''' The Pro page with the fields Check_PRO_IO_Config8_deviceF reads back, each Tag the value
+    ''' loaded: cbSPSConfig the alarm relay mode (DX_I4's first byte; a BSL keeps modes 3 and 4,
+    ''' office time, at places 2 and 3), chkLPMode its last byte (2), a BSL's office time zone
+    ''' (DXOD_S2), the others' battery parameter set (DXOD_S1 0-3 as #1-#4, else ---).
+    ''' </summary>
     Private Sub Get_PRO_IO_Config()
+        Dim x8 As String = hex0(valI(ar(DXI4_IDX)), 8)
+        Dim m As Integer = valHexStrI(Mid(x8, 1, 2))
+        Dim s As String = ""
         ' DX_S4 and DX_I4 are numbers; the page reads their hex digits, as Config_PRO_IO sends them.
-        SPS1.Get_PRO_IO_Config_deviceF(IsProBSDevice, hex0(valI(ar(DXS4_IDX)), 4), hex0(valI(ar(DXI4_IDX)), 8))
+        SPS1.Get_PRO_IO_Config_deviceF(IsProBSDevice, hex0(valI(ar(DXS4_IDX)), 4), x8)
+        cbSPSConfig.Items.Clear()
+        For Each t As String In If(IsBslDevice, {"0", "1", "3", "4"}, {"0", "1", "2", "3"})
+            cbSPSConfig.Items.Add(t)
+        Next
+        cbSPSConfig.SelectedIndex = cbSPSConfig.Items.IndexOf(CStr(m))
+        CType(cbSPSConfig, Control).Tag = CStr(cbSPSConfig.SelectedIndex)
+        lblEdit(FTKL_IDX).Text = ELS_4.LG(1172) & " :"
+        lblEdit(FTKL_IDX).Visible = True
+        cbSPSConfig.Visible = True
+        chkLPMode.Checked = (Mid(x8, 7, 2) = "02")
+        chkLPMode.Tag = CStr(ELS4_FCT.CBoolToAbsI(chkLPMode.Checked) * 2)
+        chkLPMode.Visible = True
+        If IsBslDevice Then
+            If Not DEVICE1.Get_DeviceOtherData(ELS_4.device.DeviceNr, 200, "DXOD_S2", s, "32") Then Exit Sub
+            txtOfficeZE.Text = s
+            CType(txtOfficeZE, Control).Tag = s
+            lblOfficeZE.Visible = (m = 3 Or m = 4)
+            txtOfficeZE.Visible = lblOfficeZE.Visible
+        Else
+            If Not DEVICE1.Get_DeviceOtherData(ELS_4.device.DeviceNr, 200, "DXOD_S1", s, "0") Then Exit Sub
+            m = valI(s)
+            cbBattDepassiv.SelectedIndex = If(m >= 0 And m <= 3, m + 1, 0)
+            CType(cbBattDepassiv, Control).Tag = CStr(cbBattDepassiv.SelectedIndex)
+            lblBattDepassiv.Visible = True
+            cbBattDepassiv.Visible = True
+        End If
     End Sub
 
     ''' <summary>

@@ -210,4 +210,48 @@ Public Class SpsConfigTests
         Assert.Equal("10 30 50 100 3", times)
     End Sub
 
+    ''' <summary>
+    ''' Steuerung konfigurieren of a Pro cylinder (type 41) and a PTG reader (type 18), their pages
+    ''' unchanged, goes out to the device (a UDP port of 127.0.0.1 that receives and doesn't
+    ''' answer, as devsim plays neither protocol), which then is reported unreachable (LG 749). The
+    ''' cylinder's page shows what its row keeps: DX_I4 &amp;H03050A02, alarm relay mode 3 and LP
+    ''' mode; no battery set stored, #1. Both were refused with LG 161 (no configuration), as
+    ''' cbSPSConfig stayed empty for them.
+    ''' </summary>
+    <Fact>
+    Public Sub ConfigureSendsTheProAndPtgPages()
+        LoginForJobs(fx)
+        DC.xSock1.ConnectTimeout = 10
+        Dim u As New UdpClient(New IPEndPoint(IPAddress.Loopback, 0))
+        Dim port As String = CStr(CType(u.Client.LocalEndPoint, IPEndPoint).Port)
+        Dim before As Integer = Len(LastMessage())
+        Dim page As String = Nothing
+        Dim sent As New List(Of Boolean)
+        Dim bf As Reflection.BindingFlags = Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance
+        Exec("delete from quadalin.Devices where DeviceNr in (10880,10881)")
+        Exec("insert into quadalin.Devices values(10880,'41','0000EA07',null,'127.0.0.1',?,'R2 PRO',0,1000,1,0,0,0,null,1283,0,0,0,50661890,null,null,null,null,null,null,null,null,1,0,'1111111111111111',repeat('1',256),now(),'DBA',0)", port)
+        Exec("insert into quadalin.Devices values(10881,'18','0000EA08',null,'127.0.0.1',?,'R2 PTG',0,1000,1,0,0,0,null,0,0,0,0,0,null,null,null,null,'0A141E280500',null,null,null,1,0,'1111111111111111',repeat('1',256),now(),'DBA',0)", port)
+        Try
+            For Each nr As Integer In {10880, 10881}
+                RunOnSta(Sub() EditDevice(nr, Sub(f)
+                                                  If nr = 10880 Then page = f.cbSPSConfig.Text & " " & f.chkLPMode.Checked & " " & f.cbBattDepassiv.Text
+                                                  GetType(deviceF).GetMethod("cmdConfigSPS_Click", bf).Invoke(f, {f.cmdConfigSPS, EventArgs.Empty})
+                                              End Sub))
+                sent.Add(u.Available > 0)
+                Do While u.Available > 0
+                    u.Receive(Nothing)
+                Loop
+            Next
+        Finally
+            u.Close()
+            Exec("delete from quadalin.Device_History where DeviceNr in (10880,10881)")
+            Exec("delete from quadalin.Devices where DeviceNr in (10880,10881)")
+        End Try
+        Dim shown As String = Mid(LastMessage(), before + 1)
+        Assert.Equal("3 True #1", page)
+        Assert.DoesNotContain(ELS_4.LG(161), shown)
+        Assert.Equal({True, True}, sent)
+        Assert.Equal(2, Split(shown, ELS_4.LG(749)).Length - 1)
+    End Sub
+
 End Class
