@@ -128,7 +128,7 @@ Partial Friend Class deviceF
             txtOfficeZE.Text = s
             CType(txtOfficeZE, Control).Tag = s
             lblOfficeZE.Visible = (m = 3 Or m = 4)
-            txtOfficeZE.Visible = lblOfficeZE.Visible
+            txtOfficeZE.Visible = (m = 3 Or m = 4)
         Else
             If Not DEVICE1.Get_DeviceOtherData(ELS_4.device.DeviceNr, 200, "DXOD_S1", s, "0") Then Exit Sub
             m = valI(s)
