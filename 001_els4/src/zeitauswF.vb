@@ -1461,6 +1461,8 @@ bailout:
                     cbName.ItemData(l1) = lDsNr
                 End If
             End With
+            ' The wait cursor goes first, or cbName_ClickX would keep the previous person's rows.
+            MousePointer = 0
             ' A successful search always adds at least one name, so index 0 exists.
             cbName.ListIndex = 0
             With searchstammF

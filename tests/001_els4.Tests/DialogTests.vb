@@ -8,8 +8,9 @@ Imports els4
 ' The dialogs of els4 that failed in use, each run from what its menu item or button runs, behind
 ' the demo licence where that disables the menu item: the new-events window after Ereignisse
 ' lesen (against the device stand-in stubs/devsim playing an ACM door device on 127.0.0.1),
-' Zeitauswertung with its Excel export (the Excel stand-in), the journal's delete after a
-' cancelled search, the device dialog's OK for a new ACM device and its IP page.
+' Zeitauswertung with its Excel export (the Excel stand-in) and without the rows of the person
+' before a search, the journal's delete after a cancelled search, the device dialog's OK for a
+' new ACM device and its IP page.
 Public Class DialogTests
     Implements IClassFixture(Of StartFixture)
 
@@ -169,6 +170,59 @@ Public Class DialogTests
         ' the person's row with the month's total of the two bookings
         Assert.Contains("Zeittest", book)
         Assert.Contains("08:30", book)
+    End Sub
+
+    <Fact>
+    Public Sub ZeitauswertungSearchForAnotherPersonDropsTheShownRows()
+        Login()
+        Const A As Integer = 9890, B As Integer = 9891
+        For Each nr As Integer In {A, B}
+            Exec("delete from quadalin.Ereignisse where StammNr=?", nr)
+            Exec("delete from quadalin.Ereignis_Infos where StammNr=?", nr)
+            Exec("delete from quadalin.Stamms where StammNr=?", nr)
+            Exec("insert into quadalin.Stamms (StammNr, StammTyp, TransponderTyp, TransponderSNr, KartenNr, Name, Vorname, ZE_Buchung_Ok, MandantNr, LetzteAenderung_von) values (?, '01', '01', ?, ?, ?, 'Q', 1, 0, 'DBA')",
+                 nr, "7E95" & nr, CStr(nr), If(nr = A, "Zeitalt", "Zeitneu"))
+        Next
+        ' a come and a go of today for A
+        Exec("insert into quadalin.Ereignis_Infos (EreignisDatum, StammNr, KartenNr, EreignisInfo, MandantNr) values (now(), ?, ?, 'Zeitalt Q', 0)", A, CStr(A))
+        For Each bk As String() In {New String() {"08:00", "1"}, New String() {"16:30", "2"}}
+            Exec("insert into quadalin.Ereignisse (SystemDatum, EreignisDatum, EreignisNr, DeviceNr, StammNr, EreignisInfoNr, ZE_Buchung, MandantNr) select now(), ?, 128, 0, ?, max(EreignisInfoNr), ?, 0 from quadalin.Ereignis_Infos where StammNr=?",
+                 Now.ToString("yyyy-MM-dd ") & bk(0) & ":00", A, CInt(bk(1)), A)
+        Next
+        Dim before As Integer, name As String = Nothing, after As Integer = -1
+        Try
+            ' A's Anzeigen, then Suchen for B
+            RunOnSta(Sub()
+                         MainWindow()
+                         ELS_4.zeitauswF_loaded = False : ELS_4.searchstammF_loaded = False   ' this thread's forms are new ones
+                         Dim f As zeitauswF = Global.els4.My.MyProject.Forms.zeitauswF
+                         Dim s As searchstammF = Global.els4.My.MyProject.Forms.searchstammF
+                         f.Tag = CStr(A)
+                         AddHandler s.Shown, Sub() s.BeginInvoke(Sub()
+                                                                    s.txt1(0).Text = "Zeitneu"
+                                                                    s.cmdOk.PerformClick()
+                                                                    s.cmdOk.PerformClick()
+                                                                End Sub)
+                         AddHandler f.Shown, Sub() f.BeginInvoke(Sub()
+                                                                    f.cmdOk.PerformClick()
+                                                                    before = f.lvZA.Count
+                                                                    f.cmdSearch.PerformClick()
+                                                                    name = f.cbName.Text
+                                                                    after = f.lvZA.Count
+                                                                    f.Unload()
+                                                                End Sub)
+                         Application.Run(f)
+                     End Sub)
+        Finally
+            For Each nr As Integer In {A, B}
+                Exec("delete from quadalin.Ereignisse where StammNr=?", nr)
+                Exec("delete from quadalin.Ereignis_Infos where StammNr=?", nr)
+                Exec("delete from quadalin.Stamms where StammNr=?", nr)
+            Next
+        End Try
+        Assert.True(before > 0, LastMessage())
+        Assert.Contains("Zeitneu", name)
+        Assert.Equal(0, after)
     End Sub
 
     <Fact>
