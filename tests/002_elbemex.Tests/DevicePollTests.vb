@@ -183,43 +183,22 @@ Public Class DevicePollTests
     <Fact>
     Public Sub NetworkModuleCheckNamesWhatItSets()
         Const LineNr As Integer = 94, DevNr As Integer = 10934
-        Dim port As Integer
-        Dim sim As Process = StartSim("/dev=32000093A4", port, 19000)
-        Dim dir As String = SeedTests.StartLine(LineNr, "")
-        Dim f As onlineF = elbemex.My.MyProject.Forms.onlineF
-        Dim clean() As String = {"delete from quadalin.OnlineCmd where LineNr=" & LineNr, "delete from quadalin.OnlineStat where DeviceNr=" & DevNr, "delete from quadalin.Devices where DeviceNr=" & DevNr}
-        Try
-            For Each q As String In clean
-                WSQLLINE.SQL_ExecSqlStatement(q, 100, False, True)
-            Next
-            ' subnet mask 255.255.255.0, gateway 127.0.0.254; the module's key as 001 stores it
-            Assert.True(WSQLLINE.SQL_ExecSqlStatement("insert into quadalin.Devices values(" & DevNr & ",'32','000093A4',null,'127.0.0.1','" & port & "','w4 NM-Tür'," & LineNr & ",1000,0,2,0,null,null,null,-256,2130706686,0,null,null,null,null,null,null,null,'C0000000010000" & THREADS1.EncryptELS2(New dalvobex.FUNCTIONS.clsAESub.AES128().AES(True)) & "',null,1,0,'" & New String("1"c, 16) & "','" & New String("1"c, 256) & "',now(*),'DBA',0)", 0, False, True), "insert " & WSQLLINE.LastSqlError)
-            Assert.True(DEVICE1.Execute_OnlineCmd("", "", "RD", 0, 0, ""), "RD" & vbLf & f.txt1.Text)
-            ' the module's reader link as 001's NetManager configuration writes it for a ComServer
-            Dim x As CONFIG.DeviceType = DEVICE1.xDevice(DEVICE1.Get_DeviceIndex(DevNr)), a As String = ""
-            x.DeviceTyp = x.TheklaTyp : x.DeviceSNr = x.TheklaSNr : x.IsUdp2Device = False : x.Port = "19000"
-            ONLINE1.dalbevio.Set_EpromAddr(7, -1)
-            ONLINE1.dalbevio.Set_EpromHexBuf("32000093A4001A")
-            Assert.True(DC.Send_DalbeVio(x, "S_", -1, 2, a, False), a)
-            For Each v As String In {"'R1'," & DevNr & ",0,'1'", "'R1',0,0,null", "'R3'," & DevNr & ",0,null"}
-                Assert.True(WSQLLINE.SQL_ExecSqlStatement("insert into quadalin.OnlineCmd values(null,2," & LineNr & ",now(*)," & v & ")", 0, False, True), "insert " & WSQLLINE.LastSqlError)
-            Next
-            f.txt1.Clear()
-            Dim err1 As Boolean
-            RunLineWhile(30, Function()
-                                 ONLINE1.Counter5 = True
-                                 Return ONLINE1.Get_Field("quadalin.OnlineCmd", "count(*)", "where LineNr=" & LineNr, err1) <> "0"
-                             End Function)
-            For Each t As String In {"] - Leser: 32.000093A4 -> 32000093A4", "] - Subnetzmaske: 255.0.0.0 -> 255.255.255.0", "] - Gateway: 0.0.0.0 -> 127.0.0.254", "Netzwerkmodule wurden geprüft"}
-                Assert.True(f.txt1.Text.Contains(t), f.txt1.Text)
-            Next
-        Finally
-            For Each q As String In clean
-                WSQLLINE.SQL_ExecSqlStatement(q, 100, False, True)
-            Next
-            SeedTests.StopLine(LineNr, dir)
-            StopSim(sim)
-        End Try
+        WorkQueueOfLine(LineNr, DevNr, "/dev=32000093A4", 19000,
+                        Function(port) "insert into quadalin.Devices values(" & DevNr & ",'32','000093A4',null,'127.0.0.1','" & port & "','w4 NM-Tür'," & LineNr & ",1000,0,2,0,null,null,null,-256,2130706686,0,null,null,null,null,null,null,null,'C0000000010000" & THREADS1.EncryptELS2(New dalvobex.FUNCTIONS.clsAESub.AES128().AES(True)) & "',null,1,0,'" & New String("1"c, 16) & "','" & New String("1"c, 256) & "',now(*),'DBA',0)",
+                        Sub()
+                            ' the module's reader link as 001's NetManager configuration writes it for a ComServer
+                            Dim x As CONFIG.DeviceType = DEVICE1.xDevice(DEVICE1.Get_DeviceIndex(DevNr)), a As String = ""
+                            x.DeviceTyp = x.TheklaTyp : x.DeviceSNr = x.TheklaSNr : x.IsUdp2Device = False : x.Port = "19000"
+                            ONLINE1.dalbevio.Set_EpromAddr(7, -1)
+                            ONLINE1.dalbevio.Set_EpromHexBuf("32000093A4001A")
+                            Assert.True(DC.Send_DalbeVio(x, "S_", -1, 2, a, False), a)
+                        End Sub,
+                        {"'R1'," & DevNr & ",0,'1'", "'R1',0,0,null", "'R3'," & DevNr & ",0,null"},
+                        Sub(log)
+                            For Each t As String In {"] - Leser: 32.000093A4 -> 32000093A4", "] - Subnetzmaske: 255.0.0.0 -> 255.255.255.0", "] - Gateway: 0.0.0.0 -> 127.0.0.254", "Netzwerkmodule wurden geprüft"}
+                                Assert.True(log.Contains(t), log)
+                            Next
+                        End Sub)
     End Sub
 
     ''' <summary>
@@ -229,8 +208,24 @@ Public Class DevicePollTests
     <Fact>
     Public Sub DoorSetActiveIsLogged()
         Const LineNr As Integer = 99, DevNr As Integer = 10860
+        ' the row as 001's Send_OnlineCmd("R2", DeviceNr, 0, "1", ...) queues it
+        WorkQueueOfLine(LineNr, DevNr, "/dev=32000099AC", 0,
+                        Function(port) "insert into quadalin.Devices values(" & DevNr & ",'32','000099AC',null,'127.0.0.1','" & port & "','w99door'," & LineNr & ",1000,0,0,0,null,null,null,-256,0,0,null,null,null,null,null,null,null,null,null,1,0,'" & New String("1"c, 16) & "','" & New String("1"c, 256) & "',now(*),'DBA',0)",
+                        Sub()
+                        End Sub,
+                        {"'R2'," & DevNr & ",0,'1'"},
+                        Sub(log) Assert.Contains("<w99door> [Geräte-Nr.: " & DevNr & "] ist aktiv", log))
+    End Sub
+
+    ''' <summary>
+    ''' Line LineNr started beside devsim (devs, its NetManager on port thk), the door DevNr stored
+    ''' with row (given devsim's port) and read by the line (RD); after prepare, the queue's rows
+    ''' are worked until the queue is empty and check gets the line window's log. The line's queue
+    ''' and the door's rows are cleared before and after.
+    ''' </summary>
+    Private Shared Sub WorkQueueOfLine(ByVal LineNr As Integer, ByVal DevNr As Integer, ByVal devs As String, ByVal thk As Integer, ByVal row As Func(Of Integer, String), ByVal prepare As Action, ByVal queued() As String, ByVal check As Action(Of String))
         Dim port As Integer
-        Dim sim As Process = StartSim("/dev=32000099AC", port)
+        Dim sim As Process = StartSim(devs, port, thk)
         Dim dir As String = SeedTests.StartLine(LineNr, "")
         Dim f As onlineF = elbemex.My.MyProject.Forms.onlineF
         Dim clean() As String = {"delete from quadalin.OnlineCmd where LineNr=" & LineNr, "delete from quadalin.OnlineStat where DeviceNr=" & DevNr, "delete from quadalin.Devices where DeviceNr=" & DevNr}
@@ -238,17 +233,19 @@ Public Class DevicePollTests
             For Each q As String In clean
                 WSQLLINE.SQL_ExecSqlStatement(q, 100, False, True)
             Next
-            Assert.True(WSQLLINE.SQL_ExecSqlStatement("insert into quadalin.Devices values(" & DevNr & ",'32','000099AC',null,'127.0.0.1','" & port & "','w99door'," & LineNr & ",1000,0,0,0,null,null,null,-256,0,0,null,null,null,null,null,null,null,null,null,1,0,'" & New String("1"c, 16) & "','" & New String("1"c, 256) & "',now(*),'DBA',0)", 0, False, True), "insert " & WSQLLINE.LastSqlError)
+            Assert.True(WSQLLINE.SQL_ExecSqlStatement(row(port), 0, False, True), "insert " & WSQLLINE.LastSqlError)
             Assert.True(DEVICE1.Execute_OnlineCmd("", "", "RD", 0, 0, ""), "RD" & vbLf & f.txt1.Text)
-            ' the row as 001's Send_OnlineCmd("R2", DeviceNr, 0, "1", ...) queues it
-            Assert.True(WSQLLINE.SQL_ExecSqlStatement("insert into quadalin.OnlineCmd values(null,2," & LineNr & ",now(*),'R2'," & DevNr & ",0,'1')", 0, False, True), "insert " & WSQLLINE.LastSqlError)
+            prepare()
+            For Each v As String In queued
+                Assert.True(WSQLLINE.SQL_ExecSqlStatement("insert into quadalin.OnlineCmd values(null,2," & LineNr & ",now(*)," & v & ")", 0, False, True), "insert " & WSQLLINE.LastSqlError)
+            Next
             f.txt1.Clear()
             Dim err1 As Boolean
-            RunLineWhile(20, Function()
+            RunLineWhile(30, Function()
                                  ONLINE1.Counter5 = True
                                  Return ONLINE1.Get_Field("quadalin.OnlineCmd", "count(*)", "where LineNr=" & LineNr, err1) <> "0"
                              End Function)
-            Assert.Contains("<w99door> [Geräte-Nr.: " & DevNr & "] ist aktiv", f.txt1.Text)
+            check(f.txt1.Text)
         Finally
             For Each q As String In clean
                 WSQLLINE.SQL_ExecSqlStatement(q, 100, False, True)
