@@ -98,15 +98,7 @@ Public Class DeviceJobTests
         ELS_4.AUTO_DB_BACKUP = False                    ' the question is shown and answered Ja
         Try
             RunOnSta(messages, DialogResult.Yes,
-                     Sub()
-                         ELS_4.deviceF_loaded = False
-                         Dim f As deviceF = Global.els4.My.MyProject.Forms.deviceF
-                         AddHandler f.Shown, Sub() f.BeginInvoke(Sub()
-                                                                     GetType(deviceF).GetMethod("cmdConfigTTyp2_Click", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(f, {f.cmdConfigTTyp2, EventArgs.Empty})
-                                                                     f.Unload()
-                                                                 End Sub)
-                         DEVICE1.Edit_Device(nr)
-                     End Sub)
+                     Sub() EditDevice(nr, Sub(f) GetType(deviceF).GetMethod("cmdConfigTTyp2_Click", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(f, {f.cmdConfigTTyp2, EventArgs.Empty})))
         Finally
             ELS_4.AUTO_DB_BACKUP = True
         End Try
