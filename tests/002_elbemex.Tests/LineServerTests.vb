@@ -24,6 +24,8 @@ Public Class LineServerTests
             Assert.True(HISTORY.Read_EventDesc(), "HISTORY.Read_EventDesc")
             Assert.True(ONLINE1.Create_DalbeVio(), "ONLINE1.Create_DalbeVio")
             Assert.True(KDS_MIO.Fill_ZZoneMinuten(-1), "KDS_MIO.Fill_ZZoneMinuten")
+            ' InitProgram's last command reads the line's devices (none on line 7, whatever another test read)
+            Assert.True(DEVICE1.Execute_OnlineCmd("", "", "RD", 0, 0, ""), "RD")
 
             ' the row 001 writes when a time zone is saved (Send_OnlineCmd "ZE", zeitzoneF)
             WSQLLINE.SQL_ExecSqlStatement("delete from quadalin.OnlineCmd where LineNr=7", 100, False, True)
