@@ -56,11 +56,13 @@ Friend Class conf_ipF
                 device.IP_SubnetMask = mask
                 device.IP_Gateway = gate
                 ' The row keeps what the module answered: the next configuration logs in with its key
-                ' and offers its mask and gateway.
+                ' and offers its mask and gateway, the IP page shows its label number (DX_I3; a run
+                ' with the stored key reads none and keeps the stored one).
                 If Update_DeviceFeldX(device.DeviceTyp.Value, device.DeviceNr, "DX_C3", TheklaPara, LG(1303), bediener, True) _
                    AndAlso (device.ProgFlag <> 4 OrElse Update_DeviceFeldX(device.DeviceTyp.Value, device.DeviceNr, "DX_C1", ProAESKey32, LG(1303), bediener, True)) _
                    AndAlso Update_DeviceFeldX(device.DeviceTyp.Value, device.DeviceNr, "DX_I1", CStr(ipFct.IpToLong(mask)), LG(1303), bediener, True) _
                    AndAlso Update_DeviceFeldX(device.DeviceTyp.Value, device.DeviceNr, "DX_I2", CStr(ipFct.IpToLong(gate)), LG(1303), bediener, True) _
+                   AndAlso (LabelNrI = 0 OrElse Update_DeviceFeldX(device.DeviceTyp.Value, device.DeviceNr, "DX_I3", CStr(LabelNrI), LG(1303), bediener, True)) _
                    AndAlso Update_DeviceAenderung(device.DeviceTyp.Value, CStr(device.DeviceNr), "", bediener, -1, True) Then
                     Me.Cursor = Cursors.Default
                     UnloadMode = CONSTS.UnloadModeEnum.ulOk
