@@ -62,6 +62,7 @@ Partial Class conf_ipF
         Me.txtIP.Size = New System.Drawing.Size(190, 20)
         Me.txtIP.TabIndex = 2
         Me.txtIP.MaxLength = 15
+        Me.txtIP.ReadOnly = True
         '
         'lblMask
         '

@@ -3,7 +3,8 @@ Option Explicit On
 
 ''' <summary>
 ''' IP settings of a network module (the device in ELS_4.device, chosen in deviceF or
-''' directconnectF) through sknetconf4: address, subnet mask and gateway are handed to NETCONF,
+''' directconnectF) through sknetconf4: address (the device's as saved, shown read-only: the device
+''' row keeps it), subnet mask and gateway are handed to NETCONF,
 ''' which configures the NetManager to send to the line's port server; its answer (TheklaPara,
 ''' PRO AES key, mask and gateway) is stored in the device row and goes back into ELS_4.device
 ''' for deviceF.
