@@ -228,6 +228,7 @@ Public Class DeviceCommTests
         Dim results As New List(Of DialogResult)
         Dim paras As New List(Of String)
         Dim fields As New List(Of String)
+        Dim label As String = ""
         Try
             Assert.Equal("ready", nm.StandardOutput.ReadLine())
             ELS_4.ELSLINE_ONLINE2 = True
@@ -240,6 +241,10 @@ Public Class DeviceCommTests
                                                                       paras.Add(c.txtMask.Text & " " & c.txtGate.Text)
                                                                       c.txtMask.Text = given(0)
                                                                       c.txtGate.Text = given(1)
+                                                                      ' an address typed into its box, as keys
+                                                                      For Each ch As Char In "127.0.0.7"
+                                                                          GetType(Control).GetMethod("WndProc", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(c.txtIP, {Message.Create(c.txtIP.Handle, &H102, New IntPtr(AscW(ch)), IntPtr.Zero)})
+                                                                      Next
                                                                       ' Mono's Windows Forms context posts to the thread of the first
                                                                       ' control (the start fixture's, gone), not to this one: without a
                                                                       ' context the winsock stand-in raises its events where they arrive
@@ -253,6 +258,8 @@ Public Class DeviceCommTests
                                               Dim f As deviceF = Global.els4.My.MyProject.Forms.deviceF
                                               ELS_4.deviceF_loaded = False
                                               AddHandler f.Shown, Sub() f.BeginInvoke(Sub()
+                                                                                          ' the IP page's lines of the module (the second time: as the first run left them)
+                                                                                          label = f.lblEdit(39).Text
                                                                                           GetType(deviceF).GetMethod("cmdConfigIPDevice_Click", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(f, {f.cmdConfigIPDevice, EventArgs.Empty})
                                                                                           ' the mask and gateway the device dialog shows after it
                                                                                           fields.Add(f.txtEdit(15).Text & " " & f.txtEdit(16).Text)
@@ -283,6 +290,9 @@ Public Class DeviceCommTests
         Assert.Equal({"255.255.0.0 127.0.0.254", "255.255.252.0 127.0.0.30"}, paras)
         Assert.Equal({"255.255.252.0 127.0.0.30", "255.255.255.192 127.0.0.29"}, fields)
         Assert.Equal("255.255.255.192 127.0.0.29", row)
+        ' the module keeps the device's address (the box is read-only) and its label number is shown
+        Assert.Contains(kept, Function(k) k.StartsWith("netmanager T 7F000001"))
+        Assert.Contains(ELS_4.LG(1333) & ": 12??0113517", label)
         ' the manager found (type, serial, version) and its key, as the line server reads them
         Assert.Matches("^C012AB34CD0106[0-9A-F]{32}$", dxc3)
         ' the module sends to the line's port server: its port and this machine's address

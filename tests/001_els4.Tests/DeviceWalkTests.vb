@@ -12,7 +12,6 @@ Public Class DeviceWalkTests
     Private Const DevNr As Integer = 10985
     Private Const RfDevNr As Integer = 10980
     Private Const OemDevNr As Integer = 10976
-    Private Const NmDevNr As Integer = 11100
     Private ReadOnly fx As StartFixture
 
     Public Sub New(ByVal f As StartFixture)
@@ -230,61 +229,6 @@ Public Class DeviceWalkTests
         Assert.True(status.StartsWith("OK"), status & vbLf & LastMessage())
         Assert.True(enabled, "the device dialog stays disabled")
         Assert.Equal("255.255.0.0 127.0.0.254", fields)
-    End Sub
-
-    ''' <summary>
-    ''' Device dialog > IP > NetManager (conf_ipF), another address typed into its address box and
-    ''' Konfigurieren against devsim's NetManager, then the device dialog opened anew: the module took
-    ''' the device's address, as the row keeps it (it took the typed one), and the IP page names the module
-    ''' with its label number, shown from DX_I3 (the number was read from the module and not stored).
-    ''' </summary>
-    <Fact>
-    Public Sub ConfiguredNetManagerTakesTheDeviceAddressAndShowsItsLabelNumber()
-        LoginForJobs(fx)
-        Exec("delete from quadalin.Devices where DeviceNr=?", NmDevNr)
-        Exec("insert into quadalin.Devices values(?,'32','0000B100',null,'127.0.0.1','1','Walk Label',0,1000,1,2,0,0,null,null,-256,0,0,null,null,null,null,null,null,null,null,null,1,0,'1111111111111111',repeat('1',256),now(),'DBA',0)", NmDevNr)
-        Environment.SetEnvironmentVariable("SKWSOCK4_BROADCAST", "127.0.0.1")
-        Dim sim As Process = StartSim("/nm=C012AB34CD /tcp=0", Nothing)
-        Dim status As String = "", label As String = "", kept As New List(Of String)
-        Try
-            RunOnSta(Sub()
-                         For run As Integer = 1 To 2
-                             Dim f As deviceF = Global.els4.My.MyProject.Forms.deviceF
-                             ELS_4.deviceF_loaded = False
-                             Dim configure As Boolean = (run = 1)
-                             AddHandler f.Shown, Sub() f.BeginInvoke(Sub()
-                                                                         If configure Then
-                                                                             Dim c As conf_ipF = Global.els4.My.MyProject.Forms.conf_ipF
-                                                                             AddHandler c.Shown, Sub() c.BeginInvoke(Sub()
-                                                                                                                         SynchronizationContext.SetSynchronizationContext(Nothing)
-                                                                                                                         c.txtIP.SelectAll()
-                                                                                                                         For Each ch As Char In "127.0.0.7"
-                                                                                                                             GetType(Control).GetMethod("WndProc", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(c.txtIP, {Message.Create(c.txtIP.Handle, &H102, New IntPtr(AscW(ch)), IntPtr.Zero)})
-                                                                                                                         Next
-                                                                                                                         c.cmdOk.PerformClick()
-                                                                                                                         status = c.DialogResult.ToString() & " " & c.lblStatus.Text
-                                                                                                                         If c.DialogResult = DialogResult.None Then c.cmdEsc.PerformClick()
-                                                                                                                     End Sub)
-                                                                             GetType(deviceF).GetMethod("cmdConfigIPDevice_Click", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(f, {f.cmdConfigIPDevice, EventArgs.Empty})
-                                                                         Else
-                                                                             label = f.lblEdit(39).Text
-                                                                         End If
-                                                                         f.DialogResult = DialogResult.Cancel
-                                                                     End Sub)
-                             DEVICE1.Edit_Device(NmDevNr)
-                             f.Dispose()
-                         Next
-                     End Sub)
-            kept = Show(sim)
-        Finally
-            StopSim(sim)
-            Exec("delete from quadalin.Journal where position(? in Vorgang) > 0", "Walk Label [Geräte-Nr: 11100]")
-            Exec("delete from quadalin.Device_History where DeviceNr=?", NmDevNr)
-            Exec("delete from quadalin.Devices where DeviceNr=?", NmDevNr)
-        End Try
-        Assert.True(status.StartsWith("OK"), status & vbLf & LastMessage())
-        Assert.Contains("netmanager T 7F000001FFFFFF0000000000", kept)
-        Assert.Contains(ELS_4.LG(1333) & ": 12??0113517", label)
     End Sub
 
     ''' <summary>
