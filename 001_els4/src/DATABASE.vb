@@ -786,12 +786,13 @@ LCH:
         Get_DB_I8_VERSION = True
     End Function
 
+    ' The minutes from d to now, as 002's SelectMinutesToNow counts them: above 0 for a d in the past.
     Public Function SelectMinutesToNow(ByVal d As String, ByRef DbError As Boolean) As Integer
         Dim x As String
         If USE_MSSQL Or USE_FBSQL Then
-            x = using1S("datediff(minute,now(*),#)", Convert_DateTime(d))
+            x = using1S("datediff(minute,#,now(*))", Convert_DateTime(d))
         Else
-            x = using1S("minutes(now(*),#)", Convert_DateTime(d))
+            x = using1S("minutes(#,now(*))", Convert_DateTime(d))
         End If
         SelectMinutesToNow = valI(Get_Field("", Check_SQLSyntax(x), "", DbError))
     End Function

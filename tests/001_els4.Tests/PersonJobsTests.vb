@@ -244,4 +244,52 @@ Public Class PersonJobsTests
         Assert.True(assigned = "1", "right '" & assigned & "'" & vbLf & LastMessage())
         Assert.Equal("00", sent)
     End Sub
+
+    ''' <summary>
+    ''' Person dialog, Gültigkeit X ... (shown where the database is marked FENVOLIO, set here as
+    ''' the start sets it), Neu, OK on the period offered after the person's end of validity: the
+    ''' period is stored and listed. It was refused with 'Das Datum ... liegt in der Vergangenheit.'.
+    ''' </summary>
+    <Fact>
+    Public Sub NewValidityPeriodAfterTheEndIsTaken()
+        Const StammNr As Integer = 8301
+        LoginWithConfig(fx)
+        Exec("delete from quadalin.Stamms where StammNr=?", StammNr)
+        Exec("insert into quadalin.Stamms (StammNr, StammTyp, TransponderTyp, TransponderSNr, Name, Vorname, MandantNr, Gueltig_von, Gueltig_bis, LetzteAenderung_von, ST_S1, gesperrt) values (?, '01', '01', ?, 'Gueltigprobe', 'Berta', 0, ?, ?, 'DBA', 1, 0)",
+             StammNr, "7E998301", Today.AddDays(-1), Today.AddDays(2))
+        ELS_4.stamm.StammTyp.Value = "01"
+        Dim before As Integer = Len(LastMessage()), listed As Integer = -1, DbError As Boolean
+        Try
+            RunOnSta(New List(Of String), DialogResult.OK,
+                     Sub()
+                         MainWindow()
+                         ELS_4.FENVOLIO_VERSION = True          ' after the main window's start read the marker
+                         EditPersonFromMainList(StammNr, Sub(f)
+                                                             f.cmdGUX.PerformClick()
+                                                             f.Unload()
+                                                         End Sub)
+                     End Sub,
+                     Sub(w)
+                         ' Neu in the list, OK in the period dialog (Abbrechen if it stays), then the list read and closed
+                         If TypeOf w Is gueltigx2F Then
+                             Dim d As gueltigx2F = CType(w, gueltigx2F)
+                             If d.Tag Is Nothing Then d.Tag = "ok" : d.BeginInvoke(Sub() d.cmdOk.PerformClick()) Else d.BeginInvoke(Sub() d.cmdEsc.PerformClick())
+                         ElseIf TypeOf w Is gueltigxF Then
+                             Dim g As gueltigxF = CType(w, gueltigxF)
+                             If g.cmdNew.Tag Is Nothing Then
+                                 g.cmdNew.Tag = "1" : g.BeginInvoke(Sub() g.cmdNew.PerformClick())
+                             ElseIf Not Application.OpenForms.OfType(Of gueltigx2F)().Any() Then
+                                 listed = g.lvGUX.Count : g.BeginInvoke(Sub() g.cmdEsc.PerformClick())
+                             End If
+                         End If
+                     End Sub)
+            Assert.True(ELS_4.Get_Count("quadalin.Stamm_GueltigX", "where StammNr=" & StammNr, 0, DbError) = 1, Mid(LastMessage(), before + 1))
+            Assert.Equal(1, listed)
+        Finally
+            ELS_4.FENVOLIO_VERSION = False
+            Exec("delete from quadalin.Stamm_GueltigX where StammNr=?", StammNr)
+            Exec("delete from quadalin.Stamms where StammNr=?", StammNr)
+            Exec("delete from quadalin.Journal where Vorgang like ?", "%[[]Person: " & StammNr & "]%")
+        End Try
+    End Sub
 End Class
