@@ -549,8 +549,7 @@ CheckPSrvFileDatEx:
             Exit Function
         End If
 
-        MainInit = LoadTextFile(FName, LG1, MAX_SZ)
-        If MainInit = False Then Exit Function
+        If LoadTextFile(FName, LG1, MAX_SZ) = False Then Exit Function
 
         'LineNr
         If (FileExists(LINE_IniFile, False) = False) Then

@@ -77,15 +77,46 @@ Public Class PortServerTests
         End Using
     End Function
 
-    <Fact>
-    Public Sub ListedDeviceIsQueuedAndAnsweredUnlistedDeviceRefused()
-        Dim src As String = AppDomain.CurrentDomain.BaseDirectory
+    ' A folder of its own with the port server's files and the shipped elbemex.ini (line 1).
+    Private Shared Function PortServerFolder() As String
         Dim dir As String = Path.Combine(Path.GetTempPath(), "ralvavel-test-" & Guid.NewGuid().ToString("N"))
         Directory.CreateDirectory(dir)
-        For Each f As String In Directory.GetFiles(src)
+        For Each f As String In Directory.GetFiles(AppDomain.CurrentDomain.BaseDirectory)
             Dim n As String = Path.GetFileName(f)
             If n.EndsWith(".dll") OrElse n.StartsWith("ralvavel.") OrElse n = "elbemex.ini" Then File.Copy(f, Path.Combine(dir, n))
         Next
+        Return dir
+    End Function
+
+    ' ralvavel.exe started in dir as the line server starts it (mono ralvavel.exe /MIN).
+    Private Shared Function StartPortServer(ByVal dir As String) As Process
+        Dim psi As New ProcessStartInfo("mono", "ralvavel.exe /MIN")
+        psi.WorkingDirectory = dir
+        psi.UseShellExecute = False
+        psi.EnvironmentVariables("MONO_IOMAP") = "all"
+        Return Process.Start(psi)
+    End Function
+
+    Private Shared Sub WaitForListener(ByVal ip As String)
+        Dim up As Boolean
+        For i As Integer = 1 To 120
+            Try
+                Using c As New TcpClient()
+                    c.Connect(ip, PORT)
+                End Using
+                up = True
+                Exit For
+            Catch ex As SocketException
+                Threading.Thread.Sleep(250)
+            End Try
+        Next
+        Assert.True(up, "ralvavel does not listen on " & ip & ":" & PORT)
+        Threading.Thread.Sleep(500)
+    End Sub
+
+    <Fact>
+    Public Sub ListedDeviceIsQueuedAndAnsweredUnlistedDeviceRefused()
+        Dim dir As String = PortServerFolder()
         ' with its log file, where the window's lines go too
         File.WriteAllText(Path.Combine(dir, "elbemex.ini"), File.ReadAllText(Path.Combine(dir, "elbemex.ini")).Replace("WriteLogFile=0", "WriteLogFile=1"))
         Dim ip As String = ListenerIP()
@@ -94,27 +125,9 @@ Public Class PortServerTests
         dx.AddRange(DxRecord(0, 0, ""))
         File.WriteAllBytes(Path.Combine(dir, "psrv-dx1.dat"), dx.ToArray())
 
-        Dim psi As New ProcessStartInfo("mono", "ralvavel.exe /MIN")
-        psi.WorkingDirectory = dir
-        psi.UseShellExecute = False
-        psi.EnvironmentVariables("MONO_IOMAP") = "all"
-        Dim p As Process = Process.Start(psi)
+        Dim p As Process = StartPortServer(dir)
         Try
-            ' wait for the listener
-            Dim up As Boolean
-            For i As Integer = 1 To 120
-                Try
-                    Using c As New TcpClient()
-                        c.Connect(ip, PORT)
-                    End Using
-                    up = True
-                    Exit For
-                Catch ex As SocketException
-                    Threading.Thread.Sleep(250)
-                End Try
-            Next
-            Assert.True(up, "ralvavel does not listen on " & ip & ":" & PORT)
-            Threading.Thread.Sleep(500)
+            WaitForListener(ip)
 
             Assert.Equal(0, SendTelegram(ip, Telegram(&H32, &H1234, &H12, &H34)))
 
@@ -151,6 +164,39 @@ Public Class PortServerTests
                 Directory.Delete(dir, True)
             Catch ex As IOException
             End Try
+        End Try
+    End Sub
+
+    ' A second start of a line's port server while it runs, and a start where the line server's
+    ' elbemex.ini is missing, end in MainInit and open no window; MainInit returned True for every
+    ' refusal after ralvavel.lg was loaded, so each opened a window of its own (the second as
+    ' "RALVAVEL-MAIN", port 0) and went on working the line's event buffer.
+    <Fact>
+    Public Sub SecondStartOrStartWithoutLineServerEnds()
+        Dim dir As String = PortServerFolder()
+        Dim lone As String = PortServerFolder()
+        File.Delete(Path.Combine(lone, "elbemex.ini"))
+        File.WriteAllBytes(Path.Combine(dir, "psrv-dx1.dat"), New Byte() {})
+        Dim p As Process = StartPortServer(dir)
+        Dim procs As New List(Of Process) From {p}
+        Try
+            WaitForListener(ListenerIP())
+            procs.Add(StartPortServer(dir))
+            procs.Add(StartPortServer(lone))
+            Assert.True(procs(1).WaitForExit(30000), "a second port server of line 1 runs")
+            Assert.True(procs(2).WaitForExit(30000), "a port server without elbemex.ini runs")
+            Assert.False(p.HasExited)
+        Finally
+            For Each q As Process In procs
+                If Not q.HasExited Then q.Kill()
+                q.WaitForExit(5000)
+            Next
+            For Each d As String In New String() {dir, lone}
+                Try
+                    Directory.Delete(d, True)
+                Catch ex As IOException
+                End Try
+            Next
         End Try
     End Sub
 
