@@ -72,14 +72,15 @@ Module PSRVTCP1
                 If wPos > 0 Then
                     lgt = Len(WindowCaption)
                     ' With 1111 the title must equal the caption exactly, ignoring case. Any other
-                    ' value accepts the caption anywhere in the title.
+                    ' value accepts the caption anywhere in the title where no digit follows it, so
+                    ' line 1's "ELS4 PSRV1" is not found in line 12's "ELS4 PSRV12".
                     If ProcID = 1111 Then
                         req = (wPos = 1) And rc = lgt
                         If req Then
                             WindowHWnd = hwnd
                             Exit Function
                         End If
-                    Else
+                    ElseIf Not IsNumeric(Mid(rtext, wPos + lgt, 1)) Then
                         WindowHWnd = hwnd
                         Exit Function
                     End If

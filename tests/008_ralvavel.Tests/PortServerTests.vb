@@ -97,12 +97,12 @@ Public Class PortServerTests
         Return Process.Start(psi)
     End Function
 
-    Private Shared Sub WaitForListener(ByVal ip As String)
+    Private Shared Sub WaitForListener(ByVal ip As String, Optional ByVal port As Integer = PORT)
         Dim up As Boolean
         For i As Integer = 1 To 120
             Try
                 Using c As New TcpClient()
-                    c.Connect(ip, PORT)
+                    c.Connect(ip, port)
                 End Using
                 up = True
                 Exit For
@@ -110,7 +110,7 @@ Public Class PortServerTests
                 Threading.Thread.Sleep(250)
             End Try
         Next
-        Assert.True(up, "ralvavel does not listen on " & ip & ":" & PORT)
+        Assert.True(up, "ralvavel does not listen on " & ip & ":" & port)
         Threading.Thread.Sleep(500)
     End Sub
 
@@ -167,31 +167,36 @@ Public Class PortServerTests
         End Try
     End Sub
 
-    ' A second start of a line's port server while it runs, and a start where the line server's
-    ' elbemex.ini is missing, end in MainInit and open no window; MainInit returned True for every
-    ' refusal after ralvavel.lg was loaded, so each opened a window of its own (the second as
-    ' "RALVAVEL-MAIN", port 0) and went on working the line's event buffer.
+    ' One port server a line: beside line 12's, line 1's starts (its window "ELS4 PSRV1" was found
+    ' in "ELS4 PSRV12", so it ended at once); a second start of line 1's and a start where the line
+    ' server's elbemex.ini is missing end in MainInit and open no window (MainInit returned True for
+    ' every refusal after ralvavel.lg was loaded, so each opened a window of its own, the second as
+    ' "RALVAVEL-MAIN" on port 0, and went on working the line's event buffer).
     <Fact>
-    Public Sub SecondStartOrStartWithoutLineServerEnds()
+    Public Sub PortServerStartsOncePerLine()
+        Dim l12 As String = PortServerFolder()
         Dim dir As String = PortServerFolder()
         Dim lone As String = PortServerFolder()
-        File.Delete(Path.Combine(lone, "elbemex.ini"))
+        File.WriteAllText(Path.Combine(l12, "elbemex.ini"), File.ReadAllText(Path.Combine(l12, "elbemex.ini")).Replace("LineNr=1", "LineNr=12").Replace("PortNr=9601", "PortNr=9612"))
+        File.WriteAllBytes(Path.Combine(l12, "psrv-dx12.dat"), New Byte() {})
         File.WriteAllBytes(Path.Combine(dir, "psrv-dx1.dat"), New Byte() {})
-        Dim p As Process = StartPortServer(dir)
-        Dim procs As New List(Of Process) From {p}
+        File.Delete(Path.Combine(lone, "elbemex.ini"))
+        Dim procs As New List(Of Process) From {StartPortServer(l12)}
         Try
+            WaitForListener(ListenerIP(), 9612)
+            procs.Add(StartPortServer(dir))
             WaitForListener(ListenerIP())
             procs.Add(StartPortServer(dir))
             procs.Add(StartPortServer(lone))
-            Assert.True(procs(1).WaitForExit(30000), "a second port server of line 1 runs")
-            Assert.True(procs(2).WaitForExit(30000), "a port server without elbemex.ini runs")
-            Assert.False(p.HasExited)
+            Assert.True(procs(2).WaitForExit(30000), "a second port server of line 1 runs")
+            Assert.True(procs(3).WaitForExit(30000), "a port server without elbemex.ini runs")
+            Assert.False(procs(0).HasExited Or procs(1).HasExited)
         Finally
             For Each q As Process In procs
                 If Not q.HasExited Then q.Kill()
                 q.WaitForExit(5000)
             Next
-            For Each d As String In New String() {dir, lone}
+            For Each d As String In New String() {l12, dir, lone}
                 Try
                     Directory.Delete(d, True)
                 Catch ex As IOException
