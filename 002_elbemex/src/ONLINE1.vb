@@ -1012,7 +1012,8 @@ Fehler1:
                         GoTo ExitFunction
                     End If
                     ' In the other mode, any title that contains the caption, ignoring case,
-                    ' matches.
+                    ' matches where no digit follows it ("ELS4 LINE1" is not "ELS4 LINE12").
+                    If IsNumeric(Mid(s, n1 + l, 1)) Then GoTo Fehler1
                     WindowHWnd = hwnd
                     GoTo ExitFunction
                 End If

@@ -44,4 +44,19 @@ Public Class LineServerTests
         End Try
     End Sub
 
+    ''' <summary>
+    ''' MainInit's check for a running line server and Start_RALVAVEL's for the line's port server
+    ''' look for the window "ELS4 LINE" / "ELS4 PSRV" and the line's number: line 12's is not line 1's.
+    ''' </summary>
+    <Fact>
+    Public Sub LineTwelvesWindowIsNotLineOnes()
+        Using f As New System.Windows.Forms.Form With {.Text = "[12] ELS4 PSRV12"}
+            f.Show()
+            System.Windows.Forms.Application.DoEvents()
+            Dim hwnd As Integer
+            Assert.True(ONLINE1.FindWindowByEnum("ELS4 PSRV12", hwnd))
+            Assert.False(ONLINE1.FindWindowByEnum("ELS4 PSRV1", hwnd))
+        End Using
+    End Sub
+
 End Class
