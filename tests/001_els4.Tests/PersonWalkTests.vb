@@ -16,7 +16,7 @@ Public Class PersonWalkTests
     ''' Personen > Suchen, "Suchen in: Personalnummer" and a number with a wildcard (998%): the
     ''' search dialog lists the persons, as SQL Anywhere takes LIKE on the integer StammNr, instead
     ''' of the database's error on "StammNr like '998%'". Two found and none chosen yet, its button
-    ''' reads Suchen (and searches again); it kept "Weitersuchen", as the list's code that takes the
+    ''' reads Suchen (and searches again); it kept "Übernehmen", as the list's code that takes the
     ''' selection away gave no ClickX (skctrl4 ctrl_lst).
     ''' </summary>
     <Fact>
