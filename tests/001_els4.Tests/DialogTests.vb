@@ -189,7 +189,7 @@ Public Class DialogTests
             Exec("insert into quadalin.Ereignisse (SystemDatum, EreignisDatum, EreignisNr, DeviceNr, StammNr, EreignisInfoNr, ZE_Buchung, MandantNr) select now(), ?, 128, 0, ?, max(EreignisInfoNr), ?, 0 from quadalin.Ereignis_Infos where StammNr=?",
                  Now.ToString("yyyy-MM-dd ") & bk(0) & ":00", A, CInt(bk(1)), A)
         Next
-        Dim before As Integer, name As String = Nothing, after As Integer = -1
+        Dim before As Integer, name As String = Nothing, caption As String = Nothing, after As Integer = -1
         Try
             ' A's Anzeigen, then Suchen for B
             RunOnSta(Sub()
@@ -201,6 +201,8 @@ Public Class DialogTests
                          AddHandler s.Shown, Sub() s.BeginInvoke(Sub()
                                                                     s.txt1(0).Text = "Zeitneu"
                                                                     s.cmdOk.PerformClick()
+                                                                    ' the button with the person found chosen
+                                                                    caption = s.cmdOk.Text
                                                                     s.cmdOk.PerformClick()
                                                                 End Sub)
                          AddHandler f.Shown, Sub() f.BeginInvoke(Sub()
@@ -223,6 +225,7 @@ Public Class DialogTests
         Assert.True(before > 0, LastMessage())
         Assert.Contains("Zeitneu", name)
         Assert.Equal(0, after)
+        Assert.Equal("&Übernehmen", caption)
     End Sub
 
     <Fact>

@@ -68,35 +68,6 @@ Public Class ExportImportTests
     End Sub
 
     <Fact>
-    Public Sub SearchButtonWithAPersonChosenSaysItTakesThePerson()
-        ' Suchen (F6) in Zeitauswertung: the person found and chosen in the list, the button
-        ' takes it into the name list; it read "Weitersuchen".
-        LoginForJobs(fx)
-        MakePerson()
-        Dim caption As String = Nothing, name As String = Nothing
-        Try
-            RunZeitauswertung(Sub(f)
-                                  ELS_4.searchstammF_loaded = False
-                                  Dim s As searchstammF = Global.els4.My.MyProject.Forms.searchstammF
-                                  AddHandler s.Shown, Sub() s.BeginInvoke(Sub()
-                                                                             s.txt1(0).Text = "Exporttest"
-                                                                             s.cmdOk.PerformClick()
-                                                                             s.lstFound.SetSelected(0, True)
-                                                                             caption = s.cmdOk.Text
-                                                                             s.cmdOk.PerformClick()
-                                                                         End Sub)
-                                  f.cmdSearch.PerformClick()
-                                  name = f.cbName.Text
-                                  s.Dispose()
-                              End Sub)
-        Finally
-            Clean()
-        End Try
-        Assert.Contains("Exporttest", name)
-        Assert.Equal("&Übernehmen", caption)
-    End Sub
-
-    <Fact>
     Public Sub PeriodWithoutBookingsIsToldSo()
         ' Anzeigen over the month Zeitauswertung opens with, the person's one booking two months
         ' before it: the message names the person and says the period has no bookings (it gave
