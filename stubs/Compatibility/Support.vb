@@ -69,14 +69,15 @@ Namespace Microsoft.VisualBasic.Compatibility.VB6
         End Function
 
         ' VB6 Format: "@" places right-align the value in their width; in date styles h is the
-        ' 24-hour clock, m after h is the minute (also n), otherwise the month.
+        ' 24-hour clock, m after h is the minute (also n), otherwise the month; the named date
+        ' styles ("Long Date", "Short Time" ...) go to Strings.Format as they are.
         Public Function Format(ByVal Expression As Object, Optional ByVal Style As String = "") As String
             If Style <> "" AndAlso Style.Trim("@"c) = "" Then
                 Dim s As String = CStr(Expression)
                 If s.Length < Style.Length Then s = Space(Style.Length - s.Length) & s
                 Return s
             End If
-            If TypeOf Expression Is Date Then Return Strings.Format(Expression, DateStyle(Style))
+            If TypeOf Expression Is Date Then Return Strings.Format(Expression, If(Style Like "* Date" OrElse Style Like "* Time", Style, DateStyle(Style)))
             Return Strings.Format(Expression, Style)
         End Function
 
