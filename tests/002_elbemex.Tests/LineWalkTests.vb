@@ -31,9 +31,11 @@ Public Class LineWalkTests
         Const LineNr As Integer = 13, DevNr As Integer = 11510
         Dim dir As String = SeedTests.StartLine(LineNr, "[AREA_XX]" & vbCrLf & "AreaControlMainDescription=Haus" & vbCrLf & "[AREA_01]" & vbCrLf & "AreaDescription=Labor13" & vbCrLf & "InDeviceID=" & DevNr & vbCrLf & "TimeDuration=0100" & vbCrLf)
         Dim f As onlineF = elbemex.My.MyProject.Forms.onlineF
-        Dim clean As String = "delete from quadalin.Devices where DeviceNr=" & DevNr
+        Dim clean() As String = {"delete from quadalin.OnlineStat where DeviceNr=" & DevNr, "delete from quadalin.Devices where DeviceNr=" & DevNr}
         Try
-            WSQLLINE.SQL_ExecSqlStatement(clean, 100, False, True)
+            For Each q As String In clean
+                WSQLLINE.SQL_ExecSqlStatement(q, 100, False, True)
+            Next
             Assert.True(WSQLLINE.SQL_ExecSqlStatement("insert into quadalin.Devices values(" & DevNr & ",'32','0000B5BA',null,'127.0.0.1','1','h5 Labor'," & LineNr & ",1000,0,0,0,null,null,null,-256,0,0,null,null,null,null,null,null,null,null,null,1,0,'" & New String("1"c, 16) & "','" & New String("1"c, 256) & "',now(*),'DBA',0)", 0, False, True), "insert " & WSQLLINE.LastSqlError)
             Assert.True(DEVICE1.Execute_OnlineCmd("", "", "RD", 0, 0, ""), "RD" & vbLf & f.txt1.Text)
             DEVICE2.Check_StammAreaDuration(False)
@@ -46,7 +48,9 @@ Public Class LineWalkTests
             Assert.StartsWith("  " & Today.ToString("D") & " - ", IO.File.ReadAllLines(IO.Path.Combine(dir, "AUFENTHALT1.TXT"))(2))
         Finally
             SERVICE1.RUN_SERVICE = False
-            WSQLLINE.SQL_ExecSqlStatement(clean, 100, False, True)
+            For Each q As String In clean
+                WSQLLINE.SQL_ExecSqlStatement(q, 100, False, True)
+            Next
             SeedTests.StopLine(LineNr, dir)
         End Try
     End Sub
