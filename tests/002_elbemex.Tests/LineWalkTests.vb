@@ -55,4 +55,47 @@ Public Class LineWalkTests
         End Try
     End Sub
 
+    ''' <summary>
+    ''' At midnight the line window's one-second timer marks the day change in the log with the
+    ''' date and lg(10) (the line keeps running: the day's flags are reset). lg(10) read
+    ''' "Lineserver wird wegen Dienststatus beendet". The test's local time is set to 00:00 by a
+    ''' time zone of its own (a TZif file with the offset that makes it midnight now).
+    ''' </summary>
+    <Fact>
+    Public Sub MidnightIsLoggedAsTheDayChange()
+        Dim dir As String = OpenLine(13)
+        Dim f As onlineF = elbemex.My.MyProject.Forms.onlineF
+        Dim tz As String = IO.Path.Combine(dir, "midnight.tz")
+        Try
+            Do While Date.UtcNow.Second > 45
+                Threading.Thread.Sleep(1000)
+            Loop
+            Dim m As Integer = -(Date.UtcNow.Hour * 60 + Date.UtcNow.Minute)
+            If m < -720 Then m += 1440
+            ' TZif version 1: no transitions, one local time type (offset in seconds), "XXX"
+            Dim b As New List(Of Byte)(Global.System.Text.Encoding.ASCII.GetBytes("TZif"))
+            b.AddRange(New Byte(15) {})
+            For Each n As Integer In {0, 0, 0, 0, 1, 4, m * 60}
+                b.AddRange(BitConverter.GetBytes(Net.IPAddress.HostToNetworkOrder(n)))
+            Next
+            b.AddRange({0, 0, 88, 88, 88, 0})
+            IO.File.WriteAllBytes(tz, b.ToArray())
+            Environment.SetEnvironmentVariable("TZ", tz)
+            TimeZoneInfo.ClearCachedData()
+            Assert.Equal("00:00", Format(Now, "HH:mm"))
+            ' InitProgram's minute count for the timer; two ticks 5 s apart (one in a new 5-second slot)
+            GetType(onlineF).GetField("x60DeviceCount", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).SetValue(f, 20)
+            f.txt1.Clear()
+            For i As Integer = 1 To 2
+                GetType(onlineF).GetMethod("Timer2_Tick", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(f, {f.Timer2, EventArgs.Empty})
+                If i = 1 Then Threading.Thread.Sleep(5000)
+            Next
+            Assert.Contains(ONLINE1.DateGR() & " - Tageswechsel", f.txt1.Text)
+        Finally
+            Environment.SetEnvironmentVariable("TZ", Nothing)
+            TimeZoneInfo.ClearCachedData()
+            CloseLine(13, dir)
+        End Try
+    End Sub
+
 End Class
