@@ -500,4 +500,51 @@ Public Class DeviceJobs2Tests
         Assert.StartsWith("Sperrliste (deinitialisiert): ", Trim(tip))
     End Sub
 
+    ''' <summary>
+    ''' Karten anzeigen of a door (V10 licence, where the cards are the persons), two cards chosen,
+    ''' "Rechte löschen": the question before it asks whether the cards are to be deleted (els4.lg 1012
+    ''' asked whether they were to be edited), and Yes deletes both.
+    ''' </summary>
+    <Fact>
+    Public Sub ShownCardsDeletedAreAskedForAsDeleted()
+        Login()
+        Const nr As Integer = 11601
+        Exec("delete from quadalin.Devices where DeviceNr=?", nr)
+        Exec("insert into quadalin.Devices values(?,'15','00011601',null,'127.0.0.1','1','Kartentest',0,1000,1,0,0,0,null,null,-256,0,0,null,null,null,null,null,null,null,null,null,1,0,'1111111111111111',repeat('1',256),now(),'DBA',0)", nr)
+        For Each s As Integer In {8250, 8251}
+            Exec("insert into quadalin.Stamms (StammNr, StammTyp, TransponderTyp, TransponderSNr, KartenNr, Name, Vorname, gesperrt, Gueltig_von, Gueltig_bis, ST_S1, ST_I1, ST_I2, MandantNr, LetzteAenderung_von) values (?, '01', '01', ?, ?, 'Kartentest', ?, 0, ?, ?, 0, 0, 0, 0, 'DBA')", s, "7E97" & s, CStr(s), "K" & s, Today.AddDays(-1), Today.AddYears(1))
+            Exec("insert into quadalin.Device_Rechte (StammNr, DeviceNr, LetzteAenderung_von) values (?, ?, 'DBA')", s, nr)
+        Next
+        Dim DbError As Boolean, left As Integer = -1
+        Dim v10 As Boolean = ELS_4.V10_VERSION, trs As Boolean = ELS_4.XXX_TRANSPONDER
+        ELS_4.V10_VERSION = True : ELS_4.XXX_TRANSPONDER = False
+        Try
+            RunOnSta(DialogResult.Yes, Sub()
+                                           MainWindow()
+                                           ELS_4.cardshowF_loaded = False
+                                           Dim c As cardshowF = Global.els4.My.MyProject.Forms.cardshowF
+                                           DEVICE1.Execute_ShowCardsX(CStr(nr), False, 0, True)
+                                           PumpUntil(Function() c.lvCardShow.ListItems.Count = 2, 20)
+                                           For Each it As ListViewItem In c.lvCardShow.ListItems
+                                               it.Selected = True
+                                           Next
+                                           c.cmsGrants_Delete_Click(c.cmsGrants_Delete, EventArgs.Empty)
+                                           PumpUntil(Function() c.lvCardShow.ListItems.Count = 0, 20)
+                                           left = ELS_4.Get_Count("quadalin.Stamms", "where StammNr in (8250,8251)", 0, DbError)
+                                           c.Unload()
+                                           Application.DoEvents()
+                                       End Sub)
+        Finally
+            ELS_4.V10_VERSION = v10 : ELS_4.XXX_TRANSPONDER = trs
+            Exec("delete from quadalin.Device_Rechte where DeviceNr=?", nr)
+            Exec("delete from quadalin.Stamm_History where StammNr in (8250,8251)")
+            Exec("delete from quadalin.Stamms where StammNr in (8250,8251)")
+            Exec("delete from quadalin.Device_History where DeviceNr=?", nr)
+            Exec("delete from quadalin.Devices where DeviceNr=?", nr)
+            Exec("delete from quadalin.Journal where Vorgang like ?", "%Kartentest%")
+        End Try
+        Assert.Contains("Wirklich alle ausgewählten Karten löschen?", Messages)
+        Assert.Equal(0, left)
+    End Sub
+
 End Class
