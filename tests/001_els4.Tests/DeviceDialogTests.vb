@@ -61,4 +61,26 @@ Public Class DeviceDialogTests
         Assert.Equal({"5", "3", "5"}, shown)
     End Sub
 
+    ''' <summary>
+    ''' An ACM V3 door whose event mode the line server found set (SP_EreigLogs' 16th place: F the
+    ''' event mode, 0 the edge mode; its mark is shown in these two modes only) names the mode on
+    ''' its mark: the edge mode read "Konfiguriert (nein)".
+    ''' </summary>
+    <Fact>
+    Public Sub EventModeMarkNamesTheMode()
+        LoginForJobs(fx)
+        Const nr As Integer = 11605
+        Dim tips As New List(Of String)
+        Try
+            For Each flag As String In {"F", "0"}
+                Exec("delete from quadalin.Devices where DeviceNr=?", nr)
+                Exec("insert into quadalin.Devices values(?,'3F','00011605',null,'127.0.0.1','1','h6 Modus',0,1000,1,0,0,0,null,null,-256,0,0,null,null,null,null,null,null,null,null,null,1,0,?,repeat('1',256),now(),'DBA',0)", nr, "111111111111111" & flag)
+                RunOnSta(Sub() EditDevice(nr, Sub(f) tips.Add(If(f.picSF.Visible, Trim(f.ToolTip1.GetToolTip(f.picSF)), "-"))))
+            Next
+        Finally
+            Exec("delete from quadalin.Devices where DeviceNr=?", nr)
+        End Try
+        Assert.Equal({"Konfiguriert (EV-Modus)", "Konfiguriert (Edge-Modus)"}, tips)
+    End Sub
+
 End Class
