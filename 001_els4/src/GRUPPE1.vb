@@ -1400,9 +1400,9 @@ OnError:
                 Else
                     zr_Gruppe = zr_item + " (" + gruppe + ": " + zr_Gruppen(pos, 3) + ")"
                 End If
-                ' When a single group was requested, it is preselected.
+                ' When a single group was requested, it is checked (the dialog's OK takes the checked groups).
                 count1 = .Items.Add(New Microsoft.VisualBasic.Compatibility.VB6.ListBoxItem(zr_Gruppe, valI(zr_Gruppen(pos, 1))))
-                .SetSelected(count1, GroupSelect <> "")
+                CType(lst, CheckedListBox).SetItemChecked(count1, GroupSelect <> "")
             Next
 
         End With

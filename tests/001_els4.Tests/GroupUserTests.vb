@@ -235,6 +235,44 @@ Public Class GroupUserTests
     End Sub
 
     <Fact>
+    Public Sub PersonsDroppedOnAGroupHaveThatGroupChecked()
+        LoginWithConfig(fx)
+        Const GruppenNr As Integer = 201
+        Exec("delete from quadalin.Gruppen where GruppenNr=?", GruppenNr)
+        Exec("insert into quadalin.Gruppen (GruppenNr, Beschreibung, LetzteAenderung_von, MandantNr) values (?, 'H8 Gruppe', 'DBA', 0)", GruppenNr)
+        Dim listed As New List(Of String), checkedOnes As New List(Of String)
+        Try
+            RunOnSta(Sub()
+                         ' persons dragged from the person list onto the group in the tree: the
+                         ' group rights dialog lists that group; read, then Zurück
+                         Dim m As els4F = MainWindow()
+                         m.tv1.FindNode("tvlv-gruppe").Expand()
+                         Dim node As TreeNode = m.tv1.FindNode("tvlv-gruppe_" & GruppenNr)
+                         node.EnsureVisible()
+                         Dim d As grantgroupF = Global.els4.My.MyProject.Forms.grantgroupF
+                         AddHandler d.Shown, Sub() d.BeginInvoke(Sub()
+                                                                    listed.AddRange(d.lstGroups.Items.Cast(Of Object)().Select(Function(o) o.ToString()))
+                                                                    checkedOnes.AddRange(d.lstGroups.CheckedItems.Cast(Of Object)().Select(Function(o) o.ToString()))
+                                                                    d.cmdEsc.PerformClick()
+                                                                End Sub)
+                         Dim keys As New Specialized.StringCollection
+                         keys.Add("tvlv-trspndr_01_8450")
+                         Dim data As New DataObject
+                         data.SetFileDropList(keys)
+                         Dim p As Point = m.tv1.PointToScreen(New Point(node.Bounds.X + 5, node.Bounds.Y + node.Bounds.Height \ 2))
+                         GetType(Control).GetMethod("OnDragDrop", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(m.tv1,
+                             New Object() {New DragEventArgs(data, 0, p.X, p.Y, DragDropEffects.Move Or DragDropEffects.Copy, DragDropEffects.Move)})
+                         d.Dispose()
+                     End Sub)
+        Finally
+            Exec("delete from quadalin.Gruppen where GruppenNr=?", GruppenNr)
+        End Try
+        Assert.Single(listed)
+        Assert.Contains("H8 Gruppe", listed(0))
+        Assert.Equal(listed, checkedOnes)
+    End Sub
+
+    <Fact>
     Public Sub OpenCloseAllOpensTheRightsThenClosesThem()
         LoginWithConfig(fx)
         Dim caption As String = Nothing, opened As New List(Of Boolean), closed As New List(Of Boolean)
