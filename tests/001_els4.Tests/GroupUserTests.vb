@@ -235,28 +235,39 @@ Public Class GroupUserTests
     End Sub
 
     <Fact>
-    Public Sub PersonsDroppedOnAGroupHaveThatGroupChecked()
+    Public Sub PersonDroppedOnAGroupJoinsItWithOk()
         LoginWithConfig(fx)
-        Const GruppenNr As Integer = 201
-        Exec("delete from quadalin.Gruppen where GruppenNr=?", GruppenNr)
+        Const GruppenNr As Integer = 201, StammNr As Integer = 8450, Door As Integer = 11800, Area As Integer = 11801
+        Dim clean = Sub() DeleteTestGroup(GruppenNr, StammNr, 0, "", {Area}, Door)
+        clean()
+        For Each d In {New Object() {Area, "FF", "00011801", "H8 Bereich"}, New Object() {Door, "32", "0000B800", "H8 Tür"}}
+            Exec("insert into quadalin.Devices (DeviceNr, DeviceTyp, DeviceSerienNr, LeserNr, TCP_HostPort, Beschreibung, LineNr, Max_Transponder, FTagKalenderNr, Status, ZE_Buchung, LetzteAenderung_von, MandantNr) values (?, ?, ?, '0', '0', ?, 0, 1000, 1, 1, 0, 'DBA', 0)", d(0), d(1), d(2), d(3))
+        Next
+        Exec("insert into quadalin.Device_Zuordnung (HandheldNr, DeviceNr, LetzteAenderung_von) values (?, ?, 'DBA')", Area, Door)
+        Exec("insert into quadalin.Stamms (StammNr, StammTyp, TransponderTyp, TransponderSNr, KartenNr, Name, Vorname, Gueltig_von, Gueltig_bis, MandantNr, LetzteAenderung_von) values (?, '01', '01', '7E984501', '8450', 'H8test', 'Hana', ?, ?, 0, 'DBA')",
+             StammNr, Now.AddDays(-1), Now.AddYears(1))
         Exec("insert into quadalin.Gruppen (GruppenNr, Beschreibung, LetzteAenderung_von, MandantNr) values (?, 'H8 Gruppe', 'DBA', 0)", GruppenNr)
-        Dim listed As New List(Of String), checkedOnes As New List(Of String)
+        Exec("insert into quadalin.Device_GpZuordnung values (?, ?, 1, now(), 'DBA', 0)", GruppenNr, Area)
+        Dim listed As New List(Of String), member As String = Nothing, right As String = Nothing
         Try
             RunOnSta(Sub()
-                         ' persons dragged from the person list onto the group in the tree: the
-                         ' group rights dialog lists that group; read, then Zurück
-                         Dim m As els4F = MainWindow()
+                         ' the person chosen in the person list and dragged onto the group in the
+                         ' tree: the group rights dialog lists that group, OK
+                         Dim m As els4F = ShowPersonList()
+                         For Each it As ListViewItem In m.lv1.ListItems
+                             If it.Name.EndsWith("_" & StammNr) Then it.Selected = True : it.Focused = True
+                         Next
+                         m.lv1.DoClick()
                          m.tv1.FindNode("tvlv-gruppe").Expand()
                          Dim node As TreeNode = m.tv1.FindNode("tvlv-gruppe_" & GruppenNr)
                          node.EnsureVisible()
                          Dim d As grantgroupF = Global.els4.My.MyProject.Forms.grantgroupF
                          AddHandler d.Shown, Sub() d.BeginInvoke(Sub()
                                                                     listed.AddRange(d.lstGroups.Items.Cast(Of Object)().Select(Function(o) o.ToString()))
-                                                                    checkedOnes.AddRange(d.lstGroups.CheckedItems.Cast(Of Object)().Select(Function(o) o.ToString()))
-                                                                    d.cmdEsc.PerformClick()
+                                                                    d.cmdOk.PerformClick()
                                                                 End Sub)
                          Dim keys As New Specialized.StringCollection
-                         keys.Add("tvlv-trspndr_01_8450")
+                         keys.Add("tvlv-trspndr_01_" & StammNr)
                          Dim data As New DataObject
                          data.SetFileDropList(keys)
                          Dim p As Point = m.tv1.PointToScreen(New Point(node.Bounds.X + 5, node.Bounds.Y + node.Bounds.Height \ 2))
@@ -264,12 +275,17 @@ Public Class GroupUserTests
                              New Object() {New DragEventArgs(data, 0, p.X, p.Y, DragDropEffects.Move Or DragDropEffects.Copy, DragDropEffects.Move)})
                          d.Dispose()
                      End Sub)
+            Dim DbError As Boolean
+            member = ELS_4.Get_Field("quadalin.Gruppen_Zuordnung", "GruppenNr", "where StammNr=" & StammNr, DbError)
+            right = ELS_4.Get_Field("quadalin.Device_Rechte", "DeviceNr", "where StammNr=" & StammNr, DbError)
         Finally
-            Exec("delete from quadalin.Gruppen where GruppenNr=?", GruppenNr)
+            clean()
         End Try
         Assert.Single(listed)
         Assert.Contains("H8 Gruppe", listed(0))
-        Assert.Equal(listed, checkedOnes)
+        ' the person joined the group and got its door
+        Assert.Equal(CStr(GruppenNr), member)
+        Assert.Equal(CStr(Door), right)
     End Sub
 
     <Fact>
