@@ -213,13 +213,7 @@ Public Class GroupUserTests
                                                                     Next
                                                                     d.cmdOk.PerformClick()
                                                                 End Sub)
-                         Dim keys As New Specialized.StringCollection
-                         keys.Add("tvlv-geraet_X1_32_" & Door)
-                         Dim data As New DataObject
-                         data.SetFileDropList(keys)
-                         Dim p As Point = m.tv1.PointToScreen(New Point(node.Bounds.X + 5, node.Bounds.Y + node.Bounds.Height \ 2))
-                         GetType(Control).GetMethod("OnDragDrop", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(m.tv1,
-                             New Object() {New DragEventArgs(data, 0, p.X, p.Y, DragDropEffects.Move Or DragDropEffects.Copy, DragDropEffects.Move)})
+                         DropOnNode(m.tv1, node, "tvlv-geraet_X1_32_" & Door)
                          d.Dispose()
                      End Sub)
             Dim DbError As Boolean
@@ -232,6 +226,18 @@ Public Class GroupUserTests
         ' the dialog asks about the door and the group it was dropped on
         Assert.Contains("W2 Tür B", asked)
         Assert.Contains("W2 Gruppe C", asked)
+    End Sub
+
+    ''' <summary>The key dropped on node of the tree tv, through the tree's drop handler (xdotool
+    ''' cannot start a drag under Mono).</summary>
+    Private Shared Sub DropOnNode(ByVal tv As Control, ByVal node As TreeNode, ByVal key As String)
+        Dim keys As New Specialized.StringCollection
+        keys.Add(key)
+        Dim data As New DataObject
+        data.SetFileDropList(keys)
+        Dim p As Point = tv.PointToScreen(New Point(node.Bounds.X + 5, node.Bounds.Y + node.Bounds.Height \ 2))
+        GetType(Control).GetMethod("OnDragDrop", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(tv,
+            New Object() {New DragEventArgs(data, 0, p.X, p.Y, DragDropEffects.Move Or DragDropEffects.Copy, DragDropEffects.Move)})
     End Sub
 
     <Fact>
@@ -266,13 +272,7 @@ Public Class GroupUserTests
                                                                     listed.AddRange(d.lstGroups.Items.Cast(Of Object)().Select(Function(o) o.ToString()))
                                                                     d.cmdOk.PerformClick()
                                                                 End Sub)
-                         Dim keys As New Specialized.StringCollection
-                         keys.Add("tvlv-trspndr_01_" & StammNr)
-                         Dim data As New DataObject
-                         data.SetFileDropList(keys)
-                         Dim p As Point = m.tv1.PointToScreen(New Point(node.Bounds.X + 5, node.Bounds.Y + node.Bounds.Height \ 2))
-                         GetType(Control).GetMethod("OnDragDrop", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(m.tv1,
-                             New Object() {New DragEventArgs(data, 0, p.X, p.Y, DragDropEffects.Move Or DragDropEffects.Copy, DragDropEffects.Move)})
+                         DropOnNode(m.tv1, node, "tvlv-trspndr_01_" & StammNr)
                          d.Dispose()
                      End Sub)
             Dim DbError As Boolean
