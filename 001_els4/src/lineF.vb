@@ -91,7 +91,11 @@ Friend Class lineF
     End Sub
 
     Private Sub cmdReader_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdReader.Click
-        ummeldF.SetAcmLine(False, LineNr)
+        Dim DbError As Boolean
+        ' a line that takes no PTG reader (18) holds ACM readers, as the line server reads the line
+        Dim IsAcmLine As Boolean = Not LINE1.Check_LineDeviceTypOk(LineNr, "18", DbError)
+        If DbError Then Exit Sub
+        ummeldF.SetAcmLine(IsAcmLine, LineNr)
         ummeldF.ShowDialog()
         DoEvents(False)
         ummeldF.Unload()
