@@ -8,7 +8,8 @@ Imports els4
 ' Konfiguration > Zeitzonen: a zone still in use, which the database keeps, was said not to be found.
 ' Several doors of an area deleted at once stopped on a line numbered above the count of lines, and
 ' a line made in Konfiguration > Linien was left out of the program's lines until the next start.
-' A line of ACM doors listed none of its readers to assign in the line dialog.
+' A line of ACM doors listed none of its readers to assign in the line dialog, whose tip promised a
+' double-click.
 Public Class ZoneAreaTests
     Implements IClassFixture(Of StartFixture)
 
@@ -279,10 +280,11 @@ Public Class ZoneAreaTests
     ''' Konfiguration > Linien, a line opened (Ändern) and "Leser der Linie zuordnen ...": a line of
     ''' ACM doors (32) lists them, as the line server (002) takes them for its pass control on a line
     ''' without a PTG reader (18), and a line of PTG readers lists those; the line dialog always asked
-    ''' for PTG readers, so the ACM line's list stayed empty.
+    ''' for PTG readers, so the ACM line's list stayed empty. The tip over the list of the assigned
+    ''' readers names its right-click menu; it promised a double-click that opens nothing.
     ''' </summary>
     <Fact>
-    Public Sub LineReadersAreListedByTheKindOfTheLine()
+    Public Sub LineReadersAreListedByTheKindOfTheLineAndTheirMenuNamed()
         LoginForJobs(fx)
         Dim clean As Action = Sub()
                                   Exec("delete from quadalin.Devices where DeviceNr between 11710 and 11712")
@@ -295,7 +297,7 @@ Public Class ZoneAreaTests
         For Each d As Object() In {New Object() {11710, "32", 15}, New Object() {11711, "32", 15}, New Object() {11712, "18", 16}}
             Exec("insert into quadalin.Devices (DeviceNr, DeviceTyp, DeviceSerienNr, TCP_HostPort, Beschreibung, LeserNr, LineNr, Max_Transponder, FTagKalenderNr, Status, ZE_Buchung, LetzteAenderung_von, MandantNr) values (?, ?, ?, '0', 'Leserprobe', '1', ?, 1000, 1, 1, 0, 'DBA', 0)", d(0), d(1), "000" & CStr(d(0)), d(2))
         Next
-        Dim listed As New List(Of String), online As Boolean = ELS_4.ELSLINE_ONLINE2
+        Dim listed As New List(Of String), tip As String = "", online As Boolean = ELS_4.ELSLINE_ONLINE2
         Try
             RunOnSta(Sub()
                          ELS_4.ELSLINE_ONLINE2 = True        ' as Get_ELS_Config sets it from the licence
@@ -304,6 +306,7 @@ Public Class ZoneAreaTests
                              Dim u As ummeldF = Global.els4.My.MyProject.Forms.ummeldF
                              Dim onReaders As EventHandler = Sub() u.BeginInvoke(Sub()
                                                                                      listed.Add(String.Join(",", u.lvLeser.ListItems.Cast(Of ListViewItem).Select(Function(it) it.SubItems(1).Text)))
+                                                                                     If ln = 15 Then tip = u.ToolTip1.GetToolTip(u.lvLeserZuo)
                                                                                      u.cmdEsc.PerformClick()
                                                                                  End Sub)
                              Dim onLineShown As EventHandler = Sub() l.BeginInvoke(Sub()
@@ -325,5 +328,6 @@ Public Class ZoneAreaTests
             clean()
         End Try
         Assert.Equal({"11710,11711", "11712"}, listed.ToArray())
+        Assert.Equal("Rechte Maustaste: Geräte hinzufügen oder entfernen", tip)
     End Sub
 End Class
