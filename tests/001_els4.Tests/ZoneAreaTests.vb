@@ -6,6 +6,7 @@ Imports els4
 ' one overlapping the stored one's start was refused as already there. Konfiguration > Bereiche:
 ' a door assigned on an area's Geräte tab was added to the list of the areas.
 ' Konfiguration > Zeitzonen: a zone still in use, which the database keeps, was said not to be found.
+' Konfiguration > Linien: line 1, which is never deleted, was said to be still in use.
 ' Several doors of an area deleted at once stopped on a line numbered above the count of lines, and
 ' a line made in Konfiguration > Linien was left out of the program's lines until the next start.
 ' A line of ACM doors listed none of its readers to assign in the line dialog, whose tip promised a
@@ -137,6 +138,21 @@ Public Class ZoneAreaTests
         Finally
             clean()
         End Try
+    End Sub
+
+    ''' <summary>
+    ''' Konfiguration > Linien, Bearbeiten > Löschen of line 1 (LINE1.Delete_Line, as the deletion of
+    ''' the chosen lines runs it): line 1 is kept, as it always is, and the message says it cannot be
+    ''' deleted; it said the line was still in use, also of a line 1 without devices.
+    ''' </summary>
+    <Fact>
+    Public Sub LineOneIsKeptAndSaysWhy()
+        LoginWithConfig(fx)
+        Dim DbError As Boolean
+        IO.File.Delete(ELS_4.AppDir & "els4.err")
+        Assert.False(LINE1.Delete_Line("LINE-001", True, True))
+        Assert.Equal(1, ELS_4.Get_Count("quadalin.Lines", "where LineNr=1", 0, DbError))
+        Assert.Contains("Linie 1 ist fest vorgegeben und kann nicht gelöscht werden.", LastMessage())
     End Sub
 
     ''' <summary>
