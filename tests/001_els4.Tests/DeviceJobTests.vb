@@ -115,17 +115,20 @@ Public Class DeviceJobTests
         Dim before As Integer = Len(LastMessage())
         ' the menu's job for one device; progselF is confirmed with its preset steps (daylight
         ' saving, time zones, holidays, rights), progdevF then writes them
-        Dim inside As Boolean
+        Dim inside As Boolean, steps As New List(Of String)
         RunOnSta(Sub()
                      Dim p As progselF = Global.els4.My.MyProject.Forms.progselF
                      AddHandler p.Shown, Sub() p.BeginInvoke(Sub() p.cmdOk.PerformClick())
                      Dim d As progdevF = Global.els4.My.MyProject.Forms.progdevF
                      AddHandler d.Shown, Sub() inside = d.ClientRectangle.Contains(d.cmdEsc.Bounds)
+                     AddHandler d.lblProgdevInfo.TextChanged, Sub(l, e) steps.Add(CType(l, Label).Text)
                      DEVICE1.Execute_Progdev(CStr(nr), DevTyp, "devsim")
                  End Sub)
         ' Abbrechen within progdevF's client area (not cut off at its bottom)
         Assert.True(inside)
         Assert.DoesNotContain(ELS_4.LG(384), Mid(LastMessage(), before + 1))
+        ' after the holidays the school holidays (FEIERTAG1.Config_Ferien, P8) are written, and named so
+        Assert.Contains(steps, Function(s) s.EndsWith(vbCrLf & "Ferien werden geschrieben .........."))
         ' zone 1 as Insert_Zeitzone_Dummy makes it: 00:00-23:59 on each of the 7 days
         Dim zone As String = "zone 1 01"
         For d As Integer = 1 To 7
