@@ -1465,7 +1465,8 @@ xxout:
         Array.Clear(AreaCtrl_Minutes, 0, AreaCtrl_Minutes.Length)
         Array.Clear(AreaCtrl_TriggerMode, 0, AreaCtrl_TriggerMode.Length)
         '
-        Array.Clear(AreaCtrl_TriggerPersons, 0, AreaCtrl_TriggerPersons.Length)
+        ' -1 (no trigger, as for an empty TriggerPersons) for an area left out, e.g. deleted ('+++')
+        For i = 0 To 4 : AreaCtrl_TriggerPersons(i) = -1 : Next
         Array.Clear(AreaCtrl_DoubleAccess, 0, AreaCtrl_DoubleAccess.Length)
         Array.Clear(AreaCtrl_TimeOver, 0, AreaCtrl_TimeOver.Length)
         Array.Clear(AreaCtrl_IfTriggered, 0, AreaCtrl_IfTriggered.Length)

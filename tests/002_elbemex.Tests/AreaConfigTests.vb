@@ -121,4 +121,56 @@ Public Class AreaConfigTests
         Assert.Equal({"Nummer", "Zeit (Aufenthalt)", "Eintritt"}, headings.Split("|"c).Skip(2).Take(3).ToArray())
     End Sub
 
+    ''' <summary>
+    ''' Area 1 deleted with Löschen (the question answered Yes) while area 2 stays: the line server
+    ''' skips the deleted area ('+++') and has no trigger for it. It kept a trigger of 0 persons, so
+    ''' its recount logged ' - Trigger(+): Personenanzahl' (and wrote event 230) for an area that
+    ''' no longer exists.
+    ''' </summary>
+    <Fact>
+    Public Sub DeletedAreaRaisesNoTriggerOnTheLine()
+        Const Line As Integer = 17
+        Dim areas As String = Nothing
+        Dim clean() As String = {"delete from quadalin.OnlineStat where DeviceNr in (12101,12102,12103)", "delete from quadalin.Devices where DeviceNr in (12101,12102,12103)"}
+        LineTest.RunAreaConfig(Line, "[AREA_XX]" & vbCrLf & "AreaControlMainDescription=Haus" & vbCrLf & "[AREA_01]" & vbCrLf & "AreaDescription=Lager" & vbCrLf & "InDeviceID=12101" & vbCrLf & "OutDeviceID=12102" & vbCrLf & "TimeDuration=0100" & vbCrLf &
+                               "[AREA_02]" & vbCrLf & "AreaDescription=Buero" & vbCrLf & "InDeviceID=12103" & vbCrLf & "OutDeviceID=12102" & vbCrLf & "TimeDuration=0100" & vbCrLf & "TriggerPersons=-1" & vbCrLf,
+                               Sub()
+                                   For Each q As String In clean
+                                       WSQLLINE.SQL_ExecSqlStatement(q, 100, False, True)
+                                   Next
+                                   For Each n As Integer In {12101, 12102, 12103}
+                                       WSQLLINE.SQL_ExecSqlStatement("insert into quadalin.Devices values(" & n & ",'32','00" & n & "0',null,'127.0.0.1','1','Tuer " & n & "'," & Line & ",1000,0,0,0,null,null,null,-256,0,0,null,null,null,null,null,null,null,null,null,0,0,'" & New String("1"c, 16) & "','" & New String("1"c, 256) & "',now(*),'DBA',0)", 0, False, True)
+                                   Next
+                               End Sub,
+                               Function(f)
+                                   ' the question "Bereich 1 (Lager) löschen?" answered Yes
+                                   Dim yes As New System.Windows.Forms.Timer With {.Interval = 200}
+                                   AddHandler yes.Tick, Sub()
+                                                            For Each w As Form In Application.OpenForms.Cast(Of Form)().Where(Function(b) b.GetType().Name = "MessageBoxForm").ToList()
+                                                                w.DialogResult = DialogResult.Yes
+                                                            Next
+                                                        End Sub
+                                   yes.Start()
+                                   f.cmdDel.PerformClick()
+                                   yes.Stop()
+                                   areas = "[AREA_XX]" & IO.File.ReadAllText(ONLINE1.LINE_Inifile).Split({"[AREA_XX]"}, StringSplitOptions.None).Last()
+                                   Return True
+                               End Function)
+        Dim dir As String = SeedTests.StartLine(Line, areas)
+        Dim log As String = Nothing
+        Try
+            Assert.True(DEVICE1.Execute_OnlineCmd("", "", "RD", 0, 0, ""), "RD")
+            DEVICE2.Check_StammAreaDuration(False)
+            log = elbemex.My.MyProject.Forms.onlineF.txt1.Text
+        Finally
+            For Each q As String In clean
+                WSQLLINE.SQL_ExecSqlStatement(q, 100, False, True)
+            Next
+            SeedTests.StopLine(Line, dir)
+        End Try
+        Assert.Contains("AreaDescription=""+++""", areas)
+        Assert.Contains("Buero - ", log)
+        Assert.DoesNotContain("Trigger(+)", log)
+    End Sub
+
 End Class
