@@ -159,6 +159,8 @@ Public Class AreaConfigTests
         Dim dir As String = SeedTests.StartLine(Line, areas)
         Dim log As String = Nothing
         Try
+            ' the line's log from here on (another test's trigger may stand in it)
+            elbemex.My.MyProject.Forms.onlineF.txt1.Clear()
             Assert.True(DEVICE1.Execute_OnlineCmd("", "", "RD", 0, 0, ""), "RD")
             DEVICE2.Check_StammAreaDuration(False)
             log = elbemex.My.MyProject.Forms.onlineF.txt1.Text
