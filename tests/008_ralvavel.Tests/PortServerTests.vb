@@ -186,9 +186,15 @@ Public Class PortServerTests
             WaitForListener(ListenerIP(), 9612)
             procs.Add(StartPortServer(dir))
             WaitForListener(ListenerIP())
+            ' its window up, as the next start looks for it
+            Dim find As Reflection.MethodInfo = Reflection.Assembly.Load("ralvavel").GetType("ralvavel.PSRVTCP1").GetMethod("FindWindowByEnum")
+            For i As Integer = 1 To 40
+                If CBool(find.Invoke(Nothing, {"ELS4 PSRV1", 0, False})) Then Exit For
+                Threading.Thread.Sleep(250)
+            Next
             procs.Add(StartPortServer(dir))
-            procs.Add(StartPortServer(lone))
             Assert.True(procs(2).WaitForExit(30000), "a second port server of line 1 runs")
+            procs.Add(StartPortServer(lone))
             Assert.True(procs(3).WaitForExit(30000), "a port server without elbemex.ini runs")
             Assert.False(procs(0).HasExited Or procs(1).HasExited)
         Finally
