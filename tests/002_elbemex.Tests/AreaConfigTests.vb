@@ -135,9 +135,7 @@ Public Class AreaConfigTests
         LineTest.RunAreaConfig(Line, "[AREA_XX]" & vbCrLf & "AreaControlMainDescription=Haus" & vbCrLf & "[AREA_01]" & vbCrLf & "AreaDescription=Lager" & vbCrLf & "InDeviceID=12101" & vbCrLf & "OutDeviceID=12102" & vbCrLf & "TimeDuration=0100" & vbCrLf &
                                "[AREA_02]" & vbCrLf & "AreaDescription=Buero" & vbCrLf & "InDeviceID=12103" & vbCrLf & "OutDeviceID=12102" & vbCrLf & "TimeDuration=0100" & vbCrLf & "TriggerPersons=-1" & vbCrLf,
                                Sub()
-                                   For Each q As String In clean
-                                       WSQLLINE.SQL_ExecSqlStatement(q, 100, False, True)
-                                   Next
+                                   ExecAll(clean)
                                    For Each n As Integer In {12101, 12102, 12103}
                                        WSQLLINE.SQL_ExecSqlStatement("insert into quadalin.Devices values(" & n & ",'32','00" & n & "0',null,'127.0.0.1','1','Tuer " & n & "'," & Line & ",1000,0,0,0,null,null,null,-256,0,0,null,null,null,null,null,null,null,null,null,0,0,'" & New String("1"c, 16) & "','" & New String("1"c, 256) & "',now(*),'DBA',0)", 0, False, True)
                                    Next
@@ -165,9 +163,7 @@ Public Class AreaConfigTests
             DEVICE2.Check_StammAreaDuration(False)
             log = elbemex.My.MyProject.Forms.onlineF.txt1.Text
         Finally
-            For Each q As String In clean
-                WSQLLINE.SQL_ExecSqlStatement(q, 100, False, True)
-            Next
+            ExecAll(clean)
             SeedTests.StopLine(Line, dir)
         End Try
         Assert.Contains("AreaDescription=""+++""", areas)

@@ -117,9 +117,7 @@ Public Class DevicePollTests
                         Return String.Join("|", r)
                     End Function
         Try
-            For Each q As String In clean
-                WSQLLINE.SQL_ExecSqlStatement(q, 100, False, True)
-            Next
+            ExecAll(clean)
             For Each d As String() In {New String() {"9053", "32", "000053AC"}, New String() {"9054", "12", "000053B0"}}
                 Assert.True(WSQLLINE.SQL_ExecSqlStatement("insert into quadalin.Devices values(" & d(0) & ",'" & d(1) & "','" & d(2) & "',null,'127.0.0.1','" & port & "','devsim'," & LineNr & ",1000,0,0,0,null,null,null,-256,0,0,null,null,null,null,null,null,null,null,null,1,0,'" & New String("1"c, 16) & "','" & New String("1"c, 256) & "',now(*),'DBA',0)", 0, False, True), "insert " & WSQLLINE.LastSqlError)
             Next
@@ -164,9 +162,7 @@ Public Class DevicePollTests
             Assert.Equal("0", ONLINE1.Get_Field("quadalin.OnlineCmd_Failed", "count(*)", "where DeviceNr=9053", err2))
             Assert.Contains("Leser - Anzahl: 1 - Online-Status: OK, XX, XX", f.txt1.Text)
         Finally
-            For Each q As String In clean
-                WSQLLINE.SQL_ExecSqlStatement(q, 100, False, True)
-            Next
+            ExecAll(clean)
             SeedTests.StopLine(LineNr, dir)
             StopSim(sim)
         End Try
@@ -230,9 +226,7 @@ Public Class DevicePollTests
         Dim f As onlineF = elbemex.My.MyProject.Forms.onlineF
         Dim clean() As String = {"delete from quadalin.OnlineCmd where LineNr=" & LineNr, "delete from quadalin.OnlineStat where DeviceNr=" & DevNr, "delete from quadalin.Devices where DeviceNr=" & DevNr}
         Try
-            For Each q As String In clean
-                WSQLLINE.SQL_ExecSqlStatement(q, 100, False, True)
-            Next
+            ExecAll(clean)
             Assert.True(WSQLLINE.SQL_ExecSqlStatement(row(port), 0, False, True), "insert " & WSQLLINE.LastSqlError)
             Assert.True(DEVICE1.Execute_OnlineCmd("", "", "RD", 0, 0, ""), "RD" & vbLf & f.txt1.Text)
             prepare()
@@ -247,9 +241,7 @@ Public Class DevicePollTests
                              End Function)
             check(f.txt1.Text)
         Finally
-            For Each q As String In clean
-                WSQLLINE.SQL_ExecSqlStatement(q, 100, False, True)
-            Next
+            ExecAll(clean)
             SeedTests.StopLine(LineNr, dir)
             StopSim(sim)
         End Try

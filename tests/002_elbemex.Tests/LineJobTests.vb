@@ -18,9 +18,7 @@ Public Class LineJobTests
                                  "delete from quadalin.OnlineCmd_Failed where DeviceNr=" & DevNr,
                                  "delete from quadalin.Devices where DeviceNr=" & DevNr}
         Try
-            For Each q As String In clean
-                WSQLLINE.SQL_ExecSqlStatement(q, 100, False, True)
-            Next
+            ExecAll(clean)
             Dim err1 As Boolean
             Assert.True(WSQLLINE.Get_DB_I8_VERSION(err1), "WSQLLINE.Get_DB_I8_VERSION")
             ONLINE1.xLG_DB = 1
@@ -38,9 +36,7 @@ Public Class LineJobTests
             Next
             Return f.txt1.Text
         Finally
-            For Each q As String In clean
-                WSQLLINE.SQL_ExecSqlStatement(q, 100, False, True)
-            Next
+            ExecAll(clean)
             CloseLine(LineNr, dir)
         End Try
     End Function
@@ -134,9 +130,7 @@ Public Class LineJobTests
         Dim clean() As String = {"delete from quadalin.OnlineStat where DeviceNr between 10932 and 10934",
                                  "delete from quadalin.Devices where DeviceNr between 10932 and 10934"}
         Try
-            For Each q As String In clean
-                WSQLLINE.SQL_ExecSqlStatement(q, 100, False, True)
-            Next
+            ExecAll(clean)
             For i As Integer = 2 To 4
                 Assert.True(WSQLLINE.SQL_ExecSqlStatement("insert into quadalin.Devices values(1093" & i & ",'32','0000313" & i & "',null,'127.0.0.1','1','w31door" & i & "'," & LineNr & ",1000,0," & If(i = 4, 2, 0) & ",0,null,null,null,-256,0,0,null,null,null,null,null,null,null,null,null,1,0,'" & New String("1"c, 16) & "','" & New String("1"c, 256) & "',now(*),'DBA',0)", 0, False, True), "insert " & WSQLLINE.LastSqlError)
             Next
@@ -151,9 +145,7 @@ Public Class LineJobTests
             Assert.True(DEVICE1.Execute_OnlineCmd("", "", "RD", 0, 0, ""), "RD" & vbLf & f.txt1.Text)
             Assert.Contains("Leser:   3, davon aktiv:   2", f.txt1.Text)
         Finally
-            For Each q As String In clean
-                WSQLLINE.SQL_ExecSqlStatement(q, 100, False, True)
-            Next
+            ExecAll(clean)
             DEVICE1.Execute_OnlineCmd("", "", "RD", 0, 0, "")
             CloseLine(LineNr, dir)
         End Try

@@ -49,6 +49,13 @@ Friend Module LineTest
         Return sim
     End Function
 
+    ''' <summary>Each statement of rows run on the line's connection, a failed one left as it is.</summary>
+    Sub ExecAll(ByVal rows() As String)
+        For Each q As String In rows
+            WSQLLINE.SQL_ExecSqlStatement(q, 100, False, True)
+        Next
+    End Sub
+
     ''' <summary>devsim ended with its console's quit (killed after 5 s).</summary>
     Sub StopSim(ByVal sim As Process)
         sim.StandardInput.WriteLine("quit")

@@ -33,9 +33,7 @@ Public Class LineWalkTests
         Dim f As onlineF = elbemex.My.MyProject.Forms.onlineF
         Dim clean() As String = {"delete from quadalin.OnlineStat where DeviceNr=" & DevNr, "delete from quadalin.Devices where DeviceNr=" & DevNr}
         Try
-            For Each q As String In clean
-                WSQLLINE.SQL_ExecSqlStatement(q, 100, False, True)
-            Next
+            ExecAll(clean)
             Assert.True(WSQLLINE.SQL_ExecSqlStatement("insert into quadalin.Devices values(" & DevNr & ",'32','0000B5BA',null,'127.0.0.1','1','h5 Labor'," & LineNr & ",1000,0,0,0,null,null,null,-256,0,0,null,null,null,null,null,null,null,null,null,1,0,'" & New String("1"c, 16) & "','" & New String("1"c, 256) & "',now(*),'DBA',0)", 0, False, True), "insert " & WSQLLINE.LastSqlError)
             Assert.True(DEVICE1.Execute_OnlineCmd("", "", "RD", 0, 0, ""), "RD" & vbLf & f.txt1.Text)
             DEVICE2.Check_StammAreaDuration(False)
@@ -48,9 +46,7 @@ Public Class LineWalkTests
             Assert.StartsWith("  " & Today.ToString("D") & " - ", IO.File.ReadAllLines(IO.Path.Combine(dir, "AUFENTHALT1.TXT"))(2))
         Finally
             SERVICE1.RUN_SERVICE = False
-            For Each q As String In clean
-                WSQLLINE.SQL_ExecSqlStatement(q, 100, False, True)
-            Next
+            ExecAll(clean)
             SeedTests.StopLine(LineNr, dir)
         End Try
     End Sub

@@ -106,9 +106,7 @@ Public Class SeedTests
                                  "delete from quadalin.Ereignis_Infos where StammNr=" & StammNr, "delete from quadalin.Stamms where StammNr=" & StammNr,
                                  "delete from quadalin.Devices where DeviceNr=" & DevNr, "delete from quadalin.OnlineStat where DeviceNr=" & DevNr}
         Try
-            For Each q As String In clean
-                WSQLLINE.SQL_ExecSqlStatement(q, 100, False, True)
-            Next
+            ExecAll(clean)
             Exec("insert into quadalin.Devices values(" & DevNr & ",'32','000043AC',null,'127.0.0.1','" & port & "','areain'," & LineNr & ",1000,0,0,0,null,null,null,-256,0,0,null,null,null,null,null,null,null,null,null,1,0,'" & New String("1"c, 16) & "','" & New String("1"c, 256) & "',now(*),'DBA',0)")
             Exec("insert into quadalin.Stamms (StammNr, StammTyp, TransponderTyp, TransponderSNr, KartenNr, Name, Vorname, MandantNr, LetzteAenderung_von) values (" & StammNr & ", '01', '0C', '43434343', '4743', 'Bereich', 'Erna', 0, 'DBA')")
             Assert.True(DEVICE1.Execute_OnlineCmd("", "", "RD", 0, 0, ""), "RD" & vbLf & f.txt1.Text)
@@ -120,9 +118,7 @@ Public Class SeedTests
             Dim evt As String = Field("quadalin.Ereignisse", "Ereignisdatum", "where DeviceNr=" & DevNr)
             Assert.Equal("1|60|" & evt & "|" & DevNr, Field("quadalin.Stamm_OtherData", "STOD_I1||'|'||STOD_I2||'|'||STOD_T1||'|'||STOD_C1", "where StammNr=" & StammNr))
         Finally
-            For Each q As String In clean
-                WSQLLINE.SQL_ExecSqlStatement(q, 100, False, True)
-            Next
+            ExecAll(clean)
             StopLine(LineNr, dir)
             StopSim(sim)
         End Try
