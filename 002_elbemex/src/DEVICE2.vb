@@ -1466,7 +1466,7 @@ xxout:
         Array.Clear(AreaCtrl_TriggerMode, 0, AreaCtrl_TriggerMode.Length)
         '
         ' -1 (no trigger, as for an empty TriggerPersons) for an area left out, e.g. deleted ('+++')
-        For i = 0 To 4 : AreaCtrl_TriggerPersons(i) = -1 : Next
+        For i = 0 To UBound(AreaCtrl_TriggerPersons) : AreaCtrl_TriggerPersons(i) = -1 : Next
         Array.Clear(AreaCtrl_DoubleAccess, 0, AreaCtrl_DoubleAccess.Length)
         Array.Clear(AreaCtrl_TimeOver, 0, AreaCtrl_TimeOver.Length)
         Array.Clear(AreaCtrl_IfTriggered, 0, AreaCtrl_IfTriggered.Length)
