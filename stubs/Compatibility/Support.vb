@@ -77,11 +77,12 @@ Namespace Microsoft.VisualBasic.Compatibility.VB6
                 If s.Length < Style.Length Then s = Space(Style.Length - s.Length) & s
                 Return s
             End If
-            If TypeOf Expression Is Date Then Return Strings.Format(Expression, If(Style Like "* Date" OrElse Style Like "* Time", Style, DateStyle(Style)))
+            If TypeOf Expression Is Date Then Return Strings.Format(Expression, DateStyle(Style))
             Return Strings.Format(Expression, Style)
         End Function
 
         Private Function DateStyle(ByVal Style As String) As String
+            If Style Like "* Date" OrElse Style Like "* Time" Then Return Style
             Dim NetStyle As New System.Text.StringBuilder
             Dim AfterHour As Boolean
             Dim i As Integer = 0
