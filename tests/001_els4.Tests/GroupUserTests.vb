@@ -244,7 +244,7 @@ Public Class GroupUserTests
     Public Sub PersonDroppedOnAGroupJoinsItWithOk()
         LoginWithConfig(fx)
         Const GruppenNr As Integer = 201, StammNr As Integer = 8450, Door As Integer = 11800, Area As Integer = 11801
-        Dim clean = Sub() DeleteTestGroup(GruppenNr, StammNr, 0, "", {Area}, Door)
+        Dim clean = Sub() DeleteTestGroup(GruppenNr, StammNr, TestZoneNr, "Gruppentestzone", {Area}, Door)
         clean()
         For Each d In {New Object() {Area, "FF", "00011801", "H8 Bereich"}, New Object() {Door, "32", "0000B800", "H8 Tür"}}
             Exec("insert into quadalin.Devices (DeviceNr, DeviceTyp, DeviceSerienNr, LeserNr, TCP_HostPort, Beschreibung, LineNr, Max_Transponder, FTagKalenderNr, Status, ZE_Buchung, LetzteAenderung_von, MandantNr) values (?, ?, ?, '0', '0', ?, 0, 1000, 1, 1, 0, 'DBA', 0)", d(0), d(1), d(2), d(3))
@@ -253,7 +253,8 @@ Public Class GroupUserTests
         Exec("insert into quadalin.Stamms (StammNr, StammTyp, TransponderTyp, TransponderSNr, KartenNr, Name, Vorname, Gueltig_von, Gueltig_bis, MandantNr, LetzteAenderung_von) values (?, '01', '01', '7E984501', '8450', 'H8test', 'Hana', ?, ?, 0, 'DBA')",
              StammNr, Now.AddDays(-1), Now.AddYears(1))
         Exec("insert into quadalin.Gruppen (GruppenNr, Beschreibung, LetzteAenderung_von, MandantNr) values (?, 'H8 Gruppe', 'DBA', 0)", GruppenNr)
-        Exec("insert into quadalin.Device_GpZuordnung values (?, ?, 1, now(), 'DBA', 0)", GruppenNr, Area)
+        Exec("insert into quadalin.Zeitzonen (ZeitzonenNr, Beschreibung, LetzteAenderung_von, MandantNr) values (?, 'Gruppentestzone', 'DBA', 0) on conflict do nothing", TestZoneNr)
+        Exec("insert into quadalin.Device_GpZuordnung values (?, ?, ?, now(), 'DBA', 0)", GruppenNr, Area, TestZoneNr)
         Dim listed As New List(Of String), member As String = Nothing, right As String = Nothing
         Try
             RunOnSta(Sub()
