@@ -382,6 +382,9 @@ Partial Class els4F
          gruppe = LG(899)
       End If
 
+      BattDepassivParams4 = Read_VarConfig(BATTERY_DEPASSIV_PARAMS, Ini_DbName)
+      If Ini_DbName Then GoTo Exit_Load1
+
       If (PRO_TRSMODE_INTELLIGENT AndAlso SQLSERVER) Then
          s = Read_VarConfig("C7", Ini_DbName)
          If Ini_DbName Then GoTo Exit_Load1

@@ -79,4 +79,22 @@ Public Class DateiMenuTests
         Assert.Contains(DEVICE1.xDeviceTypen(73), info)
         Assert.DoesNotContain("#", info)
     End Sub
+
+    ' The sets the dialog stored (C6) are what the PRO device pages send (deviceF, SPS1) after a
+    ' new start, before the dialog is opened again; the start left them empty.
+    <Fact>
+    Public Sub BatterySetsStoredAreLoadedAtTheStart()
+        LoginAsDba(fx)
+        Dim DbError As Boolean
+        Dim stored As String = ELS_4.Read_VarConfig(CONSTS.BATTERY_DEPASSIV_PARAMS, DbError)
+        Dim sets As String = "0010000000A10010000000A20010000000A30010000000A4"
+        Try
+            Assert.True(ELS_4.Write_VarConfig(CONSTS.BATTERY_DEPASSIV_PARAMS, ELS4_FCT.AddHk(sets)), LastMessage())
+            ELS_4.BattDepassivParams4 = ""
+            RunOnSta(Sub() MainWindow())
+            Assert.Equal(sets, ELS_4.BattDepassivParams4)
+        Finally
+            ELS_4.Write_VarConfig(CONSTS.BATTERY_DEPASSIV_PARAMS, ELS4_FCT.AddHk(stored))
+        End Try
+    End Sub
 End Class
