@@ -22,12 +22,13 @@ create view quadalin.VStamms as
   left join quadalin.Stamm_Typen st on st.StammTyp = s.StammTyp;
 
 -- VDevices in the column order deviceF reads it with "*" (ar(1..36)): the type's text third,
--- the event groups (SP_L_IDX) 32nd and the events (SP_E_IDX) 33rd, the mandant 36th
+-- the modem's last programming DX_T2 (DXT2_IDX) 24th, the event groups (SP_L_IDX) 32nd and the
+-- events (SP_E_IDX) 33rd, the mandant 36th
 create view quadalin.VDevices as
   select d.DeviceNr, d.DeviceTyp, dt.Beschreibung as DT_Beschreibung, d.DeviceSerienNr, d.LeserNr,
          d.TCP_HostAdresse, d.TCP_HostPort, d.Beschreibung, d.LineNr, d.Max_Transponder,
          d.FTagKalenderNr, d.DX_S0, d.DX_S1, d.DX_S2, d.DX_S3, d.DX_S4, d.DX_I1, d.DX_I2, d.DX_I3,
-         d.DX_I4, d.DX_T1, d.DX_T2, d.DX_T3, d.ZeitzonenNr, d.DX_C1, d.DX_C2, d.DX_C3,
+         d.DX_I4, d.DX_T3, d.ZeitzonenNr, d.DX_T1, d.DX_T2, d.DX_C1, d.DX_C2, d.DX_C3,
          d.AreaDeviceNr, d.Status, d.ZE_Buchung, z.HandheldNr, d.SP_EreigLogs, d.SP_Ereignis,
          d.LetzteAenderung_am, d.LetzteAenderung_von, d.MandantNr
   from quadalin.Devices d

@@ -38,7 +38,8 @@ Public Class PortModemTests
     ''' <summary>
     ''' The device dialog of a modem offers its settings (els4.lg 0819) on the button that opens
     ''' them, and they name the dial prefix and the telephone number stored for it (0824, 0825:
-    ''' DX_C1, DX_C2) as such.
+    ''' DX_C1, DX_C2) as such. The dialog shows when the modem's devices were last programmed
+    ''' (DX_T2, read from VDevices by its place); it stayed empty.
     ''' </summary>
     <Fact>
     Public Sub ModemSettingsNameThePrefixAndTheNumber()
@@ -46,8 +47,8 @@ Public Class PortModemTests
         Const nr As Integer = 10973
         Exec("delete from quadalin.Devices where DeviceNr=?", nr)
         Exec("insert into quadalin.Devices values(?,'0A','00000098',null,null,null,'Modem mit Nummer',0,0,1,0,0,0,null,null,0,0,0,null,null,null,null,null,null,null,null,null,1,0,'1111111111111111',repeat('1',256),now(),'DBA',0)", nr)
-        Exec("update quadalin.Devices set DX_C1='at x3 dt 0,,,', DX_C2='0301234567' where DeviceNr=?", nr)
-        Dim button As String = Nothing, fields As String = Nothing
+        Exec("update quadalin.Devices set DX_C1='at x3 dt 0,,,', DX_C2='0301234567', DX_T2='2026-03-04 05:06:07' where DeviceNr=?", nr)
+        Dim button As String = Nothing, fields As String = Nothing, programmed As String = Nothing
         Try
             RunOnSta(Sub()
                          Dim m As modemparaF = Global.els4.My.MyProject.Forms.modemparaF
@@ -57,6 +58,7 @@ Public Class PortModemTests
                                                                  End Sub)
                          EditDevice(nr, Sub(f)
                                             button = f.cmdGetVersion.Text
+                                            programmed = f.txtEdit(4).Text
                                             ' what the button runs for a modem (deviceF.cmdGetVersion_Click)
                                             m.Tag = CStr(nr)
                                             m.ShowDialog()
@@ -69,6 +71,7 @@ Public Class PortModemTests
         End Try
         Assert.Equal("&Modem-Einstellungen", button)
         Assert.Equal("Wählpräfix : at x3 dt 0,,, | Telefonnummer : 0301234567", fields)
+        Assert.Contains("04.03.2026", programmed)
     End Sub
 
     ''' <summary>
