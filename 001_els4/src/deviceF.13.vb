@@ -168,6 +168,8 @@ Partial Friend Class deviceF
 
     ''' <summary>
     ''' Asks the device for its version ("Q") and shows the answer in the Firmware-Version field.
+    ''' With the line (which takes no "Q" from here) a Pro RF device shows the battery state the
+    ''' line server keeps, as its button ("... / Batterie ?") offers.
     ''' </summary>
     Private Sub Get_Version()
         Dim gx2 As String = ""
@@ -175,6 +177,7 @@ Partial Friend Class deviceF
         If Send_DalbeVio(ar(6), ar(7), ar(2), ar(4), ar(8), "Q", -1, 0, deviceX.IsProgramer, gx2) Then
             txtEdit(3).Text = " " & gx2
         End If
+        If ELS_4.ELSLINE_ONLINE2 AndAlso IsProOnline Then DisplayBatteryStatus("")
     End Sub
 
 End Class

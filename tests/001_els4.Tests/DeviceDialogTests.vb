@@ -83,4 +83,36 @@ Public Class DeviceDialogTests
         Assert.Equal({"Konfiguriert (EV-Modus)", "Konfiguriert (Edge-Modus)"}, tips)
     End Sub
 
+    ''' <summary>
+    ''' With the licence's line option (ELSLINE_ONLINE2, set as Get_ELS_Config sets it) a Pro RF
+    ''' cylinder's "Verbindung testen / Batterie ?" shows the battery the line server keeps (OnlineStat:
+    ''' state and level packed in the first byte, here state 2 at 79 %, shown at its fixed step); the
+    ''' button showed nothing (the line takes no "Q" from the dialog) and the text read "Leser 2".
+    ''' </summary>
+    <Fact>
+    Public Sub ProRfCylinderConnectionTestShowsTheBattery()
+        LoginForJobs(fx)
+        Const nr As Integer = 16310
+        Exec("delete from quadalin.OnlineStat where DeviceNr=?", nr)
+        Exec("delete from quadalin.Devices where DeviceNr=?", nr)
+        Exec("insert into quadalin.Devices values(?,'4B','000163B0',null,'127.0.0.1','1','k3 RF',0,1000,1,0,0,0,null,null,-256,0,0,null,null,null,null,null,null,null,null,null,1,0,'1111111111111111',repeat('1',256),now(),'DBA',0)", nr)
+        Exec("insert into quadalin.OnlineStat values(?,now(),'B2FF',null)", nr)
+        Dim shown As String = Nothing
+        ELS_4.ELSLINE_ONLINE2 = True
+        Try
+            RunOnSta(Sub() EditDevice(nr, Sub(f)
+                                              ' the demo licence keeps the button disabled (Buttons_Enable): run what it runs
+                                              GetType(deviceF).GetMethod("cmdGetVersion_Click", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(f, {f.cmdGetVersion, EventArgs.Empty})
+                                              shown = f.cmdGetVersion.Text & "|" & f.lblEdit(5).Text & "|" & f.lblEdit(6).Text & "|" & f.txtEdit(4).Text
+                                          End Sub))
+        Finally
+            ELS_4.ELSLINE_ONLINE2 = False
+            Exec("delete from quadalin.OnlineStat where DeviceNr=?", nr)
+            Exec("delete from quadalin.Device_History where DeviceNr=?", nr)
+            Exec("delete from quadalin.Devices where DeviceNr=?", nr)
+        End Try
+        ' the bar: 6 of its 64 strokes (state 2 shows 10 %)
+        Assert.Equal("&Verbindung testen / Batterie ?|Batterie :|Batteriestatus 2|" & New String("|"c, 6), shown)
+    End Sub
+
 End Class
