@@ -3,7 +3,7 @@ Option Explicit On
 
 ' The Shown handler that zeitzoneF's constructor attaches: it loads the time zone ZZoneNr
 ' (Tag "update") into ar, the description, the 42 interval fields and when and by whom it was
-' last changed, or starts a new one.
+' last changed (read-only with the view right alone), or starts a new one.
 Partial Friend Class zeitzoneF
 
     Private Sub zeitzoneF_Shown(ByVal sender As Object, ByVal e As System.EventArgs)
@@ -21,6 +21,12 @@ Partial Friend Class zeitzoneF
             If n = 1 Then
                 ar(1) = rec(1, 1) : ar(2) = rec(1, 2) : ar(3) = rec(1, 3)
                 lblLastChanged.Text = DateTimeDbToGr(rec(1, 4)) & vbCrLf & rec(1, 5)
+            End If
+            ' the view right alone (1) shows the zone read-only, as FormClosing undoes it
+            If USER1.ZUGRIFFSRECHT(1) = 1 Then
+                txtEdit(1).Enabled = False : txtEdit(1).BackColor = System.Drawing.ColorTranslator.FromOle(12648447)
+                For i = 1 To 42 : intv(i).Enabled = False : intv(i).BackColor = txtEdit(1).BackColor : Next
+                cmdDelIntv.Enabled = False : cmdOk.Enabled = False : cmdOk.Tag = "cancel"
             End If
         End If
         txtEdit(0).Text = ar(1)

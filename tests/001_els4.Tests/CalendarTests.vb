@@ -5,14 +5,16 @@ Imports els4
 ' The time zone, holiday and summer time dialogs of the Konfiguration menu that gave a wrong
 ' result in use: a click into an empty time field took the time of the row above, a holiday
 ' deleted in its calendar stayed in the table for every other connection, a time zone opened
-' for editing left its 'Geändert am/von' empty, and the summer time dialog's notes beside the
-' dates were cut off after '(Beginn der' and named a date and time where only a date is typed.
+' for editing left its 'Geändert am/von' empty and opened editable for the view right alone, and
+' the summer time dialog's notes beside the dates were cut off after '(Beginn der' and named a date
+' and time where only a date is typed.
 Public Class CalendarTests
     Implements IClassFixture(Of StartFixture)
 
     Private ReadOnly fx As StartFixture
     Private Const TestZoneNr As Integer = 28
     Private Const TestKalenderNr As Integer = 96
+    Private Const ViewZoneNr As Integer = 64
 
     Public Sub New(ByVal f As StartFixture)
         fx = f
@@ -67,6 +69,39 @@ Public Class CalendarTests
         Assert.Equal("1200", tabbed)
         ' when and by whom the zone was last changed
         Assert.Equal("04.03.2026 05:06" & vbCrLf & "Walker", changed)
+    End Sub
+
+    ''' <summary>
+    ''' Konfiguration > Zeitzonen, Ändern by an operator with the view right alone on time zones
+    ''' (1): the zone opens read-only (description, times, 'Alle Intervalle löschen' and OK), as the
+    ''' dialog's FormClosing undoes it; it opened editable, and OK ended in the database's refusal.
+    ''' </summary>
+    <Fact>
+    Public Sub TimeZoneOpensReadOnlyWithTheViewRightAlone()
+        LoginAsDba(fx)
+        Exec("delete from quadalin.Zeitzonen where ZeitzonenNr=?", ViewZoneNr)
+        Exec("insert into quadalin.Zeitzonen values (?, 'Ansichtprobe', ?, ?, now(), 'DBA', 0)", ViewZoneNr, "08001700" & New String("0"c, 160), New String("0"c, 96))
+        Dim right As Integer = USER1.ZUGRIFFSRECHT(1)
+        Dim editable As New List(Of String)
+        Try
+            USER1.ZUGRIFFSRECHT(1) = 1                  ' as Get_ELS_Config reads an operator's "A"
+            RunOnSta(Sub()
+                         Dim f As zeitzoneF = Global.els4.My.MyProject.Forms.zeitzoneF
+                         ELS_4.zeitzoneF_loaded = False
+                         AddHandler f.Shown, Sub() f.BeginInvoke(Sub()
+                                                                    For Each c As Control In New Control() {f.txtEdit(1), f.intv(1), f.intv(42), f.cmdDelIntv, f.cmdOk}
+                                                                        If c.Enabled Then editable.Add(c.Name)
+                                                                    Next
+                                                                    f.cmdEsc.PerformClick()
+                                                                End Sub)
+                         ZEITZONE1.Edit_Zeitzone(ViewZoneNr)
+                         f.Dispose()
+                     End Sub)
+        Finally
+            USER1.ZUGRIFFSRECHT(1) = right
+            Exec("delete from quadalin.Zeitzonen where ZeitzonenNr=?", ViewZoneNr)
+        End Try
+        Assert.Empty(editable)
     End Sub
 
     <Fact>
