@@ -337,7 +337,7 @@ Partial Friend Class userF
 
                 If ZUGRIFFSRECHT(3) < 2 Then
                     MousePointer = 0 '4.12. VB2008 8
-                    Me.Hide()
+                    Me.DialogResult = System.Windows.Forms.DialogResult.Cancel ' ends the dialog as Hide did on Windows; under Mono a hidden dialog left the main window disabled
                     Exit Sub
                 End If
 

@@ -4,7 +4,7 @@ Imports els4
 ' Konfiguration > Gruppen and Konfiguration > Bediener as a user reads them: the group dialog's
 ' heading over the areas not in the group and what its buttons ask for when nothing is chosen, the
 ' question before a group is deleted, the operator dialog's right of the access events and the
-' label of its client list.
+' label of its client list, and an operator's own new password left the main window disabled.
 Public Class GroupUserTests
     Implements IClassFixture(Of StartFixture)
 
@@ -309,6 +309,46 @@ Public Class GroupUserTests
         Assert.Equal("Alle öffnen/schließen", caption)
         Assert.True(opened.Count > 0 AndAlso opened.All(Function(c) c), "not all opened")
         Assert.True(closed.All(Function(c) Not c), "not all closed")
+    End Sub
+
+    ''' <summary>
+    ''' Konfiguration > Bediener, Ändern of the operator's own row with the view right alone on
+    ''' operators (1): a new password typed and OK changes it and ends the dialog; the main window
+    ''' takes input again. The dialog was hidden, which under Mono left the main window disabled.
+    ''' </summary>
+    <Fact>
+    Public Sub OwnPasswordChangedWithTheViewRightGivesTheMainWindowBack()
+        LoginWithConfig(fx)
+        Exec("delete from quadalin.Users where UserNr=63")
+        Exec("insert into quadalin.Users values (63, 'K2PWTEST', 'Kennworttest', ?, now(), 'DBA', 1)", New String("A"c, 60))
+        Dim right As Integer = USER1.ZUGRIFFSRECHT(3), enabled As Boolean, result As DialogResult
+        Try
+            ELS_4.bediener = "K2PWTEST"                 ' the operator edits his own row
+            USER1.ZUGRIFFSRECHT(3) = 1
+            RunOnSta(Sub()
+                         Dim m As els4F = MainWindow()
+                         Dim f As userF = Global.els4.My.MyProject.Forms.userF
+                         ELS_4.userF_loaded = False
+                         AddHandler f.Shown, Sub() f.BeginInvoke(Sub()
+                                                                    f.txtEdit(3).Text = "k2pw1" : f.txtEdit(4).Text = "k2pw1"
+                                                                    f.cmdOk.PerformClick()
+                                                                    If f.Visible AndAlso f.DialogResult = DialogResult.None Then f.cmdEsc.PerformClick()
+                                                                End Sub)
+                         ELS_4.xxuser.UserNr = 63
+                         f.Tag = "update"
+                         result = f.ShowDialog()
+                         PumpUntil(Function() m.Enabled, 5)
+                         enabled = m.Enabled
+                         f.Dispose()
+                     End Sub)
+        Finally
+            ELS_4.bediener = "DBA"
+            USER1.ZUGRIFFSRECHT(3) = right
+            Exec("delete from quadalin.Users where UserNr=63")
+            Exec("select sa.sa_revoke_connect('K2PWTEST')")
+        End Try
+        Assert.Equal(DialogResult.Cancel, result)
+        Assert.True(enabled, "main window left disabled" & vbLf & LastMessage())
     End Sub
 
     ''' <summary>
