@@ -1418,6 +1418,7 @@ bailout:
         If idx = -1 Then BeepZ() : Exit Sub
 
         tPage = Trim(cbMonatJahr1.List(idx))
+        If cbMonatJahr2.ListIndex > 0 Then tPage = tPage & "-" & Trim(cbMonatJahr2.List(cbMonatJahr2.ListIndex))
         If CStr(lblInfo.Tag) = "ok" Then tPage = tPage & " (" & lblInfo.Text & ")"
         ' The temporary print file name includes TS_SESSION_ID.
         Dim pFile As String = TS_SESSION_ID & "za.$$$"

@@ -127,6 +127,49 @@ Public Class PrintTests
         End Try
     End Sub
 
+    ' Zeitauswertung of a person from last month to this month, Anzeigen, then Drucken: the page
+    ' is headed with both months, as the list holds them (it named the first month only).
+    <Fact>
+    Public Sub TimeReportOfTwoMonthsIsHeadedWithBoth()
+        LoginForJobs(fx)
+        Const StammNr As Integer = 6510
+        Dim thisMonth As New Date(Now.Year, Now.Month, 1), lastMonth As Date = thisMonth.AddMonths(-1)
+        Dim cleanup = Sub()
+                          Exec("delete from quadalin.Ereignisse where StammNr=?", StammNr)
+                          Exec("delete from quadalin.Ereignis_Infos where StammNr=?", StammNr)
+                          Exec("delete from quadalin.Stamms where StammNr=?", StammNr)
+                      End Sub
+        cleanup()
+        Exec("insert into quadalin.Stamms (StammNr, StammTyp, TransponderTyp, TransponderSNr, KartenNr, Name, Vorname, ZE_Buchung_Ok, MandantNr, LetzteAenderung_von) values (?, '01', '01', '7E651001', '6510', 'Zeitdruck', 'Pia', 1, 0, 'DBA')", StammNr)
+        Exec("insert into quadalin.Ereignis_Infos (EreignisDatum, StammNr, KartenNr, EreignisInfo, MandantNr) values (now(), ?, '6510', 'Zeitdruck Pia', 0)", StammNr)
+        For Each b As String() In {New String() {lastMonth.ToString("yyyy-MM") & "-10 08:00", "1"}, New String() {lastMonth.ToString("yyyy-MM") & "-10 16:00", "2"},
+                                   New String() {thisMonth.ToString("yyyy-MM") & "-01 08:00", "1"}, New String() {thisMonth.ToString("yyyy-MM") & "-01 12:00", "2"}}
+            Exec("insert into quadalin.Ereignisse (SystemDatum, EreignisDatum, EreignisNr, DeviceNr, StammNr, EreignisInfoNr, ZE_Buchung, MandantNr) select now(), ?, 128, 0, ?, max(EreignisInfoNr), ?, 0 from quadalin.Ereignis_Infos where StammNr=?",
+                 b(0) & ":00", StammNr, CInt(b(1)), StammNr)
+        Next
+        Dim since As DateTime = Now.AddSeconds(-2), printed As String
+        Try
+            RunOnSta(Sub()
+                         MainWindow()
+                         ELS_4.zeitauswF_loaded = False   ' this thread's form is a new one
+                         Dim f As zeitauswF = Global.els4.My.MyProject.Forms.zeitauswF
+                         f.Tag = CStr(StammNr)
+                         AddHandler f.Shown, Sub() f.BeginInvoke(Sub()
+                                                                    f.cbMonatJahr1.ListIndex = f.cbMonatJahr1.FindStringExact("  " & lastMonth.ToString("MM.yyyy"))
+                                                                    f.cbMonatJahr2.ListIndex = f.cbMonatJahr2.FindStringExact("  " & thisMonth.ToString("MM.yyyy"))
+                                                                    f.cmdOk.PerformClick()
+                                                                    f.cmdPrint.PerformClick()
+                                                                    f.Unload()
+                                                                End Sub)
+                         Application.Run(f)
+                     End Sub)
+            printed = PrintedPdf(since, "pdftotext", "Zeitdruck")
+        Finally
+            cleanup()
+        End Try
+        Assert.Contains(lastMonth.ToString("MM.yyyy") & "-" & thisMonth.ToString("MM.yyyy"), printed)
+    End Sub
+
     ' Datei > Drucken with the second list hidden (Ansicht > Liste anzeigen) on the tree's root,
     ' whose first list is the overview of the tree's entries and is not printed: the message asks
     ' for an entry of the tree (LG 764 asked for a device).
