@@ -47,6 +47,7 @@ Public Class ctrl_lv
     Private mToolTipText As String = ""
     Private mToolTip As ToolTip
     Private mShiftSelected As Boolean
+    Private mContextClick As Boolean
     Private mFitCol As Integer = -1
     Private mFitMinWidth As Integer
 
@@ -354,7 +355,17 @@ Public Class ctrl_lv
 
     Protected Overrides Sub OnClick(ByVal e As EventArgs)
         MyBase.OnClick(e)
-        RaiseEvent ClickX()
+        If mContextClick Then mContextClick = False Else RaiseEvent ClickX()
+    End Sub
+
+    ''' <summary>Mono asks for the context menu of a right click on an item (WM_CONTEXTMENU) before
+    ''' the click, Windows after it: ClickX goes first, so the menu its handler sets is shown.</summary>
+    Protected Overrides Sub WndProc(ByRef m As Message)
+        If m.Msg = &H7B Then
+            Dim p As Point = PointToClient(New Point(m.LParam.ToInt32() And &HFFFF, m.LParam.ToInt32() >> 16))
+            If GetItemAt(p.X, p.Y) IsNot Nothing Then mContextClick = True : RaiseEvent ClickX()
+        End If
+        MyBase.WndProc(m)
     End Sub
 
     Protected Overrides Sub OnDoubleClick(ByVal e As EventArgs)
@@ -364,6 +375,7 @@ Public Class ctrl_lv
 
     Protected Overrides Sub OnMouseDown(ByVal e As MouseEventArgs)
         mShiftSelected = (ModifierKeys And Keys.Shift) = Keys.Shift
+        mContextClick = False
         MyBase.OnMouseDown(e)
         RaiseEvent MouseDownX(VB6Button(e.Button), VB6Shift(ModifierKeys), e.X, e.Y)
     End Sub
