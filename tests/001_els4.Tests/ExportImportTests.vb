@@ -1,7 +1,7 @@
 Imports System.Threading
 Imports els4
 
-' Zeitauswertung (zeitauswF, job 27) with the Excel export of 009_exccom4 and the Excel
+' Zeitauswertung (zeitauswF, job 27), its print and its Excel export of 009_exccom4 and the Excel
 ' stand-in, and the message it and the lock plan (splanF, job 24) show when Excel is busy,
 ' behind the demo licence that hides their menu items. The program's messages go
 ' to els4.err (StartFixture).
@@ -84,6 +84,33 @@ Public Class ExportImportTests
         End Try
         Assert.Contains("Exporttest, Ella", msg)
         Assert.Contains("Keine Buchungen im Zeitraum ", msg)
+    End Sub
+
+    <Fact>
+    Public Sub TimeReportOfTwoMonthsIsHeadedWithBoth()
+        ' Anzeigen from last month to this month, then Drucken: the page is headed with both
+        ' months, as the list holds them (it named the first month only).
+        LoginForJobs(fx)
+        MakePerson()
+        Dim thisMonth As New Date(Now.Year, Now.Month, 1), lastMonth As Date = thisMonth.AddMonths(-1)
+        For Each b As Object() In {New Object() {lastMonth.AddDays(9).AddHours(8), 1}, New Object() {lastMonth.AddDays(9).AddHours(16), 2},
+                                   New Object() {thisMonth.AddHours(8), 1}, New Object() {thisMonth.AddHours(12), 2}}
+            Exec("insert into quadalin.Ereignisse (SystemDatum, EreignisDatum, EreignisNr, DeviceNr, StammNr, EreignisInfoNr, ZE_Buchung, MandantNr) select now(), ?, 128, 0, ?, max(EreignisInfoNr), ?, 0 from quadalin.Ereignis_Infos where StammNr=?",
+                 b(0), StammNr, b(1), StammNr)
+        Next
+        Dim since As DateTime = Now.AddSeconds(-2), printed As String
+        Try
+            RunZeitauswertung(Sub(f)
+                                  f.cbMonatJahr1.ListIndex = f.cbMonatJahr1.FindStringExact("  " & lastMonth.ToString("MM.yyyy"))
+                                  f.cbMonatJahr2.ListIndex = f.cbMonatJahr2.FindStringExact("  " & thisMonth.ToString("MM.yyyy"))
+                                  f.cmdOk.PerformClick()
+                                  f.cmdPrint.PerformClick()
+                              End Sub)
+            printed = PrintTests.PrintedPdf(since, "pdftotext", "Exporttest")
+        Finally
+            Clean()
+        End Try
+        Assert.Contains(lastMonth.ToString("MM.yyyy") & "-" & thisMonth.ToString("MM.yyyy"), printed)
     End Sub
 
     <Fact>

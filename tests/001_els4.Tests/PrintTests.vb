@@ -38,7 +38,7 @@ Public Class PrintTests
 
     ''' <summary>Waits for a PDF that cups-pdf writes after since for which the poppler tool
     ''' (pdftotext, pdfimages; with the options opts) answers with what; returns that answer.</summary>
-    Private Shared Function PrintedPdf(ByVal since As DateTime, ByVal tool As String, ByVal what As String, Optional ByVal opts As String = "") As String
+    Friend Shared Function PrintedPdf(ByVal since As DateTime, ByVal tool As String, ByVal what As String, Optional ByVal opts As String = "") As String
         Dim t0 As DateTime = Now
         Do While Now < t0.AddSeconds(60)
             If Directory.Exists(PdfDir) Then
@@ -125,49 +125,6 @@ Public Class PrintTests
         Finally
             Exec("delete from quadalin.Journal where Vorgang like ?", "%(PrintTests)%")
         End Try
-    End Sub
-
-    ' Zeitauswertung of a person from last month to this month, Anzeigen, then Drucken: the page
-    ' is headed with both months, as the list holds them (it named the first month only).
-    <Fact>
-    Public Sub TimeReportOfTwoMonthsIsHeadedWithBoth()
-        LoginForJobs(fx)
-        Const StammNr As Integer = 6510
-        Dim thisMonth As New Date(Now.Year, Now.Month, 1), lastMonth As Date = thisMonth.AddMonths(-1)
-        Dim cleanup = Sub()
-                          Exec("delete from quadalin.Ereignisse where StammNr=?", StammNr)
-                          Exec("delete from quadalin.Ereignis_Infos where StammNr=?", StammNr)
-                          Exec("delete from quadalin.Stamms where StammNr=?", StammNr)
-                      End Sub
-        cleanup()
-        Exec("insert into quadalin.Stamms (StammNr, StammTyp, TransponderTyp, TransponderSNr, KartenNr, Name, Vorname, ZE_Buchung_Ok, MandantNr, LetzteAenderung_von) values (?, '01', '01', '7E651001', '6510', 'Zeitdruck', 'Pia', 1, 0, 'DBA')", StammNr)
-        Exec("insert into quadalin.Ereignis_Infos (EreignisDatum, StammNr, KartenNr, EreignisInfo, MandantNr) values (now(), ?, '6510', 'Zeitdruck Pia', 0)", StammNr)
-        For Each b As String() In {New String() {lastMonth.ToString("yyyy-MM") & "-10 08:00", "1"}, New String() {lastMonth.ToString("yyyy-MM") & "-10 16:00", "2"},
-                                   New String() {thisMonth.ToString("yyyy-MM") & "-01 08:00", "1"}, New String() {thisMonth.ToString("yyyy-MM") & "-01 12:00", "2"}}
-            Exec("insert into quadalin.Ereignisse (SystemDatum, EreignisDatum, EreignisNr, DeviceNr, StammNr, EreignisInfoNr, ZE_Buchung, MandantNr) select now(), ?, 128, 0, ?, max(EreignisInfoNr), ?, 0 from quadalin.Ereignis_Infos where StammNr=?",
-                 b(0) & ":00", StammNr, CInt(b(1)), StammNr)
-        Next
-        Dim since As DateTime = Now.AddSeconds(-2), printed As String
-        Try
-            RunOnSta(Sub()
-                         MainWindow()
-                         ELS_4.zeitauswF_loaded = False   ' this thread's form is a new one
-                         Dim f As zeitauswF = Global.els4.My.MyProject.Forms.zeitauswF
-                         f.Tag = CStr(StammNr)
-                         AddHandler f.Shown, Sub() f.BeginInvoke(Sub()
-                                                                    f.cbMonatJahr1.ListIndex = f.cbMonatJahr1.FindStringExact("  " & lastMonth.ToString("MM.yyyy"))
-                                                                    f.cbMonatJahr2.ListIndex = f.cbMonatJahr2.FindStringExact("  " & thisMonth.ToString("MM.yyyy"))
-                                                                    f.cmdOk.PerformClick()
-                                                                    f.cmdPrint.PerformClick()
-                                                                    f.Unload()
-                                                                End Sub)
-                         Application.Run(f)
-                     End Sub)
-            printed = PrintedPdf(since, "pdftotext", "Zeitdruck")
-        Finally
-            cleanup()
-        End Try
-        Assert.Contains(lastMonth.ToString("MM.yyyy") & "-" & thisMonth.ToString("MM.yyyy"), printed)
     End Sub
 
     ' Datei > Drucken with the second list hidden (Ansicht > Liste anzeigen) on the tree's root,
