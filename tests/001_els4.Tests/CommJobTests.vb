@@ -195,7 +195,9 @@ Public Class CommJobTests
     ''' <summary>
     ''' Transponder-Rechte of one ELS-P door (type 15), a card holder chosen and its context menu's
     ''' Berechtigungen (Alarmrelais - Sonderfunktion): output 1 ticked and OK, then the window
-    ''' tells how many entries were changed, as Rechte bearbeiten does.
+    ''' tells how many entries were changed, as Rechte bearbeiten does. The menu opens at the first
+    ''' right click on the row, which the list's click sets (Mono asks for the menu before the
+    ''' click; it opened only at the second).
     ''' </summary>
     <Fact>
     Public Sub ShowCardsOutputRightsTellWhatChanged()
@@ -206,7 +208,7 @@ Public Class CommJobTests
         Exec("insert into quadalin.Stamms (StammNr, StammTyp, TransponderTyp, TransponderSNr, KartenNr, Name, Vorname, gesperrt, Gueltig_von, Gueltig_bis, ST_S1, ST_I1, ST_I2, MandantNr, LetzteAenderung_von) values (9741, '01', '01', '7E970041', '9741', 'Sbitstest', 'Sina', 0, ?, ?, 0, 0, 0, 0, 'DBA')", Today.AddDays(-1), Today.AddYears(1))
         Exec("insert into quadalin.Device_Rechte (StammNr, DeviceNr, LetzteAenderung_von) values (9741, ?, 'DBA')", nr)
         Dim before As Integer = Len(LastMessage())
-        Dim sbits As String = ""
+        Dim sbits As String = "", opened As Boolean
         Try
             RunOnSta(Sub()
                          MainWindow()
@@ -214,7 +216,16 @@ Public Class CommJobTests
                          Dim c As cardshowF = Global.els4.My.MyProject.Forms.cardshowF
                          DEVICE1.Execute_ShowCardsX(CStr(nr), False, 0, True)
                          PumpUntil(Function() c.lvCardShow.ListItems.Count > 0, 20)
-                         c.lvCardShow.ListItems(0).Selected = True
+                         AddHandler c.cmsGrants.Opening, Sub() opened = True
+                         ' a right click on the row as Mono delivers it: the mouse down, the row
+                         ' selected, then the context menu's message with the point on the screen
+                         Dim lv As ListView = c.lvCardShow
+                         Dim at As Point = lv.Items(0).Bounds.Location + New Size(5, 5), p As Point = lv.PointToScreen(at)
+                         Dim bf As Reflection.BindingFlags = Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance
+                         GetType(Control).GetMethod("OnMouseDown", bf).Invoke(lv, {New MouseEventArgs(MouseButtons.Right, 1, at.X, at.Y, 0)})
+                         lv.Items(0).Selected = True
+                         GetType(Control).GetMethod("WndProc", bf).Invoke(lv, {Message.Create(lv.Handle, &H7B, lv.Handle, New IntPtr(p.Y << 16 Or p.X))})
+                         c.cmsGrants.Close()
                          Dim g As grantsbitsF = Global.els4.My.MyProject.Forms.grantsbitsF
                          AddHandler g.Shown, Sub() g.BeginInvoke(Sub()
                                                                      g.lstOutputs.SetItemChecked(0, True)
@@ -235,53 +246,9 @@ Public Class CommJobTests
             Exec("delete from quadalin.Devices where DeviceNr=?", nr)
             Exec("delete from quadalin.Journal where Vorgang like ?", "%Sbitstest%")
         End Try
+        Assert.True(opened, "rights menu not opened")
         Assert.NotEqual("", sbits)
         Dim said As String = Mid(LastMessage(), before + 1)
         Assert.True(said.Contains(ELS_4.LG(1081)), said)
-    End Sub
-
-    ''' <summary>
-    ''' Karten anzeigen: the first right click on a card holder's row opens the rights menu, which
-    ''' the list's click sets (Mono asks for the menu before the click; it opened only at the second).
-    ''' </summary>
-    <Fact>
-    Public Sub ShowCardsFirstRightClickOpensTheRightsMenu()
-        LoginForJobs(fx)
-        Const nr As Integer = 16510, StammNr As Integer = 6511
-        Dim cleanup = Sub()
-                          Exec("delete from quadalin.Device_Rechte where StammNr=?", StammNr)
-                          Exec("delete from quadalin.Stamms where StammNr=?", StammNr)
-                          Exec("delete from quadalin.Devices where DeviceNr=?", nr)
-                      End Sub
-        cleanup()
-        Exec("insert into quadalin.Devices (DeviceNr, DeviceTyp, DeviceSerienNr, Beschreibung, LineNr, Status, MandantNr, LetzteAenderung_von) values (?, '15', '7E651001', 'k5 Menutest', 0, 1, 0, 'DBA')", nr)
-        Exec("insert into quadalin.Stamms (StammNr, StammTyp, TransponderTyp, TransponderSNr, KartenNr, Name, Vorname, gesperrt, Gueltig_von, Gueltig_bis, ST_S1, ST_I1, ST_I2, MandantNr, LetzteAenderung_von) values (?, '01', '01', '7E651101', '6511', 'Menutest', 'Mia', 0, ?, ?, 0, 0, 0, 0, 'DBA')", StammNr, Today.AddDays(-1), Today.AddYears(1))
-        Exec("insert into quadalin.Device_Rechte (StammNr, DeviceNr, LetzteAenderung_von) values (?, ?, 'DBA')", StammNr, nr)
-        Dim opened As Boolean
-        Try
-            RunOnSta(Sub()
-                         MainWindow()
-                         ELS_4.cardshowF_loaded = False
-                         Dim c As cardshowF = Global.els4.My.MyProject.Forms.cardshowF
-                         DEVICE1.Execute_ShowCardsX(CStr(nr), False, 0, True)
-                         PumpUntil(Function() c.lvCardShow.ListItems.Count > 0, 20)
-                         AddHandler c.cmsGrants.Opening, Sub() opened = True
-                         AddHandler c.cmsStamm.Opening, Sub() opened = True
-                         ' a right click on the row as Mono delivers it: the mouse down, the row
-                         ' selected, then the context menu's message with the point on the screen
-                         Dim lv As ListView = c.lvCardShow
-                         Dim at As Point = lv.Items(0).Bounds.Location + New Size(5, 5), p As Point = lv.PointToScreen(at)
-                         Dim bf As Reflection.BindingFlags = Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance
-                         GetType(Control).GetMethod("OnMouseDown", bf).Invoke(lv, {New MouseEventArgs(MouseButtons.Right, 1, at.X, at.Y, 0)})
-                         lv.Items(0).Selected = True
-                         GetType(Control).GetMethod("WndProc", bf).Invoke(lv, {Message.Create(lv.Handle, &H7B, lv.Handle, New IntPtr(p.Y << 16 Or p.X))})
-                         c.cmsGrants.Close() : c.cmsStamm.Close()
-                         c.Unload()
-                         Application.DoEvents()
-                     End Sub)
-        Finally
-            cleanup()
-        End Try
-        Assert.True(opened)
     End Sub
 End Class
