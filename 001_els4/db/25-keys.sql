@@ -11,6 +11,16 @@ alter table quadalin.Ferientage add foreign key (FTagKalenderNr) references quad
 -- A device's readers and other data go with it (Delete_Device deletes its other tables, not
 -- this one; a reader left behind could not be given to another device).
 alter table quadalin.Device_OtherData add foreign key (DeviceNr) references quadalin.Devices on delete cascade;
+-- A line stays while devices name it (Delete_Line expects -198, as Delete_Zeitzone does); devices
+-- on no line carry LineNr 0, which has no line row, so a trigger stands for the foreign key.
+create function quadalin.lines_in_use() returns trigger language plpgsql as $$
+begin
+  if exists (select 1 from quadalin.Devices where LineNr = old.LineNr) then
+    raise foreign_key_violation using message = format('Key (linenr)=(%s) is still referenced from table "devices".', old.LineNr);
+  end if;
+  return old;
+end $$;
+create trigger lines_in_use before delete on quadalin.Lines for each row execute function quadalin.lines_in_use();
 
 -- Unique indexes behind the -196 (index not unique) that the inserts expect and turn into "found":
 -- a transponder (type, serial) and a device (type, serial) are stored once (STAMM1.8, DEVICE1.8);

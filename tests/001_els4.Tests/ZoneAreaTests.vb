@@ -156,6 +156,33 @@ Public Class ZoneAreaTests
     End Sub
 
     ''' <summary>
+    ''' Bearbeiten > Löschen of line 91 with a reader on it (LINE1.Delete_Line): the database refuses
+    ''' the delete (-198), the line stays and the message says it is in use; empty, it is deleted.
+    ''' </summary>
+    <Fact>
+    Public Sub LineWithDevicesIsKeptAndSaysSo()
+        LoginWithConfig(fx)
+        Dim DbError As Boolean
+        Dim clean As Action = Sub()
+                                  Exec("delete from quadalin.Devices where DeviceNr=19563")
+                                  Exec("delete from quadalin.Lines where LineNr=91")
+                              End Sub
+        clean()
+        Exec("insert into quadalin.Lines (LineNr, PC_Name, Beschreibung, LetzteAenderung_von, MandantNr) values (91, 'h66pc', 'Löschlinie', 'DBA', 0)")
+        Exec("insert into quadalin.Devices (DeviceNr, DeviceTyp, DeviceSerienNr, TCP_HostPort, Beschreibung, LineNr, Max_Transponder, FTagKalenderNr, Status, ZE_Buchung, LetzteAenderung_von, MandantNr) values (19563, '32', '00019563', '0', 'Linienleser', 91, 1000, 1, 1, 0, 'DBA', 0)")
+        Try
+            Assert.False(LINE1.Delete_Line("LINE-091", False, True))
+            Assert.Equal(1, ELS_4.Get_Count("quadalin.Lines", "where LineNr=91", 0, DbError))
+            Assert.Contains("Linie 91 (Löschlinie) wird noch verwendet", LastMessage())
+            Exec("delete from quadalin.Devices where DeviceNr=19563")
+            Assert.True(LINE1.Delete_Line("LINE-091", False, True))
+            Assert.Equal(0, ELS_4.Get_Count("quadalin.Lines", "where LineNr=91", 0, DbError))
+        Finally
+            clean()
+        End Try
+    End Sub
+
+    ''' <summary>
     ''' Konfiguration > Bereiche, an area's two doors on online line 92 (beside line 1) selected and
     ''' Bearbeiten > Löschen answered OK: both are deleted and line 92 is told (RD). The delete
     ''' flagged the lines by number in an array as long as the count of lines, so a line numbered
