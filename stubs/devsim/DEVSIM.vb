@@ -46,6 +46,7 @@ Option Explicit On
 
 Imports System.Net
 Imports System.Net.Sockets
+Imports System.Text.RegularExpressions
 Imports System.Threading
 Imports dalvobex.FUNCTIONS
 
@@ -228,8 +229,9 @@ Module DEVSIM
     ''' <summary>
     ''' Takes frames out of a byte stream (socket or terminal) and writes each reply. With modem,
     ''' the stream is a modem line: its AT commands (lines ending in CR) are answered OK, a dial
-    ''' (ATD...) with CONNECT, after which the frames go to the devices behind it until the escape
-    ''' (+++) gives back OK and the command mode (ATH hangs up: OK).
+    ''' (the command D anywhere in the line, as in ATDT... or AT X3 DT 0,,,...) with CONNECT, after
+    ''' which the frames go to the devices behind it until the escape (+++) gives back OK and the
+    ''' command mode (ATH hangs up: OK).
     ''' </summary>
     Public Sub Serve(ByVal read As Func(Of Byte(), Integer), ByVal write As Action(Of Byte()), Optional ByVal modem As Boolean = False)
         Dim buf As New List(Of Byte)
@@ -246,7 +248,8 @@ Module DEVSIM
                     Dim cmd As String = UCase(Trim(System.Text.Encoding.ASCII.GetString(buf.Take(cr).ToArray()).Replace(vbLf, "")))
                     buf.RemoveRange(0, cr + 1)
                     If Not cmd.StartsWith("AT") Then Continue Do
-                    online = cmd.StartsWith("ATD")
+                    ' D (tone T, pulse P) after other commands such as X3, spaces ignored; &D2 is no dial
+                    online = Regex.IsMatch(cmd.Replace(" ", ""), "^AT(?:(?:[&\\%][A-Z]|[A-CE-Z])\d*(?:=\d*)?)*D[TP]?[\d,]")
                     write(System.Text.Encoding.ASCII.GetBytes(vbCrLf & If(online, "CONNECT", "OK") & vbCrLf))
                 Loop
                 If modem AndAlso online AndAlso buf.Count >= 3 AndAlso buf.Skip(buf.Count - 3).All(Function(x) x = Asc("+")) Then

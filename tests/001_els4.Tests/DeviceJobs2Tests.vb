@@ -194,7 +194,7 @@ Public Class DeviceJobs2Tests
             Dim DbError As Boolean
             Dim modem As Integer = DeviceRow("0A", "00000090", "Modem")    ' a serial of the decimal form Insert_Device numbers modems by
             ' the dial prefix and the number of the modem dialog
-            Assert.True(DEVICE1.Update_DeviceFeldX("0A", modem, "DX_C1", "ATDT", "Modem", "DBA", True), LastMessage())
+            Assert.True(DEVICE1.Update_DeviceFeldX("0A", modem, "DX_C1", "at x3 dt 0,,,", "Modem", "DBA", True), LastMessage())
             Assert.True(DEVICE1.Update_DeviceFeldX("0A", modem, "DX_C2", "0301234", "Modem", "DBA", True), LastMessage())
             Dim door As Integer = DeviceRow("32", "000012C1", "Tür Modem")
             Dim ins, upd As Integer
