@@ -279,6 +279,7 @@ Public Class DeviceCommTests
             ELS_4.ELSLINE_ONLINE2 = False
             nm.StandardInput.WriteLine("quit")
             If Not nm.WaitForExit(5000) Then nm.Kill()
+            Exec("update quadalin.Devices set LineNr=0 where DeviceNr=?", nr)     ' a line with devices stays
             Exec("delete from quadalin.Lines where LineNr=?", line)
         End Try
         Dim dxc3 As String = ELS_4.Get_Field("quadalin.Devices", "DX_C3", "where DeviceNr=" & nr, DbError)
