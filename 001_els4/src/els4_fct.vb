@@ -542,6 +542,29 @@ ErrorHandler:
     End Sub
 
     '----------------------------------------------------------------------------------------
+    ' StopAtBounds: the date picker d stops at its MinDate and MaxDate while the user works in it.
+    ' Mono's picker moves its Value past them with its own arrow keys and drop-down calendar and
+    ' throws there, which ended the program (on Windows it stops at the bound): while d has the
+    ' focus its bounds are kept here and its Value is held at them.
+    '----------------------------------------------------------------------------------------
+    Sub StopAtBounds(ByVal d As System.Windows.Forms.DateTimePicker)
+        Dim lo, hi As Date, held As Boolean
+        AddHandler d.Enter, Sub()
+                                If held Then Exit Sub
+                                lo = d.MinDate : hi = d.MaxDate : held = True
+                                d.MinDate = DateTimePicker.MinimumDateTime : d.MaxDate = DateTimePicker.MaximumDateTime
+                            End Sub
+        AddHandler d.ValueChanged, Sub()
+                                       If held AndAlso d.Value < lo Then d.Value = lo
+                                       If held AndAlso d.Value > hi Then d.Value = hi
+                                   End Sub
+        AddHandler d.Leave, Sub()
+                                If Not held Then Exit Sub
+                                held = False : d.MinDate = lo : d.MaxDate = hi
+                            End Sub
+    End Sub
+
+    '----------------------------------------------------------------------------------------
     ' SpecialKeyPressed: returns whether the key <vKey> is pressed at the moment
     '----------------------------------------------------------------------------------------
     Function SpecialKeyPressed(ByVal vKey As Integer) As Boolean

@@ -223,6 +223,7 @@ proc_exit:
         If FormLoaded = True Then Exit Sub
         FormLoaded = True
         Me.CenterToParent()
+        StopAtBounds(dtVon) : StopAtBounds(dtBis)
         Me.Text = ELS_4.LG(525) & " - " & ELS_4.LG(526)
         Me.frm1.Text = ""
         Me.lblVon.Text = ELS_4.LG(525) & " :"

@@ -42,6 +42,7 @@ Partial Friend Class gueltigx4F
         If FormLoaded Then Exit Sub
 
         Me.CenterToParent()
+        StopAtBounds(dtBis)
         Me.Text = LG(523)
         ' With the options disabled, the frame title shows dtVon's date and is drawn in dark red.
         If Not opt1.Enabled Then

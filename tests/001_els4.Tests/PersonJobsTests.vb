@@ -247,8 +247,10 @@ Public Class PersonJobsTests
 
     ''' <summary>
     ''' Person dialog, Gültigkeit X ... (shown where the database is marked FENVOLIO, set here as
-    ''' the start sets it), Neu, OK on the period offered after the person's end of validity: the
-    ''' period is stored and listed. It was refused with 'Das Datum ... liegt in der Vergangenheit.'.
+    ''' the start sets it), Neu, the arrow key Down in the day of the start offered after the
+    ''' person's end of validity, OK: the start stops at that end (Mono's picker threw past its
+    ''' MinDate, which ended els4), and the period is stored and listed. It was refused with 'Das
+    ''' Datum ... liegt in der Vergangenheit.'.
     ''' </summary>
     <Fact>
     Public Sub NewValidityPeriodAfterTheEndIsTaken()
@@ -258,7 +260,7 @@ Public Class PersonJobsTests
         Exec("insert into quadalin.Stamms (StammNr, StammTyp, TransponderTyp, TransponderSNr, Name, Vorname, MandantNr, Gueltig_von, Gueltig_bis, LetzteAenderung_von, ST_S1, gesperrt) values (?, '01', '01', ?, 'Gueltigprobe', 'Berta', 0, ?, ?, 'DBA', 1, 0)",
              StammNr, "7E998301", Today.AddDays(-1), Today.AddDays(2))
         ELS_4.stamm.StammTyp.Value = "01"
-        Dim before As Integer = Len(LastMessage()), listed As Integer = -1, DbError As Boolean
+        Dim before As Integer = Len(LastMessage()), listed As Integer = -1, DbError As Boolean, von As String = ""
         Try
             RunOnSta(New List(Of String), DialogResult.OK,
                      Sub()
@@ -273,7 +275,23 @@ Public Class PersonJobsTests
                          ' Neu in the list, OK in the period dialog (Abbrechen if it stays), then the list read and closed
                          If TypeOf w Is gueltigx2F Then
                              Dim d As gueltigx2F = CType(w, gueltigx2F)
-                             If d.Tag Is Nothing Then d.Tag = "ok" : d.BeginInvoke(Sub() d.cmdOk.PerformClick()) Else d.BeginInvoke(Sub() d.cmdEsc.PerformClick())
+                             If d.Tag Is Nothing Then
+                                 d.Tag = "ok"
+                                 d.BeginInvoke(Sub()
+                                                   ' the cursor put in the day of the start (a click on it), then Down
+                                                   d.dtVon.Select()
+                                                   Try
+                                                       GetType(Control).GetMethod("OnMouseDown", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(d.dtVon, {New MouseEventArgs(MouseButtons.Left, 1, 6, 6, 0)})
+                                                       GetType(Control).GetMethod("OnKeyDown", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(d.dtVon, {New KeyEventArgs(Keys.Down)})
+                                                       von = d.dtVon.Value.ToString("yyyy-MM-dd HH:mm")
+                                                   Catch ex As Exception
+                                                       von = ex.GetBaseException().Message
+                                                   End Try
+                                                   d.cmdOk.PerformClick()
+                                               End Sub)
+                             Else
+                                 d.BeginInvoke(Sub() d.cmdEsc.PerformClick())
+                             End If
                          ElseIf TypeOf w Is gueltigxF Then
                              Dim g As gueltigxF = CType(w, gueltigxF)
                              If g.cmdNew.Tag Is Nothing Then
@@ -283,6 +301,7 @@ Public Class PersonJobsTests
                              End If
                          End If
                      End Sub)
+            Assert.Equal(Today.AddDays(2).ToString("yyyy-MM-dd HH:mm"), von)
             Assert.True(ELS_4.Get_Count("quadalin.Stamm_GueltigX", "where StammNr=" & StammNr, 0, DbError) = 1, Mid(LastMessage(), before + 1))
             Assert.Equal(1, listed)
         Finally
