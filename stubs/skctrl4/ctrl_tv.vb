@@ -13,6 +13,7 @@ Public Class ctrl_tv
     Public Event xDragDrop(ByVal xNode As TreeNode, ByVal xData As DataObject, ByRef Effect As DragDropEffects)
 
     Private mNoSelectClick As Boolean
+    Private mSelAtDown As TreeNode
     Private mDropNode As TreeNode
     Private mInKey As Boolean
     Private mToolTipText As String = ""
@@ -121,6 +122,18 @@ Public Class ctrl_tv
             Return
         End If
         If mInKey OrElse e.Action = TreeViewAction.ByMouse OrElse e.Action = TreeViewAction.ByKeyboard Then RaiseEvent ClickX()
+    End Sub
+
+    ''' <summary>As VB6 NodeClick, a click on the node already selected raises ClickX too (AfterSelect doesn't come).</summary>
+    Protected Overrides Sub OnMouseDown(ByVal e As MouseEventArgs)
+        mSelAtDown = SelectedNode
+        MyBase.OnMouseDown(e)
+    End Sub
+
+    Protected Overrides Sub OnNodeMouseClick(ByVal e As TreeNodeMouseClickEventArgs)
+        MyBase.OnNodeMouseClick(e)
+        If e.Button = MouseButtons.Left AndAlso e.Clicks = 1 AndAlso e.Node Is mSelAtDown AndAlso e.Node Is SelectedNode AndAlso
+           (HitTest(e.Location).Location And (TreeViewHitTestLocations.Label Or TreeViewHitTestLocations.Image)) <> 0 Then RaiseEvent ClickX()
     End Sub
 
     Protected Overrides Sub OnDoubleClick(ByVal e As EventArgs)
