@@ -30,7 +30,9 @@
 ' - NetManagers (STX, length, AES blocks, CRC-16, ETX; TCP and UDP broadcast): every command is
 '   echoed with its data, what is set with S/T/Q/L (device, address, server, push data) is read
 '   back with G/H/R/J, Alive ("A") reports status 0, a key set with "K" holds after the saving
-'   logout, broadcasts "D"/"V" name the module and "P" sets and confirms its address.
+'   logout, broadcasts "D"/"V" name the module and "P" sets and confirms its address; a door frame
+'   in the module's AES blocks (a device behind the NetManager, DX_S0 2-4) goes to the door device
+'   and its reply comes back in them.
 ' Console: "card TTSSSSSSSS [code]" presents a card (transponder type and serial) at every door
 ' device and records an access event (code 128 unless given), a handheld one for each door it
 ' carries cards for, as if collected there, until "C8" clears it; "tag TTSSSSSSSS [PPPPPPPP]" puts a Hitag-S
@@ -237,6 +239,7 @@ Module DEVSIM
         Dim buf As New List(Of Byte)
         Dim chunk(4095) As Byte
         Dim online As Boolean = Not modem
+        Dim thk As Boolean
         Try
             Do
                 Dim n As Integer = read(chunk)
@@ -264,6 +267,20 @@ Module DEVSIM
                 End If
                 Do While online AndAlso buf.Count >= 2
                     Dim flen As Integer
+                    If thk OrElse buf(0) <> 2 AndAlso buf(0) <> &H41 AndAlso buf(0) <> Asc("+") Then
+                        ' a door frame the NetManager passes on to the device behind it, in its AES blocks
+                        Dim t() As Byte = Tunnel(buf, flen)
+                        If t IsNot Nothing Then
+                            thk = True
+                            buf.RemoveRange(0, flen)
+                            SyncLock Lock
+                                t = DoorFrame(t)
+                            End SyncLock
+                            If t IsNot Nothing Then write(Frame(t, NM.Key).Skip(2).Take(((t.Length + 14) \ 15) * 16).ToArray())
+                            Continue Do
+                        End If
+                        If flen = 0 AndAlso (thk OrElse buf.Count >= 16) Then Exit Do
+                    End If
                     If buf(0) = 2 Then
                         flen = buf(1) + 3
                     ElseIf buf(0) = &H41 Then
@@ -296,6 +313,30 @@ Module DEVSIM
         Catch ex As Exception
         End Try
     End Sub
+
+    ''' <summary>
+    ''' A door frame that 001 and 002 send over TCP to a device behind a NetManager (DX_S0 2-4),
+    ''' in the module's AES blocks (dalbevio's THK_Encode_1_15: 15 bytes a block, the last marked 16
+    ''' + its count): the frame once all its blocks are in buf (n their bytes), else Nothing with n
+    ''' 0 (more to come) or -1 (buf starts with no such block).
+    ''' </summary>
+    Private Function Tunnel(ByVal buf As List(Of Byte), ByRef n As Integer) As Byte()
+        Dim plain As New List(Of Byte)
+        n = 0
+        Do While n + 16 <= buf.Count
+            Dim blk() As Byte = buf.Skip(n).Take(16).ToArray()
+            Aes.Decrypt4(blk, NM.Key, 10)
+            If blk(0) <> 15 AndAlso (blk(0) And &HF0) <> 16 Then n = -1 : Return Nothing
+            n += 16
+            plain.AddRange(blk.Skip(1).Take(If(blk(0) = 15, 15, blk(0) And 15)))
+            If blk(0) <> 15 Then
+                If plain.Count > 0 AndAlso plain(0) = &H41 Then Return plain.ToArray()
+                n = -1 : Return Nothing
+            End If
+        Loop
+        n = 0
+        Return Nothing
+    End Function
 
     '---------------------------------------------------------------- door devices
 
