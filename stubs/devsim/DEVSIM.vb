@@ -39,7 +39,7 @@
 ' transponder (with its page 8) into the field of every device ("tag" alone takes it out); "show" prints what the
 ' devices and the NetManager keep; "quit" ends. Settings (arguments): /dev=TTSSSSSSSS per door
 ' device (type and serial in hex), /nm=TTSSSSSSSS the NetManager, /tcp=port (door devices and
-' NetManager, default 10001), /thk=port (NetManager, default 19000), /udp=port (broadcasts and
+' NetManager, default 10002, the port 001 gives a device behind a NetManager), /thk=port (NetManager, default 19000), /udp=port (broadcasts and
 ' door devices on UDP, default 19001), /pty (serial families on a pseudo-terminal, its path is
 ' printed: COMn=<path> in els4.ini), /modem (the pseudo-terminal is a modem line with the devices behind
 ' it: AT commands, the dial ATD... connects, +++ gives back the command mode).
@@ -120,7 +120,7 @@ Module DEVSIM
     End Function
 
     Sub Main(ByVal args() As String)
-        Dim tcpPort As Integer = 10001, thkPort As Integer = 19000, udpPort As Integer = 19001
+        Dim tcpPort As Integer = 10002, thkPort As Integer = 19000, udpPort As Integer = 19001
         Dim usePty, useModem As Boolean
         NM = New NetManager With {.Typ = &HC0, .SNr = {0, 0, 0, 1}, .Key = Aes(False)}
         For Each a As String In args
