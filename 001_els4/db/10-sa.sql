@@ -26,13 +26,14 @@ create function sa.list_add(text, anyelement) returns text language sql immutabl
   as $$ select case when $2 is null then $1 when $1 is null then $2::text else $1 || ',' || $2::text end $$;
 create aggregate sa.list(anyelement) (sfunc = sa.list_add, stype = text);
 
--- date arithmetic of SQL Anywhere
+-- date arithmetic of SQL Anywhere (whole seconds and minutes, as gueltigx2F counts a start within
+-- the current minute as now)
 create function sa.days(timestamp, timestamp) returns integer language sql immutable
   as $$ select ($2::date - $1::date) $$;
 create function sa.seconds(timestamp, timestamp) returns integer language sql immutable
-  as $$ select extract(epoch from ($2 - $1))::integer $$;
+  as $$ select trunc(extract(epoch from ($2 - $1)))::integer $$;
 create function sa.minutes(timestamp, timestamp) returns integer language sql immutable
-  as $$ select (extract(epoch from ($2 - $1)) / 60)::integer $$;
+  as $$ select trunc(extract(epoch from ($2 - $1)) / 60)::integer $$;
 create function sa.strlen(text) returns integer language sql immutable
   as $$ select length($1) $$;
 

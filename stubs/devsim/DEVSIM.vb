@@ -39,10 +39,11 @@
 ' transponder (with its page 8) into the field of every device ("tag" alone takes it out); "show" prints what the
 ' devices and the NetManager keep; "quit" ends. Settings (arguments): /dev=TTSSSSSSSS per door
 ' device (type and serial in hex), /nm=TTSSSSSSSS the NetManager, /tcp=port (door devices and
-' NetManager, default 10002, the port 001 gives a device behind a NetManager), /thk=port (NetManager, default 19000), /udp=port (broadcasts and
-' door devices on UDP, default 19001), /pty (serial families on a pseudo-terminal, its path is
-' printed: COMn=<path> in els4.ini), /modem (the pseudo-terminal is a modem line with the devices behind
-' it: AT commands, the dial ATD... connects, +++ gives back the command mode).
+' NetManager, default 10002, the port 001 gives a device behind a NetManager), /thk=port
+' (NetManager, default 19000), /udp=port (broadcasts and door devices on UDP, default 19001), /pty
+' (serial families on a pseudo-terminal, its path is printed: COMn=<path> in els4.ini), /modem (the
+' pseudo-terminal is a modem line with the devices behind it: AT commands, a dial (D) connects,
+' +++ gives back the command mode).
 Option Strict Off
 Option Explicit On
 

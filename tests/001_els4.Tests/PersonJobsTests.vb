@@ -304,6 +304,8 @@ Public Class PersonJobsTests
             Assert.Equal(Today.AddDays(2).ToString("yyyy-MM-dd HH:mm"), von)
             Assert.True(ELS_4.Get_Count("quadalin.Stamm_GueltigX", "where StammNr=" & StammNr, 0, DbError) = 1, Mid(LastMessage(), before + 1))
             Assert.Equal(1, listed)
+            ' its check of the start counts whole minutes: a start 50 seconds ago is now, not past
+            Assert.Equal(0, DATABASE.SelectMinutesToNow(Now.AddSeconds(-50).ToString("yyyy-MM-dd HH:mm:ss"), DbError))
         Finally
             ELS_4.FENVOLIO_VERSION = False
             Exec("delete from quadalin.Stamm_GueltigX where StammNr=?", StammNr)
