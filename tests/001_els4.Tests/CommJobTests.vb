@@ -47,9 +47,11 @@ Public Class CommJobTests
 
     ''' <summary>
     ''' Ereignis-Historie (RunHistory), Abbrechen in its search, then Datei > Löschen with an event of
-    ''' three years ago in the database: the first question (answered Yes) asks whether to delete
-    ''' the events before the cut-off date, the second (answered No, so nothing is deleted) asks
-    ''' again. Both are read as a user reads them.
+    ''' three years ago in the database, its info kept for its door as an event read keeps it
+    ''' (Ereignis_Info_Devices): the first question asks whether to delete the events before the
+    ''' cut-off date, the second asks again; both answered Yes, the event and its info are gone.
+    ''' Needs the schema's cascade from Ereignis_Infos to Ereignis_Info_Devices (without it the
+    ''' info's delete is refused with -198 and all is rolled back).
     ''' </summary>
     <Fact>
     Public Sub HistoryDeleteAsksToDeleteTheOldEvents()
@@ -59,15 +61,19 @@ Public Class CommJobTests
         Exec("delete from quadalin.Ereignis_Infos where EreignisInfo=?", Info)
         Exec("insert into quadalin.Ereignis_Infos (EreignisDatum, StammNr, KartenNr, EreignisInfo, MandantNr) values (now() - interval '3 years', 0, '', ?, 0)", Info)
         Exec("insert into quadalin.Ereignisse (SystemDatum, EreignisDatum, EreignisNr, EreignisLogNr, DeviceNr, DeviceDesc, StammNr, EreignisInfoNr, ZE_Buchung, MandantNr) select now(), now() - interval '3 years', 128, 1, 0, 'Loeschtest', 0, max(EreignisInfoNr), 0, 0 from quadalin.Ereignis_Infos where EreignisInfo=?", Info)
+        Dim door As Integer = DeviceRow("12", "0000E952", "Loeschtest Tuer")
+        Exec("insert into quadalin.Ereignis_Info_Devices select max(EreignisInfoNr), ? from quadalin.Ereignis_Infos where EreignisInfo=?", door, Info)
         Dim asked As New List(Of String)
         Dim DbError As Boolean
         Dim kept As Integer
+        Dim cutoffBefore As String = ELS_4.Get_Field("quadalin.ELS_VarConfig", "D1", "", DbError)
+        Dim lastCmd As Integer = CInt(Val(ELS_4.Get_Field("quadalin.OnlineCmd", "max(LfdNr)", "", DbError)))
         Try
-            ELS_4.AUTO_DB_BACKUP = False                ' the questions are shown and answered
             Dim delete As Action(Of historyF) = Sub(h)
+                                                    ELS_4.AUTO_DB_BACKUP = False    ' the delete's questions are shown and answered
                                                     Dim tm As System.Windows.Forms.Timer = AnswerMessageBoxes(Function(text)
                                                                                                                   asked.Add(text)
-                                                                                                                  Return If(asked.Count = 1, DialogResult.Yes, DialogResult.No)
+                                                                                                                  Return DialogResult.Yes
                                                                                                               End Function)
                                                     h.mFile_Delete_Click(h.mFile_Delete, EventArgs.Empty)
                                                     tm.Stop()
@@ -75,12 +81,15 @@ Public Class CommJobTests
             RunOnSta(Sub() RunHistory(Sub(s) s.cmdEsc.PerformClick(), delete))
         Finally
             ELS_4.AUTO_DB_BACKUP = True
-            kept = ELS_4.Get_Count("quadalin.VEreignisse", "where EreignisInfo='" & Info & "'", 0, DbError)
+            kept = ELS_4.Get_Count("quadalin.Ereignis_Infos", "where EreignisInfo='" & Info & "'", 0, DbError)
             Exec("delete from quadalin.Ereignisse where EreignisInfoNr in (select EreignisInfoNr from quadalin.Ereignis_Infos where EreignisInfo=?)", Info)
+            Exec("delete from quadalin.Ereignis_Info_Devices where DeviceNr=?", door)
             Exec("delete from quadalin.Ereignis_Infos where EreignisInfo=?", Info)
+            Exec("update quadalin.ELS_VarConfig set D1=?", If(cutoffBefore = "", CObj(DBNull.Value), cutoffBefore))
+            Exec("delete from quadalin.OnlineCmd where Kommando='ED' and LfdNr>?", lastCmd)
         End Try
-        Assert.Equal(1, kept)
-        Assert.True(asked.Count = 2, String.Join(vbLf, asked))
+        Assert.True(kept = 0, String.Join(vbLf, asked))
+        Assert.True(asked.Count = 3, String.Join(vbLf, asked))
         Dim cutoff As String = Mid(asked(0), InStr(asked(0), "1."), 10)
         ' the delete of the events before the first of a month, and the question before it is done
         Assert.True(asked(0).EndsWith("?") AndAlso asked(1).EndsWith("?") AndAlso asked(1).Contains(cutoff), String.Join(vbLf, asked))
