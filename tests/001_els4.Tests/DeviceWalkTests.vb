@@ -158,7 +158,10 @@ Public Class DeviceWalkTests
 
     ''' <summary>
     ''' A deleted device (Bearbeiten > Löschen runs Delete_Device) takes its readers (Device_OtherData)
-    ''' with it: one left behind was refused to any other device as already present.
+    ''' with it: one left behind was refused to any other device as already present. So it does its
+    ''' module's assignment (ACM_SPS_Zuordnung, as Insert_SPS_Config_Zuo writes it): one left behind
+    ''' was counted when the module was deleted at another door ("2 Geräte sind zugeordnet." for one).
+    ''' The assignment needs the schema's cascade from ACM_SPS_Zuordnung to Devices.
     ''' </summary>
     <Fact>
     Public Sub DeletedDeviceTakesItsReadersWithIt()
@@ -168,10 +171,13 @@ Public Class DeviceWalkTests
         Exec("insert into quadalin.Devices values(?,'32','0000E977',null,'127.0.0.1','1','Walk ACM',0,1000,1,0,0,0,null,null,-256,0,0,0,null,null,null,null,null,null,null,null,1,0,'1111111111111111',repeat('1',256),now(),'DBA',0)", OemDevNr + 1)
         Try
             Assert.True(DEVICE1.Write_DeviceOtherData(OemDevNr + 1, 1, "DeviceSerienNr", "00C0FFEE"), LastMessage())
+            Exec("insert into quadalin.ACM_SPS_Zuordnung values(?,'1','000000000000000000',now(),'DBA')", OemDevNr + 1)
             Assert.True(DEVICE1.Delete_Device("k_32_" & (OemDevNr + 1), False, True, done) AndAlso done, LastMessage())
             Assert.Equal(0, ELS_4.Get_Count("quadalin.Device_OtherData", "where DeviceNr=" & (OemDevNr + 1), 0, DbError))
+            Assert.Equal(0, ELS_4.Get_Count("quadalin.ACM_SPS_Zuordnung", "where DeviceNr=" & (OemDevNr + 1), 0, DbError))
         Finally
             Exec("delete from quadalin.Device_OtherData where DeviceNr=?", OemDevNr + 1)
+            Exec("delete from quadalin.ACM_SPS_Zuordnung where DeviceNr=?", OemDevNr + 1)
             Exec("delete from quadalin.Devices where DeviceNr=?", OemDevNr + 1)
         End Try
     End Sub
