@@ -1,8 +1,9 @@
 -- References the code relies on: a right needs its time zone (STAMM1.7 inserts a placeholder zone
 -- first, Delete_Zeitzone expects -198 while rights refer to it); an event info's device row needs
--- the event info and the device (002 HISTORY ignores -194).
+-- the event info and the device (002 HISTORY ignores -194), and goes with the info (historyF's
+-- Löschen deletes old infos, not these rows).
 alter table quadalin.Device_Rechte add foreign key (ZeitzonenNr) references quadalin.Zeitzonen;
-alter table quadalin.Ereignis_Info_Devices add foreign key (EreignisInfoNr) references quadalin.Ereignis_Infos;
+alter table quadalin.Ereignis_Info_Devices add foreign key (EreignisInfoNr) references quadalin.Ereignis_Infos on delete cascade;
 alter table quadalin.Ereignis_Info_Devices add foreign key (DeviceNr) references quadalin.Devices;
 -- A calendar's holidays and school holidays go with it (Delete_FTagKalender deletes only the
 -- calendar, and a new one takes the lowest free number).
@@ -11,6 +12,10 @@ alter table quadalin.Ferientage add foreign key (FTagKalenderNr) references quad
 -- A device's readers and other data go with it (Delete_Device deletes its other tables, not
 -- this one; a reader left behind could not be given to another device).
 alter table quadalin.Device_OtherData add foreign key (DeviceNr) references quadalin.Devices on delete cascade;
+-- So does an OEM or ACM door's module assignment (Delete_Device deletes only a type-12 door's
+-- MFS_SPS_Zuordnung; one left behind is counted when the module is deleted at another door).
+alter table quadalin.OEM_SPS_Zuordnung add foreign key (DeviceNr) references quadalin.Devices on delete cascade;
+alter table quadalin.ACM_SPS_Zuordnung add foreign key (DeviceNr) references quadalin.Devices on delete cascade;
 -- A line stays while devices name it (Delete_Line expects -198, as Delete_Zeitzone does); devices
 -- on no line carry LineNr 0, which has no line row, so a trigger stands for the foreign key.
 create function quadalin.lines_in_use() returns trigger language plpgsql as $$
