@@ -23,8 +23,10 @@ Public Class LineWalkTests
 
     ''' <summary>
     ''' A double-click on an area's count in the line window's status bar writes the list of the
-    ''' persons inside (AUFENTHALT1.TXT, opened in Notepad), headed with the long date. The
-    ''' Compatibility stand-in's Format read "Long Date" as a custom pattern ("Lo0A.D. 16aAe").
+    ''' persons inside (AUFENTHALT1.TXT), headed with the long date, and opens it in Notepad. The
+    ''' Compatibility stand-in's Format read "Long Date" as a custom pattern ("Lo0A.D. 16aAe"); the
+    ''' editor's stand-in (stubs/notepad) was not built beside the line server ("Fehler 53 beim
+    ''' Starten von Notepad.exe").
     ''' </summary>
     <Fact>
     Public Sub AreaListIsHeadedWithTheLongDate()
@@ -32,19 +34,31 @@ Public Class LineWalkTests
         Dim dir As String = SeedTests.StartLine(LineNr, "[AREA_XX]" & vbCrLf & "AreaControlMainDescription=Haus" & vbCrLf & "[AREA_01]" & vbCrLf & "AreaDescription=Labor13" & vbCrLf & "InDeviceID=" & DevNr & vbCrLf & "TimeDuration=0100" & vbCrLf)
         Dim f As onlineF = elbemex.My.MyProject.Forms.onlineF
         Dim clean() As String = {"delete from quadalin.OnlineStat where DeviceNr=" & DevNr, "delete from quadalin.Devices where DeviceNr=" & DevNr}
+        Dim editor As Process = Nothing
         Try
             ExecAll(clean)
             Assert.True(WSQLLINE.SQL_ExecSqlStatement("insert into quadalin.Devices values(" & DevNr & ",'32','0000B5BA',null,'127.0.0.1','1','h5 Labor'," & LineNr & ",1000,0,0,0,null,null,null,-256,0,0,null,null,null,null,null,null,null,null,null,1,0,'" & New String("1"c, 16) & "','" & New String("1"c, 256) & "',now(*),'DBA',0)", 0, False, True), "insert " & WSQLLINE.LastSqlError)
             Assert.True(DEVICE1.Execute_OnlineCmd("", "", "RD", 0, 0, ""), "RD" & vbLf & f.txt1.Text)
             DEVICE2.Check_StammAreaDuration(False)
-            ' the count of area 1 double-clicked; the main loop writes the list (no Notepad here:
-            ' its failure box is left out, as for a service)
+            ' the count of area 1 double-clicked; the main loop writes the list (a failure box is
+            ' left out, as for a service)
             SERVICE1.RUN_SERVICE = True
             ONLINE1.DesktopOk = False
             GetType(onlineF).GetMethod("stb2_PanelDblClick", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(f, {f.stb2.Items(3), EventArgs.Empty})
             ONLINE1.DoMainLoop()
             Assert.StartsWith("  " & Today.ToString("D") & " - ", IO.File.ReadAllLines(IO.Path.Combine(dir, "AUFENTHALT1.TXT"))(2))
+            ' and opened in the editor (stubs/notepad, Notepad.exe beside the line server)
+            editor = Process.GetProcesses().FirstOrDefault(Function(p)
+                                                               Try
+                                                                   Dim c As String = IO.File.ReadAllText("/proc/" & p.Id & "/cmdline")
+                                                                   Return c.Contains("Notepad.exe") AndAlso c.Contains(dir) AndAlso c.Contains("AUFENTHALT1.TXT")
+                                                               Catch ex As Exception
+                                                                   Return False
+                                                               End Try
+                                                           End Function)
+            Assert.NotNull(editor)
         Finally
+            If editor IsNot Nothing Then editor.Kill()
             SERVICE1.RUN_SERVICE = False
             ExecAll(clean)
             SeedTests.StopLine(LineNr, dir)
