@@ -522,7 +522,7 @@ Module HISTORY
 
         Else
 
-            x4 = Len(ONLINE1.komgehRec)
+            x4 = Len(KomGehRecord())
 
             mynum = FreeFile()
 
@@ -530,7 +530,7 @@ Module HISTORY
 
             strc = CInt(LOF(mynum)) \ x4 + 1
 
-            FilePut(mynum, ONLINE1.komgehRec, strc)
+            FilePut(mynum, KomGehRecord(), strc, True)
             FileClose(mynum)
 
         End If
@@ -547,6 +547,16 @@ Write_komgeh_err:
 
     End Function
 
+    ''' <summary>
+    ''' komgehRec as one record of zutritt.log (64 characters): VB's file I/O takes no structure
+    ''' with FixedLengthString fields ("File I/O of a structure with field 'datum' ... is not valid").
+    ''' </summary>
+    Private Function KomGehRecord() As String
+        With ONLINE1.komgehRec
+            Return .tserv & .sep0 & .datum.Value & .sep1 & .zeit.Value & .sep2 & .karte.Value & .sep3 & .nameA.Value & .sep4 & .leser.Value & .sep5 & .aktion.Value & .CrLf.Value
+        End With
+    End Function
+
     Public Sub AppendLogZutritt()
 
         If ONLINE1.ELS_ZA_KOMGEH = True Then Exit Sub
@@ -556,7 +566,7 @@ Write_komgeh_err:
         Dim x3 As Integer
         Dim x5 As Integer
 
-        Dim x4 As Integer = Len(ONLINE1.komgehRec)
+        Dim x4 As Integer = Len(KomGehRecord())
 
         Dim hFILTIN As Integer = FreeFile()
 
@@ -599,9 +609,10 @@ Write_komgeh_err:
 
         x3 = CInt(LOF(hFILTOUT)) \ x4
 
+        Dim rec As String = Space(x4)
         For x5 = 1 To x2
-            STRICT_OFF.FileGet_KG(hFILTIN, ONLINE1.komgehRec, x5)
-            FilePut(hFILTOUT, ONLINE1.komgehRec, x5 + x3)
+            FileGet(hFILTIN, rec, x5, True)
+            FilePut(hFILTOUT, rec, x5 + x3, True)
         Next x5
 
         FileClose(hFILTOUT)

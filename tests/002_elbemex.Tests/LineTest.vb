@@ -26,6 +26,14 @@ Friend Module LineTest
         ONLINE1.LINE_Inifile = ONLINE1.AppDir & "elbemex.ini"
         ONLINE1.xLineNr = LineNr
         ONLINE1.AppTitle = "ELS4 LINE" & LineNr
+        ' the time recording's record and files (zutritt.log, zutrittx.log)
+        ONLINE1.komgehRec.Initialize()
+        ONLINE1.komgehRec.tserv = "1"c
+        ONLINE1.komgehRec.sep0 = "|"c : ONLINE1.komgehRec.sep1 = "|"c : ONLINE1.komgehRec.sep2 = "|"c
+        ONLINE1.komgehRec.sep3 = "|"c : ONLINE1.komgehRec.sep4 = "|"c : ONLINE1.komgehRec.sep5 = "|"c
+        ONLINE1.komgehRec.CrLf.Value = vbCrLf
+        HISTORY.ZUTRITT_LOGFILE = ONLINE1.AppDir & "zutritt.log"
+        HISTORY.ZUTRITT_X_LOGFILE = ONLINE1.AppDir & "zutrittx.log"
         If ONLINE1.lg(1) = "" Then Assert.True(LoadTextFile(ONLINE1.AppDir & "elbemex.lg", "GR", ONLINE1.MAX_SZ), "LoadTextFile")
         Return dir
     End Function

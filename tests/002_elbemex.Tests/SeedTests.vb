@@ -57,6 +57,13 @@ Public Class SeedTests
         Next
     End Sub
 
+    ''' <summary>
+    ''' A card polled at a booking door is stored as the person's access and booking; with the
+    ''' licence's external time recording (option 8: EXTERN_KOMGEH, set here as Get_ELS_Config sets
+    ''' it) the booking also goes to zutritt.log as a 64-character record, which AppendLogZutritt
+    ''' (on the half hour) moves to zutrittx.log. VB's file I/O refused komgehRec's FixedLengthString
+    ''' fields: the line logged "Fehler 5 (File I/O of a structure ...) bei Datei ...zutritt.log".
+    ''' </summary>
     <Fact>
     Public Sub PolledCardIsStoredAsAPersonsAccessAndBooking()
         Const LineNr As Integer = 9, DevNr As Integer = 10909
@@ -74,13 +81,20 @@ Public Class SeedTests
             Exec("insert into quadalin.Stamm_History values (now(*), '0C55667788', '4712', 'Seedpoll', 'Dora', " & TestStammNr & ", '01', 1, 'DBA', 0)")
             Assert.True(DEVICE1.Execute_OnlineCmd("", "", "RD", 0, 0, ""), "RD" & vbLf & f.txt1.Text)
 
+            ONLINE1.EXTERN_KOMGEH = True
             sim.StandardInput.WriteLine("card 0C55667788")
             Assert.Equal("ok", sim.StandardOutput.ReadLine())
             ' the main loop alone: its status poll sees the device's message bit and reads the event
             RunLineWhile(15, Function() Field("quadalin.Ereignisse", "count(*)", "where DeviceNr=" & DevNr) = "0")
             Assert.Equal("128|1|" & TestStammNr & "|0C|55667788|4712|1", Field("quadalin.Ereignisse", "EreignisNr||'|'||EreignisLogNr||'|'||StammNr||'|'||TransponderTyp||'|'||TransponderSNr||'|'||KartenNr||'|'||ZE_Buchung", "where DeviceNr=" & DevNr))
             Assert.Equal("Transponder --> OK Relais 1", HISTORY.xEventDesc(128))
+            Dim rec As String = IO.File.ReadAllText(HISTORY.ZUTRITT_LOGFILE)
+            Assert.Matches("^1\|" & Format(Now, "yyyyMMdd") & "\|\d{6}\|004712\|Seedpoll, Dora {16}\|000\|KO\r\n$", rec)
+            HISTORY.AppendLogZutritt()
+            Assert.Equal(rec, IO.File.ReadAllText(HISTORY.ZUTRITT_X_LOGFILE))
+            Assert.Equal(0L, New IO.FileInfo(HISTORY.ZUTRITT_LOGFILE).Length)
         Finally
+            ONLINE1.EXTERN_KOMGEH = False
             CleanPoll(DevNr)
             StopLine(LineNr, dir)
             StopSim(sim)
