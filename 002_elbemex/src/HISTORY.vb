@@ -474,7 +474,7 @@ Module HISTORY
                 Else
                     .nameA.Value = ONLINE1.WinToOem(Trim(Mid(EreignisInfo, 2, lngth - 2)))
                 End If
-                Select Case Mid(.nameA.Value, 1, 1)
+                Select Case Mid(Trim(Mid(EreignisInfo, 2, lngth - 2)), 1, 1)
                     Case Chr(174), Chr(178), Chr(185)
                         .nameA.Value = Mid(.nameA.Value, 2)
                 End Select

@@ -50,6 +50,7 @@ Public Class SeedTests
                                  "delete from quadalin.Ereignis_Info_Devices where DeviceNr=" & DevNr,
                                  "delete from quadalin.Ereignis_Infos where StammNr=" & TestStammNr,
                                  "delete from quadalin.Stamm_History where StammNr=" & TestStammNr,
+                                 "delete from quadalin.Stamm_OtherData where StammNr=" & TestStammNr, "delete from quadalin.Aufenthalt where StammNr=" & TestStammNr,
                                  "delete from quadalin.Stamms where StammNr=" & TestStammNr,
                                  "delete from quadalin.Device_History where DeviceTypSNr='32000020AC'",
                                  "delete from quadalin.Devices where DeviceNr=" & DevNr}
@@ -63,13 +64,16 @@ Public Class SeedTests
     ''' it) the booking also goes to zutritt.log as a 64-character record, which AppendLogZutritt
     ''' (on the half hour) moves to zutrittx.log. VB's file I/O refused komgehRec's FixedLengthString
     ''' fields: the line logged "Fehler 5 (File I/O of a structure ...) bei Datei ...zutritt.log".
+    ''' The record names the person without the area entry's mark (¹), which the OEM conversion
+    ''' had turned into a character the strip did not know.
     ''' </summary>
     <Fact>
     Public Sub PolledCardIsStoredAsAPersonsAccessAndBooking()
         Const LineNr As Integer = 9, DevNr As Integer = 10909
         Dim port As Integer
         Dim sim As Process = StartSim("/dev=32000020AC", port)
-        Dim dir As String = StartLine(LineNr, "")
+        ' the door is area 1's entry reader, as areaconfigF saves it
+        Dim dir As String = StartLine(LineNr, "[AREA_XX]" & vbCrLf & "AreaControlMainDescription=Haus" & vbCrLf & "[AREA_01]" & vbCrLf & "AreaDescription=Lager" & vbCrLf & "InDeviceID=" & DevNr & vbCrLf & "TimeDuration=0100" & vbCrLf)
         Dim f As onlineF = elbemex.My.MyProject.Forms.onlineF
         Try
             ' the device row and its history row as 001 writes them, a booking device (Kommen); a
