@@ -176,7 +176,9 @@ Friend Class sommerzeitF
 				'laufende listview aktualisieren
 				If (changld Or changlausd) Then ' datum
 					Dim l1 As System.Windows.Forms.ListViewItem
-					l1 = els4F.lv1.SelectedItem 'lv1
+					' The period's item in the upper list by its key: unselected there (Ctrl+click) while it is
+					' chosen in the lower list, SelectedItem is Nothing and the update ended the program.
+					l1 = els4F.lv1.ListItems.Item("tvlv-szeit_1") 'lv1
 					Select Case l1.Name
 						Case "tvlv-szeit_1"
 							l1.Text = txtEdit(1).Text

@@ -7,7 +7,8 @@ Imports els4
 ' deleted in its calendar stayed in the table for every other connection, a time zone opened
 ' for editing left its 'Geändert am/von' empty and opened editable for the view right alone, and
 ' the summer time dialog's notes beside the dates were cut off after '(Beginn der' and named a date
-' and time where only a date is typed.
+' and time where only a date is typed, and a summer time changed while its period was unselected in
+' the upper list ended the program.
 Public Class CalendarTests
     Implements IClassFixture(Of StartFixture)
 
@@ -207,5 +208,53 @@ Public Class CalendarTests
         Assert.Contains("02:00", notes(0))
         Assert.Contains("03:00", notes(1))
         Assert.Empty(cut)
+    End Sub
+
+    ''' <summary>
+    ''' Konfiguration > Sommerzeit: the period chosen in the lower list and unselected in the upper
+    ''' one (Ctrl+click there), Bearbeiten > Ändern, the end changed, OK: the row was written, then
+    ''' the dialog took the upper list's selected item (Nothing) to show the new dates, and the
+    ''' program ended.
+    ''' </summary>
+    <Fact>
+    Public Sub SummerTimeChangedWhileUnselectedAboveShowsTheNewEnd()
+        LoginWithConfig(fx)
+        Dim y As Integer = Today.Year + 3
+        Exec("insert into quadalin.Sommerzeit values (?, ?, now(), 'DBA', 0)", New Date(y, 3, 26, 2, 0, 0), New Date(y, 10, 29, 3, 0, 0))
+        Dim failed As Exception = Nothing, shown As String = Nothing
+        Try
+            RunOnSta(Sub()
+                         Dim m As els4F = MainWindow()
+                         m.tv1.NodeSelect(m.tv1.FindNode("tvlv-szeit"))
+                         m.tv1.DoClick()
+                         For Each it As ListViewItem In m.lv2.ListItems
+                             it.Selected = True : it.Focused = True
+                         Next
+                         m.lv2.DoClick()
+                         For Each it As ListViewItem In m.lv1.ListItems
+                             it.Selected = False
+                         Next
+                         m.lv1.DoClick()
+                         Dim f As sommerzeitF = Global.els4.My.MyProject.Forms.sommerzeitF
+                         Dim ran As Boolean
+                         AddHandler f.Shown, Sub() f.BeginInvoke(Sub()
+                                                                    f.txtEdit(2).Text = "28.10." & y
+                                                                    Try
+                                                                        f.cmdOk.PerformClick()
+                                                                    Catch e As Exception
+                                                                        failed = e
+                                                                        f.Dispose()
+                                                                    End Try
+                                                                    ran = True
+                                                                End Sub)
+                         m.mEdit_EditMode_Edit.PerformClick()
+                         PumpUntil(Function() ran, 30)
+                         shown = m.lv1.ListItems.Item("tvlv-szeit_1").SubItems(1).Text
+                     End Sub)
+        Finally
+            Exec("delete from quadalin.Sommerzeit where EinDatum=?", New Date(y, 3, 26, 2, 0, 0))
+        End Try
+        Assert.Null(failed)
+        Assert.Equal("28.10." & y, shown)
     End Sub
 End Class
