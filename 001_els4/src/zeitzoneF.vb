@@ -370,8 +370,10 @@ Partial Friend Class zeitzoneF
                 End If
 
                 If changed1 Then
-                    xlv = els4F.lv1.SelectedItem
                     tvName = "tvlv-zzone_" & CStr(ZeitzonenNr)
+                    ' The zone's item by its key: unselected in the upper list (Ctrl+click) while it is chosen in
+                    ' the lower one, SelectedItem is Nothing and the renamed zone ended the program.
+                    xlv = els4F.lv1.ListItems.Item(tvName)
                     If xlv.Name = tvName Then
                         xlv.Text = txtEdit(1).Text
                     End If

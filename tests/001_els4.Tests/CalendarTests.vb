@@ -8,7 +8,7 @@ Imports els4
 ' for editing left its 'Geändert am/von' empty and opened editable for the view right alone, and
 ' the summer time dialog's notes beside the dates were cut off after '(Beginn der' and named a date
 ' and time where only a date is typed, and a summer time changed while its period was unselected in
-' the upper list ended the program.
+' the upper list ended the program, as did a time zone renamed so.
 Public Class CalendarTests
     Implements IClassFixture(Of StartFixture)
 
@@ -256,5 +256,55 @@ Public Class CalendarTests
         End Try
         Assert.Null(failed)
         Assert.Equal("28.10." & y, shown)
+    End Sub
+
+    ''' <summary>
+    ''' Konfiguration > Zeitzonen: the zone chosen in the lower list and unselected in the upper one
+    ''' (Ctrl+click there), Bearbeiten > Ändern, the description changed, OK: the row was written,
+    ''' then the dialog took the upper list's selected item (Nothing) to rename it, and the program
+    ''' ended.
+    ''' </summary>
+    <Fact>
+    Public Sub TimeZoneRenamedWhileUnselectedAboveShowsTheNewName()
+        LoginWithConfig(fx)
+        Exec("delete from quadalin.Zeitzonen where ZeitzonenNr=?", TestZoneNr)
+        Exec("insert into quadalin.Zeitzonen values (?, 'Umbenennprobe', ?, ?, now(), 'DBA', 0)", TestZoneNr, "08001200" & New String("0"c, 160), New String("0"c, 96))
+        Dim failed As Exception = Nothing, shown As String = Nothing
+        Try
+            RunOnSta(Sub()
+                         Dim m As els4F = MainWindow()
+                         m.tv1.NodeSelect(m.tv1.FindNode("tvlv-zzone"))
+                         m.tv1.DoClick()
+                         For Each it As ListViewItem In m.lv2.ListItems
+                             If it.Name = "Z-0" & TestZoneNr Then it.Selected = True : it.Focused = True
+                         Next
+                         m.lv2.DoClick()
+                         For Each it As ListViewItem In m.lv1.ListItems
+                             it.Selected = False
+                         Next
+                         m.lv1.DoClick()
+                         Dim f As zeitzoneF = Global.els4.My.MyProject.Forms.zeitzoneF
+                         ELS_4.zeitzoneF_loaded = False             ' this thread's dialog is a new one
+                         Dim ran As Boolean
+                         AddHandler f.Shown, Sub() f.BeginInvoke(Sub()
+                                                                    f.txtEdit(1).Text = "Umbenannt"
+                                                                    Try
+                                                                        f.cmdOk.PerformClick()
+                                                                    Catch e As Exception
+                                                                        failed = e
+                                                                        f.Dispose()
+                                                                    End Try
+                                                                    ran = True
+                                                                End Sub)
+                         m.mEdit_EditMode_Edit.PerformClick()
+                         PumpUntil(Function() ran, 30)
+                         shown = m.lv1.ListItems.Item("tvlv-zzone_" & TestZoneNr).Text
+                         f.Dispose()
+                     End Sub)
+        Finally
+            Exec("delete from quadalin.Zeitzonen where ZeitzonenNr=?", TestZoneNr)
+        End Try
+        Assert.Null(failed)
+        Assert.Contains("Umbenannt", shown)
     End Sub
 End Class
