@@ -214,97 +214,62 @@ Public Class CalendarTests
     ''' Konfiguration > Sommerzeit: the period chosen in the lower list and unselected in the upper
     ''' one (Ctrl+click there), Bearbeiten > Ändern, the end changed, OK: the row was written, then
     ''' the dialog took the upper list's selected item (Nothing) to show the new dates, and the
-    ''' program ended.
+    ''' program ended. Konfiguration > Zeitzonen, a zone renamed so, ended it the same way.
     ''' </summary>
     <Fact>
-    Public Sub SummerTimeChangedWhileUnselectedAboveShowsTheNewEnd()
+    Public Sub SummerTimeAndZoneChangedWhileUnselectedAboveShowTheChange()
         LoginWithConfig(fx)
         Dim y As Integer = Today.Year + 3
         Exec("insert into quadalin.Sommerzeit values (?, ?, now(), 'DBA', 0)", New Date(y, 3, 26, 2, 0, 0), New Date(y, 10, 29, 3, 0, 0))
-        Dim failed As Exception = Nothing, shown As String = Nothing
+        Exec("delete from quadalin.Zeitzonen where ZeitzonenNr=?", TestZoneNr)
+        Exec("insert into quadalin.Zeitzonen values (?, 'Umbenennprobe', ?, ?, now(), 'DBA', 0)", TestZoneNr, "08001200" & New String("0"c, 160), New String("0"c, 96))
         Try
-            RunOnSta(Sub()
-                         Dim m As els4F = MainWindow()
-                         m.tv1.NodeSelect(m.tv1.FindNode("tvlv-szeit"))
-                         m.tv1.DoClick()
-                         For Each it As ListViewItem In m.lv2.ListItems
-                             it.Selected = True : it.Focused = True
-                         Next
-                         m.lv2.DoClick()
-                         For Each it As ListViewItem In m.lv1.ListItems
-                             it.Selected = False
-                         Next
-                         m.lv1.DoClick()
-                         Dim f As sommerzeitF = Global.els4.My.MyProject.Forms.sommerzeitF
-                         Dim ran As Boolean
-                         AddHandler f.Shown, Sub() f.BeginInvoke(Sub()
-                                                                    f.txtEdit(2).Text = "28.10." & y
-                                                                    Try
-                                                                        f.cmdOk.PerformClick()
-                                                                    Catch e As Exception
-                                                                        failed = e
-                                                                        f.Dispose()
-                                                                    End Try
-                                                                    ran = True
-                                                                End Sub)
-                         m.mEdit_EditMode_Edit.PerformClick()
-                         PumpUntil(Function() ran, 30)
-                         shown = m.lv1.ListItems.Item("tvlv-szeit_1").SubItems(1).Text
-                     End Sub)
+            Assert.Equal("28.10." & y, EditWhileUnselectedAbove(Function() Global.els4.My.MyProject.Forms.sommerzeitF, "tvlv-szeit", "",
+                                                                Sub(f) f.txtEdit(2).Text = "28.10." & y, Function(m) m.lv1.ListItems.Item("tvlv-szeit_1").SubItems(1).Text))
+            ELS_4.zeitzoneF_loaded = False             ' this thread's dialog is a new one
+            Assert.Contains("Umbenannt", EditWhileUnselectedAbove(Function() Global.els4.My.MyProject.Forms.zeitzoneF, "tvlv-zzone", "Z-0" & TestZoneNr,
+                                                                  Sub(f) f.txtEdit(1).Text = "Umbenannt", Function(m) m.lv1.ListItems.Item("tvlv-zzone_" & TestZoneNr).Text))
         Finally
             Exec("delete from quadalin.Sommerzeit where EinDatum=?", New Date(y, 3, 26, 2, 0, 0))
+            Exec("delete from quadalin.Zeitzonen where ZeitzonenNr=?", TestZoneNr)
         End Try
-        Assert.Null(failed)
-        Assert.Equal("28.10." & y, shown)
     End Sub
 
     ''' <summary>
-    ''' Konfiguration > Zeitzonen: the zone chosen in the lower list and unselected in the upper one
-    ''' (Ctrl+click there), Bearbeiten > Ändern, the description changed, OK: the row was written,
-    ''' then the dialog took the upper list's selected item (Nothing) to rename it, and the program
-    ''' ended.
+    ''' The tree's node chosen, the lower list's item named item (every item where "") selected and
+    ''' the upper list's items unselected, Bearbeiten > Ändern, the dialog filled in, OK: what read
+    ''' gives of the main window then, or the dialog's exception.
     ''' </summary>
-    <Fact>
-    Public Sub TimeZoneRenamedWhileUnselectedAboveShowsTheNewName()
-        LoginWithConfig(fx)
-        Exec("delete from quadalin.Zeitzonen where ZeitzonenNr=?", TestZoneNr)
-        Exec("insert into quadalin.Zeitzonen values (?, 'Umbenennprobe', ?, ?, now(), 'DBA', 0)", TestZoneNr, "08001200" & New String("0"c, 160), New String("0"c, 96))
-        Dim failed As Exception = Nothing, shown As String = Nothing
-        Try
-            RunOnSta(Sub()
-                         Dim m As els4F = MainWindow()
-                         m.tv1.NodeSelect(m.tv1.FindNode("tvlv-zzone"))
-                         m.tv1.DoClick()
-                         For Each it As ListViewItem In m.lv2.ListItems
-                             If it.Name = "Z-0" & TestZoneNr Then it.Selected = True : it.Focused = True
-                         Next
-                         m.lv2.DoClick()
-                         For Each it As ListViewItem In m.lv1.ListItems
-                             it.Selected = False
-                         Next
-                         m.lv1.DoClick()
-                         Dim f As zeitzoneF = Global.els4.My.MyProject.Forms.zeitzoneF
-                         ELS_4.zeitzoneF_loaded = False             ' this thread's dialog is a new one
-                         Dim ran As Boolean
-                         AddHandler f.Shown, Sub() f.BeginInvoke(Sub()
-                                                                    f.txtEdit(1).Text = "Umbenannt"
-                                                                    Try
-                                                                        f.cmdOk.PerformClick()
-                                                                    Catch e As Exception
-                                                                        failed = e
-                                                                        f.Dispose()
-                                                                    End Try
-                                                                    ran = True
-                                                                End Sub)
-                         m.mEdit_EditMode_Edit.PerformClick()
-                         PumpUntil(Function() ran, 30)
-                         shown = m.lv1.ListItems.Item("tvlv-zzone_" & TestZoneNr).Text
-                         f.Dispose()
-                     End Sub)
-        Finally
-            Exec("delete from quadalin.Zeitzonen where ZeitzonenNr=?", TestZoneNr)
-        End Try
-        Assert.Null(failed)
-        Assert.Contains("Umbenannt", shown)
-    End Sub
+    Private Function EditWhileUnselectedAbove(Of D As Form)(ByVal dialog As Func(Of D), ByVal node As String, ByVal item As String, ByVal fill As Action(Of D), ByVal read As Func(Of els4F, String)) As String
+        Dim shown As String = Nothing
+        RunOnSta(Sub()
+                     Dim m As els4F = MainWindow()
+                     m.tv1.NodeSelect(m.tv1.FindNode(node))
+                     m.tv1.DoClick()
+                     For Each it As ListViewItem In m.lv2.ListItems
+                         If item = "" OrElse it.Name = item Then it.Selected = True : it.Focused = True
+                     Next
+                     m.lv2.DoClick()
+                     For Each it As ListViewItem In m.lv1.ListItems
+                         it.Selected = False
+                     Next
+                     m.lv1.DoClick()
+                     Dim f As D = dialog()
+                     Dim ran As Boolean
+                     AddHandler f.Shown, Sub() f.BeginInvoke(Sub()
+                                                                fill(f)
+                                                                Try
+                                                                    CType(CallByName(f, "cmdOk", CallType.Get), Button).PerformClick()
+                                                                    shown = read(m)
+                                                                Catch e As Exception
+                                                                    shown = e.ToString()
+                                                                End Try
+                                                                ran = True
+                                                            End Sub)
+                     m.mEdit_EditMode_Edit.PerformClick()
+                     PumpUntil(Function() ran, 30)
+                     f.Dispose()
+                 End Sub)
+        Return shown
+    End Function
 End Class
