@@ -1374,7 +1374,7 @@ MultiInsertDone:
 
         If ELS_ZA_KOMGEH Then Exit Sub
 
-        logFileLen = Len(komgehRec)
+        logFileLen = Len(KomGehRecord())
 
         LogFile3 = FreeFile()
 
@@ -1422,11 +1422,12 @@ MultiInsertDone:
 
         tmpFileLen = CInt(LOF(tmpLogFile3)) \ logFileLen
 
+        Dim rec As String = Space(logFileLen)
         For i = 1 To rest
 
-            FileGet_KG(LogFile3, komgehRec, i)
+            FileGet(LogFile3, rec, i, True)
             ' Example: with 10 records already in the target, source record 1 goes to record 11.
-            FilePut(tmpLogFile3, komgehRec, i + tmpFileLen)
+            FilePut(tmpLogFile3, rec, i + tmpFileLen, True)
 
         Next i
 
@@ -1558,7 +1559,7 @@ MultiInsertDone:
             SQL_ExecInsertStatement("ZE_TransferDaten", "", "", dbStr, 0, DbError, "", -1, DoCommit)
         Else
 
-            logFileLen = Len(komgehRec)
+            logFileLen = Len(KomGehRecord())
 
             LogFile1 = FreeFile()
 
@@ -1566,7 +1567,7 @@ MultiInsertDone:
 
             '--- Ermittelt die Position des Datensatzes
             rest = CInt(LOF(LogFile1) \ logFileLen + 1)
-            FilePut(LogFile1, komgehRec, rest)
+            FilePut(LogFile1, KomGehRecord(), rest, True)
 
             FileClose(LogFile1)
         End If
@@ -1581,6 +1582,16 @@ err_write_komgeh:
         ErrDesc = Err.Description
         Resume err_write_komgeh2
 
+    End Function
+
+    ''' <summary>
+    ''' komgehRec as one record of ZUTRITT.LOG (64 characters): VB's file I/O takes no structure
+    ''' with FixedLengthString fields ("File I/O of a structure with field 'datum' ... is not valid").
+    ''' </summary>
+    Private Function KomGehRecord() As String
+        With komgehRec
+            Return .tserv & .sep0 & .datum.Value & .sep1 & .zeit.Value & .sep2 & .karte.Value & .sep3 & .nameA.Value & .sep4 & .leser.Value & .sep5 & .aktion.Value & .CrLf.Value
+        End With
     End Function
 
     ''' <summary>

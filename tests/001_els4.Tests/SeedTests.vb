@@ -56,6 +56,13 @@ Public Class SeedTests
         Exec("delete from quadalin.Stamms where StammNr=?", TestStammNr)
     End Sub
 
+    ''' <summary>
+    ''' A card read from the device (Ereignisse lesen) is stored as the person's access and booking;
+    ''' with the licence's external time recording (option 8: EXTERN_KOMGEH, set here as
+    ''' Get_ELS_Config sets it) the booking also goes to ZUTRITT.LOG as a 64-character record, which
+    ''' the event dialog then moves to ZUTRITTx.LOG. VB's file I/O refused komgehRec's
+    ''' FixedLengthString fields: "Fehler 5 (File I/O of a structure ...) bei Datei ...ZUTRITT.LOG".
+    ''' </summary>
     <Fact>
     Public Sub CardReadFromTheDeviceIsAPersonsAccessAndBooking()
         Dim u As New UdpClient(New IPEndPoint(IPAddress.Loopback, 0))
@@ -105,6 +112,7 @@ Public Class SeedTests
             USER1.ZUGRIFFSRECHT(His_Ereignisse) = schreibrecht
             ' Datenübertragung > Ereignisse lesen for the device; the history window it opens after
             ' the read lists the new events
+            ELS_4.EXTERN_KOMGEH = True
             RunOnSta(Sub()
                          DEVICE1.Read_Events(CStr(nr))
                          Dim h As historyF = HISTORY1.historyFX(1)
@@ -126,6 +134,8 @@ Public Class SeedTests
             Assert.Equal("128|1|" & TestStammNr & "|0C|11223344|4711|1", String.Join("|", ev))
             Assert.Contains(listed, Function(s) s.Contains(HISTORY1.xEventDesc(128) & " [Kommen]") AndAlso s.Contains("Seedtest"))
             Assert.Equal("Transponder --> OK Relais 1", HISTORY1.xEventDesc(128))
+            Assert.Matches("^1\|" & Now.ToString("yyyyMMdd") & "\|\d{6}\|004711\|Seedtest, Berta {15}\|\d{3}\|KO\r\n$", File.ReadAllText(HISTORY1.ZUTRITT_X_LOGFILE))
+            Assert.Equal(0L, New FileInfo(HISTORY1.ZUTRITT_LOGFILE).Length)
 
             ' Zeitauswertung (zeitauswF.Show_KomGeh): the person's event infos, and among their
             ' events of today the bookings (ZE_Buchung > 0): one, Kommen
@@ -134,6 +144,8 @@ Public Class SeedTests
             Assert.False(DbError Or infos = "", LastMessage())
             Assert.Equal("1", ELS_4.Get_Field("quadalin.VEreignisse", "ZE_Buchung", "where date(EreignisDatum) = '" & Now.ToString("yyyy-MM-dd") & "' and EreignisInfoNr in (" & infos & ") and ZE_Buchung >0", DbError, False))
         Finally
+            ELS_4.EXTERN_KOMGEH = False
+            File.Delete(HISTORY1.ZUTRITT_LOGFILE) : File.Delete(HISTORY1.ZUTRITT_X_LOGFILE)
             CleanCardRead()
             sim.StandardInput.WriteLine("quit")
             If Not sim.WaitForExit(5000) Then sim.Kill()
