@@ -698,7 +698,7 @@ LCH:
         Else
             r = "null, now(*),'"
         End If
-        r = r & SqlWhat & "','" & Left(jtext, 250) & "','" & Replace(uid, "'", "''") & "'," & MandantNr
+        r = r & SqlWhat & "','" & jtext & "','" & Replace(uid, "'", "''") & "'," & MandantNr
         r = using2S("insert into # values(#)", "quadalin.Journal", r)
         Write_Journal = SQL_ExecSqlStatement(r, IGNORE_NOTHING, dummy, DoCommit)
     End Function

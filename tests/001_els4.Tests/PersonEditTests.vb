@@ -6,7 +6,8 @@ Imports els4
 ' Kopieren offers the person's data first (ChooseCopy's first entry, the name, fields, card number,
 ' validity and remark Einfügen writes; it read 'Personentyp ändern'). The group lists head the group's
 ' number apart from its code (both read 'Gruppe'). A double-click on the transponder's label opens its
-' history with the transponder named above the list (the line stayed empty).
+' history with the transponder named above the list (the line stayed empty). The journal keeps the
+' whole change, a long remark and the card number after it (it was cut at 250 characters).
 Public Class PersonEditTests
     Implements IClassFixture(Of StartFixture)
 
@@ -23,7 +24,7 @@ Public Class PersonEditTests
         Exec("delete from quadalin.Stamms where StammNr=?", TestStammNr)
         Exec("insert into quadalin.Stamms (StammNr, StammTyp, TransponderTyp, TransponderSNr, Name, Vorname, MandantNr, Gueltig_von, Gueltig_bis, LetzteAenderung_von) values (?, '01', '01', ?, ?, ?, 0, ?, ?, 'DBA')",
              TestStammNr, "7E993101", "Editprobe", "Hanna", New Date(2020, 1, 1), New Date(2099, 12, 31, 23, 59, 0))
-        Dim saved As String = Nothing, listed As String = Nothing, bis As String = Nothing, bisCut As Boolean = True, copied As String = Nothing, grpNr As String = Nothing, histInfo As String = Nothing
+        Dim saved As String = Nothing, listed As String = Nothing, bis As String = Nothing, bisCut As Boolean = True, copied As String = Nothing, grpNr As String = Nothing, histInfo As String = Nothing, journal As String = Nothing
         Try
             RunOnSta(
                 Sub()
@@ -47,6 +48,8 @@ Public Class PersonEditTests
                                                                              f.cmdCopy.PerformClick()
                                                                              tm.Stop()
                                                                              f.txtEdit(1).Text = "Neuname"
+                                                                             f.txtBemerk.Text = New String("x"c, 240)
+                                                                             f.txtEdit(6).Text = "993101"
                                                                              f.cmdOk.PerformClick()
                                                                              saved = CStr(f.Tag)
                                                                              If saved <> "ok" Then f.Unload()
@@ -56,10 +59,14 @@ Public Class PersonEditTests
                         If it.Name.EndsWith("_" & TestStammNr) Then listed = it.Text
                     Next
                 End Sub)
+            Dim DbError As Boolean
+            journal = ELS_4.Get_Field("quadalin.Journal", "Vorgang", "where Vorgang like '%Editprobe, Hanna [[]Person: " & TestStammNr & "]%'", DbError, False)
         Finally
             Exec("delete from quadalin.Stamms where StammNr=?", TestStammNr)
+            Exec("delete from quadalin.Journal where Vorgang like ?", "%Editprobe, Hanna [[]Person: " & TestStammNr & "]%")
         End Try
         Assert.True(saved = "ok", "not saved" & vbLf & LastMessage())
+        Assert.EndsWith(" -> 993101", journal)
         Assert.Equal("Neuname, Hanna", listed)
         Assert.False(bisCut, bis)
         Assert.Equal("Personendaten", copied)
