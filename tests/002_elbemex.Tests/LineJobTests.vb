@@ -172,4 +172,27 @@ Public Class LineJobTests
         Assert.Matches("Keine Lizenz für den Online-Betrieb der Linie\.\r?\n", f.txt1.Text)
     End Sub
 
+    ''' <summary>
+    ''' The line's validity check (Check_StammGueltigBis, run with the main loop's Counter60) locks
+    ''' a person whose validity has ended and journals it with lg(66) and 1, as its other uses
+    ''' journal an unlock with 0; the text read "Person wurde aktiviert (1)".
+    ''' </summary>
+    <Fact>
+    Public Sub ExpiredPersonIsJournaledAsLocked()
+        Dim dir As String = OpenLine(LineNr)
+        Dim clean() As String = {"delete from quadalin.OnlineCmd where StammNr=79019", "delete from quadalin.Stamms where StammNr=79019",
+                                 "delete from quadalin.Journal where Vorgang like '%<Ablauf, Ida>%'"}
+        Try
+            ExecAll(clean)
+            Assert.True(WSQLLINE.SQL_ExecSqlStatement("insert into quadalin.Stamms (StammNr, StammTyp, TransponderTyp, TransponderSNr, KartenNr, Name, Vorname, gesperrt, gueltig_von, gueltig_bis, gu_von_aktivieren, MandantNr, LetzteAenderung_von) values (79019, '01', '01', '53579019', '79019', 'Ablauf', 'Ida', 0, '2026-01-01 00:00:00', '2026-01-02 00:00:00', 0, 0, 'DBA')", 0, False, True), "insert " & WSQLLINE.LastSqlError)
+            STAMM.Check_StammGueltigBis()
+            Dim err1 As Boolean
+            Assert.Equal("1", ONLINE1.Get_Field("quadalin.Stamms", "gesperrt", "where StammNr=79019", err1))
+            Assert.EndsWith(":  Gesperrt: 1", ONLINE1.Get_Field("quadalin.Journal", "max(Vorgang)", "where Vorgang like '%<Ablauf, Ida>%'", err1))
+        Finally
+            ExecAll(clean)
+            CloseLine(LineNr, dir)
+        End Try
+    End Sub
+
 End Class
