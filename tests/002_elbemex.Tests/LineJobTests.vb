@@ -173,43 +173,28 @@ Public Class LineJobTests
     End Sub
 
     ''' <summary>
-    ''' The line's validity check (Check_StammGueltigBis, run with the main loop's Counter60) locks
-    ''' a person whose validity has ended and journals it with lg(66) and 1, as its other uses
-    ''' journal an unlock with 0; the text read "Person wurde aktiviert (1)".
+    ''' The line's validity checks, run with the main loop's Counter60: Check_StammGueltigBis locks
+    ''' a person whose validity has ended and journals it with lg(66) and 1 (its other uses journal
+    ''' an unlock with 0), which read "Person wurde aktiviert (1)"; Check_StammGueltigVon clears
+    ''' gu_von_aktivieren once gueltig_von has passed (as 001's twin in STAMM1 with LG 541) and
+    ''' journals it with lg(65), which read "Person gesperrt".
     ''' </summary>
     <Fact>
-    Public Sub ExpiredPersonIsJournaledAsLocked()
+    Public Sub ValidityChecksJournalWhatTheyDid()
         Dim dir As String = OpenLine(LineNr)
-        Dim clean() As String = {"delete from quadalin.OnlineCmd where StammNr=79019", "delete from quadalin.Stamms where StammNr=79019",
-                                 "delete from quadalin.Journal where Vorgang like '%<Ablauf, Ida>%'"}
+        Dim clean() As String = {"delete from quadalin.OnlineCmd where StammNr in (79019, 79020)", "delete from quadalin.Stamms where StammNr in (79019, 79020)",
+                                 "delete from quadalin.Journal where Vorgang like '%<Ablauf, Ida>%' or Vorgang like '%<Beginn, Ida>%'"}
         Try
             ExecAll(clean)
-            Assert.True(WSQLLINE.SQL_ExecSqlStatement("insert into quadalin.Stamms (StammNr, StammTyp, TransponderTyp, TransponderSNr, KartenNr, Name, Vorname, gesperrt, gueltig_von, gueltig_bis, gu_von_aktivieren, MandantNr, LetzteAenderung_von) values (79019, '01', '01', '53579019', '79019', 'Ablauf', 'Ida', 0, '2026-01-01 00:00:00', '2026-01-02 00:00:00', 0, 0, 'DBA')", 0, False, True), "insert " & WSQLLINE.LastSqlError)
+            For Each p As String In {"79019, '01', '01', '53579019', '79019', 'Ablauf', 'Ida', 0, '2026-01-01 00:00:00', '2026-01-02 00:00:00', 0",
+                                     "79020, '01', '01', '53579020', '79020', 'Beginn', 'Ida', 0, '2026-01-01 00:00:00', '2099-01-01 00:00:00', 1"}
+                Assert.True(WSQLLINE.SQL_ExecSqlStatement("insert into quadalin.Stamms (StammNr, StammTyp, TransponderTyp, TransponderSNr, KartenNr, Name, Vorname, gesperrt, gueltig_von, gueltig_bis, gu_von_aktivieren, MandantNr, LetzteAenderung_von) values (" & p & ", 0, 'DBA')", 0, False, True), "insert " & WSQLLINE.LastSqlError)
+            Next
             STAMM.Check_StammGueltigBis()
+            STAMM.Check_StammGueltigVon()
             Dim err1 As Boolean
             Assert.Equal("1", ONLINE1.Get_Field("quadalin.Stamms", "gesperrt", "where StammNr=79019", err1))
             Assert.EndsWith(":  Gesperrt: 1", ONLINE1.Get_Field("quadalin.Journal", "max(Vorgang)", "where Vorgang like '%<Ablauf, Ida>%'", err1))
-        Finally
-            ExecAll(clean)
-            CloseLine(LineNr, dir)
-        End Try
-    End Sub
-
-    ''' <summary>
-    ''' The line's validity check at a person's start (Check_StammGueltigVon, as 001's twin in
-    ''' STAMM1 with LG 541) clears the person's gu_von_aktivieren once gueltig_von has passed and
-    ''' sends the person's rights; it journals that with lg(65), which read "Person gesperrt".
-    ''' </summary>
-    <Fact>
-    Public Sub StartedValidityIsJournaledAsActivated()
-        Dim dir As String = OpenLine(LineNr)
-        Dim clean() As String = {"delete from quadalin.OnlineCmd where StammNr=79020", "delete from quadalin.Stamms where StammNr=79020",
-                                 "delete from quadalin.Journal where Vorgang like '%<Beginn, Ida>%'"}
-        Try
-            ExecAll(clean)
-            Assert.True(WSQLLINE.SQL_ExecSqlStatement("insert into quadalin.Stamms (StammNr, StammTyp, TransponderTyp, TransponderSNr, KartenNr, Name, Vorname, gesperrt, gueltig_von, gueltig_bis, gu_von_aktivieren, MandantNr, LetzteAenderung_von) values (79020, '01', '01', '53579020', '79020', 'Beginn', 'Ida', 0, '2026-01-01 00:00:00', '2099-01-01 00:00:00', 1, 0, 'DBA')", 0, False, True), "insert " & WSQLLINE.LastSqlError)
-            STAMM.Check_StammGueltigVon()
-            Dim err1 As Boolean
             Assert.Equal("0", ONLINE1.Get_Field("quadalin.Stamms", "gu_von_aktivieren", "where StammNr=79020", err1))
             Assert.EndsWith(":  Gültigkeit VON aktiviert", ONLINE1.Get_Field("quadalin.Journal", "max(Vorgang)", "where Vorgang like '%<Beginn, Ida>%'", err1))
         Finally
