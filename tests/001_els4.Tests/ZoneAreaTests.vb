@@ -324,7 +324,9 @@ Public Class ZoneAreaTests
     ''' ACM doors (32) lists them, as the line server (002) takes them for its pass control on a line
     ''' without a PTG reader (18), and a line of PTG readers lists those; the line dialog always asked
     ''' for PTG readers, so the ACM line's list stayed empty. The tip over the list of the assigned
-    ''' readers names its right-click menu; it promised a double-click that opens nothing.
+    ''' readers names its right-click menu; it promised a double-click that opens nothing. The two
+    ''' boxes name the bits of Lines.LX_I1 that 002's PTG_ACM_RDR reads: 1 pass control on/off, 2 a
+    ''' refused card re-registered (they read "Rechte übernehmen" / "Leser ummelden").
     ''' </summary>
     <Fact>
     Public Sub LineReadersAreListedByTheKindOfTheLineAndTheirMenuNamed()
@@ -340,7 +342,7 @@ Public Class ZoneAreaTests
         For Each d As Object() In {New Object() {11710, "32", 15}, New Object() {11711, "32", 15}, New Object() {11712, "18", 16}}
             Exec("insert into quadalin.Devices (DeviceNr, DeviceTyp, DeviceSerienNr, TCP_HostPort, Beschreibung, LeserNr, LineNr, Max_Transponder, FTagKalenderNr, Status, ZE_Buchung, LetzteAenderung_von, MandantNr) values (?, ?, ?, '0', 'Leserprobe', '1', ?, 1000, 1, 1, 0, 'DBA', 0)", d(0), d(1), "000" & CStr(d(0)), d(2))
         Next
-        Dim listed As New List(Of String), tip As String = "", online As Boolean = ELS_4.ELSLINE_ONLINE2
+        Dim listed As New List(Of String), tip As String = "", boxes As String = "", online As Boolean = ELS_4.ELSLINE_ONLINE2
         Try
             RunOnSta(Sub()
                          ELS_4.ELSLINE_ONLINE2 = True        ' as Get_ELS_Config sets it from the licence
@@ -349,7 +351,7 @@ Public Class ZoneAreaTests
                              Dim u As ummeldF = Global.els4.My.MyProject.Forms.ummeldF
                              Dim onReaders As EventHandler = Sub() u.BeginInvoke(Sub()
                                                                                      listed.Add(String.Join(",", u.lvLeser.ListItems.Cast(Of ListViewItem).Select(Function(it) it.SubItems(1).Text)))
-                                                                                     If ln = 15 Then tip = u.ToolTip1.GetToolTip(u.lvLeserZuo)
+                                                                                     If ln = 15 Then tip = u.ToolTip1.GetToolTip(u.lvLeserZuo) : boxes = u.chkUM(0).Text & "|" & u.chkUM(1).Text
                                                                                      u.cmdEsc.PerformClick()
                                                                                  End Sub)
                              Dim onLineShown As EventHandler = Sub() l.BeginInvoke(Sub()
@@ -372,5 +374,6 @@ Public Class ZoneAreaTests
         End Try
         Assert.Equal({"11710,11711", "11712"}, listed.ToArray())
         Assert.Equal("Rechte Maustaste: Geräte hinzufügen oder entfernen", tip)
+        Assert.Equal("Bei Verweigerung ummelden|Passkontrolle", boxes)
     End Sub
 End Class
