@@ -41,6 +41,30 @@ Public Class DeviceDialogTests
     End Sub
 
     ''' <summary>
+    ''' A Butler radio reader's (16) first two boxes on its Butler page are its two modes, one or
+    ''' the other (chkOnlineCardread_CheckStateChanged: "BUT Teleterm Index=0 Button Index=1"; Send
+    ''' writes them as mode 2 and 1 at address 57); they read "Leser aktiv" / "Ausgänge aktiv", and
+    ''' ticking the second unticked the first. The page is shown with the licence's database option
+    ''' (ELSDB_ONLINE1).
+    ''' </summary>
+    <Fact>
+    Public Sub ButlerReaderNamesItsTwoModes()
+        LoginForJobs(fx)
+        Dim nr As Integer
+        Assert.True(DEVICE1.Insert_Device_Dummy("16", "0000B016", "W10 Butler", 1, "DBA", 0, 0, nr, True), "Insert_Device_Dummy" & vbLf & LastMessage())
+        Dim boxes As String = Nothing, online As Boolean = ELS_4.ELSDB_ONLINE1
+        Try
+            ELS_4.ELSDB_ONLINE1 = True          ' as Get_ELS_Config sets it without the demo licence
+            RunOnSta(Sub() EditDevice(nr, Sub(f) boxes = f.chkOnlineCardread(0).Text & "|" & f.chkOnlineCardread(1).Text))
+        Finally
+            ELS_4.ELSDB_ONLINE1 = online
+            Exec("delete from quadalin.Devices where DeviceNr=?", nr)
+            Exec("delete from quadalin.Device_History where DeviceNr=?", nr)
+        End Try
+        Assert.Equal("Teleterm|Button", boxes)
+    End Sub
+
+    ''' <summary>
     ''' The configuration page of a Pro cylinder shows the times its row keeps: DX_S4 and DX_I4 are
     ''' numbers whose hex digits hold them (as Config_PRO_IO sends them: hex0 of 4 and 8 places),
     ''' here 1283 = &amp;H0503 (Ablauf 5, Expertensperre 3) and 50661890 = &amp;H03050A02 (Pulssperre 5);
