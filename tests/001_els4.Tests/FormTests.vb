@@ -42,14 +42,16 @@ Public Class FormTests
     End Sub
 
     ' The person dialog as Edit_Stamm opens it: its field arrays indexed as the designer built
-    ' them, their events routed to stammF's handlers, and the key check of a validity field.
+    ' them, their events routed to stammF's handlers, and the key check of a validity field. The
+    ' FF box (DBA, licensed) sets the person's transponder type to FF (TTYP_UNDEFINIERT) on save;
+    ' it read "Rechte auf FF setzen".
     <Fact>
     Public Sub PersonDialogFillsItsFieldArraysAndChecksTheirKeys()
         LoginAsDba(fx)
         Exec("delete from quadalin.Stamms where StammNr=?", TestStammNr)
         Exec("insert into quadalin.Stamms (StammNr, StammTyp, TransponderTyp, TransponderSNr, Name, Vorname, MandantNr, LetzteAenderung_von) values (?, '01', '01', ?, ?, ?, 0, 'DBA')",
              TestStammNr, "7E990198", "Formtest", "Anna")
-        Dim name As String = Nothing, letter As Boolean, digit As Boolean, badge As Boolean = True
+        Dim name As String = Nothing, letter As Boolean, digit As Boolean, badge As Boolean = True, ff As String = Nothing
         Try
             Dim t As New Threading.Thread(
                 Sub()
@@ -58,6 +60,7 @@ Public Class FormTests
                     AddHandler f.Shown, Sub() f.BeginInvoke(
                         Sub()
                             name = If(f.txtEdit(1) Is f._txtEdit_1, f.txtEdit(1).Text, "")
+                            ff = f.chkSetToFF.Text
                             Dim key As Reflection.MethodInfo = GetType(Control).GetMethod("OnKeyPress", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance)
                             Dim a As New KeyPressEventArgs("a"c), d As New KeyPressEventArgs("5"c)
                             key.Invoke(f.txtEdit(8), {a})
@@ -80,6 +83,7 @@ Public Class FormTests
             Assert.True(digit)
             ' txtEdit_TextChanged disables the print buttons until the record is saved
             Assert.False(badge)
+            Assert.Equal("Transponder auf FF setzen", ff)
         Finally
             Exec("delete from quadalin.Stamms where StammNr=?", TestStammNr)
         End Try
