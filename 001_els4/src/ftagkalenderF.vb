@@ -352,7 +352,7 @@ LoadFerien_Error:
             cmdNew.Enabled = False
             cmdDelete.Enabled = False
             cmdWrite.Enabled = False
-            cmdOk.Enabled = True
+            cmdOk.Enabled = (USER1.ZUGRIFFSRECHT(4) <> 1)  ' not for the view right alone (read-only above)
         Else
             LineCount = Len(ar(7))
             CountZ = 0

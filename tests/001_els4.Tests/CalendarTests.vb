@@ -16,6 +16,7 @@ Public Class CalendarTests
     Private Const TestZoneNr As Integer = 28
     Private Const TestKalenderNr As Integer = 96
     Private Const ViewZoneNr As Integer = 64
+    Private Const ViewKalenderNr As Integer = 93
 
     Public Sub New(ByVal f As StartFixture)
         fx = f
@@ -103,6 +104,38 @@ Public Class CalendarTests
             Exec("delete from quadalin.Zeitzonen where ZeitzonenNr=?", ViewZoneNr)
         End Try
         Assert.Empty(editable)
+    End Sub
+
+    ''' <summary>
+    ''' Konfiguration > Feiertage, a calendar whose holidays were never chosen (FeiertageOk empty, as
+    ''' the database sets up its calendars) opened with the view right alone on holidays
+    ''' (ZUGRIFFSRECHT(4) = 1): OK stays off as in every read-only dialog, and Fertig asks nothing.
+    ''' OK was on, and Fertig asked to save what the operator may not write.
+    ''' </summary>
+    <Fact>
+    Public Sub NeverSavedCalendarOpensReadOnlyWithTheViewRightAlone()
+        LoginAsDba(fx)
+        Exec("delete from quadalin.FTagKalender where FTagKalenderNr=?", ViewKalenderNr)
+        Exec("insert into quadalin.FTagKalender values (?, 'Ansichtkalender', '', '', '', '', '', '', '', '', now(), 'DBA', 0)", ViewKalenderNr)
+        Dim right As Integer = USER1.ZUGRIFFSRECHT(4), okEnabled As Boolean = True
+        Dim asked As New List(Of String)
+        Try
+            USER1.ZUGRIFFSRECHT(4) = 1
+            RunOnSta(asked, DialogResult.No, Sub()
+                                                  Dim f As ftagkalenderF = Global.els4.My.MyProject.Forms.ftagkalenderF
+                                                  AddHandler f.Shown, Sub() f.BeginInvoke(Sub()
+                                                                                             okEnabled = f.cmdOk.Enabled
+                                                                                             f.cmdEsc.PerformClick()
+                                                                                         End Sub)
+                                                  ELS_4.SelectedKey = "FTKL-" & ViewKalenderNr
+                                                  Handle_FTagKalender(Nothing, Nothing, Nothing, 1)
+                                              End Sub)
+        Finally
+            USER1.ZUGRIFFSRECHT(4) = right
+            Exec("delete from quadalin.FTagKalender where FTagKalenderNr=?", ViewKalenderNr)
+        End Try
+        Assert.False(okEnabled, "OK on")
+        Assert.Empty(asked)
     End Sub
 
     <Fact>
