@@ -179,11 +179,10 @@ Friend Class sommerzeitF
 					' The period's item in the upper list by its key: unselected there (Ctrl+click) while it is
 					' chosen in the lower list, SelectedItem is Nothing and the update ended the program.
 					l1 = els4F.lv1.ListItems.Item("tvlv-szeit_1") 'lv1
-					Select Case l1.Name
-						Case "tvlv-szeit_1"
-							l1.Text = txtEdit(1).Text
-							l1.SubItems.Item(1).Text = txtEdit(2).Text
-					End Select
+					If l1 IsNot Nothing Then
+						l1.Text = txtEdit(1).Text
+						l1.SubItems.Item(1).Text = txtEdit(2).Text
+					End If
 					l1 = Nothing
 				End If
 				FEIERTAG1.Get_SZeit_lv2(els4F.lv2, False)

@@ -374,7 +374,7 @@ Partial Friend Class zeitzoneF
                     ' The zone's item by its key: unselected in the upper list (Ctrl+click) while it is chosen in
                     ' the lower one, SelectedItem is Nothing and the renamed zone ended the program.
                     xlv = els4F.lv1.ListItems.Item(tvName)
-                    If xlv.Name = tvName Then
+                    If xlv IsNot Nothing Then
                         xlv.Text = txtEdit(1).Text
                     End If
                     xlv = Nothing
