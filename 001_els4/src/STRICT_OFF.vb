@@ -120,10 +120,4 @@ ErrorHandler:
 
     End Sub
 
-    Public Sub FileGet_KG(ByVal XF As Integer, ByRef komgehRec As KomGehRecType, ByVal recNr As Long)
-
-        FileGet(XF, komgehRec, recNr)
-
-    End Sub
-
 End Module

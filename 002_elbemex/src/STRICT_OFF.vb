@@ -23,11 +23,5 @@ Module STRICT_OFF
         FileGet(XF, v, recNr)
         TcpEvent = v
     End Sub
-    Public Sub FileGet_KG(ByVal XF As Integer, ByRef komgehRec As KomGehRecType, ByVal recNr As Long)
-        Dim v As ValueType
-        v = komgehRec
-        FileGet(XF, v, recNr)
-        komgehRec = v
-    End Sub
 
 End Module
