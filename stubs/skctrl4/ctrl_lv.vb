@@ -50,6 +50,7 @@ Public Class ctrl_lv
     Private mContextClick As Boolean
     Private mFitCol As Integer = -1
     Private mFitMinWidth As Integer
+    Private mCurrent As ListViewItem
 
     Public Sub New()
         MyBase.New()
@@ -79,10 +80,13 @@ Public Class ctrl_lv
         mSubItems(ItemIndex, ColIndex) = Value
     End Sub
 
-    ''' <summary>The focused item when it is selected, else the first selected item, else Nothing.</summary>
+    ''' <summary>The focused item when it is selected, else the first selected item. With none
+    ''' selected, the VB6 list's current item: the item under the last mouse click (none after a
+    ''' click beside the items) or moved to by key, while it is still in the list (a Ctrl+click or
+    ''' Ctrl+Space may have unselected it); else Nothing.</summary>
     Public ReadOnly Property SelectedItem() As ListViewItem
         Get
-            If Selection.Count = 0 Then Return Nothing
+            If Selection.Count = 0 Then Return If(mCurrent IsNot Nothing AndAlso mCurrent.ListView Is Me, mCurrent, Nothing)
             If FocusedItem IsNot Nothing AndAlso FocusedItem.Selected Then Return FocusedItem
             Return SelectedItems(0)
         End Get
@@ -376,6 +380,7 @@ Public Class ctrl_lv
     Protected Overrides Sub OnMouseDown(ByVal e As MouseEventArgs)
         mShiftSelected = (ModifierKeys And Keys.Shift) = Keys.Shift
         mContextClick = False
+        mCurrent = GetItemAt(e.X, e.Y)
         MyBase.OnMouseDown(e)
         RaiseEvent MouseDownX(VB6Button(e.Button), VB6Shift(ModifierKeys), e.X, e.Y)
     End Sub
@@ -395,6 +400,7 @@ Public Class ctrl_lv
         MyBase.OnKeyUp(e)
         Select Case e.KeyCode
             Case Keys.Up, Keys.Down, Keys.Left, Keys.Right, Keys.PageUp, Keys.PageDown, Keys.Home, Keys.End, Keys.Space
+                mCurrent = FocusedItem
                 RaiseEvent ClickX()
         End Select
     End Sub

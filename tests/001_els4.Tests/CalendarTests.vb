@@ -8,7 +8,8 @@ Imports els4
 ' for editing left its 'Geändert am/von' empty and opened editable for the view right alone, and
 ' the summer time dialog's notes beside the dates were cut off after '(Beginn der' and named a date
 ' and time where only a date is typed, and a summer time changed while its period was unselected in
-' the upper list ended the program, as did a time zone renamed so.
+' the upper list ended the program, as did a time zone renamed so; a holiday unselected again in the
+' upper list (Ctrl+click) stayed chosen below, so Ändern opened the calendar numbered as the holiday.
 Public Class CalendarTests
     Implements IClassFixture(Of StartFixture)
 
@@ -216,6 +217,50 @@ Public Class CalendarTests
         ' nothing is deleted here: the holiday stays, and the message says where it is deleted
         Assert.Equal(1, kept)
         Assert.Contains("Feiertage werden im Feiertagskalender gelöscht", said)
+    End Sub
+
+    ''' <summary>
+    ''' Konfiguration > Feiertage, a calendar opened in the tree, its holiday clicked in the upper
+    ''' list and unselected again there with a Ctrl+click, Bearbeiten > Ändern: the lower list kept
+    ''' the holiday chosen, and the calendar numbered as the holiday opened, not the one in the tree.
+    ''' </summary>
+    <Fact>
+    Public Sub HolidayUnselectedAboveEditsTheCalendarInTheTree()
+        LoginWithConfig(fx)
+        Const KalenderNr As Integer = 90
+        Exec("delete from quadalin.Feiertage where FTagKalenderNr=?", KalenderNr)
+        Exec("delete from quadalin.FTagKalender where FTagKalenderNr=?", KalenderNr)
+        Exec("insert into quadalin.FTagKalender values (?, 'W1 Klicktage', '', '', '', '', '', '', '', '', now(), 'DBA', 0)", KalenderNr)
+        Exec("insert into quadalin.Feiertage values (null, 'W1 Klicktag', ?, ?, 0, now(), 'DBA', 0)", DateSerial(Today.Year + 1, 1, 22), KalenderNr)
+        Dim opened As String = Nothing
+        Try
+            RunOnSta(New List(Of String), DialogResult.No,
+                     Sub()
+                         Dim m As els4F = MainWindow()
+                         m.tv1.FindNode("tvlv-ftagkl").Expand()
+                         m.tv1.NodeSelect(m.tv1.FindNode("tvlv-ftagkl_" & KalenderNr))
+                         m.tv1.DoClick()
+                         ' the holiday clicked, then Ctrl+clicked, as Mono delivers a click: the
+                         ' mouse down on the row, the row (un)selected, the click
+                         Dim it As ListViewItem = m.lv1.ListItems(0), at As Point = it.Bounds.Location + New Size(5, 5)
+                         For Each sel As Boolean In {True, False}
+                             GetType(Control).GetMethod("OnMouseDown", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(m.lv1, {New MouseEventArgs(MouseButtons.Left, 1, at.X, at.Y, 0)})
+                             it.Selected = sel
+                             m.lv1.DoClick()
+                         Next
+                         Dim f As ftagkalenderF = Global.els4.My.MyProject.Forms.ftagkalenderF
+                         AddHandler f.Shown, Sub() f.BeginInvoke(Sub()
+                                                                    opened = f.txtEdit(0).Text
+                                                                    f.cmdEsc.PerformClick()
+                                                                End Sub)
+                         m.mEdit_EditMode_Edit.PerformClick()
+                         PumpUntil(Function() opened IsNot Nothing, 20)
+                     End Sub)
+        Finally
+            Exec("delete from quadalin.Feiertage where FTagKalenderNr=?", KalenderNr)
+            Exec("delete from quadalin.FTagKalender where FTagKalenderNr=?", KalenderNr)
+        End Try
+        Assert.Equal(CStr(KalenderNr), opened)
     End Sub
 
     <Fact>
