@@ -995,8 +995,8 @@ rowfound:
                                 lvZA.xSubItems(SelLine, 2) = zstr1
                                 lvZA.xSubItems(SelLine, 3) = Mid(rFld2(2), 12, 5)
                                 lvZA.xSubItems(SelLine, 7) = ""
-                                AreaChanged = True
                             End If
+                            AreaChanged = True
                     End Select
             End Select
             GoTo a1

@@ -114,6 +114,32 @@ Public Class ExportImportTests
     End Sub
 
     <Fact>
+    Public Sub MonthTotalCountsANightShiftAfterASecondComing()
+        ' Last month: in at 14:00, in again at 22:00, out the next day at 06:00. Alle gives the
+        ' month 2 h to midnight and 6 h after it, as Anzeigen lists them (it left out the 2 h).
+        LoginForJobs(fx)
+        MakePerson()
+        Dim day As Date = New Date(Now.Year, Now.Month, 1).AddMonths(-1).AddDays(9)
+        For Each b As Object() In {New Object() {day.AddHours(14), 1}, New Object() {day.AddHours(22), 1}, New Object() {day.AddHours(30), 2}}
+            Exec("insert into quadalin.Ereignisse (SystemDatum, EreignisDatum, EreignisNr, DeviceNr, StammNr, EreignisInfoNr, ZE_Buchung, MandantNr) select now(), ?, 128, 0, ?, max(EreignisInfoNr), ?, 0 from quadalin.Ereignis_Infos where StammNr=?",
+                 b(0), StammNr, b(1), StammNr)
+        Next
+        Dim total As String = Nothing
+        Try
+            RunZeitauswertung(Sub(f)
+                                  f.cbMonatJahr1.ListIndex = f.cbMonatJahr1.FindStringExact("  " & day.ToString("MM.yyyy"))
+                                  f.cbTag1.ListIndex = 0
+                                  f.cbMonatJahr2.ListIndex = 0
+                                  f.cmdAll.PerformClick()
+                                  total = f.lvZA.xSubItems(0, 7)
+                              End Sub)
+        Finally
+            Clean()
+        End Try
+        Assert.Equal("08:00", total)
+    End Sub
+
+    <Fact>
     Public Sub RefusalTextSaysTheActionIsNotPossible()
         ' LG(269) is what splanF and zeitauswF show when Excel is busy; an inactive device shows
         ' it as well (DEVICE1.Display_DeviceInactive), which is the way to see it here.
