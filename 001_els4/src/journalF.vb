@@ -454,11 +454,17 @@ Friend Class journalF
 		'-----------------------------------------------------------------------------
 		'-----------------------------------------------------------------------------
         UnloadMode = CONSTS.UnloadModeEnum.ulLoading
+        Dim tag0 As Object = search1F.Tag, akt0 As Integer = search1F.cbAktion.SelectedIndex
 		result = search1F.ShowDialog()
 		Call ELS4_FCT.DoEvents(False)
 		UnloadMode = CONSTS.UnloadModeEnum.ulUser
 		' nun kann aufbau der liste erfolgen
-		If result <> Windows.Forms.DialogResult.OK Then Exit Sub
+		' A search not confirmed gives the dialog back the operator and action of the list shown, which
+		' Aktualisieren reads.
+		If result <> Windows.Forms.DialogResult.OK Then
+            search1F.Tag = tag0 : If search1F_loaded Then search1F.cbAktion.SelectedIndex = akt0
+            Exit Sub
+        End If
         bedienerid = valI(Mid(search1F.Tag, 4))
         If bedienerid = 0 Then
             bediener = ""

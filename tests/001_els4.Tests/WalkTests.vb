@@ -76,14 +76,20 @@ Public Class WalkTests
                          ELS_4.search1F_loaded = False              ' this thread's dialogs are new ones
                          ELS_4.journalF_loaded = False
                          ' Journal > Anzeigen: in its search dialog the operator DBA chosen, OK
+                         Dim cancel As Boolean
                          AddHandler s.Shown, Sub() s.BeginInvoke(Sub()
                                                                     For i As Integer = 0 To s.cbBediener.ListCount - 1
                                                                         If s.cbBediener.List(i) = "DBA" Then s.cbBediener.ListIndex = i
                                                                     Next
-                                                                    s.cmdOk.PerformClick()
+                                                                    If cancel Then s.cbAktion.SelectedIndex = 4 : s.cmdEsc.PerformClick() Else s.cmdOk.PerformClick()
                                                                 End Sub)
                          m.mJournal_Anzeigen.PerformClick()
                          PumpUntil(Function() j.lvJournal.ListItems.Count > 0, 20)
+                         ' Suchen > Erweiterte Suche, the action Bemerkung chosen, Abbrechen, then Ansicht >
+                         ' Aktualisieren: the list keeps operator and action (it showed all operators)
+                         cancel = True
+                         j.mSearch_Search_Click(j.mSearch_Search, EventArgs.Empty)
+                         j.mView_Refresh_Click(j.mView_Refresh, EventArgs.Empty)
                          title = j.lblTitle.Text
                          others = 0
                          For Each it As ListViewItem In j.lvJournal.ListItems
@@ -95,7 +101,7 @@ Public Class WalkTests
         Finally
             Exec("delete from quadalin.Journal where Vorgang='Walktest'")
         End Try
-        Assert.Contains(":DBA", title)
+        Assert.EndsWith(":DBA ...", title)
         Assert.Equal(0, others)
     End Sub
 End Class
