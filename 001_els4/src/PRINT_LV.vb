@@ -3,11 +3,12 @@ Option Explicit On
 
 Imports System.Drawing.Printing
 
-' List printing of els4: the printer chosen by File > Select printer and the print of a list
+' List printing of els4: the printer and copies chosen by File > Select printer and the print of a list
 ' (the selected rows, or all) with its title, written to a print file beside the program first.
 Module PRINT_LV
 
     Public PrinterDeviceName As String
+    Public PrinterCopies As Short = 1
 
     Private PrintLines As List(Of String)
     Private PrintLineIdx As Integer
@@ -25,8 +26,9 @@ Module PRINT_LV
         Dim dlg As New PrintDialog
         dlg.PrinterSettings = New PrinterSettings
         If PrinterDeviceName <> "" Then dlg.PrinterSettings.PrinterName = PrinterDeviceName
+        dlg.PrinterSettings.Copies = PrinterCopies
         dlg.AllowSomePages = False
-        If dlg.ShowDialog() = DialogResult.OK Then PrinterDeviceName = dlg.PrinterSettings.PrinterName
+        If dlg.ShowDialog() = DialogResult.OK Then PrinterDeviceName = dlg.PrinterSettings.PrinterName : PrinterCopies = dlg.PrinterSettings.Copies
         dlg.Dispose()
     End Sub
 
@@ -67,6 +69,7 @@ Module PRINT_LV
 
         Dim doc As New PrintDocument
         If PrinterDeviceName <> "" Then doc.PrinterSettings.PrinterName = PrinterDeviceName
+        doc.PrinterSettings.Copies = PrinterCopies
         doc.DefaultPageSettings.Landscape = Landscape
         doc.DocumentName = Title
         PrintLineIdx = 0

@@ -150,6 +150,48 @@ Public Class PrintTests
         Assert.Contains("Bitte zuerst einen Eintrag im Baum auswählen.", Mid(LastMessage(), before + 1))
     End Sub
 
+    ' Datei > Drucker auswählen with 2 copies set in its dialog, then Datei > Drucken of the person
+    ' list: the list comes out twice, and the dialog opened again shows the 2 (it is set back to 1).
+    <Fact>
+    Public Sub CopiesChosenWithThePrinterArePrinted()
+        LoginForJobs(fx)
+        Exec("delete from quadalin.Stamms where StammNr=?", 7301)
+        Exec("insert into quadalin.Stamms (StammNr, StammTyp, TransponderTyp, TransponderSNr, Name, Vorname, MandantNr, LetzteAenderung_von, ST_S1, gesperrt) values (?, '01', '01', ?, ?, ?, 0, 'DBA', 1, 0)",
+             7301, "7E997301", "Kopiendruck", "Wera")
+        Dim since As DateTime = Now.AddSeconds(-2), copies As New List(Of Decimal)
+        ' the printer dialog (Mono's) answered: its copies read, set to the next wanted, then OK
+        Dim wanted As New Queue(Of Decimal)({2D, 1D})
+        Dim answer As Action(Of Form) = Sub(w)
+                                            Dim all As New List(Of Control)({w}), i As Integer
+                                            Do While i < all.Count : all.AddRange(all(i).Controls.Cast(Of Control)()) : i += 1 : Loop
+                                            Dim n As NumericUpDown = all.OfType(Of NumericUpDown)().FirstOrDefault()
+                                            If n Is Nothing OrElse wanted.Count = 0 Then Return
+                                            copies.Add(n.Value)
+                                            n.Value = wanted.Dequeue()
+                                            all.OfType(Of Button)().First(Function(b) b.Text = "OK").PerformClick()
+                                        End Sub
+        Try
+            RunOnSta(New List(Of String), DialogResult.OK,
+                     Sub()
+                         Dim m As els4F = ShowPersonList()
+                         Dim shown As Boolean = m.mView_lv2Visible.Checked
+                         If shown Then m.mView_lv2Visible.PerformClick()
+                         Try
+                             m.mFile_PrnSelect.PerformClick()
+                             m.mFile_Print.PerformClick()
+                             m.mFile_PrnSelect.PerformClick()
+                         Finally
+                             If shown Then m.mView_lv2Visible.PerformClick()
+                         End Try
+                     End Sub, answer)
+            Dim text As String = PrintedPdf(since, "pdftotext", "Kopiendruck")
+            Assert.Equal(2, Regex.Matches(text, "Kopiendruck").Count)
+            Assert.Equal({1D, 2D}, copies.ToArray())
+        Finally
+            Exec("delete from quadalin.Stamms where StammNr=?", 7301)
+        End Try
+    End Sub
+
     <Fact>
     Public Sub FormLetterPrintsAndSavesForAPerson()
         Login()
