@@ -517,14 +517,14 @@ fine:
 		mStamm_Aufenthalt.Visible = OkByMandant And FileExists(AppDir & "els4-aufenthalt.exe")
 		' Temporary rights ignore the tenant condition.
 		mStamm_TempRechte.Visible = FileExists(AppDir & "els4-temprechte.exe")
-		mStamm_x2.Visible = mStamm_Aufenthalt.Visible Or mStamm_KomGeh.Visible Or mStamm_TempRechte.Visible
+		mStamm_x2.Visible = mStamm_Aufenthalt.Available Or mStamm_KomGeh.Available Or mStamm_TempRechte.Available
 		' Right 26 must equal exactly 15. A value with only some of those bits set leaves the
 		' entry disabled.
 		mStamm_Aufenthalt.Enabled = (ZUGRIFFSRECHT(26) = 15) 'ALLOW_15
 		mStamm_KomGeh.Enabled = mStamm_Aufenthalt.Enabled
 		
 		mDalbeVio_Alarm.Visible = OkByMandant And FileExists(AppDir & "els4-alarm.exe")
-		mDalbeVio_x6.Visible = mDalbeVio_Alarm.Visible
+		mDalbeVio_x6.Visible = mDalbeVio_Alarm.Available
 		mDalbeVio_Alarm.Enabled = (ZUGRIFFSRECHT(26) = 15) 'ALLOW_15
 		
 		' The port entry gets the line suffix unless a single line can be started.

@@ -3,7 +3,8 @@ Imports els4
 
 ' Jobs walked through as a user does them that gave a wrong result: an area assigned to a group in
 ' Konfiguration > Gruppen gives the group's members their rights on the area's devices; the
-' journal (Journal > Anzeigen) filtered by the operator chosen in its search dialog.
+' journal (Journal > Anzeigen) filtered by the operator chosen in its search dialog; the companion
+' programs' menu items set apart by their separators.
 Public Class WalkTests
     Implements IClassFixture(Of StartFixture)
 
@@ -103,5 +104,35 @@ Public Class WalkTests
         End Try
         Assert.EndsWith(":DBA ...", title)
         Assert.Equal(0, others)
+    End Sub
+
+    ' With the licence's line option, the companion programs found beside els4 (Kommen/Gehen and
+    ' Alarm) appear in the Personen and Geräte-Kommunikation menus, each set apart by its separator
+    ' (Display_LineAndAufenthalt, as els4F_Shown runs it).
+    <Fact>
+    Public Sub CompanionProgramsAreSetApartInTheirMenus()
+        LoginForJobs(fx)
+        Dim files() As String = {ELS_4.AppDir & "els4-komgeh.exe", ELS_4.AppDir & "els4-alarm.exe"}
+        Dim x2, x6 As Boolean
+        Try
+            For Each f As String In files
+                IO.File.WriteAllText(f, "")
+            Next
+            RunOnSta(Sub()
+                         Dim m As els4F = MainWindow()
+                         ELS_4.ELSLINE_ONLINE2 = True            ' after Get_ELS_Config, as the option sets it
+                         GetType(els4F).GetMethod("Display_LineAndAufenthalt", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(m, Nothing)
+                         Assert.True(m.mStamm_KomGeh.Available And m.mDalbeVio_Alarm.Available)
+                         x2 = m.mStamm_x2.Available
+                         x6 = m.mDalbeVio_x6.Available
+                     End Sub)
+        Finally
+            ELS_4.ELSLINE_ONLINE2 = False
+            For Each f As String In files
+                IO.File.Delete(f)
+            Next
+        End Try
+        Assert.True(x2, "Personen: no separator before Kommen/Gehen")
+        Assert.True(x6, "Geräte-Kommunikation: no separator before Alarm")
     End Sub
 End Class
