@@ -186,10 +186,7 @@ Public Class CalendarTests
     Public Sub HolidayDeletedInTheMainListSaysWhereHolidaysAreDeleted()
         LoginWithConfig(fx)
         Const KalenderNr As Integer = 92
-        Exec("delete from quadalin.Feiertage where FTagKalenderNr=?", KalenderNr)
-        Exec("delete from quadalin.FTagKalender where FTagKalenderNr=?", KalenderNr)
-        Exec("insert into quadalin.FTagKalender values (?, 'W2 Listentage', '', '', '', '', '', '', '', '', now(), 'DBA', 0)", KalenderNr)
-        Exec("insert into quadalin.Feiertage values (null, 'W2 Listentag', ?, ?, 0, now(), 'DBA', 0)", DateSerial(Today.Year + 1, 1, 21), KalenderNr)
+        CalendarWithHoliday(KalenderNr, "W2 Listentag", DateSerial(Today.Year + 1, 1, 21))
         Dim said As String = Nothing, kept As Integer
         Try
             RunOnSta(Sub()
@@ -228,10 +225,7 @@ Public Class CalendarTests
     Public Sub HolidayUnselectedAboveEditsTheCalendarInTheTree()
         LoginWithConfig(fx)
         Const KalenderNr As Integer = 90
-        Exec("delete from quadalin.Feiertage where FTagKalenderNr=?", KalenderNr)
-        Exec("delete from quadalin.FTagKalender where FTagKalenderNr=?", KalenderNr)
-        Exec("insert into quadalin.FTagKalender values (?, 'W1 Klicktage', '', '', '', '', '', '', '', '', now(), 'DBA', 0)", KalenderNr)
-        Exec("insert into quadalin.Feiertage values (null, 'W1 Klicktag', ?, ?, 0, now(), 'DBA', 0)", DateSerial(Today.Year + 1, 1, 22), KalenderNr)
+        CalendarWithHoliday(KalenderNr, "W1 Klicktag", DateSerial(Today.Year + 1, 1, 22))
         Dim opened As String = Nothing
         Try
             RunOnSta(New List(Of String), DialogResult.No,
@@ -318,6 +312,14 @@ Public Class CalendarTests
     ''' the upper list's items unselected, Bearbeiten > Ändern, the dialog filled in, OK: what read
     ''' gives of the main window then, or the dialog's exception.
     ''' </summary>
+    ' Calendar nr (named as its holiday, with an e) holding the one holiday named name on day.
+    Private Shared Sub CalendarWithHoliday(ByVal nr As Integer, ByVal name As String, ByVal day As Date)
+        Exec("delete from quadalin.Feiertage where FTagKalenderNr=?", nr)
+        Exec("delete from quadalin.FTagKalender where FTagKalenderNr=?", nr)
+        Exec("insert into quadalin.FTagKalender values (?, ?, '', '', '', '', '', '', '', '', now(), 'DBA', 0)", nr, name & "e")
+        Exec("insert into quadalin.Feiertage values (null, ?, ?, ?, 0, now(), 'DBA', 0)", name, day, nr)
+    End Sub
+
     Private Function EditWhileUnselectedAbove(Of D As Form)(ByVal dialog As Func(Of D), ByVal node As String, ByVal item As String, ByVal fill As Action(Of D), ByVal read As Func(Of els4F, String)) As String
         Dim shown As String = Nothing
         RunOnSta(Sub()
