@@ -1559,7 +1559,8 @@ MultiInsertDone:
             SQL_ExecInsertStatement("ZE_TransferDaten", "", "", dbStr, 0, DbError, "", -1, DoCommit)
         Else
 
-            logFileLen = Len(KomGehRecord())
+            Dim rec As String = KomGehRecord()
+            logFileLen = Len(rec)
 
             LogFile1 = FreeFile()
 
@@ -1567,7 +1568,7 @@ MultiInsertDone:
 
             '--- Ermittelt die Position des Datensatzes
             rest = CInt(LOF(LogFile1) \ logFileLen + 1)
-            FilePut(LogFile1, KomGehRecord(), rest, True)
+            FilePut(LogFile1, rec, rest, True)
 
             FileClose(LogFile1)
         End If

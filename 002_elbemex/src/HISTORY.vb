@@ -522,7 +522,8 @@ Module HISTORY
 
         Else
 
-            x4 = Len(KomGehRecord())
+            Dim rec As String = KomGehRecord()
+            x4 = Len(rec)
 
             mynum = FreeFile()
 
@@ -530,7 +531,7 @@ Module HISTORY
 
             strc = CInt(LOF(mynum)) \ x4 + 1
 
-            FilePut(mynum, KomGehRecord(), strc, True)
+            FilePut(mynum, rec, strc, True)
             FileClose(mynum)
 
         End If
