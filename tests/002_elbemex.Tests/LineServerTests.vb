@@ -45,6 +45,33 @@ Public Class LineServerTests
     End Sub
 
     ''' <summary>
+    ''' The log window at its default size (onlineF_Load, no size stored), shown and focused as the
+    ''' line server runs it: booking lines that wrap at any place are logged and the line goes on
+    ''' (Mono's RichTextBox failed in its caret update after putting some of them in).
+    ''' </summary>
+    <Fact>
+    Public Sub BookingLinesAreLoggedAtTheWindowsDefaultSize()
+        Dim dir As String = LineFolder(96)
+        Dim f As onlineF = elbemex.My.MyProject.Forms.onlineF
+        ' InitProgram (its login and licence check) is not this test's: as if onlineF_Shown had started it
+        GetType(onlineF).GetField("InitDone", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).SetValue(f, True)
+        Try
+            f.Show()
+            System.Windows.Forms.Application.DoEvents()
+            f.txt1.Focus()
+            For n As Integer = 1 To 70
+                Dim s As String = "Tür 1 [Geräte-Nr.: 1] - Transponder --> OK Relais 1 [Kommen] - " & Left("Mustermann-Lüdenscheid, Maximilian Alexander Johannes Friedrich Wilhelm", n) & " [Stamm-Nr.: 1]"
+                f.AddToText(s, 10)
+                Assert.Contains(s, f.txt1.Text)
+            Next
+        Finally
+            f.Hide()
+            DeleteSetting(ONLINE1.AppTitle)
+            System.IO.Directory.Delete(dir, True)
+        End Try
+    End Sub
+
+    ''' <summary>
     ''' MainInit's check for a running line server and Start_RALVAVEL's for the line's port server
     ''' look for the window "ELS4 LINE" / "ELS4 PSRV" and the line's number: line 12's is not line 1's.
     ''' </summary>

@@ -26,6 +26,7 @@ Friend Module LineTest
         ONLINE1.LINE_Inifile = ONLINE1.AppDir & "elbemex.ini"
         ONLINE1.xLineNr = LineNr
         ONLINE1.AppTitle = "ELS4 LINE" & LineNr
+        ONLINE1.OnlineLogXFile = ""                  ' the line's log (Els-Line-Log-...) in this folder
         ' the time recording's record and files (zutritt.log, zutrittx.log)
         ONLINE1.komgehRec.Initialize()
         ONLINE1.komgehRec.tserv = "1"c
@@ -87,7 +88,6 @@ Friend Module LineTest
     ''' </summary>
     Function OpenLine(ByVal LineNr As Integer, Optional ByVal ini As String = "") As String
         Dim dir As String = LineFolder(LineNr, ini)
-        ONLINE1.OnlineLogXFile = ""
         ONLINE1.DebugOn = True
         ONLINE1.DB_SERV = "els4db"
         ONLINE1.DB_START = "els4db:els4"
