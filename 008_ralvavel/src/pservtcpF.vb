@@ -480,7 +480,13 @@ Fin:
                     txt1.SelectedText = Mid(xmsg, 1, 9)
                     txt1.SelectionStart = msglen + 9
                     txt1.SelectionColor = ColorTranslator.FromOle(QBColor(SelCol))
-                    txt1.SelectedText = Mid(xmsg, 10)
+                    Try
+                        txt1.SelectedText = Mid(xmsg, 10)
+                    Catch ex As IndexOutOfRangeException When ex.TargetSite.Name = "UpdateCaret"
+                        ' Mono's RichTextBox has put the text in and failed only in its caret update
+                        ' (at some word-wrap positions): the caret to the end, scrolled and drawn.
+                        txt1.SelectionStart = Len(txt1.Text) : txt1.ScrollToCaret() : txt1.Invalidate()
+                    End Try
                 End If
                 If LogOkay Then Exit Do
                 LogOkay = True

@@ -150,4 +150,25 @@ Public Class PortServerWindowTests
         Assert.Equal("Geräte mit Portserver: 2 - davon aktiv: 1", txt)
     End Sub
 
+    ''' <summary>
+    ''' A log line whose wrapped last row is shorter than its coloured time (here an accept error of the
+    ''' listener and the English note of a new event buffer, at the window's default size) is written in
+    ''' full; Mono's RichTextBox threw IndexOutOfRangeException from its caret update out of AddToText
+    ''' with the box focused (the window's main control, as it starts), and the wrapped tail was not drawn.
+    ''' </summary>
+    <Fact>
+    Public Sub WrappedLogLineIsWritten()
+        Dim lines() As String = {"Fehler beim Datenempfang (0x2728 (10024)) - Too many open files",
+                                 "Event buffer ""/opt/els4/ELS4/psrv-ev99.dat"" was created anew."}
+        Dim txt As String = Nothing
+        RunWindow(Sub(f)
+                      Dim box As RichTextBox = CType(f.Controls.Find("txt1", True)(0), RichTextBox)
+                      For Each l As String In lines
+                          f.GetType().GetMethod("AddToText").Invoke(f, New Object() {l, 12})
+                      Next
+                      txt = box.Text
+                  End Sub)
+        Assert.All(lines, Sub(l) Assert.Contains(" - " & l & vbCrLf, txt))
+    End Sub
+
 End Class
