@@ -307,11 +307,6 @@ Public Class CalendarTests
         End Try
     End Sub
 
-    ''' <summary>
-    ''' The tree's node chosen, the lower list's item named item (every item where "") selected and
-    ''' the upper list's items unselected, Bearbeiten > Ändern, the dialog filled in, OK: what read
-    ''' gives of the main window then, or the dialog's exception.
-    ''' </summary>
     ' Calendar nr (named as its holiday, with an e) holding the one holiday named name on day.
     Private Shared Sub CalendarWithHoliday(ByVal nr As Integer, ByVal name As String, ByVal day As Date)
         Exec("delete from quadalin.Feiertage where FTagKalenderNr=?", nr)
@@ -320,6 +315,11 @@ Public Class CalendarTests
         Exec("insert into quadalin.Feiertage values (null, ?, ?, ?, 0, now(), 'DBA', 0)", name, day, nr)
     End Sub
 
+    ''' <summary>
+    ''' The tree's node chosen, the lower list's item named item (every item where "") selected and
+    ''' the upper list's items unselected, Bearbeiten > Ändern, the dialog filled in, OK: what read
+    ''' gives of the main window then, or the dialog's exception.
+    ''' </summary>
     Private Function EditWhileUnselectedAbove(Of D As Form)(ByVal dialog As Func(Of D), ByVal node As String, ByVal item As String, ByVal fill As Action(Of D), ByVal read As Func(Of els4F, String)) As String
         Dim shown As String = Nothing
         RunOnSta(Sub()
