@@ -114,7 +114,10 @@ Module AREA1
 
             ' This replaces xdevice and TaggedDevices with the devices of the chosen areas, so the
             ' area tags are gone after this call.
-            Get_AreaDevices(hdev, taglist, TaggedDevices)
+            If Not Get_AreaDevices(hdev, taglist, TaggedDevices) Then
+                DbError = True
+                GoTo errex
+            End If
 
             If ELSLINE_ONLINE2 Or MAX_LESER <= 1000 Then
                 AreaDevice = LG(1025)
