@@ -19,7 +19,7 @@ Friend Class AreaCls
         End If
         ' "tvlv_slist" refills only lv1 and leaves lv2 untouched.
         slistRequested = (lv1.lKey = "tvlv_slist")
-        If Not slistRequested Then
+        If Not slistRequested AndAlso Not areaWasSelected Then
             lv2.Clear(False)
             lv2.Refresh()
         End If

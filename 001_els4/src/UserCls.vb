@@ -17,6 +17,12 @@ Friend Class UserCls
         If (lv1.lKey = "tvlv-user") Then Exit Sub
         Dim LvClear As Boolean = (lv1.lKey <> "tvlv_slist")
 				
+        ' The selected name is taken before the second list is cleared and refilled.
+        If (Refresh) AndAlso (lv2.SelectedItem IsNot Nothing) Then
+            If lv2.SelectedItem.Selected Then
+                sel = lv2.SelectedItem.Name
+            End If
+        End If
         If LvClear Then
             lv2.Clear(False)
             lv2.Refresh()
@@ -28,13 +34,6 @@ Friend Class UserCls
         If Not LvClear Then
             lv1.lKey = "tvlv-user"
             Exit Sub
-        End If
-
-        ' The selected name is taken before Get_Users_lv2 refills the second list.
-        If (Refresh) AndAlso (lv2.SelectedItem IsNot Nothing) Then
-            If lv2.SelectedItem.Selected Then
-                sel = lv2.SelectedItem.Name
-            End If
         End If
 
         If Not (USER1.Get_Users_lv2(lv2, Refresh)) Then Exit Sub
