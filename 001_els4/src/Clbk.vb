@@ -32,6 +32,8 @@
                 ' count of 3 allows indexes 0 to 3.
                 ReDim xDeviceNr(xDeviceNrAnz)
                 ReDimDeviceDone = True
+                xDeviceRechte = Nothing
+                RedimRechteDone = False
             End If
         End Set
     End Property
@@ -53,6 +55,8 @@
             Else
                 ReDim xStammNr(xStammNrAnz)
                 ReDimStammDone = True
+                xDeviceRechte = Nothing
+                RedimRechteDone = False
             End If
         End Set
     End Property
@@ -75,8 +79,8 @@
         If xStammNrAnz < 1 Or xDeviceNrAnz < 1 Then Exit Sub
         If Not (RedimRechteDone) Then
             ' Sized once from the counts at the first call. With 2 master records and 3 devices
-            ' the indexes run 0 to 2 and 0 to 3. Later count changes do not resize it unless a
-            ' count drops below 1.
+            ' the indexes run 0 to 2 and 0 to 3. Setting either count again drops it, so the
+            ' next call sizes it from the new counts.
             ReDim xDeviceRechte(xStammNrAnz, xDeviceNrAnz)
             RedimRechteDone = True
         End If
