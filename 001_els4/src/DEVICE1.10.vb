@@ -216,7 +216,7 @@ ShowDeviceSelectF:
         ' keys, not into signX.
         If nCount > 0 Then
             textline = ""
-            If altCount > 0 Then
+            If altCount > 0 OrElse aCount > 0 Then
                 textline = LG(828)
             ElseIf nCount > 1 Then
                 textline = LG(829)
