@@ -42,16 +42,19 @@ Partial Module DEVICE1
 		Dim DevNrXP As Integer
 		Dim DevNrX, FelderX, DevNr0, OrderX, TabelleX As String
 		Dim DevTypX As String = ""
+		Dim PersTypX As String = ""
 		Dim WhereX, DevListX As String
 		
 		If DeviceNrX <> "" Then
 			DevNrX = DeviceNrX
 			DevTypX = DeviceTypX
 			DevNameX = DeviceDescX
+			ManDevX = 1
 			Select Case DevTypX
 				Case "04", "05", "06", "07", "08", "09"
 					BdeX = (DevTypX = "08") Or (DevTypX = "09")
 					DevAnzX = 1
+					ManDevX = 0
 				Case "12"
 					DevNrXV = 1
 				Case "15", "32", "34", "36", "3C", "3E", "3F"
@@ -277,6 +280,7 @@ continue_:
 						' Only the last selected personal device's number is kept. DevAnzX counts
 						' them so that more than one can be rejected below.
 						DevNrX = Mid(.ListItems.Item(i).Name, 6)
+						PersTypX = DevTypX
 						DevNameX = "<" & .ListItems.Item(i).Text & ">"
 						DevAnzX = DevAnzX + 1
 						
@@ -381,6 +385,7 @@ Continue_2:
 				End If
 				' BdeX is overwritten here from the personal device's type, discarding what the
 				' loop set.
+				DevTypX = PersTypX
 				BdeX = (DevTypX = "08") Or (DevTypX = "09") 'Zeit -> Kommando pro Tr.leser
 			End If
 			
