@@ -421,6 +421,9 @@ Build_Desc_Err:
     '----------------------------------------------------------------------------------------------
     '                                   CHOOSEDELETEHHDATA
     '----------------------------------------------------------------------------------------------
+    ' Only Windows has DestroyIcon in user32; elsewhere the call would throw.
+    Private Declare Function DestroyHhIcon Lib "user32" Alias "DestroyIcon" (ByVal hIcon As IntPtr) As Boolean
+
     Public Function ChooseDeleteHhData(ByVal dTyp2 As String, ByRef dx() As Boolean) As Boolean
         Dim fresult As System.Windows.Forms.DialogResult
         Dim myControl As Integer
@@ -429,6 +432,7 @@ Build_Desc_Err:
         Dim wrk As Integer
         Dim Title As String
         Dim LISTSELF1 As listselF
+        Dim hIcon As IntPtr
 
         ' dx must allow index 3. All three flags are cleared first so that a cancelled dialog
         ' returns them all as False.
@@ -442,7 +446,8 @@ Build_Desc_Err:
         Title = LG(243) & " ..."
 
         With LISTSELF1
-            .Icon = System.Drawing.Icon.FromHandle(CType(deviceF.pic.Image, System.Drawing.Bitmap).GetHicon)
+            hIcon = CType(deviceF.pic.Image, System.Drawing.Bitmap).GetHicon
+            .Icon = System.Drawing.Icon.FromHandle(hIcon)
             .Text = Title
             .lblCount.Visible = False
             .frmSelect.Text = LG(530)
@@ -492,6 +497,7 @@ Build_Desc_Err:
         If fresult <> Windows.Forms.DialogResult.OK Then
             LISTSELF1.Unload()
             LISTSELF1 = Nothing
+            If IsWinNT() Then DestroyHhIcon(hIcon)
             Exit Function
         End If
 
@@ -521,6 +527,7 @@ Build_Desc_Err:
 
         LISTSELF1.Unload()
         LISTSELF1 = Nothing
+        If IsWinNT() Then DestroyHhIcon(hIcon)
 
         ' The result is True only if at least one entry was checked.
         ChooseDeleteHhData = wrk > 0
