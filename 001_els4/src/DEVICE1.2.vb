@@ -595,23 +595,22 @@ Partial Module DEVICE1
                         Else
                             key2 = tvlvDeviceKey(key, lv1.lKey, lError)
                         End If
-                        If lError Then Exit Sub
+                        If lError Then Exit Do
 
                         MDevType = Mid(key, 3, 2)
                         MNr = valI(Mid(key, 6))
                         LineNr = LINE1.Get_LineNr(MNr, lError)
-                        If lError Then Exit Sub
+                        If lError Then Exit Do
 
                         If ONLINE.Device_IsOnline2Device(MDevType, True) Then
                             lOnline(MaxI(0, Array.IndexOf(LINE1.LineArray, LineNr, 1))) = True
                         End If
 
                         ' On the first failure all deletes of this batch are rolled back, and
-                        ' ReEntry is cleared so the lists are not refreshed.
+                        ' lv2 is reloaded if items were already removed.
                         del_ok = Delete_Device(key, False, False, del_one)
                         If Not del_ok Then
-                            Rollback()
-                            ReEntry = False
+                            lError = True
                             Exit Do
                         End If
                         If del_one Then
@@ -622,10 +621,15 @@ Partial Module DEVICE1
                                 .ListItems.RemoveAt(li.Index)
                             End If
                             ReEntry = True
+                        Else
+                            li.Selected = False
                         End If
                     Loop
                 End With
-                If ReEntry Then
+                If lError Then
+                    Rollback()
+                    If ReEntry Then Get_Devices_lv2(-1, lv2, True)
+                ElseIf ReEntry Then
                     'evtl kommunikationsserverseitig löschen
                     '______________________________________________________________________________
                     If Commit() = True Then
