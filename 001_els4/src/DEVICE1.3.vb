@@ -29,7 +29,7 @@ Partial Module DEVICE1
             Select Case DeviceTyp
                 Case "04", "05", "06", "07", "08", "09" '4 5 6 7 8 9
                     MsgBox1(using2I("Zuordnungsfehler: # -> #", DeviceNr, ZuoDeviceNr), MsgBoxStyle.Exclamation, "")
-                    GoTo PassThrough
+                    GoTo Insert_Device_Zuordnung_Error
             End Select
         End If
 
@@ -220,6 +220,7 @@ Insert_Device_Zuordnung_Error:
             CheckMandant = False
         End If
         If lok_err = 0 Then lok_err = Get_Count("quadalin.Devices", "", 1, DbError)
+        If DbError AndAlso CheckMandant1 Then CheckMandant = True
         If DbError Then Exit Function
 
         DbTbl2 = "quadalin.VDevices"
