@@ -414,6 +414,10 @@ Partial Module DEVICE1
                 ' With the modem root selected in the tree, the modem number comes from the
                 ' selected item of lv1 instead of the tree node.
                 If tv1.SelectedNode.Name = "tvlv-geraet_MX" Then
+                    If lv1.SelectedItem Is Nothing Then
+                        BeepZ()
+                        Exit Sub
+                    End If
                     KeyStr = tvlv_SplitX(lv1.SelectedItem.Name, 3)
                 Else
                     KeyStr = tvlv_SplitX(tv1.SelectedNode.Name, 3)
