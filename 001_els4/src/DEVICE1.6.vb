@@ -166,6 +166,7 @@ Partial Module DEVICE1
 
                         ' selektieren Terminal in Liste
                         key = tvlvDeviceKey(lastKey, els4F.lv1.lKey, errors)
+                        If errors Then Exit Function
 
                         els4F.lv1.SelectKeyItem(key, False, False, True)
 
