@@ -519,6 +519,7 @@ Partial Module DEVICE1
                 If B Then GoTo ex
                 deviceF.ShowDialog()
                 pause(100)
+                xUpdate = True
                 GoTo ex
             End If
         End If
