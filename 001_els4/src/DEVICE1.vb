@@ -130,6 +130,7 @@ Partial Module DEVICE1
         ' The type read is that of the handheld assigned to DeviceNr in Device_Zuordnung, not the
         ' type of DeviceNr itself.
         DeviceTyp = Get_Field("quadalin.Devices", "DeviceTyp", Where, dummy, False)
+        DbError = dummy
         If dummy Then Exit Sub
 
         Select Case DeviceTyp
