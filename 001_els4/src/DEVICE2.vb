@@ -560,6 +560,10 @@ err_exit:
 		Exit Function
 err_:
 		Display_ErrMsg(Err, "DEVICE2", "SelectStammValidTo", GUbis19, False)
+		If sF IsNot Nothing Then
+			sF.Unload()
+			sF = Nothing
+		End If
 		Resume err_exit
 	End Function
 
@@ -2106,6 +2110,7 @@ trs_error:
 					GroupID = valI(XSTab(i, 2))
 					XBed = using2S("where HandheldNr=# and DeviceTyp in (#)", CStr(xDeviceNr), "'21','22','36','3F','41','49','4B','4D','4F'")
 					xCount = ELS_4.Get_Count("domtronic.VDevice_Zuordnung", XBed, 0, DbError)
+					If DbError Then Exit Function
 					' An area without relevant devices gives up its ID, which frees it for reuse.
 					If xCount = 0 Then
 						If Not DEVICE1.UpdateX_DeviceFeldX(xDeviceNr, "DX_S4", "null", True) Then
@@ -2232,6 +2237,7 @@ trs_error:
 		If cntGroupIDs > 0 Then
 			xSql = using1S("update # set DX_S4=null ", "domtronic.Devices") & XBedGroupIDs
 			If Not SQL_ExecUpdateStatement(TBL_LESER, "", "", xSql, 0, LastSqlError, "", -1, True) Then
+				DisconnectDomtronic()
 				DbError = True
 				Exit Sub
 			End If
