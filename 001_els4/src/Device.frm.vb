@@ -663,7 +663,7 @@ Partial Friend Class deviceF
 				'
 				If (bIPPortChg = True) Then
 					sDxs1 = txtEdit(6).Text
-					l1 = l1 & "TCP_HostPort=" & sDxs1 & ","
+					l1 = l1 & "TCP_HostPort=" & If(sDxs1 = vbNullString, "null", sDxs1) & ","
 					l = AddByComma(l, using1S(LG(186), sDxs1))
 					'
 					If (IsTyp08Hheld = True) Then
@@ -831,7 +831,7 @@ Partial Friend Class deviceF
 				sSql1 = sSql1 & EncloseOrNull(txtEdit(7).Text) & ","
 				'
 				sSql1 = sSql1 & EncloseOrNull(txtEdit(5).Text) & ","
-				sSql1 = sSql1 & txtEdit(6).Text & ","
+				sSql1 = sSql1 & If(txtEdit(6).Text = vbNullString, "null", txtEdit(6).Text) & ","
 				sSql1 = sSql1 & "'" & txtEdit(1).Text & "',"
 				'
 				sSql1 = sSql1 & iLi & ","
