@@ -560,7 +560,7 @@ Module ELS_4
         Dim xdest2(,) As String
         Dim ValueStr As String
 
-        AnzMax = Get_Count(xtable, xfield, 0, DbError)
+        AnzMax = Get_Count(xtable, xwhere, 0, DbError)
         If ((AnzMax = 0) Or (DbError)) Then
             Exit Function
         End If
@@ -3298,6 +3298,7 @@ rek1:   x = DefaultValue
         ' old image.
         t1 = CType(Global.System.Drawing.Image.FromFile(filename), Bitmap)
         img.Image = New Bitmap(CType(t1, Image))
+        If Not (t1 Is Nothing) Then t1.Dispose()
         On Error GoTo 0
     End Sub
 
