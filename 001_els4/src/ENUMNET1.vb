@@ -193,7 +193,7 @@ Module ENUMNET1
         If ((IconIdx > 2) And (keynam <> "")) Then
             If Not (newNode Is Nothing) Then
 
-                If (newNode.Index >= (tvX.PageCount - 1)) Then
+                If (newNode.Index >= (tvX.PageCount - 1)) And (tvX.PageCount > 1) Then
                     ParentNode.Nodes.Item(tvX.PageCount - 2).EnsureVisible()
                 Else
                     newNode.EnsureVisible()
@@ -201,9 +201,8 @@ Module ENUMNET1
             End If
         End If
 
-        WNet_CloseEnum(enumH)
-
 np_Exit:
+        If (enumH <> 0) Then WNet_CloseEnum(enumH)
         Exit Sub
 
 errH:
@@ -353,9 +352,8 @@ nxi:
             End If
         End If
 
-        WNet_CloseEnum(enumH)
-
 np_Exit:
+        If (enumH <> 0) Then WNet_CloseEnum(enumH)
         Exit Sub
 
 errH:
