@@ -26,6 +26,17 @@ Friend Class FTagCls
 
         ' "tvlv_slist" fills only lv1 and leaves lv2 as it is.
         selKlItem = (lv1.lKey = "tvlv_slist")
+
+        If Not refresh Or (lv2.SelectedItem Is Nothing) Then
+            FTagKalenderNr = -1
+        ElseIf lv2.SelectedItem.Selected Then
+            selKalender = lv2.SelectedItem.Name
+            ' The calendar number follows the "FTKL-" prefix of the item name.
+            FTagKalenderNr = ELS4_FCT.valI(Mid(selKalender, 6))
+        Else
+            FTagKalenderNr = -1
+        End If
+
         If Not selKlItem Then
             lv2.Clear(False)
             lv2.Refresh()
@@ -37,16 +48,6 @@ Friend Class FTagCls
             'list --> lv1 (selection during shortListCreate)
             lv1.lKey = "tvlv-ftagkl"
             Exit Sub
-        End If
-
-        If Not refresh Or (lv2.SelectedItem Is Nothing) Then
-            FTagKalenderNr = -1
-        ElseIf lv2.SelectedItem.Selected Then
-            selKalender = lv2.SelectedItem.Name
-            ' The calendar number starts at the third character of the item name.
-            FTagKalenderNr = ELS4_FCT.valI(Mid(selKalender, 3))
-        Else
-            FTagKalenderNr = -1
         End If
 
         If Not FEIERTAG1.Get_FTagKalender_lv2(FTagKalenderNr, lv2, refresh) Then Exit Sub
