@@ -248,7 +248,7 @@ ExitFunction:
                 zrFieldCnt = 2
                 ReDim GroupZuo(zrMaxRecs, zrFieldCnt)
                 If Not ReadXRowsXFields(zrDateiname, zrFieldname, zrWhere, zrOrderstr, _
-                      zrFieldCnt, zrMaxRecs, GroupZuo, 100, zrRecordCnt, ReadError, 0, 0) Then GoTo ExitFunction
+                      zrFieldCnt, zrMaxRecs, GroupZuo, 100, zrRecordCnt, ReadError, 0, 0) Then DbError = True : GoTo ExitFunction
 
                 ZuoRechte = True
                 For zr_StammPos = 1 To zrRecordCnt
@@ -351,7 +351,7 @@ ExitFunction:
                 zrFieldCnt = 1
                 ReDim GroupZuo(zrMaxRecs, zrFieldCnt)
                 If Not ReadXRowsXFields(zrDateiname, zrFieldname, zrWhere, "", _
-                      zrFieldCnt, zrMaxRecs, GroupZuo, 0, zrRecordCnt, ReadError, 0, 0) Then GoTo ExitFunction
+                      zrFieldCnt, zrMaxRecs, GroupZuo, 0, zrRecordCnt, ReadError, 0, 0) Then DbError = True : GoTo ExitFunction
 
                 zrDeleteUpdateFlag = True : zrDelete = False
 
@@ -418,6 +418,7 @@ ExitFunction:
             ' device 123.
             zr_send = Split(zrSender, "_", -1, CompareMethod.Text)
             zrSWindowsCount = UBound(zr_send)
+            If zrSWindowsCount < 1 Then BeepZ() : Exit Function
             zeDeviceTyp = zr_send(zrSWindowsCount - 1)
             zeLeserDevice = DEVICE1.Get_DeviceTypDesc(zeDeviceTyp, DbError) : If DbError Then GoTo ExitFunction
             zeLeserDesc = DEVICE1.Get_DeviceDesc(zr_send(zrSWindowsCount), DbError) : If DbError Then GoTo ExitFunction
@@ -472,6 +473,7 @@ ExitFunction:
             zrSender = fileList(zeDevRecNr - 1)
             zr_send = Split(zrSender, "_", -1, CompareMethod.Text)
             zrSWindowsCount = UBound(zr_send)
+            If zrSWindowsCount < 1 Then BeepZ() : DbError = True : Exit For
             zrSenderTyp = zr_send(zrSWindowsCount - 1)
             zeIDev = valI(zr_send(zrSWindowsCount))
             zeLeserDesc = DEVICE1.Get_LeserName20(zeIDev)
@@ -745,7 +747,7 @@ ExitFunction:
         zrFieldCnt = 2
         ReDim StammCnt(zr_MaxRecs, zrFieldCnt)
         If Not ReadXRowsXFields(zrDateiname, zrField, zrWhere, "", _
-            zrFieldCnt, zr_MaxRecs, StammCnt, 100, zrRecordCnt, ReadError, 0, 0) Then GoTo ExitFunction
+            zrFieldCnt, zr_MaxRecs, StammCnt, 100, zrRecordCnt, ReadError, 0, 0) Then DbError = True : GoTo ExitFunction
         Dim ZuoRechte As Boolean = True, NewStamm As Boolean = True
 
         For zr_StammPos = 1 To zrRecordCnt
@@ -910,7 +912,7 @@ ExitFunction:
 ' whole read repeats from the start.
 Make_Stamms:
         ReDim StammCnt(zr_MaxRecs, zr_FieldCnt)
-        If Not ReadXRowsXFields(zr_Datei, zr_Field, zr_Where, "", zr_FieldCnt, zr_MaxRecs, StammCnt, 100, zrRecordCnt, zrMore, 0, 0) Then GoTo ExitFunction
+        If Not ReadXRowsXFields(zr_Datei, zr_Field, zr_Where, "", zr_FieldCnt, zr_MaxRecs, StammCnt, 100, zrRecordCnt, zrMore, 0, 0) Then DbError = True : GoTo ExitFunction
         If zrMore Then incrI(zr_MaxRecs, 100) : GoTo Make_Stamms
 
         For StammPos = 1 To zrRecordCnt
@@ -985,7 +987,7 @@ ExitFunction:
 
 Make_Stamms:
         ReDim StammCnt(zrMaxRecs, zrFieldCnt)
-        If Not ReadXRowsXFields(zr_Datei, zr_Field, zr_Where, "", zrFieldCnt, zrMaxRecs, StammCnt, 100, zrRecordCnt, zrMore, 0, 0) Then GoTo ExitFunction
+        If Not ReadXRowsXFields(zr_Datei, zr_Field, zr_Where, "", zrFieldCnt, zrMaxRecs, StammCnt, 100, zrRecordCnt, zrMore, 0, 0) Then DbError = True : GoTo ExitFunction
         ' Same growing-buffer retry as in Insert_Gruppen_Rechte: when more rows are flagged, add
         ' 100 and read again.
         If zrMore Then incrI(zrMaxRecs, 100) : GoTo Make_Stamms
@@ -1733,20 +1735,24 @@ ExitFunction:
                         keystr = lv2Item.Name
 
                         zrTvlvKey = TVLV_FCT.tvlvGruppeKey(keystr)
-                        If Delete_Gruppe(lv2Item.Name, False, False, zrDeleteCnt) Then
+                        rpos = zrDeleteCnt
+                        If Delete_Gruppe(lv2Item.Name, False, True, zrDeleteCnt) Then
                             els4F.Remove_lv1tv1(zrTvlvKey)
                             .ListItems.RemoveAt(lv2Item.Index)
                             ' RemoveAt shifts the following items down by one. Stepping back keeps
                             ' the next item from being skipped.
                             pos = pos - 1
                             zrDeleted = True
+                        Else
+                            DATABASE.Rollback()
+                            zrDeleteCnt = rpos
                         End If
 
                     End If
                 End While
-                ' Every group in a multi-selection is deleted with DoCommit False and committed
-                ' once here. If the commit fails, the items have already left lv2, so the list is
-                ' reloaded from the database.
+                ' Every group in a multi-selection is committed on its own, and a failed group is
+                ' rolled back alone. If the commit here fails, the items have already left lv2, so
+                ' the list is reloaded from the database.
                 If zrDeleted Then
                     If Not DATABASE.Commit() Then
                         DATABASE.Rollback()
