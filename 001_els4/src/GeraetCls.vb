@@ -327,7 +327,7 @@ SearchDevice:
                 Show_GeraeteGruppe_lv(TsArr(1), xNode.Name, lv1, lv2)
             Case 2
                 DeviceNr = valI(TsArr(2))
-                Show_Geraete_lv(DeviceNr, xNode.Name, SearchInLv2, lv1, lv2)
+                Show_Geraete_lv(DeviceNr, xNode.Name, False, lv1, lv2)
             Case 3 '.../Handheld/m_um/TreeviewDeviceNr
                 DeviceNr = valI(TsArr(3))
                 Show_Geraete_lv(DeviceNr, xNode.Name, SearchInLv2, lv1, lv2)
