@@ -18,21 +18,6 @@ Friend Class GruppeCls
 
         'nun die Liste der Gruppe(n1) anzeigen 
 
-        IsSlist = (lv1.lKey = "tvlv_slist")
-        ' In short-list mode lv2 is kept. Otherwise it is cleared before lv1 is loaded.
-        If Not IsSlist Then
-            lv2.Clear(False)
-            lv2.Refresh()
-        End If
-
-        If Not GRUPPE1.Get_GruppenShort_lv1(lv1) Then Exit Sub
-
-        ' In short-list mode only lv1 is filled. Setting lKey stops a reload on the next call.
-        If IsSlist Then 'Liste abrufen
-            lv1.lKey = "tvlv-gruppe"
-            Exit Sub
-        End If
-
         ' iBNr -1 means no preselection. On refresh, the group number is read from the selected
         ' lv2 item name starting at the third character, so a name like "xx17" gives 17.
         If Not DoRefresh _
@@ -51,6 +36,21 @@ Friend Class GruppeCls
                 iBNr = -1
             End If
 
+        End If
+
+        IsSlist = (lv1.lKey = "tvlv_slist")
+        ' In short-list mode lv2 is kept. Otherwise it is cleared before lv1 is loaded.
+        If Not IsSlist Then
+            lv2.Clear(False)
+            lv2.Refresh()
+        End If
+
+        If Not GRUPPE1.Get_GruppenShort_lv1(lv1) Then Exit Sub
+
+        ' In short-list mode only lv1 is filled. Setting lKey stops a reload on the next call.
+        If IsSlist Then 'Liste abrufen
+            lv1.lKey = "tvlv-gruppe"
+            Exit Sub
         End If
 
         If Not GRUPPE1.Get_Gruppen_lv2(iBNr, lv2, DoRefresh) Then Exit Sub
