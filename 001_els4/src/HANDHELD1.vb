@@ -1567,7 +1567,7 @@ lbl_end:
             For i = 1 To nFL
                 key = using2S("D-#-#", hDevice(i, 1), hDevice(i, 2))
                 Select Case hDevice(i, 1)
-                    Case "04", "05" : ImgInd = 4
+                    Case "04", "05", "06", "07" : ImgInd = 4
                     Case "08", "09"
                         Max_Transponder = valI(hDevice(i, 6))
                         ' For 08/09 a DX_S3 value from 1 to 20 hides the entry; 0, or 21 and
