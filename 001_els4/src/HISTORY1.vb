@@ -1556,7 +1556,10 @@ MultiInsertDone:
             tmpStr = tmpStr & "'"
 
             dbStr = "insert into quadalin.ZE_TransferDaten values (" & tmpStr & ")"
-            SQL_ExecInsertStatement("ZE_TransferDaten", "", "", dbStr, 0, DbError, "", -1, DoCommit)
+            If Not SQL_ExecInsertStatement("ZE_TransferDaten", "", "", dbStr, 0, DbError, "", -1, DoCommit) Then
+                ErrDesc = "<insert into ZE_TransferDaten not done>"
+                Exit Function
+            End If
         Else
 
             Dim rec As String = KomGehRecord()
