@@ -458,9 +458,9 @@ Module MANDANT1
             For index1 = 1 To rowcnt
                 DevInterface = StringToInt(fields(index1, 1), 0, 0, 0)
                 If DevInterface > 0 Then
-                    ' Each insert is passed DoCommit True, so rows written before a failure are
-                    ' not undone here.
-                    If Not Insert_MandantenDevice(HandheldNr, DevInterface, True, MndtDevInsertDone) Then
+                    ' Each insert is passed the caller's DoCommit, so rows written before a failure
+                    ' are committed only when DoCommit is True.
+                    If Not Insert_MandantenDevice(HandheldNr, DevInterface, DoCommit, MndtDevInsertDone) Then
                         fields = Nothing
                         Exit Function
                     End If
