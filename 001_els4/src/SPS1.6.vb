@@ -282,10 +282,9 @@ EndFn:
 				End If
 NextIO_Config_1: 
 			Next zx
-			' Reached only when all edited fields passed, so the Tags and DXC1 always describe
-			' accepted values.
+			' Reached only when all edited fields passed, so DXC1 always describes accepted
+			' values.
 			For zx = 0 To 4
-				.txtEdit(8 + zx).Tag = DXC1_Field(zx)
 				DXC1 = DXC1 & ByteStringToHex(DXC1_Field(zx))
 			Next zx
 			' A sixth byte of 0 is appended, giving the 12 hex characters that Config_PTG_IO
@@ -297,6 +296,9 @@ NextIO_Config_1:
 				t = LG(494)
 				If Update_DeviceFeldX(device.DeviceTyp.Value, device.DeviceNr, "DX_C1", DXC1, t, bediener, True) = False Then GoTo ExitFn
 				If Update_DeviceAenderung(device.DeviceTyp.Value, CStr(device.DeviceNr), "", bediener, -1, True) = False Then GoTo ExitFn
+				For zx = 0 To 4
+					.txtEdit(8 + zx).Tag = DXC1_Field(zx)
+				Next zx
 				IO_changed = True
 			End If
 		End With
@@ -470,7 +472,6 @@ EndFn:
 NextIO_Config4_1: 
 			Next zx
 			For zx = 0 To 4 Step 4
-				.txtEdit(8 + zx).Tag = DXS4_Field(zx)
 				DXS4 = DXS4 & ByteStringToHex(DXS4_Field(zx))
 			Next zx
 
@@ -487,6 +488,9 @@ NextIO_Config4_1:
 				t = Format2(LG(494), strix)
 				If Update_DeviceFeldX(device.DeviceTyp.Value, device.DeviceNr, "DX_S4", CStr(HEX_DXS4), t, bediener, True) = False Then GoTo ExitFn
 				If Update_DeviceAenderung(device.DeviceTyp.Value, CStr(device.DeviceNr), "", bediener, -1, True) = False Then GoTo ExitFn
+				For zx = 0 To 4 Step 4
+					.txtEdit(8 + zx).Tag = DXS4_Field(zx)
+				Next zx
 				IO_changed = True
 			End If
 		End With

@@ -142,9 +142,9 @@ Partial Module SPS1
                 ' The Tag holds the last saved index, so only a different selection is written and
                 ' logged.
                 If CStr(LD_Summertime) <> CStr(CType(.cbBattDepassiv, Control).Tag) Then
-                    CType(.cbBattDepassiv, Control).Tag = CStr(LD_Summertime)
                     checkok = Write_DeviceOtherData(ELS_4.device.DeviceNr, 200, "DXOD_S1", CStr(DXOD_S1))
                     If checkok = False Then GoTo EXITSUB
+                    CType(.cbBattDepassiv, Control).Tag = CStr(LD_Summertime)
                     a = True
                 Else
                     a = False
@@ -170,9 +170,9 @@ Partial Module SPS1
                     ' non-Bsl devices, which never get here.
                     DXOD_S2 = LD_Officetime
                     If CStr(LD_Officetime) <> CStr(CType(.txtOfficeZE, Control).Tag) Then
-                        CType(.txtOfficeZE, Control).Tag = CStr(LD_Officetime)
                         checkok = Write_DeviceOtherData(ELS_4.device.DeviceNr, 200, "DXOD_S2", CStr(DXOD_S2))
                         If checkok = False Then GoTo EXITSUB
+                        CType(.txtOfficeZE, Control).Tag = CStr(LD_Officetime)
                         a = True
                     Else
                         a = False
