@@ -685,7 +685,7 @@ Partial Module SPS1
                         SPSConfigNr = valHexStrI(Mid(TableVal(1, 1), 11, 4))
 
                         SavedData = SavedData & hex0(SPSConfigNr, 4)
-                        SPSConfigNr = valHexStrB(Mid(TableVal(1, 1), SPS_ZZ_OFS_ACM, 4)) 'zzzz
+                        SPSConfigNr = valHexStrI(Mid(TableVal(1, 1), SPS_ZZ_OFS_ACM, 4)) 'zzzz
                         SavedData = SavedData & hex0(SPSConfigNr, 4)
 
                 End Select
