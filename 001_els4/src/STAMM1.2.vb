@@ -531,6 +531,9 @@ Delete_Stamm_Err:
                         rgResult = Delete_Stamm(xKey, False, False, rgError2)
                         If Not rgResult Then
                             Rollback()
+                            If nokDone Then
+                                Get_Stamms_lv12(lv1, lv2, xUsedStammTypNr, True)  'Recover lv1 & lv2
+                            End If
                             nokDone = False
                             Exit Do
                         End If
@@ -542,6 +545,8 @@ Delete_Stamm_Err:
                                 .ListItems.RemoveAt(lvi.Index)
                             End If
                             nokDone = True
+                        Else
+                            lvi.Selected = False
                         End If
                     Loop
                     If nokDone Then
