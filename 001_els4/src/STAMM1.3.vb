@@ -20,9 +20,9 @@ Partial Module STAMM1
         ' Name, a literal ", " and Vorname are read as one tab-separated field list, so an empty
         ' Vorname leaves the result ending in ", ".
         Dim StammName As String = Get_Field("quadalin.Stamms", "Name" & vbTab & AddHk(", ") & vbTab & "Vorname", "where StammNr=" & StammNr, DbError, False)
-        ' Only the first ", " is removed, so "X, " becomes "X".
+        ' Only the trailing ", " is removed, so "X, " becomes "X".
         If Right(StammName, 2) = ", " Then
-            Get_StammDesc = Replace(StammName, ", ", "", 1, 1, CompareMethod.Text)
+            Get_StammDesc = Left(StammName, Len(StammName) - 2)
         Else
             Get_StammDesc = StammName
         End If
