@@ -250,7 +250,7 @@ Partial Module STAMM1
                 StammNr = valI(tvlv_SplitX(ItmX.Name, 2))
 
                 DetailsOfStamm = Get_Stamm_CSVInfo(StammTypNrX, StammNr, EOF_Reached)
-                If EOF_Reached Then GoTo EXIT2
+                If EOF_Reached Then GoTo EXIT1
                 If DetailsOfStamm <> "" Then
                     PrintLine(fh, DetailsOfStamm)
                 End If
