@@ -267,6 +267,17 @@ RET3:
 
         Desc = Get_DeviceTyp(HandheldNr, err)
 
+        If err = True Then
+            If StammNr = 0 Then
+                If (USE_MSSQL Or USE_FBSQL) Then
+                    Rollback()
+                Else
+                    COMMIT()
+                End If
+            End If
+            GoTo ErrExit
+        End If
+
         ' Device types 08 and 09 mark a Butler handheld, which uses the 20-byte entry with coded
         ' dates.
         ist_Butler = Desc = "08" Or Desc = "09"
@@ -347,6 +358,13 @@ RET3:
 
         If ret = False Then
             Erase Var
+            If StammNr = 0 Then
+                If (USE_MSSQL Or USE_FBSQL) Then
+                    Rollback()
+                Else
+                    COMMIT()
+                End If
+            End If
             GoTo ErrExit
 
         End If
