@@ -124,6 +124,7 @@ Module TVLV_FCT
 
   Public Sub Remove_RootClasses()
     clsZzone = Nothing
+    clsLine = Nothing
     clsArea = Nothing
     clsHheld = Nothing
     clsGeraet = Nothing
