@@ -499,7 +499,7 @@ GET_CARDS_EXIT:
 								
 								'Ausstieg
 								If Not pRes Then
-									Erase xFeld : GoTo CARD_EXIT
+									InsertErr = True : Exit For
 								End If
 								
 								CardsDone = CardsDone + 1
@@ -635,11 +635,13 @@ Dial_and_Card_Exit:
 		Else
 			With selectF.lvX
 				'Check Modems for Card
-				For Cnt1 = 1 To 1
+				For Cnt1 = 1 To .ListItems.Count
 					Cnt2 = valI(.ListItems(Cnt1 - 1).Text)
 					If Not DialAndCard(Cnt2) Then
 						ModemError = True
 						retBool = False
+						' Esc during one modem ends the run; DialAndCard clears CancelRequest for the next.
+						If CancelRequest Then Exit For
 					End If
 				Next Cnt1
 				.Clear(False)
