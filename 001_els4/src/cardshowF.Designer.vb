@@ -513,7 +513,7 @@ Partial Class cardshowF
 		'
 		Me.cmsStamm.AllowMerge = False
 		Me.cmsStamm.Items.AddRange(New System.Windows.Forms.ToolStripItem() {Me.cmsStamm_Edit})
-		Me.cmsStamm.Name = "cmsGrants"
+		Me.cmsStamm.Name = "cmsStamm"
 		Me.cmsStamm.Size = New System.Drawing.Size(104, 26)
 		'
 		'cmsStamm_Edit
