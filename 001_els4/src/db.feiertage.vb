@@ -1287,6 +1287,7 @@ Module FEIERTAG1
 			Case 3
 			Case 5
 				If Not Check_Access(5, 8) Then Exit Sub
+				If lv2.SelectedItem Is Nothing Then BeepZ() : Exit Sub
 				' Needs a selected item in lv2; its two date texts form the journal text.
 				If Delete_Sommerzeit(lv2.SelectedItem.Text & " - " & lv2.SelectedItem.SubItems(1).Text) Then
 					Get_SZeit_lv2(lv2, True)
