@@ -831,7 +831,7 @@ cont_butler_reader_done:
                                         If mc_stamm_mandant_nr <> mandant.MandantNr Then 'ist der MandantenNr.  vom User verschieden, dann nachfragen..
                                             If mc_stamm_mandant_nr = 0 Then
                                                 RTV = Check_MandantenStamm(mc_stamm_row_nr, mc_stamm_mandant_nr, mandant.MandantNr, fFlag)
-                                                If fFlag Then Exit Sub
+                                                If fFlag Then Exit While
                                                 If RTV Then 'Stamm ist bereits frei.....
                                                     txt_msg = using2S(LG(1106), stammCode, NAME_20)
                                                     MsgBox1(txt_msg, MsgBoxStyle.Information, "")
