@@ -456,6 +456,11 @@ Partial Friend Class deviceF
 
                                 If Not DEVICE1.Insert_Device_Zuordnung(ELS_4.device.DeviceNr, DevNr, ELS_4.bediener, Get_MandantNr_cb(cbMandant), False, AssignDeleteCnt_OK, AssignInsCnt) Then
                                     Fehler = True
+                                    If WithoutGroup Then
+                                        Call Rollback()
+                                        Call Get_Zugeordnete_Geraete(True)
+                                        GoTo Ende1
+                                    End If
                                     GoTo Ende
                                 Else
                                     ' FehlerCnt_OK counts successful assignments and feeds the
