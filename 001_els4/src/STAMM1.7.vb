@@ -688,7 +688,7 @@ Partial Module STAMM1
 
                         istr = istr & using2S(LG(574), 35602, istr1) & vbCrLf & vbCrLf
                         istr = istr & LG(575)
-                        If MsgBoxDbg(istr, MsgBoxStyle.YesNo + MsgBoxStyle.Question + MsgBoxStyle.Critical + MsgBoxStyle.DefaultButton2, "") <> MsgBoxResult.Yes Then
+                        If MsgBoxDbg(istr, MsgBoxStyle.YesNo + MsgBoxStyle.Question + MsgBoxStyle.DefaultButton2, "") <> MsgBoxResult.Yes Then
                             Exit Function
                         Else
                             Continue For
@@ -868,7 +868,7 @@ Partial Module STAMM1
 
                         istr = istr & using2S(LG(574), 35602, istr1) & vbCrLf & vbCrLf
                         istr = istr & LG(575)
-                        If MsgBoxDbg(istr, MsgBoxStyle.YesNo + MsgBoxStyle.Question + MsgBoxStyle.Critical + MsgBoxStyle.DefaultButton2, "") <> MsgBoxResult.Yes Then
+                        If MsgBoxDbg(istr, MsgBoxStyle.YesNo + MsgBoxStyle.Question + MsgBoxStyle.DefaultButton2, "") <> MsgBoxResult.Yes Then
                             Exit Function
                         Else
                             Continue For

@@ -636,7 +636,7 @@ ErrorHandler:
             msg = msg & LG(1263)
             ' The result is True only for Yes, and No is the default button. Without
             ' AskForContinue the function always returns False.
-            Display_ErrMsg = (MsgBoxDbg(msg, MsgBoxStyle.YesNo Or MsgBoxStyle.Critical Or MsgBoxStyle.Question Or MsgBoxStyle.DefaultButton2) = MsgBoxResult.Yes)
+            Display_ErrMsg = (MsgBoxDbg(msg, MsgBoxStyle.YesNo Or MsgBoxStyle.Question Or MsgBoxStyle.DefaultButton2) = MsgBoxResult.Yes)
         End If
     End Function
 
@@ -1098,10 +1098,10 @@ ErrorHandler:
         Else
             actCounter = Get_TickCount()
             msec = actCounter - cq
-            ' After a wrap only the ticks since the wrap are counted, so a reading across a wrap
-            ' comes out short. Aktion 1 restarts the watch and returns 0; any other value reads
+            ' After a wrap the 2^30 ms period is added back, so a reading across one wrap stays
+            ' correct. Aktion 1 restarts the watch and returns 0; any other value reads
             ' it.
-            If msec < 0 Then msec = actCounter
+            If msec < 0 Then msec = msec + &H40000000
             Stoppuhr = msec
             Exit Function
         End If

@@ -299,7 +299,7 @@ Partial Friend Class stammF
                 ' without saving.
                 Changes(16) = (SetToFFEnabled And chkSetToFF.CheckState = System.Windows.Forms.CheckState.Checked) 'V0732
                 If Changes(16) Then
-                    Select Case MsgBox1(LG(944), MsgBoxStyle.YesNo Or MsgBoxStyle.Critical Or MsgBoxStyle.Question Or MsgBoxStyle.DefaultButton2, "")  'V0631
+                    Select Case MsgBox1(LG(944), MsgBoxStyle.YesNo Or MsgBoxStyle.Question Or MsgBoxStyle.DefaultButton2, "")  'V0631
                         Case MsgBoxResult.No
                             xSetFocus(chkSetToFF, False)
                             GoTo machsofort_raus 'V0721

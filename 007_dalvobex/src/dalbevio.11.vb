@@ -713,9 +713,9 @@ valHexStrB_Err:
 		Else
 			t2 = Get_TickCount()
 			t1 = t2 - m
-			' After a wrap the result falls back to the ticks counted since the wrap.
+			' After a wrap the 2^30 ms period is added back.
 			If t1  <  0 Then
-				t1 = t2
+				t1 = t1 + &H40000000
 			End If
 			StopTimer1 = t1
 		End If

@@ -103,7 +103,7 @@ Module PSTCP_ER
 			If Not (SizeReal = 0) Then
 				Msg = UsingX.Using2S("FileLen-Error (# Bytes) in file #.", SizeReal, PSRVTCP1.PServEventFile) & vbCrLf & vbCrLf
 				Msg = Msg & Space(40) & "C R E A T E   N E W    F I L E  ?"
-				If MsgBox1(Msg, MsgBoxStyle.YesNo + MsgBoxStyle.Critical + MsgBoxStyle.Question, "") <> MsgBoxResult.Yes Then
+				If MsgBox1(Msg, MsgBoxStyle.YesNo + MsgBoxStyle.Question, "") <> MsgBoxResult.Yes Then
 					Exit Function
 				End If
 			End If
