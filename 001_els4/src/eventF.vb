@@ -395,7 +395,8 @@ Friend Class eventF
                         End If
                         ' The first block of a non-handheld read carries a 16-character header.
                         ' Its first character code, doubled, is an offset that must not exceed
-                        ' MaxBlocks: 10 for BasicTime, 16 for the "J" read.
+                        ' MaxBlocks (10 for BasicTime, 16 for the "J" read) and must leave the
+                        ' two count bytes inside the header.
                         If (BlockCount = 0) And (Not wasHH) Then
                             ReDim F8HexDta(16)
                             For r_who = 1 To 16
@@ -404,7 +405,7 @@ Friend Class eventF
                             ' F8HexDta is filled from index 1, so entry 1 is the first header
                             ' character and element 0 stays unused.
                             EventLastPivot = 2 * F8HexDta(1)
-                            If EventLastPivot > MaxBlocks Then
+                            If EventLastPivot > MaxBlocks OrElse 4 + EventLastPivot > UBound(F8HexDta) Then
                                 MsgBoxDbg("GET_EVENTS: POINTER-ERROR" & vbCrLf & xx, MsgBoxStyle.Exclamation, "")
                                 If DevList > 1 Then
                                     DecrI(DevList, 1)
