@@ -99,7 +99,7 @@ Friend Class findlvF
                     Posic = strLenght + 1 'Next search start at *
                 Loop
 
-                If NumFinds = 0 Then NumFinds = 1
+                If NumFinds = 0 Then NumFinds = 1 : ValuesFound(1) = ""
 
                 'Find position in String Buffer
                 With cbFind
