@@ -114,7 +114,7 @@ Friend Class findtvF
                     End If
                     p1 = n + 1
                 Loop
-                If NodesX = 0 Then NodesX = 1
+                If NodesX = 0 Then NodesX = 1 : SearchNodeTextArr(1) = ""
                 With cbFind
                     For NDX = 0 To .ListCount - 1
                         If .List(NDX) = Suchtext Then Exit For
