@@ -57,7 +57,7 @@ Friend Class grantabF
             Where = Whereall & ausgang
             ausgangDesc = ELS_4.Get_Field("quadalin.IO_Device_OutputDesc", Fieldname, Where, found, False)
             If found Then Exit For
-            Me.chkSBits(ausgang).Text = ausgangDesc
+            If ausgangDesc <> "" Then Me.chkSBits(ausgang).Text = ausgangDesc
         Next
     End Sub
     Private Sub Set_SBytesDevice(ByVal sBytesDevice As Integer)
@@ -253,10 +253,10 @@ Friend Class grantabF
         Me.Refresh()
 
         ' Get the captions.
-        Get_OutputDescAll()
-
         Me.chkSBits(1).Text = LG(1452)
         Me.chkSBits(2).Text = LG(1453)
+
+        Get_OutputDescAll()
 
         Get_SBits_Array()
 
