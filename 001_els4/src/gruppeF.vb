@@ -12,6 +12,7 @@ Friend Class gruppeF
 
 	Private Const MAX_TABLE_FIELDS As Integer = 6
 	Private Const MAX_EDIT As Short = 2
+	Private Declare Function DestroyIcon Lib "user32" (ByVal hIcon As IntPtr) As Boolean
 	Private WithEvents UnloadTimer As New System.Windows.Forms.Timer
 	Private itmDx As System.Windows.Forms.ListViewItem
 	Private itmZz As System.Windows.Forms.ListViewItem
@@ -931,7 +932,9 @@ ControlExit:
 
 		Text = ELS4_INFO & LG(911)
 
-		Me.Icon = Drawing.Icon.FromHandle(CType(els4F.imgSmallIcons.Images(18), Bitmap).GetHicon)
+		Dim hIcon As IntPtr = CType(els4F.imgSmallIcons.Images(18), Bitmap).GetHicon
+		Me.Icon = CType(Drawing.Icon.FromHandle(hIcon).Clone(), Drawing.Icon)
+		If IsWinNT() Then DestroyIcon(hIcon) ' user32 is there only on Windows
 		pic1.Image = els4F.imgLargeIcons.Images(18)
 
 		cmdDevZuo(0).Image = stammF.cmdGrpZuo(0).Image
