@@ -11,6 +11,10 @@ Inherits System.Windows.Forms.Form
 
     Dim f1 As findlvF
 
+    Dim hFormIcon As IntPtr = IntPtr.Zero
+
+    Private Declare Function DestroyIcon Lib "user32" (ByVal hIcon As IntPtr) As Boolean
+
     Dim UnloadMode As UnloadModeEnum = UnloadModeEnum.ulUser
     Dim FormLoaded As Boolean 'Flag: Wird verwendet, um festzustellen, ob das Sub Form_Unload bereits ausgeführt wurde
 
@@ -90,7 +94,8 @@ Inherits System.Windows.Forms.Form
         Me.Text = ELS4_INFO & LG(1088) & "..."
 
         pic_bmp = els4F.imgSmallIcons.Images(18)
-        Me.Icon = System.Drawing.Icon.FromHandle(pic_bmp.GetHicon())
+        hFormIcon = pic_bmp.GetHicon()
+        Me.Icon = System.Drawing.Icon.FromHandle(hFormIcon)
 
         'Haeckchen:
         pic(1).Image = els4F.imgLargeIcons.Images(2)
@@ -180,6 +185,11 @@ Inherits System.Windows.Forms.Form
     Private Sub gruppezuoF_Disposed(sender As Object, e As System.EventArgs) Handles Me.Disposed
 
         FormLoaded = False
+
+        If hFormIcon <> IntPtr.Zero AndAlso IsWinNT() Then ' user32 is there only on Windows
+            DestroyIcon(hFormIcon)
+            hFormIcon = IntPtr.Zero
+        End If
 
     End Sub
 
