@@ -228,6 +228,7 @@ Friend Class historyF
 						Me.lvHistory.View = System.Windows.Forms.View.List
 						searchF.cbEreignisNr.ListIndex = 0 ' < Select All
 						xxLfdNr = - 1
+						UnloadMode = CONSTS.UnloadModeEnum.ulUser
 						Exit Sub
 					Else
 						Call StartUnloadTimer()
@@ -543,7 +544,10 @@ Friend Class historyF
 				   , "quadalin.Ereignisse" _
 				   , Convert_DateTime(sDate))
 			
-			If Not (SQL_ExecDeleteStatement(TBL_EREIGNIS, "", s3, x3, 100, Delete_OK, bediener, i1, False)) Then GoTo ErrorHandler
+			If Not (SQL_ExecDeleteStatement(TBL_EREIGNIS, "", s3, x3, 100, Delete_OK, bediener, i1, False)) Then
+				Call Rollback()
+				GoTo ErrorHandler
+			End If
 			
 			x3 = using2S("delete from # where (EreignisDatum < #)" _
 				   , "quadalin.Ereignis_Infos" _
