@@ -389,6 +389,7 @@ ausSB:
         pbConnect.Value = 0
         pbConnect.Maximum = 60
         Timer1.Interval = 1000
+        Timer1.Enabled = True
         System.Windows.Forms.Application.DoEvents()
 
         Enabled = False
