@@ -109,14 +109,13 @@ Friend Class modemparaF
         If NewDialPrefix Then
             NeuDialPrefix = StringToDbHex(txtPara(0).Text)
             stmt = stmt & "DX_C1=" & NeuDialPrefix & ","
-            Feldname = AddByComma(Feldname, using2S("# -> #", xModem.DialPrefix, NeuDialPrefix))
+            Feldname = AddByComma(Feldname, using2S("# -> #", xModem.DialPrefix, txtPara(0).Text))
         End If
 
         If NewDialNumber Then
             NeuDialNumber = StringToDbHex(txtPara(1).Text)
             stmt = stmt & "DX_C2=" & NeuDialNumber & ","
-            Feldname = AddByComma(Feldname, using2S("# -> #", xModem.DialNumber, NeuDialNumber))
-            deviceF.txtEdit(3).Text = txtPara(1).Text
+            Feldname = AddByComma(Feldname, using2S("# -> #", xModem.DialNumber, txtPara(1).Text))
         End If
 
         If NewDDay Then
@@ -144,6 +143,8 @@ Friend Class modemparaF
             MousePointer = 0
             Exit Sub
         End If
+
+        If NewDialNumber Then deviceF.txtEdit(3).Text = txtPara(1).Text
 
         MousePointer = 0
         UnloadMode = UnloadModeEnum.ulOk
