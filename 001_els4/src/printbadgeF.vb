@@ -100,9 +100,9 @@ Friend Class printbadgeF
 
         For i = 1 To Len(s)
             i0 = Asc(Mid$(s, i, 1))
-            ' Values above 122 include the RTF braces, so these and control characters are written
-            ' as \'hh escapes.
-            If i0 < 32 Or i0 > 122 Then
+            ' Values above 122 include the RTF braces, so these, the backslash and control characters
+            ' are written as \'hh escapes.
+            If i0 < 32 Or i0 > 122 Or i0 = 92 Then
                 t = t & "\'" & LCase$(hex0(i0, 2))
             Else
                 t = t & Chr(i0)
@@ -124,7 +124,7 @@ Friend Class printbadgeF
         dest.Size = New Size(picW, picH)
         ev.Graphics.DrawImage(ximage1, dest, src, GraphicsUnit.Pixel)
 
-        dest.Size = src.Size
+        src.Size = ximage3.Size
         ' The text layer was captured at picW x picH, so it is drawn 1:1.
         ev.Graphics.DrawImage(ximage3, dest, src, GraphicsUnit.Pixel)
 
@@ -395,15 +395,16 @@ ErrorHandler:
                     '' get width to this location
                     d = TextWidth(g, lbl1.Font, lbl1.Text)
                     '' remove the marker char (160) from the doc
-                    s = rtb1.Rtf
                     ' The marker is taken out of the document so it does not show up in the screen
                     ' capture below.
-                    s = Replace(s, Chr(160), "", 1, 1, CompareMethod.Text)
-                    rtb1.Rtf = s
+                    rtb1.SelectionStart = x - 1
+                    rtb1.SelectionLength = 1
+                    rtb1.SelectedText = ""
                     PicPosFound = True
                     Exit For
             End Select
         Next
+        g.Dispose()
         g = Nothing
 
         rtb1.SelectionStart = 0
@@ -561,8 +562,8 @@ ErrorHandler:
         If x1 < 10 Then x1 = 10
         If x1 > picH Then x1 = picH
 
-        pic2W = (x0 * 3777) \ 1000
-        pic2H = (x1 * 3777) \ 1000
+        pic2W = Math.Min((x0 * 3777) \ 1000, picW)
+        pic2H = Math.Min((x1 * 3777) \ 1000, picH)
 
         '' need for the rectangle
         pic1.Width = picW
@@ -627,6 +628,14 @@ ErrorHandler:
     Private Sub printbadgeF_FormClosing(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosingEventArgs) Handles MyBase.FormClosing
         ' Saves an empty name when no printer was chosen.
         SaveSetting(AppTitle, "Settings", "printbadgeF_PrnDeviceName", LastUsedPrinterName)
+
+        If Not gImage2 Is Nothing Then gImage2.Dispose()
+        If Not gImage3 Is Nothing Then gImage3.Dispose()
+        If Not gImage4 Is Nothing Then gImage4.Dispose()
+        If Not ximage1 Is Nothing Then ximage1.Dispose()
+        If Not ximage2 Is Nothing Then ximage2.Dispose()
+        If Not ximage3 Is Nothing Then ximage3.Dispose()
+        If Not ximage4 Is Nothing Then ximage4.Dispose()
 
         gImage2 = Nothing
         gImage3 = Nothing

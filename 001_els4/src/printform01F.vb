@@ -167,7 +167,7 @@ err_SaveRTF:
         Dim xx As String = ""
         For i = 1 To Len(s)
             n = Asc(Mid(s, i, 1))
-            If n < 32 Or n > 122 Then
+            If n < 32 Or n > 122 Or n = 92 Then
                 xx = xx & "\'" & LCase(hex0(n, 2))
             Else
                 xx = xx & Chr(n)
