@@ -204,7 +204,7 @@ Friend Class searchdeviceF
 				End If
 			Next iItem
 		End With
-        Where1 = Where1 & ")"
+        If GroupByPresent Then Where1 = Where1 & ")"
         Dim orderby As String
         orderby = "order by MandantNr,DeviceTyp,Beschreibung,LeserNr,DeviceNr"
 		
