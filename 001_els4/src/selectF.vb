@@ -151,7 +151,6 @@ Friend Class selectF
         cmdOK.Text = LG(9) 'ok
         cmdEsc.Text = LG(10) 'esc
 
-        HelpContextID = 0
         Return
 
     End Sub
