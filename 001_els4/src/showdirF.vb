@@ -212,7 +212,7 @@ L1:
         End If
 
         node = tv1.SelectedNode
-        If node Is Nothing Then
+        If node Is Nothing OrElse CStr(node.Tag) = "" Then
             ELS4_FCT.BeepZ()
             Exit Sub
         End If
