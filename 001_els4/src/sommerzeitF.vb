@@ -118,6 +118,12 @@ Friend Class sommerzeitF
 				Exit Sub
 			End If
 			'
+			If wert2 <= wert1 Then
+				BeepZ()
+				txtEdit(2).Focus()
+				Exit Sub
+			End If
+			'
 			txtEdit(2).Text = s
 		End If
 		'---------------------------------------
