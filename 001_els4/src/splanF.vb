@@ -472,7 +472,7 @@ SCN1:           Next
 
             'final call()
             Sb1Text("")
-            STAMM1.Insert_CardBlock(DevConst, False, "", bediener, False, True)
+            If Not STAMM1.Insert_CardBlock(DevConst, False, "", bediener, False, True) Then ReDim des(0) : Exit Function
             CheckSPlanForChanges = True
             ReDim des(0)
         End With
