@@ -126,9 +126,11 @@ Partial Friend Class stammF
         ' Both bounds are inclusive, so a holder is valid at exactly the start or end moment.
         gueltig = (c_gvon <= c_nu And c_gbis >= c_nu)
 
-        ' This only shows the marker; it is never hidden here.
+        ' The marker is shown when not valid and hidden otherwise.
         If gueltig = False Then
             picNichtGueltig.Visible = True
+        Else
+            picNichtGueltig.Visible = False
         End If
 
         If chkGesperrt.CheckState = 1 Then
