@@ -351,6 +351,7 @@ Get_Device_Rechte_Exit:
         If Valid_Picture _
                 And StammNr = lStammNr _
                 And Std1 = bLetzteaenderung_am Then
+            File11 = AppDir & TS_SESSION_ID & "PicData0.$$$"
         Else
             Valid_Picture = False
             File11 = AppDir & TS_SESSION_ID & "PicData0.$$$"
