@@ -119,7 +119,7 @@ h0: '-----------------------------------------------------------------------
             End Select
             ' After every halblen bytes the next chunk starts. fldX counts characters, so it moves
             ' by 2 per byte.
-            If j Mod halblen = 0 Then rowX = rowX + 1 : erg(rowX) = StringS("0", maxstrlen) : fldX = 1 Else fldX = fldX + 2
+            If j Mod halblen = 0 AndAlso j < PicLen Then rowX = rowX + 1 : erg(rowX) = StringS("0", maxstrlen) : fldX = 1 Else fldX = fldX + 2
         Next j
         ' Number of characters used in the last, partly filled chunk. Example: 3500 bytes with
         ' halblen 3000 give 1000.
