@@ -488,8 +488,9 @@ Partial Friend Class stammF
             End If
         ElseIf (CStr(Me.Tag) = "update") Then
             If TabStamm.SelectedIndex <> LastTabIndex Then
-                ' Returns to the last used tab only while that page is still attached.
-                If TabStammTabVisible(LastTabIndex) Then
+                ' LastTabIndex is the tab position saved at closing, so it is checked against the
+                ' attached pages, not against the page numbers of TabStammTabVisible.
+                If LastTabIndex < TabStamm.TabPages.Count Then
                     TabStamm.SelectedIndex = LastTabIndex
                 End If
             End If
