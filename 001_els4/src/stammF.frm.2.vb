@@ -546,7 +546,7 @@ Partial Friend Class stammF
                     message = STAMM1.KartenName20(StammNr, ar(7), NameVorname(ar(8), ar(9))) & " : "
                     message = AddByComma(message, test1)
 
-                    If Not Write_Journal("O", TBL_STAMMSATZ, "", message, ELS_4.Bediener, StammMandant, False) Then GoTo machsofort_raus 'V0694
+                    If Not Write_Journal("O", TBL_STAMMSATZ, "", message, ELS_4.Bediener, StammMandant, False) Then Rollback() : GoTo machsofort_raus 'V0694
                     '2014.11.11 Blacklist history ^^^
                 End If
 
