@@ -345,8 +345,10 @@ err1:   ELS4_FCT.Display_ErrMsg(Err, Name, "Get_UmFreeFoLeser", "", False) : Res
 
     Private Sub cmdOk_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles cmdOk.Click
         Set_UmStatus()
-        ' Run again after saving, the checkboxes now match umStat, so cmdOk is disabled.
+        ' Run again after saving. When the save succeeded the checkboxes match umStat and cmdOk is
+        ' disabled; when it failed they still differ and cmdOk stays enabled.
         chkUM_CheckStateChanged(chkUM.Item(0), New System.EventArgs())
+        If cmdOk.Enabled Then Exit Sub
 
         ' LineRunning comes from chkUM(1).Tag being "1". While the line runs with this option
         ' checked, follow-up readers cannot be edited.
@@ -568,7 +570,7 @@ err1:   ELS4_FCT.Display_ErrMsg(Err, Name, "Get_UmFreeFoLeser", "", False) : Res
                 End If
             Next LastLeser
             If LvElmt IsNot Nothing Then LvElmt.EnsureVisible()
-            If .ListItems.Count > 0 Then lvLeser.SelectedItem.ImageIndex = ICON_UM_RDR
+            If LvElmt IsNot Nothing Then lvLeser.SelectedItem.ImageIndex = ICON_UM_RDR
         End With
 
 L1:     LvElmt = Nothing : MousePointer = 0
