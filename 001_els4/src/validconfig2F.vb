@@ -278,9 +278,10 @@ Friend Class validconfig2F
                         , "3³", -1, 2, False, ValidCfg40) Then
             Exit Function
         ElseIf Len(ValidCfg40) <> 40 Then
-            ' Unlike the database fallback, this sets Checked without first clearing it.
+            ' Like the database fallback, this clears Checked before setting it.
             For i = 0 To 4
                 txtHhmm(i).Tag = "23:50"
+                optHhmm(i).Checked = False
                 optHhmm(i).Checked = True
                 chkWriteValid(i).Checked = True
                 chkAccess(i).Checked = False
