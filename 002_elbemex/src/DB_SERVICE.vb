@@ -28,6 +28,7 @@ Module DB_SERVICE
 		svc = New ServiceProcess.ServiceController(ServiceName)
 		If svc.ServiceName <> "" Then SP_FindInstalledService = svc.Status
 L0: 
+		If Not svc Is Nothing Then svc.Dispose()
 		svc = Nothing
 		Exit Function
 L1: 
