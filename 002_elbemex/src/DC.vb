@@ -374,6 +374,9 @@ Module DC
                     permit = valI(para)
                 End If
                 Is_Clear_DeviceTyp = Not IsValidZeitzonenNr(permit, DbError)
+                If DbError Then
+                    Exit Function
+                End If
                 If TsNrOk Then
                     isDeviceTyp = Is_Clear_DeviceTyp
                 Else
@@ -1556,7 +1559,7 @@ OK_Exit2:
                     ' -2: up to MaxTimeout2Retry retries, 200 ms apart. The first retry drops the
                     ' data request.
                     Timeout2Retry = Timeout2Retry + 1
-                    If Timeout2Retry <= MaxTimeout2Retry Then
+                    If Timeout2Retry <= MaxTimeout2Retry AndAlso Not DC_CancelRequest Then
                         If DC_CancelRequest Then
                             Exit Select
                         End If
