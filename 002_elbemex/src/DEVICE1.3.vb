@@ -173,7 +173,7 @@ Ok0:
             ' MandantNr, 14 DX_S1, 15 Status, 16 FTagKalenderNr, 17 DX_I4, 18 DX_C1, 19 DX_S0, 20
             ' DX_C3.
             DeviceCol = "DeviceNr,DeviceTyp,DT_Beschreibung,DeviceSerienNr,LeserNr,TCP_HostAdresse,TCP_HostPort,Beschreibung,ZE_Buchung,SP_EreigLogs,SP_Ereignis,Max_Transponder,MandantNr,DX_S1,Status,FTagKalenderNr,DX_I4,DX_C1,DX_S0,DX_C3"
-            DeviceCmd = using2S("where LineNr=# and DeviceTyp in (#)", CStr(ONLINE1.xLineNr), "'0A','0B','11','12','13','15','16','18','22','32','34','36','3C','3E','3F','4B','4F'")
+            DeviceCmd = using2S("where LineNr=# and DeviceTyp in (#)", CStr(ONLINE1.xLineNr), "'0A','0B','11','12','13','14','15','16','17','18','22','32','34','36','3C','3E','3F','4B','4F'")
             DeviceOrd = "order by TCP_HostAdresse,TCP_HostPort,ZE_Buchung,DeviceTyp,DeviceSerienNr"
             Hk = ONLINE1.MAX_LESER
             LC = 20
@@ -210,7 +210,7 @@ Ok0:
                             LastDeviceNr = -1
                         End If
                     Else
-                        If xDevice(Dx).OnlineStatus Then
+                        If Dx <= UBound(xDevice) AndAlso xDevice(Dx).OnlineStatus Then
                             LastActive += 1
                         End If
                     End If
