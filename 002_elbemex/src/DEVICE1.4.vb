@@ -518,6 +518,8 @@ ReadVersionEnd:
                                             End Select
                                         Case "32"
                                             Transponder = 3000
+                                        Case Else
+                                            Transponder = KontraktNr
                                     End Select
                             End Select
 
