@@ -564,7 +564,7 @@ Partial Module DEVICE1
                     If (ModemAccess = True) Then Exit Sub
                     If (xDeviceTyp <> "17") Then
                         lgtext = Get_LeserName20(DeviceNr)
-                        onlineF.AddToText(using2S(lg(97), CStr(xDevice(xDevIdx).FTagKalenderNr), lgtext), 9, False, False)
+                        onlineF.AddToText(using2S(lg(97), "", lgtext), 9, False, False)
                         lgtext = Get_LeserName(DeviceNr)
                         If (Display_NotOnline(xDeviceTyp, lgtext) = True) Then
                             Insert_OnlineCmdFailed(0, "FE", DeviceNr, 0, "")
