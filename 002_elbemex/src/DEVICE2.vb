@@ -560,6 +560,7 @@ xxerr:
 xxout:
         Exit Sub
 xxerr1:
+        If XF <> 0 Then FileClose(XF)
         xdummy = LFILE & vbCrLf & vbCrLf & lg(145) & ": " & CStr(Err.Number) & vbCrLf & Err.Description
         MsgBox1(xdummy, MsgBoxStyle.Exclamation)
         Resume xxout
@@ -597,7 +598,6 @@ xxerr2:
         Dim StammNr2 As Integer
         Dim xName As New FixedLengthString(46)
         '
-        AreaCtrl_TrspCount(xarea) = 0
         xsql = "quadalin.Stamm_OtherData"
         LetzteAenderung_am = "StammNr,STOD_I2,STOD_T1,STOD_C2"
         xdate = using1I("where (STOD_I1=#)", xarea)
@@ -608,6 +608,7 @@ xxerr2:
         '
         Cnt = Get_Count(xsql, xdate, 0, oErr)
         If oErr = False Then
+            AreaCtrl_TrspCount(xarea) = 0
             If Cnt <> 0 Then
                 FldC = 4
                 ' Results are 1-based: rows 1..RowC and fields 1..FldC.
@@ -1229,7 +1230,9 @@ xxout:
         If xAreas = "" Then Exit Sub
         '
         'Bereichscounter löschen
-        Array.Clear(AreaCtrl_TrspCount, 0, AreaCtrl_TrspCount.Length)
+        For xarea = 1 To AreaCtrl_AreaCount
+            If clearArea(xarea) Then AreaCtrl_TrspCount(xarea) = 0
+        Next
         '
         'Neu setzen
         Dim xValues(,) As String
