@@ -517,8 +517,8 @@ Module HISTORY
 
             SqlBatchX = "insert into quadalin.ZE_TransferDaten values (" & valus & ")"
 
-            WSQLLINE.SQL_ExecInsertStatement("ZE_TransferDaten", _
-                                             "", SqlBatchX, 0, SqlErr, "", -1, DoCommit)
+            If WSQLLINE.SQL_ExecInsertStatement("ZE_TransferDaten", _
+                                             "", SqlBatchX, 0, SqlErr, "", -1, DoCommit) = False Then Exit Function
 
         Else
 
@@ -2918,7 +2918,10 @@ write_history_end:
         SqlCmd = "update quadalin.Ereignis_LockNr set LockNr = LockNr + 1"
 
         If Not WSQLLINE.SQL_ExecUpdateStatement("quadalin.Ereignis_LockNr", _
-                                                "", SqlCmd, 0, sqlErr, "", -1, False) Then Exit Sub
+                                                "", SqlCmd, 0, sqlErr, "", -1, False) Then
+            LockThreadResult = -1
+            Exit Sub
+        End If
 
         LockThreadResult = 1234
     End Sub
