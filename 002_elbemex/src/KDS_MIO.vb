@@ -780,8 +780,8 @@ Module KDS_MIO
             If o_xdev.ausgZeit(i) <> 0 Then
                 ' Adding a day covers a timer that runs past midnight. Example: started at 86000
                 ' and now 200 gives 200 + 86400 - 86000 = 600 seconds.
-                If zeit < o_xdev.TagesSek(i) Then zeit += 86400 'UhrzeitSec kann nicht kleiner sein als TagesSk(i) --> wäre schon ausgeschaltet
                 timeDiff = zeit - o_xdev.TagesSek(i)
+                If timeDiff < 0 Then timeDiff += 86400 'UhrzeitSec kann nicht kleiner sein als TagesSk(i) --> wäre schon ausgeschaltet
                 If timeDiff >= o_xdev.ausgZeit(i) Then
                     s8 = ONLINE1.lg(177) & ": " & o_xdev.ausgZeit(i) & " " & ONLINE1.lg(107)
                     s8 += " --> [--] --> "
