@@ -207,6 +207,7 @@ Module PROTECTOR
                     GrpId = valI(qryData1(i, 2))
                     xwhere = using2S("where HandheldNr=# and DeviceTyp in (#)", CStr(HhNr), "'22','36','3F','41','49','4B','4D','4F'")
                     zCnt = Get_Count("quadalin.VDevice_Zuordnung", xwhere, 0, DbError)
+                    If DbError Then Exit Function
                     If zCnt = 0 Then
                         If UpdateX_DeviceFeldX(HhNr, "DX_S4", "null", True) = False Then
                             DbError = True
