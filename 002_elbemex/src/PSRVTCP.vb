@@ -298,6 +298,7 @@ ErrorExit:
             FileOpen(FN, PServEventFile, OpenMode.Binary, OpenAccess.Read, OpenShare.Shared)
             FileLen = LOF(FN)
             FileClose(FN)
+            If FileLen = 0 Then Exit Function
             ' If the length is not a whole number of records, it is logged and nothing is read.
             If FileLen Mod Len(TcpEvent) <> 0 Then
                 ErrMsg = using2S("FileLen-Error (# Bytes) in file #.", FileLen, PServEventFile)
@@ -338,6 +339,7 @@ ErrorExit:
 NormalExit:
         Exit Function
 ErrorExit:
+        If FN <> 0 Then FileClose(FN)
         FileName = PServEventFile & vbCrLf & vbCrLf
         FileName = FileName & lg(145) & ": " & Err.Number & vbCrLf & Err.Description
         MsgBoxDbg(FileName, MsgBoxStyle.Exclamation)
@@ -367,6 +369,7 @@ ErrorExit:
 NormalExit:
         Exit Sub
 ErrorExit:
+        If FN <> 0 Then FileClose(FN)
         FileName = PServEventFile & vbCrLf & vbCrLf
         FileName = FileName & lg(145) & ": " & Err.Number & vbCrLf & Err.Description
         MsgBoxDbg(FileName, MsgBoxStyle.Exclamation)
@@ -397,6 +400,7 @@ ErrorExit:
 NormalExit:
         Exit Sub
 ErrorExit:
+        If FN <> 0 Then FileClose(FN)
         FileName = PServEventFile & vbCrLf & vbCrLf
         FileName = FileName & lg(145) & ": " & Err.Number & vbCrLf & Err.Description
         MsgBoxDbg(FileName, MsgBoxStyle.Exclamation)
