@@ -243,6 +243,7 @@ ex1:
         snd(1) = valHexStrB(Mid$(hexs, 3, 2))
         snd(2) = valHexStrB(Mid$(hexs, 5, 2))
         snd(3) = valHexStrB(Mid$(hexs, 7, 2))
+        Try
         Sck.Send(snd, 4, SocketFlags.None)
         xTimer3(4000, 1)
         ' Waits up to 4 seconds for a reply. Only exactly 4 bytes reading "ACK!" let the file be
@@ -250,7 +251,7 @@ ex1:
         Do Until xTimer3(0, 2)
             DoEvents(True)
             nAvail = Sck.Available
-            If nAvail > 0 Then
+            If nAvail >= 4 Then
                 If nAvail = 4 Then nAvail = Sck.Receive(snd, 4, SocketFlags.None)
                 Exit Do
             End If
@@ -259,8 +260,10 @@ ex1:
             AndAlso snd(3) = Asc("!") Then
             Sck.SendFile(FilePath)
         End If
+        Finally
         Sck.Close()
         Sck = Nothing
+        End Try
     End Sub
 
 End Module
