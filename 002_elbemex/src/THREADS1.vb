@@ -292,6 +292,7 @@ Module THREADS1
         Dim result As Integer
         Dim i As Integer
         Dim IP_Port As String
+        Dim StartedThreads As Integer
 
         If Not DCThreadsAvailable(IsTheklaCmd) Then Exit Function
 
@@ -310,6 +311,7 @@ Module THREADS1
 ' Retry rounds re-enter here, and only jobs whose cmd is still set get a new thread.
 RunThreds:
         ThreadCount = 0
+        StartedThreads = 0
         ThreadCmdStr = ""
         DialogTimedOut = False
         If DebugOn Then
@@ -348,9 +350,11 @@ Next_thd:
                 ' The thread receives only the index and reads its job from dcSendStruc.
                 SendThreads(idx) = New Threading.Thread(AddressOf DCSendThread)
                 SendThreads(idx).IsBackground = True
+                SyncLock (DCSyncLock2)
+                    SetThreadCount(True)
+                End SyncLock
                 SendThreads(idx).Start(idx)
-
-                SetThreadCount(True)
+                StartedThreads += 1
 
                 ' Starts are spaced 3 ms apart.
                 Threading.Thread.Sleep(3)
@@ -360,8 +364,9 @@ Next_thd:
         If idx <> ix Then GoTo Next_thd
 
 
-        ' With no job at all the function returns True.
-        If ThreadCount = 0 Then GoTo RunDone
+        ' With no job at all the function returns True. Threads that have already finished
+        ' count as started, so their results are evaluated below.
+        If StartedThreads = 0 Then GoTo RunDone
 
         If DebugOn Then
             'Timeout 20 Sekunden!
@@ -377,12 +382,21 @@ Next_thd:
             If ThreadCount = 0 Then Exit Do
         Loop
 
-        ' Threads still running after 20 s are aborted. They never reach CloseThread, so the
-        ' result, ErrNumber and ErrDesc they would write are not stored.
+        ' Threads still running after 20 s are aborted. They never reach CloseThread, so a
+        ' timeout is stored for them and their socket is closed here.
         If ThreadCount > 0 Then
             For idx = 1 To DEVICE1.ActiveDevices
                 If SendThreads(idx) IsNot Nothing Then
-                    If SendThreads(idx).ThreadState <> Threading.ThreadState.Stopped Then SendThreads(idx).Abort()
+                    If SendThreads(idx).ThreadState <> Threading.ThreadState.Stopped Then
+                        SendThreads(idx).Abort()
+                        Dim abortedSock As Socket = SendSocks(idx)
+                        If abortedSock IsNot Nothing Then abortedSock.Close()
+                        SyncLock (DCSyncLock1)
+                            dcSendStruc(idx).result = -5
+                            dcSendStruc(idx).ErrNumber = WSAETIMEDOUT
+                            dcSendStruc(idx).ErrDesc = "<thread timed out>"
+                        End SyncLock
+                    End If
                 End If
             Next idx
         End If
@@ -1073,8 +1087,8 @@ RunDone:
         Dim JobStatusError As Boolean
 
 
-        Dim hArr(63) As Byte
-        Dim xArr(63) As Byte
+        Dim hArr(255) As Byte
+        Dim xArr(255) As Byte
         Dim rArr(255) As Byte
         Dim pcArr(255) As Byte
         Dim zr As String
@@ -1324,6 +1338,8 @@ RunDone:
             ipEndPoint = New IPEndPoint(ipHost, TcpPort)
             SendSocks(Index).Connect(ipEndPoint)
 
+        Catch ex As FormatException
+            ErrNr = 10049 : Err_Str = ex.Message & " (" & ipAdr & ")" : GoTo CloseThread
         Catch ex As SocketException
             ' WSAEWOULDBLOCK is the normal answer of a non-blocking TCP connect.
             If ex.ErrorCode <> WSAEWOULDBLOCK Then
