@@ -1307,9 +1307,9 @@ ErrorHandler:
         End If
 
         ' When p1 is longer than the "#" run, spaces are inserted in front of the run first so
-        ' that p1 fits in full: using1S("[#]", "abc") gives "[abc]". Shorter values are not
-        ' padded.
-        Mid$(x, r1, h) = p1
+        ' that p1 fits in full: using1S("[#]", "abc") gives "[abc]". Shorter values are padded
+        ' with spaces.
+        Mid$(x, r1, h) = p1 & Space(h - i)
         using1S = x
     End Function
 
@@ -1423,10 +1423,9 @@ ErrorHandler:
             h = i
         End If
 
-        ' The Mid statement writes at most Len(p1) characters. A shorter p1 leaves the rest of the
-        ' "#" run in place, and an empty p1 leaves the placeholder untouched: using2S("### (#)",
-        ' "a", "b") gives "a## (b)".
-        Mid$(x, r1, h) = p1
+        ' A shorter p1 is padded with spaces to the length of the "#" run: using2S("### (#)",
+        ' "a", "b") gives "a   (b)".
+        Mid$(x, r1, h) = p1 & Space(h - i)
 
         '----------------------------------------------------------------------------------------
 
@@ -1454,7 +1453,7 @@ ErrorHandler:
             r2 = i
         End If
 
-        Mid$(x, k, r2) = p2
+        Mid$(x, k, r2) = p2 & Space(r2 - i)
         using2S = x
     End Function
 

@@ -79,7 +79,7 @@ Module USINGX
 				t = Mid(t1, 1, s - 1) & Space(Sublen) & Mid(t1, s)
 				x = f
 			End If
-			Mid(t, s, x) = p1
+			Mid(t, s, x) = p1 & Space(x - f)
 			using1S = t
 		End If
 	End Function
@@ -176,7 +176,7 @@ Module USINGX
 				t = Mid(t1, 1, s - 1) & Space(Sublen) & Mid(t1, s)
 				x = f
 			End If
-			Mid(t, s, x) = p1
+			Mid(t, s, x) = p1 & Space(x - f)
 			
 			e1 = l
 			s2 = 1
@@ -198,7 +198,7 @@ Module USINGX
 					t = Mid(t1, 1, e1 - 1) & Space(Sublen) & Mid(t1, e1)
 					s2 = f
 				End If
-				Mid(t, e1, s2) = p2
+				Mid(t, e1, s2) = p2 & Space(s2 - f)
 				using2S = t
 			End If
 		End If

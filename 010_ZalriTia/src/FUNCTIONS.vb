@@ -284,7 +284,7 @@ Err_Handler:
             lst = i1
         End If
 
-        Mid$(s, fst, lst) = p1
+        Mid$(s, fst, lst) = p1 & Space(lst - i1)
 
         using1S = s
     End Function
@@ -322,7 +322,7 @@ Err_Handler:
             lst = i1
         End If
 
-        Mid$(s, fst, lst) = p1
+        Mid$(s, fst, lst) = p1 & Space(lst - i1)
 
         'second #
         Dim newstart As Integer, ln2 As Integer
@@ -344,7 +344,7 @@ Err_Handler:
             ln2 = i1
         End If
 
-        Mid$(s, newstart, ln2) = p2
+        Mid$(s, newstart, ln2) = p2 & Space(ln2 - i1)
 
         using2S = s
 

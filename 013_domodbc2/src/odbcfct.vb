@@ -1326,7 +1326,7 @@ quit:
             mi = xxl
         End If
 
-        Mid(xu, px, mi) = p1
+        Mid(xu, px, mi) = p1 & Space(mi - xxl)
         using1S = xu
     End Function
 
@@ -1405,7 +1405,7 @@ quit:
                 Space(rl) & Mid(xu, px)
             mi = xxl
         End If
-        Mid(xu, px, mi) = p1
+        Mid(xu, px, mi) = p1 & Space(mi - xxl)
         e1 = pdiff
         ry = 1
         If (e1 < px) Then
@@ -1424,7 +1424,7 @@ quit:
                 Space(rl) & Mid(xu, e1)
             ry = xxl
         End If
-        Mid(xu, e1, ry) = p2
+        Mid(xu, e1, ry) = p2 & Space(ry - xxl)
         using2S = xu
     End Function
 
