@@ -252,6 +252,7 @@ Friend Class aufenthaltF
                                         ' With a limit of 120, a stay of 120 minutes is refused.
                                         TimeOK = xMinutes > DEVICE2.AreaCtrl_Minutes(xarea)
                                     Else
+                                        TimeOK = False
                                         UpToTime = True
                                     End If
                                 End If
@@ -469,7 +470,7 @@ Rollback:
                         xKartenNr = xKartenNr & ", " & xData(i, 9)
                     End If
                     ' get receicer desc
-                    Call Get_DeviceDescLeserNr(DeviceNr, ItemString, xLeserNr)
+                    If Not Get_DeviceDescLeserNr(DeviceNr, ItemString, xLeserNr) Then Exit Function
 
                     ' Index into imgSmallIcons, where 0 and 1 are the sort arrows. Unknown card
                     ' types use 2.
