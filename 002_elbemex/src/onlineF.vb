@@ -145,8 +145,9 @@ Friend Class onlineF
                 Dim s As String = VB6.GetItemString(lstAddToText, 0) & " (x)"
                 Dim number As String = str0(VB6.GetItemData(lstAddToText, 0), 4)
                 Dim SelCol As Integer = valI(VB.Left(number, 2)) Or 16
-                Dim IsDebugMsg As Boolean = False
-                Dim WriteAnyWay As Boolean = (VB.Right(number, 2) = "01")
+                Dim QueueFlags As Integer = valI(VB.Right(number, 2))
+                Dim IsDebugMsg As Boolean = ((QueueFlags And 2) = 2)
+                Dim WriteAnyWay As Boolean = ((QueueFlags And 1) = 1)
                 ' The head item is removed only after it has been written, so a busy call leaves
                 ' it queued for the next attempt.
                 If AddToText(s, SelCol, IsDebugMsg, WriteAnyWay) Then
@@ -170,7 +171,7 @@ Friend Class onlineF
         If AddToTextBusy Then
             If IsQueueMsg Then
                 lstAddToText.Items.Add(New VB6.ListBoxItem(msg, _
-                    str0(SelCol, 2) & str0(Math.Abs(CInt(WriteAnyWay)), 2)))
+                    str0(SelCol, 2) & str0(Math.Abs(CInt(WriteAnyWay)) + 2 * Math.Abs(CInt(IsDebugMsg)), 2)))
             End If
         Else
             AddToTextBusy = True
@@ -257,6 +258,7 @@ Friend Class onlineF
             If Success Then Exit Do
             Success = True
             s = vbTab & XLogFile & vbCrLf
+            TextLen = Len(txt1.Text)
             WriteLineLog = True : SelCol = 12
         Loop
     End Sub
