@@ -116,7 +116,8 @@ L1:     Dim errnr As Int32 = Err.Number, err0 As String = (Err.Description)
         FileClose(fd)
         If Load_Picture(fn) Then Get_PicData = True
 L0:     Exit Function
-L1:     Dim t As String = lg(145) & ": " & fn & " - <" & Err.Description & ">"
+L1:     If fd <> 0 Then FileClose(fd)
+        Dim t As String = lg(145) & ": " & fn & " - <" & Err.Description & ">"
         onlineF.AddToText(t, 12, False, False)
         Resume L0
     End Function
