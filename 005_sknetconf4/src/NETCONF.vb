@@ -806,6 +806,8 @@ GetIPAddr:
         End If
 
 GetIPAddr_End:
+        On Error Resume Next
+        Call wsock.xClose()
         ActionCmd = ""
         Exit Function
 Log_ErrMsg:

@@ -363,7 +363,8 @@ Public Class IPConfigF
         End If
         '-----------------------------------------------
 
-L1:     ActionCmd = ""
+L1:     wsock.xClose()
+        ActionCmd = ""
 
         Exit Function
 ' Errors are reported and the run ends through L1, returning False unless True was already set.
