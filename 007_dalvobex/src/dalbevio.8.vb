@@ -195,6 +195,7 @@ BUTLERDEVICE:
                             IsDoorStateCmd = True
                             BI_OptionCmd = BI_CMD_SET_DOORSTATE
                         Case 4
+                            IsDoorStateCmd = False
                             BI_OptionCmd = BI_CMD_TESTMODE_RDR_OFF
                     End Select
                     GoTo WB_DoorState
