@@ -679,7 +679,7 @@ fertig1:
                         Event_Renamed(10) = 255
                     End If
                 End If
-            Case "T"
+            Case If(String.CompareOrdinal(Mid(PtgEvent, 1, 1), "T") = 0, "T", "")
                 If tl <> 13 Then
                     TranslatePtgEvent = CreateUndefEvent
                     Exit Function
