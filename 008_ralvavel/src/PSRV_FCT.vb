@@ -65,8 +65,8 @@ Function RemoveEndingNull(ByVal sxx As String) As String
     Result = ""
     For i = 1 To Len(sxx)
         s = Mid$(sxx, i, 1)
-        ' Stops at the first "0" digit character, e.g. "12034" gives "12".
-        If s = "0" Then Exit For
+        ' Stops at the first null character, e.g. "12034" & vbNullChar & "xy" gives "12034".
+        If s = vbNullChar Then Exit For
         Result = Result & s
     Next i
     RemoveEndingNull = Result
@@ -227,6 +227,11 @@ FehlerBehandeln:
         ' Creates the year folder, then the month folder inside it, before retrying; the order
         ' matters because the month folder lives in the year folder.
         Case 76     'path not found
+            If p1 = "" Then
+                p2 = System.IO.Path.GetDirectoryName(PServLogFile)
+                p1 = Mid$(System.IO.Path.GetDirectoryName(p2), Len(AppDir) + 1)
+                p2 = "\" & System.IO.Path.GetFileName(p2)
+            End If
             If Not MkDirX(AppDir & p1, errDesc) Then Resume ErrorReturn
             If Not MkDirX(AppDir & p1 & p2, errDesc) Then Resume ErrorReturn
             Resume ReTry
@@ -236,6 +241,7 @@ FehlerBehandeln:
     If errCase = "(open)" Then
         errDesc = using2S(lg(25), x1, PServLogFile)
     Else
+        FileClose(FileNr)
         errDesc = lg(26) & ": " & x1 & ControlChars.CrLf & errCase & ControlChars.CrLf & PServLogFile
         MsgBoxDbg(errDesc, MsgBoxStyle.Critical)
         StartUnloadTimer = True
