@@ -489,6 +489,7 @@ Fin:
                     End Try
                 End If
                 If LogOkay Then Exit Do
+                msglen = Len(txt1.Text)
                 LogOkay = True
                 xmsg = vbTab & msgSav & vbCrLf
                 SofortWrite = True
@@ -1472,7 +1473,7 @@ CheckBlank:
         End If
 
         ' EvtFill is Static, so it is one flag for this form, shared by all receive threads
-        ' whose callers hold FileLock. It is cleared only at L6. Any exit added between here
+        ' whose callers hold FileLock. It is cleared at L6 and at L10. Any exit added between here
         ' and L6 must pass through L6, or every later telegram is answered with 1 (FILE BUSY).
         If EvtFill Then
             RetCode = 1
@@ -1620,6 +1621,7 @@ FIN:
 Done:
         Exit Sub
 L10:
+        EvtFill = False
         errNr = Err.Number
         errDesc = Err.Description
         Call xsockErrMsg(Index, errNr, errDesc, "Handle_IPData", using2I("Index=#, BytesTotal=#", Index, bCount))
