@@ -182,6 +182,7 @@ Module PSRVTCP1
             pservtcpF.stb2.Items(4).Text = Zeile2
             pservtcpF.AddToText(vbTab & Zeile2, 2)
             CheckPSrvFileDat = True
+            FileClose(FileNr)
             Exit Function
         End If
 
@@ -189,6 +190,7 @@ Module PSRVTCP1
         If (FileSize Mod Len(m)) <> 0 Then
             Zeile2 = USING2S("FileLen-Error (# Bytes) in file #.", FileSize, File_DX)
             MsgBoxDbg(Zeile2, MsgBoxStyle.Exclamation, "")
+            FileClose(FileNr)
             Exit Function
         End If
 
@@ -379,6 +381,7 @@ Module PSRVTCP1
         End If
         CheckPSrvFileDat = True
 CheckPSrvFileDatX:
+        If FileNr <> 0 Then FileClose(FileNr)
         AESx = Nothing
         Exit Function
 

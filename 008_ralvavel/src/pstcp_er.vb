@@ -148,6 +148,7 @@ Err_Renamed:
 		ErrMsg = Err.Description
 		
 		Display_ErrMsg(ErrNumber, ErrMsg, ModuleName, "CheckTcpEventDat", "")
+		If xx <> 0 Then FileClose(xx)
 		Resume Err_Ende
 	End Function
 	
@@ -202,6 +203,8 @@ Err_Renamed:
 			FilePut(xx, TcpEvent, NewPtrIN)
 			FilePut(xx, TcpEvent1Ptr, MAX_ER1)
 			FileClose(xx)
+			' Closed here, so the error handler does not close a number another file may have taken.
+			xx = 0
 			EventsToday = EventsToday + 1
 			If IsStatusEvent Then
 				StatusEventsToday = StatusEventsToday + 1
@@ -220,6 +223,7 @@ Err_Renamed:
 		ErrMsg = Err.Description
 		
 		Display_ErrMsg(ErrNumber, ErrMsg, ModuleName, "PutIntoTcpEventDat", "")
+		If xx <> 0 Then FileClose(xx)
 		Retval = 3
 		Resume Err_Ende
 	End Function
@@ -261,6 +265,7 @@ Err_Renamed:
 		ErrMsg = Err.Description
 		
 		Display_ErrMsg(ErrNumber, ErrMsg, ModuleName, "GetDiffTcpEventDat", "")
+		If yy <> 0 Then FileClose(yy)
 		Resume Err_Ende
 	End Function
 End Module
