@@ -109,6 +109,7 @@ Module SERVICE1
 			SP_FindInstalledService = ServiceController1.Status
 		End If
 Err_Ende: 
+        If Not ServiceController1 Is Nothing Then ServiceController1.Dispose()
         ServiceController1 = Nothing
 		Exit Function
 Err_Handler: 
