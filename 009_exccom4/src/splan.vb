@@ -436,6 +436,8 @@ ErrorHandler:
             ExcelWasStarted = True
         Else
             xlApp = CreateObject("Excel.Application")
+            ' A new instance starts hidden; ExitProc shows it if the function leaves early.
+            ExcelWasStarted = True
         End If
 
         xlBook = xlApp.Workbooks.Add
@@ -1074,7 +1076,7 @@ ErrorHandler:
 
         ' Minimizes a visible Excel after a failure; the error stays in ErrNumber and
         ' ErrDescription.
-        If xlApp.Visible Then
+        If Not xlApp Is Nothing AndAlso xlApp.Visible Then
             xlApp.WindowState = xlMinimized
         End If
 

@@ -392,7 +392,7 @@ Err_Handler:
             'ERROR1 exccom.zaexport: Application-defined or object-defined error
             Resume Next
         End If
-        If xlApp.Visible Then xlApp.WindowState = xlMinimized
+        If Not xlApp Is Nothing AndAlso xlApp.Visible Then xlApp.WindowState = xlMinimized
         Resume Exit_Here
     End Function
 
