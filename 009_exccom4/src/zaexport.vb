@@ -262,10 +262,11 @@ Err_Handler:
         If rx > xlRowCount Then rx = 1
         If cx = Nothing Then cx = 1
         If cx > xlColumnCount Then cx = 1
-        ' The first pass fills columns 1 to cx-1 and the second pass fills cx to xlColumnCount, so
-        ' each data cell is written once; row 1 was written with the column setup.
+        ' The first pass fills columns 1 to cx-1 (always at least column 1) and the second pass
+        ' fills the remaining columns up to xlColumnCount, so each data cell is written once; row 1
+        ' was written with the column setup.
         For r = 2 To xlRowCount
-            For c = 1 To cx - 1
+            For c = 1 To Math.Max(cx - 1, 1)
                 With xlSheet.Cells(r, c)
                     If RowColArray(r, c) <> "" Then
                         ' A "$(&H" value carries a colour: chars 3-12 must be "&H" plus exactly 8
@@ -280,8 +281,8 @@ Err_Handler:
                             If c = 1 Then
                                 ' The $(CR), $(CF) and $(CL) markers are honoured only in column
                                 ' 1; they reset the whole row, then the text after the 5-character
-                                ' marker goes into column 1. Columns from cx on are filled later
-                                ' by the second pass, so their values survive the reset.
+                                ' marker goes into column 1. The other columns from cx on are
+                                ' filled later by the second pass, so their values survive the reset.
                                 If Mid(RowColArray(r, c), 1, 5) = "$(CR)" Then 'replace 1 cell with stretched range
                                     ra = xlSheet.Cells(r, c).Address
                                     rb = xlSheet.Cells(r, xlColumnCount).Address
@@ -339,7 +340,7 @@ Err_Handler:
         ' first, so the selection ends on row 2.
         For r = xlRowCount To 2 Step -1
             xlSheet.Cells(r, cxx).Activate
-            For c = cx To xlColumnCount
+            For c = Math.Max(cx, 2) To xlColumnCount
                 With xlSheet.Cells(r, c)
                     If RowColArray(r, c) <> "" Then
                         If Mid(RowColArray(r, c), 1, 4) = "$(&H" Then
