@@ -303,7 +303,7 @@ Public Class HLIFCT4
     End Function
 
     Public Function odbc32_SQLGetInfo(ByVal fInfoType As Int16, _
-                                        ByVal InfoData As String) As Integer
+                                        ByRef InfoData As String) As Integer
 
         Dim retcode As Integer
 

@@ -822,8 +822,8 @@ Friend Class ODBCFCT4
             Exit Function
         End If
 
-        ' FieldCount must be at least the number of result columns, otherwise -188 is returned.
-        If FieldCount < SqlStmt(i).Cols Then
+        ' FieldCount must equal the number of result columns, otherwise -188 is returned.
+        If FieldCount <> SqlStmt(i).Cols Then
             GetFields = -188
         Else
             GetFields = ByteArraysToBufArrays(i, FieldCount, BufArray, BufLen)
@@ -978,13 +978,24 @@ Friend Class ODBCFCT4
                 slen = Len(SqlName)
                 ' Length and buffer are set to the description text, two bytes larger as for
                 ' fetched data.
-                SqlStmt(Index).buf(i).rLen = slen
-                B1Len = slen + 2
-                SqlStmt(Index).buf(i).bLen = B1Len
-                ReDim SqlStmt(Index).buf(i).b(B1Len - 1)
-                For i1 = 1 To slen
-                    SqlStmt(Index).buf(i).b(i1 - 1) = Asc(Mid(SqlName, i1, 1))
-                Next i1
+                If USE_UNICODE AndAlso (SqlStmt(Index).buf(i).sqlType = SQL_WVARCHAR OrElse SqlStmt(Index).buf(i).sqlType = SQL_WCHAR) Then
+                    SqlStmt(Index).buf(i).rLen = slen * 2
+                    B1Len = slen * 2 + 2
+                    SqlStmt(Index).buf(i).bLen = B1Len
+                    ReDim SqlStmt(Index).buf(i).b(B1Len - 1)
+                    For i1 = 1 To slen
+                        SqlStmt(Index).buf(i).b(2 * i1 - 2) = AscW(Mid(SqlName, i1, 1)) And &HFF
+                        SqlStmt(Index).buf(i).b(2 * i1 - 1) = AscW(Mid(SqlName, i1, 1)) \ 256
+                    Next i1
+                Else
+                    SqlStmt(Index).buf(i).rLen = slen
+                    B1Len = slen + 2
+                    SqlStmt(Index).buf(i).bLen = B1Len
+                    ReDim SqlStmt(Index).buf(i).b(B1Len - 1)
+                    For i1 = 1 To slen
+                        SqlStmt(Index).buf(i).b(i1 - 1) = Asc(Mid(SqlName, i1, 1))
+                    Next i1
+                End If
             Next i
         End If
 
@@ -1376,6 +1387,7 @@ Friend Class ODBCFCT4
                 errcode = SQLDescribeCol(SqlStmt(i).SqlStmt, i1, SqlName, 64, NameLen, sqlType, ColSize, ScaleMemo, NullableMemo)
                 If errcode <> SQL_SUCCESS Then
                     OpenCursor = Set_ErrInfo(errcode, SqlDbc, SqlStmt(i).SqlStmt, "SQLDescribeCol(" & CStr(i1) & ")")
+                    Sql_DropStmt(SqlStmt(i).SqlStmt, "S1000")
                     Exit Function
                 End If
                 Select Case sqlType
@@ -1585,7 +1597,7 @@ Friend Class ODBCFCT4
     '* Rueckgabe ODBCFCT4-Errorcode direkt;                        *
     '***************************************************************
 
-    Public Function GetSqlInfo(ByVal fInfoType As Short, ByVal InfoData As String) As Integer
+    Public Function GetSqlInfo(ByVal fInfoType As Short, ByRef InfoData As String) As Integer
 
         ' rufende funktion muss char, info mit sufID als uebergabe setzen !
         ' ------------------ 
