@@ -164,6 +164,19 @@ Public Class SplanTests
         End Try
     End Sub
 
+    ' The callback filled again with more persons and devices (as when splanF reads a plan once
+    ' more): the rights take the new counts, and no entry of the first fill is left.
+    <Fact>
+    Public Sub CallbackRefilledWithMoreEntriesTakesTheNewCounts()
+        Dim cb As New Clbk
+        cb.DeviceNrAnz = 1 : cb.StammNrAnz = 1
+        cb.SetDeviceRechte(1, 1, 5)
+        cb.DeviceNrAnz = 3 : cb.StammNrAnz = 2
+        cb.SetDeviceRechte(2, 3, 7)
+        Assert.Equal(7, cb.GetDeviceRechte(2, 3))
+        Assert.Equal(0, cb.GetDeviceRechte(1, 1))
+    End Sub
+
     ' The rows the test wrote, with the history rows the program's inserts wrote beside them.
     Private Shared Sub Cleanup(ByVal s() As Integer, ByVal d() As Integer, ByVal z As Integer)
         Using cn As New OdbcConnection("DSN=els4db-els4;UID=dba;PWD=SQL")
