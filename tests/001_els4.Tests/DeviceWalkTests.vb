@@ -183,6 +183,44 @@ Public Class DeviceWalkTests
     End Sub
 
     ''' <summary>
+    ''' Bearbeiten > Löschen of two devices of no client chosen together by an operator with a
+    ''' client selected: each is refused once with its message and both stay (the refused row stayed
+    ''' selected and was taken again and again, the message without end).
+    ''' </summary>
+    <Fact>
+    Public Sub SharedDevicesRefusedInAMultiDeleteAreToldOnceEach()
+        LoginForJobs(fx)
+        Dim DbError As Boolean
+        Dim messages As New List(Of String)
+        Dim wasHaendler As Boolean = ELS_4.HAENDLER_VERSION
+        Assert.True(LINE1.Read_Lines(), LastMessage())  ' as the main window's Load reads them
+        For Each nr As Integer In {1150, 1151}
+            Exec("delete from quadalin.Devices where DeviceNr=?", nr)
+            Exec("insert into quadalin.Devices values(?,'12',?,null,'127.0.0.1','1','Walk Mandant',0,1000,1,0,0,0,null,null,-256,0,0,0,null,null,null,null,null,null,null,null,1,0,'1111111111111111',repeat('1',256),now(),'DBA',0)", nr, "0000" & nr)
+        Next
+        Try
+            RunOnSta(messages, DialogResult.OK, Sub()
+                                                    Dim lv1 As New skctrl4.ctrl_lv, lv2 As New skctrl4.ctrl_lv, tv1 As New skctrl4.ctrl_tv
+                                                    lv2.ListItems.Add("D-12-1150", "Walk Mandant", 0).Selected = True
+                                                    lv2.ListItems.Add("D-12-1151", "Walk Mandant", 0).Selected = True
+                                                    ELS_4.SelectedKey = "multiselect"
+                                                    ELS_4.mandant.MandantSel = True
+                                                    ELS_4.HAENDLER_VERSION = False
+                                                    ELS_4.AUTO_DB_BACKUP = False    ' the questions are shown and answered
+                                                    DEVICE1.Delete_Devices_lv2(tv1, lv1, lv2)
+                                                End Sub)
+            Assert.Equal(2, messages.Where(Function(m) m.Contains("Walk Mandant")).Count())
+            Assert.Equal(2, ELS_4.Get_Count("quadalin.Devices", "where DeviceNr in (1150,1151)", 0, DbError))
+        Finally
+            ELS_4.mandant.MandantSel = False
+            ELS_4.HAENDLER_VERSION = wasHaendler
+            ELS_4.AUTO_DB_BACKUP = True
+            ELS_4.SelectedKey = ""
+            Exec("delete from quadalin.Devices where DeviceNr in (1150,1151)")
+        End Try
+    End Sub
+
+    ''' <summary>
     ''' Device dialog > IP, "Konfiguration >>> RS232" checked and the NetManager button (run as the demo
     ''' licence keeps it disabled): the interface dialog (directconnectF) hides itself for the network
     ''' module's dialog (conf_ipF), Konfigurieren against devsim's NetManager (ports 19000/19001, the
