@@ -243,6 +243,52 @@ Public Class DeviceJobs2Tests
     End Sub
 
     ''' <summary>
+    ''' Datenübertragung > Karten lesen with outlying sites and two modems listed (their question
+    ''' answered No): each modem is dialled in turn, not only the first.
+    ''' </summary>
+    <Fact>
+    Public Sub CardReadingDialsEveryModemListed()
+        Login()
+        Dim pty As String = ""
+        Dim sim As Process = StartSim("/dev=3200004181 /tcp=0 /thk=0 /udp=0 /modem", pty)
+        Dim labels As New List(Of String)
+        Dim modems(1) As Integer
+        Dim sites As Boolean = ELS_4.AUSSENSTELLEN
+        Try
+            ELS_4.WriteIniString(ELS_4.ELS4_Inifile, "Settings", "COM6", pty)
+            DC.xxCOM(3) = 6                             ' Mod_ISDN_ComPort of els4.ini, read by els4F_Shown
+            For k As Integer = 0 To 1
+                modems(k) = DeviceRow("0A", "0000419" & k, "Modem 419" & k)
+                Assert.True(DEVICE1.Update_DeviceFeldX("0A", modems(k), "DX_C1", "at x3 dt 0,,,", "Modem", "DBA", True), LastMessage())
+                Assert.True(DEVICE1.Update_DeviceFeldX("0A", modems(k), "DX_C2", "030123419" & k, "Modem", "DBA", True), LastMessage())
+            Next
+            ELS_4.AUSSENSTELLEN = True
+            RunOnSta(DialogResult.No, Sub()
+                                          ' the modems as the device selection lists them
+                                          With Global.els4.My.MyProject.Forms.selectF.lvX
+                                              .Clear(False)
+                                              For Each m As Integer In modems
+                                                  .ListItems.Add(m.ToString("00000000"))
+                                              Next
+                                          End With
+                                          With Global.els4.My.MyProject.Forms.carddevF
+                                              AddHandler .lblCardsInfo.TextChanged, Sub(s, e) labels.Add(CType(s, Label).Text)
+                                          End With
+                                          DEVICE1.Execute_CarddevX("")
+                                      End Sub)
+        Finally
+            ELS_4.AUSSENSTELLEN = sites
+            StopSim(sim)
+            DC.CloseComm(DC.xComm1)
+        End Try
+        Dim info As String = String.Join(vbLf, labels.Concat(Messages)) & vbLf & LastMessage()
+        For k As Integer = 0 To 1
+            Dim dialling As String = using1S(ELS_4.LG(832), "Modem 419" & k)
+            Assert.True(labels.Any(Function(l) l.Contains(dialling)), info)
+        Next
+    End Sub
+
+    ''' <summary>
     ''' Hitag-S programming (device dialog of a programming reader, type 35, on UDP at 127.0.0.1) of
     ''' the tag in the reader's field for the person who holds it, then the transponder programming
     ''' check (trsprogcheckF) listing it, and the person dialog showing when it was programmed. Both run only with a licence option that sets the
