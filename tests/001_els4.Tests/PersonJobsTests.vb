@@ -21,22 +21,34 @@ Public Class PersonJobsTests
         ELS_4.stamm.StammTyp.Value = "01"
     End Sub
 
-    <Fact>
-    Public Sub LargePhotoIsStoredAsShown()
-        Const StammNr As Integer = 9964
+    ''' <summary>
+    ''' Person dialog: a photo file over the 32 KB that the picture row takes is stored as shown; one
+    ''' of exactly 32768 bytes fills the row's eight chunks and is stored whole (the save counted a
+    ''' ninth chunk and failed).
+    ''' </summary>
+    <Theory>
+    <InlineData(9964, 300, 0)>
+    <InlineData(6164, 60, 32768)>
+    Public Sub LargePhotoIsStoredAsShown(StammNr As Integer, side As Integer, fileLen As Integer)
         LoginWithConfig(fx)
         AddPerson(StammNr, "Fotoprobe")
-        ' a photo file over the 32 KB that the person's picture row takes, as the file dialog picks it
+        ' a photo file as the file dialog picks it
         Dim photo As String = Path.Combine(Path.GetTempPath(), "wc-fotoprobe.png")
-        Using bmp As New Bitmap(300, 300)
+        Using bmp As New Bitmap(side, side)
             Dim rnd As New Random(7)
-            For x As Integer = 0 To 299
-                For y As Integer = 0 To 299
+            For x As Integer = 0 To side - 1
+                For y As Integer = 0 To side - 1
                     bmp.SetPixel(x, y, Color.FromArgb(rnd.Next(256), rnd.Next(256), rnd.Next(256)))
                 Next
             Next
             bmp.Save(photo, Imaging.ImageFormat.Png)
         End Using
+        ' bytes after the PNG's end, so that the file is fileLen bytes long
+        If fileLen > 0 Then
+            Using fs As New FileStream(photo, FileMode.Append)
+                fs.Write(New Byte(CInt(fileLen - fs.Length) - 1) {}, 0, CInt(fileLen - fs.Length))
+            End Using
+        End If
         Dim saved As String = Nothing, DbError As Boolean
         ' the file the dialog renders the photo into, left from no earlier run
         File.Delete(Replace(ELS_4.AppDir & ELS_4.TS_SESSION_ID & "PicData1.$$$", "\", "/"))
