@@ -214,6 +214,42 @@ Public Class DevicePollTests
     End Sub
 
     ''' <summary>
+    ''' The network modules' check (Alive "A_" on the send threads) with a door behind a NetManager
+    ''' whose address was mistyped in 001 with an octet above 255 ("127.0.0.300" has the shape of
+    ''' an address): the send thread stores its failed connect (-6) and the line reports that it
+    ''' cannot reach the module. IPAddress.Parse's FormatException went out of the thread, which
+    ''' ends the program where an unhandled exception does; where it doesn't, the thread was gone
+    ''' without counting itself off, the check waited its 20 s and took the job as done.
+    ''' </summary>
+    <Fact>
+    Public Sub MistypedModuleAddressIsReported()
+        Const LineNr As Integer = 71, DevNr As Integer = 7101
+        Dim dir As String = SeedTests.StartLine(LineNr, "")
+        Dim f As onlineF = elbemex.My.MyProject.Forms.onlineF
+        Dim clean() As String = {"delete from quadalin.OnlineStat where DeviceNr=" & DevNr, "delete from quadalin.Devices where DeviceNr=" & DevNr}
+        Dim escaped As Exception = Nothing
+        Dim h As UnhandledExceptionEventHandler = Sub(s, e) escaped = CType(e.ExceptionObject, Exception)
+        AddHandler AppDomain.CurrentDomain.UnhandledException, h
+        Try
+            ExecAll(clean)
+            Assert.True(WSQLLINE.SQL_ExecSqlStatement("insert into quadalin.Devices values(" & DevNr & ",'32','000071A4',null,'127.0.0.300','10002','w71 NM-Tür'," & LineNr & ",1000,0,2,0,null,null,null,-256,2130706686,0,null,null,null,null,null,null,null,'C0000000010000" & THREADS1.EncryptELS2(New dalvobex.FUNCTIONS.clsAESub.AES128().AES(True)) & "',null,1,0,'" & New String("1"c, 16) & "','" & New String("1"c, 256) & "',now(*),'DBA',0)", 0, False, True), "insert " & WSQLLINE.LastSqlError)
+            Assert.True(DEVICE1.Execute_OnlineCmd("", "", "RD", 0, 0, ""), "RD" & vbLf & f.txt1.Text)
+            Assert.True(THREADS1.DCThreadsAvailable(True), "DCThreadsAvailable" & vbLf & f.txt1.Text)
+            f.txt1.Clear()
+            ONLINE1.SystemStart = True
+            THEKLA1.SendTheklaAliveCmd_All()
+            Assert.Null(escaped)
+            Assert.Equal(-6, THREADS1.GetDCThreadResult(DEVICE1.Get_DeviceIndex(DevNr)))
+            Assert.True(f.txt1.Text.Contains(USINGX.using2S(ONLINE1.lg(44), "127.0.0.300", "19000")), f.txt1.Text)
+        Finally
+            RemoveHandler AppDomain.CurrentDomain.UnhandledException, h
+            ONLINE1.SystemStart = False
+            ExecAll(clean)
+            SeedTests.StopLine(LineNr, dir)
+        End Try
+    End Sub
+
+    ''' <summary>
     ''' Line LineNr started beside devsim (devs, its NetManager on port thk), the door DevNr stored
     ''' with row (given devsim's port) and read by the line (RD); after prepare, the queue's rows
     ''' are worked until the queue is empty and check gets the line window's log. The line's queue
