@@ -250,6 +250,32 @@ Public Class DevicePollTests
     End Sub
 
     ''' <summary>
+    ''' RD (the line reads its devices) with a stand device V1.0 (type 14) and a KDS stand device
+    ''' (type 17) on the line: both are in the line's device table, as the rest of the line server
+    ''' expects (the KDS outputs' zones are read for type 17). The query left both types out.
+    ''' </summary>
+    <Fact>
+    Public Sub StandDevicesAreReadWithTheLine()
+        Const LineNr As Integer = 72
+        Dim dir As String = SeedTests.StartLine(LineNr, "")
+        Dim f As onlineF = elbemex.My.MyProject.Forms.onlineF
+        Dim clean() As String = {"delete from quadalin.OnlineStat where DeviceNr in (7102,7103)", "delete from quadalin.Devices where DeviceNr in (7102,7103)"}
+        Try
+            ExecAll(clean)
+            For Each d As String() In {New String() {"7102", "14", "00007102"}, New String() {"7103", "17", "00007103"}}
+                Assert.True(WSQLLINE.SQL_ExecSqlStatement("insert into quadalin.Devices values(" & d(0) & ",'" & d(1) & "','" & d(2) & "',null,null,null,'w72 Stand'," & LineNr & ",1000,0,0,0,null,null,null,-256,0,0,null,null,null,null,null,null,null,null,null,1,0,'" & New String("1"c, 16) & "','" & New String("1"c, 256) & "',now(*),'DBA',0)", 0, False, True), "insert " & WSQLLINE.LastSqlError)
+            Next
+            Assert.True(DEVICE1.Execute_OnlineCmd("", "", "RD", 0, 0, ""), "RD" & vbLf & f.txt1.Text)
+            Assert.Equal(2, DEVICE1.ActiveDevices)
+            Assert.Equal("14|17", String.Join("|", DEVICE1.xDevice.Skip(1).Take(2).Select(Function(x) x.DeviceTyp.Value).OrderBy(Function(t) t)))
+            Assert.True(ONLINE1.XXX_KDS_DEVICES)
+        Finally
+            ExecAll(clean)
+            SeedTests.StopLine(LineNr, dir)
+        End Try
+    End Sub
+
+    ''' <summary>
     ''' Line LineNr started beside devsim (devs, its NetManager on port thk), the door DevNr stored
     ''' with row (given devsim's port) and read by the line (RD); after prepare, the queue's rows
     ''' are worked until the queue is empty and check gets the line window's log. The line's queue
