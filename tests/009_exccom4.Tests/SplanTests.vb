@@ -127,6 +127,32 @@ Public Class SplanTests
         End Try
     End Sub
 
+    <Fact>
+    Public Sub TimeExportFromColumnOneHonoursRowMarkers()
+        Dim z As New zaexport
+        z.ExcelSheetName = "Zeiten"
+        z.ReDimRowColArray(2, 2)
+        z.SetColValues(1, 0, 0, 20, 0, 0, "", "")
+        z.SetColValues(2, 0, 0, 8, 0, 0, "", "")
+        z.SetRowValues(1, {"", "Name", "Tag 1"})
+        z.SetRowValues(2, {"", "$(CR)Gesamt", "1,5"})
+        ' Start column 1: the $(CR) marker of column 1 is honoured and the row's other cells stay.
+        Assert.True(z.ShowExcelSheet(False, 2, 1, 1, True), "ErrNumber " & z.ErrNumber)
+        Dim xl As Excel.Application = CType(GetObject(, "Excel.Application"), Excel.Application)
+        Dim f As String = xl.Workbooks(1).FullName
+        xl.Workbooks(1).Save()
+        xl.Quit()
+        Try
+            Dim doc As New XmlDocument
+            doc.Load(f)
+            Dim sh As XmlElement = Sheet(doc, "Zeiten")
+            Assert.Equal("Gesamt", CellText(sh, 2, 1))
+            Assert.Equal("1,5", CellText(sh, 2, 2))
+        Finally
+            File.Delete(f)
+        End Try
+    End Sub
+
     Private Shared Function NS(ByVal doc As XmlDocument) As XmlNamespaceManager
         NS = New XmlNamespaceManager(doc.NameTable)
         NS.AddNamespace("ss", ss)
