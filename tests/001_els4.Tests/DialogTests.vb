@@ -272,6 +272,23 @@ Public Class DialogTests
         Assert.True(deleteShown)
     End Sub
 
+    ''' <summary>
+    ''' The history left in delete mode by a cancelled search, closed through its title bar: the
+    ''' close goes through Unload as in its other modes, so the window counts as loaded no more.
+    ''' </summary>
+    <Fact>
+    Public Sub HistoryInDeleteModeClosedByTheTitleBarUnloads()
+        Login()
+        Dim loadedAfterClose As Boolean = True
+        RunOnSta(Sub() RunHistory(Sub(s) s.cmdEsc.PerformClick(),
+                                  Sub(h)
+                                      h.Close()
+                                      PumpUntil(Function() Not HISTORY1.historyFX_loaded(0), 5)
+                                      loadedAfterClose = HISTORY1.historyFX_loaded(0)
+                                  End Sub))
+        Assert.False(loadedAfterClose, "the history closed without its Unload")
+    End Sub
+
     <Fact>
     Public Sub DeviceDialogOkSavesANewAcmDevice()
         Login()
