@@ -75,6 +75,40 @@ Public Class PortModemTests
     End Sub
 
     ''' <summary>
+    ''' A modem's telephone number changed in its settings and confirmed with OK: the journal names
+    ''' the old and the new number as typed; the new one came in the quotes of the SQL.
+    ''' </summary>
+    <Fact>
+    Public Sub ModemNumberChangeIsJournalledAsTyped()
+        LoginForJobs(fx)
+        Const nr As Integer = 5173
+        Exec("delete from quadalin.Devices where DeviceNr=?", nr)
+        Exec("insert into quadalin.Devices values(?,'0A','00005173',null,null,null,'Modem 5173',0,0,1,0,0,0,null,null,0,0,0,null,null,null,null,null,null,null,null,null,1,0,'1111111111111111',repeat('1',256),now(),'DBA',0)", nr)
+        Exec("update quadalin.Devices set DX_C1='at x3 dt 0,,,', DX_C2='0301234567' where DeviceNr=?", nr)
+        Dim journal As String = Nothing, DbError As Boolean
+        Try
+            RunOnSta(Sub()
+                         Dim m As modemparaF = Global.els4.My.MyProject.Forms.modemparaF
+                         AddHandler m.Shown, Sub() m.BeginInvoke(Sub()
+                                                                     m.txtPara(1).Text = "0307654321"
+                                                                     m.cmdOK.PerformClick()
+                                                                 End Sub)
+                         EditDevice(nr, Sub(f)
+                                            m.Tag = CStr(nr)
+                                            m.ShowDialog()
+                                            m.Unload()
+                                        End Sub)
+                     End Sub)
+            journal = ELS_4.Get_Field("quadalin.Journal", "Vorgang", "where Vorgang like '%Modem 5173%'", DbError)
+        Finally
+            Exec("delete from quadalin.Devices where DeviceNr=?", nr)
+            Exec("delete from quadalin.Device_History where DeviceNr=?", nr)
+            Exec("delete from quadalin.Journal where Vorgang like ?", "%Modem 5173%")
+        End Try
+        Assert.Contains("0301234567 -> 0307654321", journal)
+    End Sub
+
+    ''' <summary>
     ''' Schnittstelle einstellen names its three port groups after what each port serves, as the
     ''' third is named Modem: the handheld's port (Handheld_ComPort, els4.lg 0561, which also heads
     ''' the handheld choice and names the handheld in the device dialog and the settings) and the
