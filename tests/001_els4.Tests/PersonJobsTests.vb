@@ -325,4 +325,37 @@ Public Class PersonJobsTests
             Exec("delete from quadalin.Journal where Vorgang like ?", "%[[]Person: " & StammNr & "]%")
         End Try
     End Sub
+
+    ''' <summary>
+    ''' Personen > Person, two persons of no client (MandantNr 0) chosen in the second list and
+    ''' Bearbeiten > Löschen while a client is chosen: each is passed over, as a client may not
+    ''' delete them, and the job ends with both kept; the first one passed over was fetched again
+    ''' and again, and the window hung.
+    ''' </summary>
+    <Fact>
+    Public Sub DeletingPersonsOfNoClientWhileAClientIsChosenKeepsThemAndEnds()
+        LoginWithConfig(fx)
+        AddPerson(3181, "Loeschprobe")
+        AddPerson(3182, "Loeschprobe")
+        Dim asked As String = Nothing, DbError As Boolean
+        Try
+            RunOnSta(Sub()
+                         Dim m As els4F = ShowPersonList()
+                         For Each it As ListViewItem In m.lv2.ListItems
+                             it.Selected = it.Name.EndsWith("-3181") OrElse it.Name.EndsWith("-3182")
+                         Next
+                         m.lv2.DoClick()
+                         ELS_4.mandant.MandantNr = 1 : ELS_4.mandant.MandantSel = True
+                         Dim before As Integer = LastMessage().Length
+                         m.mEdit_EditMode_Delete.PerformClick()
+                         PumpUntil(Function() LastMessage().Length > before, 20)
+                         asked = Mid(LastMessage(), before + 1)
+                     End Sub)
+            Assert.Contains("Loeschprobe", asked)
+            Assert.True(ELS_4.Get_Count("quadalin.Stamms", "where StammNr in (3181,3182)", 0, DbError) = 2, "deleted" & vbLf & LastMessage())
+        Finally
+            ELS_4.mandant.MandantSel = False : ELS_4.mandant.MandantNr = 0
+            Exec("delete from quadalin.Stamms where StammNr in (3181,3182)")
+        End Try
+    End Sub
 End Class
