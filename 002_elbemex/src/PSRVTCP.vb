@@ -428,8 +428,8 @@ ErrorExit:
         On Error GoTo ErrorExit
 
         Dim s1 As String = DateString
-        Dim M, D, Y As Int32
-        M = valI(Mid(s1, 4, 2)) : D = valI(Mid(s1, 1, 2)) : Y = valI(Mid(s1, 7, 4))
+        Dim D, M, Y As Int32
+        D = valI(Mid(s1, 4, 2)) : M = valI(Mid(s1, 1, 2)) : Y = valI(Mid(s1, 7, 4))
 
         Dim Typ, SNr, t1 As String
         Dim typSNrLen, x1 As Int32
@@ -780,7 +780,7 @@ ErrorExit:
         Else
             ' A False from Write_History makes this function return False, which stops the batch
             ' after this event. TagesSek(1) is then not updated.
-            If Write_History(xDevice(x1), BufferAsString, M, D, Y, BlockLine22, False) = False Then Exit Function
+            If Write_History(xDevice(x1), BufferAsString, D, M, Y, BlockLine22, False) = False Then Exit Function
             If PassControlActive Then
                 If TYP_UM_RDR1 = "32" Then
                     ' 20 or more denials end pass control. Otherwise a pending card assignment is
