@@ -422,7 +422,7 @@ Build_Desc_Err:
     '                                   CHOOSEDELETEHHDATA
     '----------------------------------------------------------------------------------------------
     ' Only Windows has DestroyIcon in user32; elsewhere the call would throw.
-    Private Declare Function DestroyHhIcon Lib "user32" Alias "DestroyIcon" (ByVal hIcon As IntPtr) As Boolean
+    Private Declare Function DestroyIcon Lib "user32" (ByVal hIcon As IntPtr) As Boolean
 
     Public Function ChooseDeleteHhData(ByVal dTyp2 As String, ByRef dx() As Boolean) As Boolean
         Dim fresult As System.Windows.Forms.DialogResult
@@ -497,7 +497,7 @@ Build_Desc_Err:
         If fresult <> Windows.Forms.DialogResult.OK Then
             LISTSELF1.Unload()
             LISTSELF1 = Nothing
-            If IsWinNT() Then DestroyHhIcon(hIcon)
+            If IsWinNT() Then DestroyIcon(hIcon)
             Exit Function
         End If
 
@@ -527,7 +527,7 @@ Build_Desc_Err:
 
         LISTSELF1.Unload()
         LISTSELF1 = Nothing
-        If IsWinNT() Then DestroyHhIcon(hIcon)
+        If IsWinNT() Then DestroyIcon(hIcon)
 
         ' The result is True only if at least one entry was checked.
         ChooseDeleteHhData = wrk > 0
