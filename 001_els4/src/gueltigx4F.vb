@@ -27,7 +27,7 @@ Partial Friend Class gueltigx4F
     End Property
 #End Region
     Private Sub cmdMaxGU_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdMaxGU.Click
-        ' The button's Tag must hold a value that CDate accepts.
+        ' dtBis.Tag must hold a value that CDate accepts.
         dtBis.Value = CDate(dtBis.Tag)
     End Sub
     Private Sub cmdEsc_Click(ByVal sender As Object, ByVal e As EventArgs) Handles cmdEsc.Click
