@@ -421,9 +421,6 @@ Build_Desc_Err:
     '----------------------------------------------------------------------------------------------
     '                                   CHOOSEDELETEHHDATA
     '----------------------------------------------------------------------------------------------
-    ' Only Windows has DestroyIcon in user32; elsewhere the call would throw.
-    Private Declare Function DestroyIcon Lib "user32" (ByVal hIcon As IntPtr) As Boolean
-
     Public Function ChooseDeleteHhData(ByVal dTyp2 As String, ByRef dx() As Boolean) As Boolean
         Dim fresult As System.Windows.Forms.DialogResult
         Dim myControl As Integer
@@ -432,7 +429,6 @@ Build_Desc_Err:
         Dim wrk As Integer
         Dim Title As String
         Dim LISTSELF1 As listselF
-        Dim hIcon As IntPtr
 
         ' dx must allow index 3. All three flags are cleared first so that a cancelled dialog
         ' returns them all as False.
@@ -446,8 +442,7 @@ Build_Desc_Err:
         Title = LG(243) & " ..."
 
         With LISTSELF1
-            hIcon = CType(deviceF.pic.Image, System.Drawing.Bitmap).GetHicon
-            .Icon = System.Drawing.Icon.FromHandle(hIcon)
+            .Icon = IconOfBitmap(CType(deviceF.pic.Image, System.Drawing.Bitmap))
             .Text = Title
             .lblCount.Visible = False
             .frmSelect.Text = LG(530)
@@ -497,7 +492,6 @@ Build_Desc_Err:
         If fresult <> Windows.Forms.DialogResult.OK Then
             LISTSELF1.Unload()
             LISTSELF1 = Nothing
-            If IsWinNT() Then DestroyIcon(hIcon)
             Exit Function
         End If
 
@@ -527,7 +521,6 @@ Build_Desc_Err:
 
         LISTSELF1.Unload()
         LISTSELF1 = Nothing
-        If IsWinNT() Then DestroyIcon(hIcon)
 
         ' The result is True only if at least one entry was checked.
         ChooseDeleteHhData = wrk > 0

@@ -3491,6 +3491,18 @@ rek1:   x = DefaultValue
         IsWinNT = (tt = PlatformID.Win32NT)
     End Function
 
+    Private Declare Function DestroyIcon Lib "user32" (ByVal hIcon As IntPtr) As Boolean
+
+    ''' <summary>
+    ''' A form icon made from the bitmap. It is a copy, so the native icon that GetHicon makes is
+    ''' freed at once; only Windows has DestroyIcon in user32, elsewhere the call would throw.
+    ''' </summary>
+    Friend Function IconOfBitmap(ByVal bmp As Bitmap) As System.Drawing.Icon
+        Dim hIcon As IntPtr = bmp.GetHicon
+        IconOfBitmap = CType(System.Drawing.Icon.FromHandle(hIcon).Clone(), System.Drawing.Icon)
+        If IsWinNT() Then DestroyIcon(hIcon)
+    End Function
+
     ''' <summary>
     ''' An error while checking the role shows a message and treats the user as administrator.
     ''' </summary>

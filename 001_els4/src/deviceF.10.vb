@@ -3,8 +3,6 @@ Imports Microsoft.VisualBasic.Compatibility
 Partial Friend Class deviceF
 	Inherits System.Windows.Forms.Form
 
-    Private Declare Function DestroyIcon Lib "user32" (ByVal hIcon As IntPtr) As Boolean
-
     ''' <summary>
     ''' Fills the device dialog when it is shown. If Me.Tag is "update", the record is read from
     ''' xview by DeviceNr. Any other Tag takes the insert path with default values. Every failed
@@ -607,10 +605,7 @@ Partial Friend Class deviceF
         Else
             pic.Image = els4F.imgLargeIcons.Images(DeviceImage)
             DeviceBitmap = CType(els4F.imgSmallIcons.Images(DeviceImage), System.Drawing.Bitmap)
-            Dim hIcon As IntPtr = DeviceBitmap.GetHicon
-            Icon = CType(System.Drawing.Icon.FromHandle(hIcon).Clone(), System.Drawing.Icon)
-            ' user32 exists only on Windows; under Mono there is no native handle to free.
-            If IsWinNT() Then DestroyIcon(hIcon)
+            Icon = IconOfBitmap(DeviceBitmap)
         End If
 
         ELS_4.device.IP_Adresse = ar(6)

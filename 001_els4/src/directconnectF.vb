@@ -16,10 +16,6 @@ Friend Class directconnectF
 	
 	Private FormLoaded As Boolean
 	
-	Private FormIconHandle As IntPtr = IntPtr.Zero
-	
-	Private Declare Function DestroyIcon Lib "user32" (ByVal hIcon As IntPtr) As Boolean
-	
 	Private Sub StartUnloadTimer()
 		' Unload runs 40 ms later, outside the event handler that asked for it. ulUnload lets the
 		' later Close pass FormClosing.
@@ -456,8 +452,7 @@ UnloadNow:
 		xdev = Nothing
 		xdev.Initialize()
         _bitmap = DirectCast(els4F.imgSmallIcons.Images(33), System.Drawing.Bitmap)
-        FormIconHandle = _bitmap.GetHicon
-        Me.Icon = System.Drawing.Icon.FromHandle(FormIconHandle)
+        Me.Icon = IconOfBitmap(_bitmap)
 
 		Text = ELS4_INFO & LG(1281)
 		HelpContextID = 10016
@@ -564,10 +559,5 @@ UnloadNow:
 	Private Sub directconnectF_Disposed(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Me.Disposed
 		' Lets the next Load set the form up again and makes Unload on a disposed form do nothing.
 		FormLoaded = False
-		If FormIconHandle <> IntPtr.Zero Then
-			' user32 exists only on Windows; under Mono there is no native handle to free.
-			If IsWinNT() Then DestroyIcon(FormIconHandle)
-			FormIconHandle = IntPtr.Zero
-		End If
 	End Sub
 End Class

@@ -16,8 +16,6 @@ Friend Class grantabxxF
 
     Private WithEvents Timer1 As New System.Windows.Forms.Timer
     Private WithEvents Timer2 As New System.Windows.Forms.Timer
-    Private Declare Function DestroyIcon Lib "user32" (ByVal hIcon As IntPtr) As Boolean
-    Dim FormIconHandle As IntPtr = IntPtr.Zero
 
     Dim UnloadMode As CONSTS.UnloadModeEnum = CONSTS.UnloadModeEnum.ulUser
     Dim FormMousePtr As Integer
@@ -313,8 +311,7 @@ abort:
         ' While the grid is hidden, CellEnter events raised during filling are ignored.
         fg1.Visible = False
         Dim img As System.Drawing.Bitmap = els4F.imgSmallIcons.Images(63)
-        FormIconHandle = img.GetHicon
-        Me.Icon = System.Drawing.Icon.FromHandle(FormIconHandle)
+        Me.Icon = IconOfBitmap(img)
 
         Me.Text = Format2(LG(380), xDeviceTypen(77))
         frm1.Text = ""
@@ -336,7 +333,6 @@ abort:
     Private Sub grantabxxF_Disposed(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Disposed
         'FormLoaded-Property statt Load/Unload
         FormLoaded = False
-        If FormIconHandle <> IntPtr.Zero AndAlso IsWinNT() Then DestroyIcon(FormIconHandle) : FormIconHandle = IntPtr.Zero ' user32 is there only on Windows
     End Sub
 
     Private Sub Timer1_Tick(ByVal sender As Object, ByVal e As System.EventArgs) Handles Timer1.Tick

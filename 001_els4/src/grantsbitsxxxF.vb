@@ -16,8 +16,6 @@ Partial Friend Class grantsbitsxxxF
     Private FormLoaded As Boolean
     Private fg1MouseDown As Boolean
 
-    Private Declare Function DestroyIcon Lib "user32" (ByVal hIcon As IntPtr) As Boolean
-
     '   ===============================================================================================
     Public Sub Unload()
         '   -----------------------------------------------------------------
@@ -401,9 +399,7 @@ CANCEL_Update:
         ' The grid stays hidden until Shown has filled it, so fg1_CellEnter ignores cells entered
         ' while loading.
         Me.fg1.Visible = False
-        Dim hIcon As IntPtr = CType(els4F.imgSmallIcons.Images(38), System.Drawing.Bitmap).GetHicon()
-        Me.Icon = CType(System.Drawing.Icon.FromHandle(hIcon).Clone(), System.Drawing.Icon)
-        If IsWinNT() Then DestroyIcon(hIcon) ' user32 is there only on Windows
+        Me.Icon = IconOfBitmap(CType(els4F.imgSmallIcons.Images(38), System.Drawing.Bitmap))
         Me.Text = Format2(LG(380), LG(1172) & " - " & LG(1276))
         Me.frm1.Text = ""
 

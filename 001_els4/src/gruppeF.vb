@@ -12,7 +12,6 @@ Friend Class gruppeF
 
 	Private Const MAX_TABLE_FIELDS As Integer = 6
 	Private Const MAX_EDIT As Short = 2
-	Private Declare Function DestroyIcon Lib "user32" (ByVal hIcon As IntPtr) As Boolean
 	Private WithEvents UnloadTimer As New System.Windows.Forms.Timer
 	Private itmDx As System.Windows.Forms.ListViewItem
 	Private itmZz As System.Windows.Forms.ListViewItem
@@ -932,9 +931,7 @@ ControlExit:
 
 		Text = ELS4_INFO & LG(911)
 
-		Dim hIcon As IntPtr = CType(els4F.imgSmallIcons.Images(18), Bitmap).GetHicon
-		Me.Icon = CType(Drawing.Icon.FromHandle(hIcon).Clone(), Drawing.Icon)
-		If IsWinNT() Then DestroyIcon(hIcon) ' user32 is there only on Windows
+		Me.Icon = IconOfBitmap(CType(els4F.imgSmallIcons.Images(18), Bitmap))
 		pic1.Image = els4F.imgLargeIcons.Images(18)
 
 		cmdDevZuo(0).Image = stammF.cmdGrpZuo(0).Image

@@ -11,10 +11,6 @@ Inherits System.Windows.Forms.Form
 
     Dim f1 As findlvF
 
-    Dim hFormIcon As IntPtr = IntPtr.Zero
-
-    Private Declare Function DestroyIcon Lib "user32" (ByVal hIcon As IntPtr) As Boolean
-
     Dim UnloadMode As UnloadModeEnum = UnloadModeEnum.ulUser
     Dim FormLoaded As Boolean 'Flag: Wird verwendet, um festzustellen, ob das Sub Form_Unload bereits ausgeführt wurde
 
@@ -94,8 +90,7 @@ Inherits System.Windows.Forms.Form
         Me.Text = ELS4_INFO & LG(1088) & "..."
 
         pic_bmp = els4F.imgSmallIcons.Images(18)
-        hFormIcon = pic_bmp.GetHicon()
-        Me.Icon = System.Drawing.Icon.FromHandle(hFormIcon)
+        Me.Icon = IconOfBitmap(pic_bmp)
 
         'Haeckchen:
         pic(1).Image = els4F.imgLargeIcons.Images(2)
@@ -185,11 +180,6 @@ Inherits System.Windows.Forms.Form
     Private Sub gruppezuoF_Disposed(sender As Object, e As System.EventArgs) Handles Me.Disposed
 
         FormLoaded = False
-
-        If hFormIcon <> IntPtr.Zero AndAlso IsWinNT() Then ' user32 is there only on Windows
-            DestroyIcon(hFormIcon)
-            hFormIcon = IntPtr.Zero
-        End If
 
     End Sub
 

@@ -12,8 +12,6 @@ Friend Class languageF
 	' determine if form is loaded
 	Dim FormLoaded As Boolean
 	
-	Private Declare Function DestroyIcon Lib "user32" (ByVal hIcon As IntPtr) As Boolean
-	
 	Private Sub languageF_Shown(sender As Object, e As System.EventArgs) Handles MyBase.Shown
 		UnloadMode = CONSTS.UnloadModeEnum.ulUser
 	End Sub
@@ -98,9 +96,7 @@ Friend Class languageF
 
         Me.Text = ELS4_INFO & LG(797)
 
-        Dim hIcon As IntPtr = CType(imgFlags.Images(xLG_PG), Bitmap).GetHicon
-        Me.Icon = CType(System.Drawing.Icon.FromHandle(hIcon).Clone(), System.Drawing.Icon)
-        If IsWinNT() Then DestroyIcon(hIcon) ' user32 is there only on Windows
+        Me.Icon = IconOfBitmap(CType(imgFlags.Images(xLG_PG), Bitmap))
         Me.picFlag.Image = Me.imgFlags.Images(xLG_PG)
 
         sMsgText = LG(798) & vbCrLf

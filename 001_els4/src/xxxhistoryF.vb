@@ -7,8 +7,6 @@ Friend Class xxxhistoryF
 	
 	Private f1 As findlvF
 	
-	Private Declare Function DestroyIcon Lib "user32" (ByVal hIcon As IntPtr) As Boolean
-	
 	Private UnloadMode As CONSTS.UnloadModeEnum = CONSTS.UnloadModeEnum.ulUser
 	
 	Public Sub Unload()
@@ -66,12 +64,7 @@ Friend Class xxxhistoryF
 		' history.
 		If CStr(Me.Tag) = "1" Then
 			i = Select_Trsp_Icon("", False)
-			Dim hIcon As IntPtr = CType(els4F.imgSmallIcons.Images.Item(i), System.Drawing.Bitmap).GetHicon
-			Using tmpIcon As System.Drawing.Icon = System.Drawing.Icon.FromHandle(hIcon)
-				Me.Icon = CType(tmpIcon.Clone(), System.Drawing.Icon)
-			End Using
-			' DestroyIcon is in user32, which only Windows has; elsewhere the call would throw.
-			If IsWinNT() Then DestroyIcon(hIcon)
+			Me.Icon = IconOfBitmap(CType(els4F.imgSmallIcons.Images.Item(i), System.Drawing.Bitmap))
 			Me.Text = Format2(LG(523), LG(1017))
 			With Me.lvHist.ColumnHeaders
 				.Add(LG(150), 103)
