@@ -268,14 +268,8 @@ RET3:
         Desc = Get_DeviceTyp(HandheldNr, err)
 
         If err = True Then
-            If StammNr = 0 Then
-                If (USE_MSSQL Or USE_FBSQL) Then
-                    Rollback()
-                Else
-                    COMMIT()
-                End If
-            End If
-            GoTo ErrExit
+            ret = False
+            GoTo ReadDone
         End If
 
         ' Device types 08 and 09 mark a Butler handheld, which uses the 20-byte entry with coded
@@ -356,26 +350,21 @@ RET3:
 
         ret = ReadXRowsXFields(sqltable, sqlstmt, where1, sqlorder, StNrTablInx, StNrLast, Var, 100, j, eof, 0, 0)
 
-        If ret = False Then
-            Erase Var
-            If StammNr = 0 Then
-                If (USE_MSSQL Or USE_FBSQL) Then
-                    Rollback()
-                Else
-                    COMMIT()
-                End If
-            End If
-            GoTo ErrExit
-
-        End If
-
-        ' The temporary table is not needed after the read, so the open transaction is ended here.
+ReadDone:
+        ' The temporary table is not needed after the read, so the open transaction is ended here,
+        ' also when the device type or the read failed.
         If StammNr = 0 Then
             If (USE_MSSQL Or USE_FBSQL) Then
                 Rollback()
             Else
                 COMMIT()
             End If
+        End If
+
+        If ret = False Then
+            Erase Var
+            GoTo ErrExit
+
         End If
 
 
