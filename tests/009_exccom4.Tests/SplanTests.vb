@@ -21,6 +21,15 @@ Public Class SplanTests
         Return If(n Is Nothing, Nothing, n.InnerText)
     End Function
 
+    ' Saves the workbook that the export left open in the running Excel, ends Excel and gives the
+    ' workbook's file.
+    Private Shared Function SaveAndQuitExcel() As String
+        Dim xl As Excel.Application = CType(GetObject(, "Excel.Application"), Excel.Application)
+        SaveAndQuitExcel = xl.Workbooks(1).FullName
+        xl.Workbooks(1).Save()
+        xl.Quit()
+    End Function
+
     Private Shared Function NewPlan() As splan
         Dim p As New splan
         p.SchliessPlanName = "Plan"
@@ -107,10 +116,7 @@ Public Class SplanTests
         z.SetRowValues(3, {"", "$(&H000000FF)Huber", "0,25", ""})
         ' No Excel is open: zaexport starts one through CreateObject("Excel.Application").
         Assert.True(z.ShowExcelSheet(False, 2, 2, 2, True), "ErrNumber " & z.ErrNumber)
-        Dim xl As Excel.Application = CType(GetObject(, "Excel.Application"), Excel.Application)
-        Dim f As String = xl.Workbooks(1).FullName
-        xl.Workbooks(1).Save()
-        xl.Quit()
+        Dim f As String = SaveAndQuitExcel()
         Try
             Dim doc As New XmlDocument
             doc.Load(f)
@@ -138,10 +144,7 @@ Public Class SplanTests
         z.SetRowValues(2, {"", "$(CR)Gesamt", "1,5"})
         ' Start column 1: the $(CR) marker of column 1 is honoured and the row's other cells stay.
         Assert.True(z.ShowExcelSheet(False, 2, 1, 1, True), "ErrNumber " & z.ErrNumber)
-        Dim xl As Excel.Application = CType(GetObject(, "Excel.Application"), Excel.Application)
-        Dim f As String = xl.Workbooks(1).FullName
-        xl.Workbooks(1).Save()
-        xl.Quit()
+        Dim f As String = SaveAndQuitExcel()
         Try
             Dim doc As New XmlDocument
             doc.Load(f)
