@@ -1560,9 +1560,6 @@ OK_Exit2:
                     ' data request.
                     Timeout2Retry = Timeout2Retry + 1
                     If Timeout2Retry <= MaxTimeout2Retry AndAlso Not DC_CancelRequest Then
-                        If DC_CancelRequest Then
-                            Exit Select
-                        End If
                         If DataRequestInCmd Then
                             DataRequestInCmd = False
                             WaitDataFlg = False
