@@ -1111,7 +1111,7 @@ quit:
         If (lrc) Then
             xxx = "SQLExecDirect(" & sel & ")"
             ODBC_ErrInfo(lrc, sqldbc, xstmt, xxx, "")
-            Exit Function
+            If lrc <> SQL_SUCCESS_WITH_INFO Then Exit Function
         End If
         Return True
     End Function
@@ -1149,6 +1149,7 @@ quit:
                 ODBC_Connect = True
             Case SQL_SUCCESS_WITH_INFO
                 ODBC_ErrInfo(rc, sqldbc, 0, "SQLConnect(" & odbcname & ")", "")
+                ODBC_Connect = True
             Case Else
                 If ODBC_ErrInfo(rc, sqldbc, 0, "SQLConnect(" & odbcname & ")", "28000") Then
 
@@ -1203,6 +1204,7 @@ quit:
                 ODBC_Connect_X = True
             Case SQL_SUCCESS_WITH_INFO
                 ODBC_ErrInfo(rc, sqldbc, 0, "SQLConnect(" & odbcname & ")", "")
+                ODBC_Connect_X = True
             Case Else
                 If ODBC_ErrInfo(rc, sqldbc, 0, "SQLConnect(" & odbcname & ")", "28000") Then
 

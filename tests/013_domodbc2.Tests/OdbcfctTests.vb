@@ -18,6 +18,43 @@ Public Class OdbcfctTests
     End Sub
 
     ''' <summary>
+    ''' A connect on which the driver warns (SQL_SUCCESS_WITH_INFO; here a data source whose connect
+    ''' settings the server rejects) is a connect: ODBC_Connect and ODBC_Connect_X returned False.
+    ''' </summary>
+    <Fact>
+    Public Sub Connect_DriverWarns_ReportsConnected()
+        Dim ini As String = IO.Path.GetTempFileName(), before As String = Environment.GetEnvironmentVariable("ODBCINI")
+        IO.File.WriteAllText(ini, "[els4db-warns]" & vbLf & "Driver=PostgreSQL Unicode" & vbLf & "Servername=127.0.0.1" & vbLf & "Database=els4" & vbLf & "ConnSettings=set no_such_setting = 1" & vbLf)
+        Environment.SetEnvironmentVariable("ODBCINI", ini)
+        Dim odbc As New domodbc2.odbcfct
+        Dim state As String = ""
+        Dim plain As Boolean = odbc.ODBC_Connect("els4db-warns", "dba", "SQL")
+        Dim withState As Boolean = odbc.ODBC_Connect_X("els4db-warns", "dba", "SQL", state)
+        odbc.ODBC_Disconnect()
+        Environment.SetEnvironmentVariable("ODBCINI", before)
+        IO.File.Delete(ini)
+        Assert.Equal({True, True}, {plain, withState})
+    End Sub
+
+    ''' <summary>
+    ''' A statement on which the driver warns (SQL_SUCCESS_WITH_INFO; here a notice the session asks for) has run:
+    ''' HandleSQLExec gave -1 for it, as a statement without result (mode 1) and as a select.
+    ''' </summary>
+    <Fact>
+    Public Sub Exec_DriverWarns_Runs()
+        Dim odbc As New domodbc2.odbcfct
+        Dim rows(1, 1) As String
+        Dim cols As Short
+        Dim truncated As Boolean
+        Assert.True(odbc.ODBC_Connect("els4db-els4", "dba", "SQL"))
+        Dim ran As Integer = odbc.HandleSQLExec(1, "set client_min_messages = notice; drop table if exists no_such_table", 0, 1, rows, cols, truncated)
+        Dim found As Integer = odbc.HandleSQLExec(0, "select 'x' from to_tsquery('english', 'the')", 1, 1, rows, cols, truncated)
+        odbc.ODBC_Disconnect()
+        Assert.Equal({0, 1}, {ran, found})
+        Assert.Equal("x", rows(1, 1))
+    End Sub
+
+    ''' <summary>
     ''' Umlauts come back decoded, also from a select whose last characters are umlauts (Mono copied
     ''' the Declare's ByVal String back after SQLExecDirect by its character count from UTF-8 bytes
     ''' and threw "Partial byte sequence" out of the call).
