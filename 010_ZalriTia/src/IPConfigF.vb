@@ -341,6 +341,8 @@ Public Class IPConfigF
             WaitTimer(4000, 1)
             wsock.RemoteHost = "255.255.255.255"
             wsock.RemotePort = UDP_BroadcastPort
+            ' The socket was closed after the search, so it is bound again to the same local address.
+            wsock.Bind(wsock.LocalPort, LocalIP)
             wsock.SendData(Cmds) 'Action=Program
             Dim tekst As String = "(Broadcast: Set NetManager IP data)"
             AddList(wsock.LocalIP & " -> 255.255.255.255:" & wsock.RemotePort & " - " & tekst)

@@ -25,19 +25,24 @@ Public Class FreshModuleTests
         Next
     End Sub
 
+    ''' <summary>Starts the device stand-in with the given arguments; searches go to this machine.</summary>
+    Private Shared Function StartSim(ByVal args As String) As Process
+        Environment.SetEnvironmentVariable("SKWSOCK4_BROADCAST", "127.0.0.1")
+        Dim dir As String = IO.Path.GetDirectoryName(New Uri(GetType(FreshModuleTests).Assembly.CodeBase).LocalPath)
+        Dim psi As New ProcessStartInfo("mono", """" & IO.Path.Combine(dir, "devsim.exe") & """ " & args)
+        psi.UseShellExecute = False
+        psi.RedirectStandardInput = True
+        psi.RedirectStandardOutput = True
+        Return Process.Start(psi)
+    End Function
+
     <Fact>
     Public Sub SearchSetIPAndReadBack_OnAFreshModule()
         Dim oldLan As String = GetSetting(App, "Settings", "IPConfigLAN", "0")
         Dim oldLang As String = GetSetting(App, "Settings", "Language", "GR")
         SaveSetting(App, "Settings", "IPConfigLAN", "1")
         SaveSetting(App, "Settings", "Language", "UK")
-        Environment.SetEnvironmentVariable("SKWSOCK4_BROADCAST", "127.0.0.1")
-        Dim dir As String = IO.Path.GetDirectoryName(New Uri(GetType(FreshModuleTests).Assembly.CodeBase).LocalPath)
-        Dim psi As New ProcessStartInfo("mono", """" & IO.Path.Combine(dir, "devsim.exe") & """ /nm=C012AB34CD /tcp=0")
-        psi.UseShellExecute = False
-        psi.RedirectStandardInput = True
-        psi.RedirectStandardOutput = True
-        Dim sim As Process = Process.Start(psi)
+        Dim sim As Process = StartSim("/nm=C012AB34CD /tcp=0")
         Try
             Assert.Equal("ready", sim.StandardOutput.ReadLine())
             Assert.True(CBool(LoadLg.GetMethod("LoadLanguage").Invoke(Nothing, New Object() {"UK"})))
@@ -74,6 +79,68 @@ Public Class FreshModuleTests
             If Not sim.WaitForExit(5000) Then sim.Kill()
             SaveSetting(App, "Settings", "IPConfigLAN", oldLan)
             SaveSetting(App, "Settings", "Language", oldLang)
+        End Try
+    End Sub
+
+    ''' <summary>
+    ''' On a PC with several network adapters (the chosen local address in LocalHostIP2) the search
+    ''' and the program frame both leave from the chosen address. A relay on the broadcast port notes
+    ''' each frame's sender and passes the frames to and from the stand-in on UDP 19002; the module,
+    ''' found at 127.0.0.1, is given 127.0.0.4, where nothing answers the login.
+    ''' </summary>
+    <Fact>
+    Public Sub ProgramFrameLeavesFromTheChosenLocalAddress()
+        Dim oldLan As String = GetSetting(App, "Settings", "IPConfigLAN", "0")
+        SaveSetting(App, "Settings", "IPConfigLAN", "1")
+        Dim sim As Process = StartSim("/nm=C012AB34CD /tcp=0 /thk=0 /udp=19002")
+        Dim relay As New Net.Sockets.UdpClient(New Net.IPEndPoint(Net.IPAddress.Loopback, 19001))
+        Dim senders As New List(Of String)
+        Dim th As New Threading.Thread(Sub()
+                                           Dim client As Net.IPEndPoint = Nothing
+                                           Try
+                                               Do
+                                                   Dim from As New Net.IPEndPoint(Net.IPAddress.Any, 0)
+                                                   Dim b() As Byte = relay.Receive(from)
+                                                   If from.Port = 19002 Then
+                                                       relay.Send(b, b.Length, client)
+                                                   Else
+                                                       client = from
+                                                       SyncLock senders : senders.Add(from.Address.ToString()) : End SyncLock
+                                                       relay.Send(b, b.Length, "127.0.0.1", 19002)
+                                                   End If
+                                               Loop
+                                           Catch ex As Exception
+                                           End Try
+                                       End Sub) With {.IsBackground = True}
+        th.Start()
+        Try
+            Assert.Equal("ready", sim.StandardOutput.ReadLine())
+            Assert.True(CBool(LoadLg.GetMethod("LoadLanguage").Invoke(Nothing, New Object() {"UK"})))
+            Dim f As New IPConfigF
+            f.Show()
+            ' This machine's name gives one address, so the second address (127.0.0.2) is set as
+            ' cbLocalIP_SelectedIndexChanged sets the chosen one when there are several.
+            CType(GetType(IPConfigF).Assembly.GetType("ZalriTia.DALBEVIO1").GetField("xSock1").GetValue(Nothing), skwsock4.xsock).LocalHostIP2 = "127.0.0.2"
+            f.txtIPAddr.Text = "127.0.0.4"
+            f.txtIPMask.Text = "255.255.255.0"
+            f.txtGateway.Text = "127.0.0.254"
+            Dim t As New Timer With {.Interval = 300}
+            AddHandler t.Tick, Sub() AnswerDialogs()
+            t.Start()
+            f.cmdOk.PerformClick()
+            t.Stop()
+            ' the program reply was taken: the login to the new address follows
+            Dim log As String = String.Join(vbLf, Enumerable.Range(0, f.lstInfo.ListCount).Select(Function(i) f.lstInfo.List(i)))
+            Assert.Contains("-> 127.0.0.4:19000 - (TCP: Login)", log)
+            f.Close()
+            SyncLock senders
+                Assert.Equal(New String() {"127.0.0.2", "127.0.0.2"}, senders.ToArray())
+            End SyncLock
+        Finally
+            relay.Close()
+            sim.StandardInput.WriteLine("quit")
+            If Not sim.WaitForExit(5000) Then sim.Kill()
+            SaveSetting(App, "Settings", "IPConfigLAN", oldLan)
         End Try
     End Sub
 
