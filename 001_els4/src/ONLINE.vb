@@ -332,7 +332,7 @@ MsgBoxOK:
             ' Going online always counts as a change, so commands are queued even when the status
             ' was already 1.
             If StatusChanged Or stat = "1" Then
-                If xCount > 1 Then Call Send_OnlineCmd("R1", valI(xDeviceNr), 0, stat, True, DevDwnLineNr(i))
+                If xCount > 1 Then Call Send_OnlineCmd("R1", valI(xDeviceNr), 0, stat, False, DevDwnLineNr(i))
                 ChangeZuo = True
             End If
         Next

@@ -326,4 +326,39 @@ Public Class DeviceWalkTests
         End Try
         Assert.Contains(using1S(ELS_4.LG(264), title), messages)
     End Sub
+
+    ''' <summary>
+    ''' Two offline doors dropped together on the online devices (Device_Status_Aendern), the second
+    ''' deleted meanwhile at another workstation so that its status update fails: the first door
+    ''' stays offline (the R1 queued for it had committed its status change before the rollback).
+    ''' </summary>
+    <Fact>
+    Public Sub FailedDropLeavesTheEarlierDevicesStatus()
+        LoginForJobs(fx)
+        Dim nrs() As Integer = {9100, 9101}, DbError, changed As Boolean, messages As New List(Of String)
+        For Each nr As Integer In nrs
+            Exec("delete from quadalin.Devices where DeviceNr=?", nr)
+            Exec("insert into quadalin.Devices values(?,'32',?,null,'127.0.0.1','1','Walk Drop',0,1000,1,0,0,0,null,null,-256,0,0,null,null,null,null,null,null,null,null,null,0,0,'1111111111111111',repeat('1',256),now(),'DBA',0)", nr, "0000" & Hex(nr))
+        Next
+        Try
+            RunOnSta(messages, DialogResult.OK, Sub()
+                                                    Dim m As els4F = MainWindow()
+                                                    m.Select_tv1("tvlv-geraet_X0", False, False)
+                                                    Application.DoEvents()
+                                                    Exec("delete from quadalin.Devices where DeviceNr=?", nrs(1))
+                                                    Dim d As New DataObject
+                                                    d.SetFileDropList(New Specialized.StringCollection From {"tvlv-geraet_X0_32_9100", "tvlv-geraet_X0_32_9101"})
+                                                    changed = ONLINE.Device_Status_Aendern(m.lv2, d, "1", "0", "0", False)
+                                                End Sub)
+            Assert.False(changed)
+            Assert.True("0" = ELS_4.Get_Field("quadalin.Devices", "Status", "where DeviceNr=" & nrs(0), DbError), String.Join(vbLf, messages) & vbLf & LastMessage())
+        Finally
+            For Each nr As Integer In nrs
+                Exec("delete from quadalin.OnlineCmd where DeviceNr=?", nr)
+                Exec("delete from quadalin.Device_History where DeviceNr=?", nr)
+                Exec("delete from quadalin.Devices where DeviceNr=?", nr)
+            Next
+            Exec("delete from quadalin.Journal where Vorgang like ?", "%Walk Drop%")
+        End Try
+    End Sub
 End Class
