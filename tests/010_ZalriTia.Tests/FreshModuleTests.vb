@@ -36,6 +36,24 @@ Public Class FreshModuleTests
         Return Process.Start(psi)
     End Function
 
+    ''' <summary>Enters the address (mask 255.255.255.0, gateway 127.0.0.254), clicks OK with the
+    ''' dialogs answered, and gives back the window's log lines.</summary>
+    Private Shared Function GiveAddress(ByVal f As IPConfigF, ByVal ip As String) As List(Of String)
+        f.txtIPAddr.Text = ip
+        f.txtIPMask.Text = "255.255.255.0"
+        f.txtGateway.Text = "127.0.0.254"
+        Dim t As New Timer With {.Interval = 300}
+        AddHandler t.Tick, Sub() AnswerDialogs()
+        t.Start()
+        f.cmdOk.PerformClick()
+        t.Stop()
+        Dim lines As New List(Of String)
+        For i As Integer = 0 To f.lstInfo.ListCount - 1
+            lines.Add(f.lstInfo.List(i))
+        Next
+        Return lines
+    End Function
+
     <Fact>
     Public Sub SearchSetIPAndReadBack_OnAFreshModule()
         Dim oldLan As String = GetSetting(App, "Settings", "IPConfigLAN", "0")
@@ -48,18 +66,7 @@ Public Class FreshModuleTests
             Assert.True(CBool(LoadLg.GetMethod("LoadLanguage").Invoke(Nothing, New Object() {"UK"})))
             Dim f As New IPConfigF
             f.Show()
-            f.txtIPAddr.Text = "127.0.0.1"
-            f.txtIPMask.Text = "255.255.255.0"
-            f.txtGateway.Text = "127.0.0.254"
-            Dim t As New Timer With {.Interval = 300}
-            AddHandler t.Tick, Sub() AnswerDialogs()
-            t.Start()
-            f.cmdOk.PerformClick()
-            t.Stop()
-            Dim lines As New List(Of String)
-            For i As Integer = 0 To f.lstInfo.ListCount - 1
-                lines.Add(f.lstInfo.List(i))
-            Next
+            Dim lines As List(Of String) = GiveAddress(f, "127.0.0.1")
             Assert.True(f.Controls.Find("pbOk", True)(0).Visible, String.Join(vbLf, lines))
             Assert.Equal("C0", f.txtTheklaTyp.Text)
             Assert.Equal("12AB34CD", f.txtTheklaSNr.Text)
@@ -121,16 +128,8 @@ Public Class FreshModuleTests
             ' This machine's name gives one address, so the second address (127.0.0.2) is set as
             ' cbLocalIP_SelectedIndexChanged sets the chosen one when there are several.
             CType(GetType(IPConfigF).Assembly.GetType("ZalriTia.DALBEVIO1").GetField("xSock1").GetValue(Nothing), skwsock4.xsock).LocalHostIP2 = "127.0.0.2"
-            f.txtIPAddr.Text = "127.0.0.4"
-            f.txtIPMask.Text = "255.255.255.0"
-            f.txtGateway.Text = "127.0.0.254"
-            Dim t As New Timer With {.Interval = 300}
-            AddHandler t.Tick, Sub() AnswerDialogs()
-            t.Start()
-            f.cmdOk.PerformClick()
-            t.Stop()
             ' the program reply was taken: the login to the new address follows
-            Dim log As String = String.Join(vbLf, Enumerable.Range(0, f.lstInfo.ListCount).Select(Function(i) f.lstInfo.List(i)))
+            Dim log As String = String.Join(vbLf, GiveAddress(f, "127.0.0.4"))
             Assert.Contains("-> 127.0.0.4:19000 - (TCP: Login)", log)
             f.Close()
             SyncLock senders
